@@ -1,0 +1,65 @@
+Imports System.Threading.Tasks
+Imports System.Collections.ObjectModel
+Imports LormeTia
+Imports SettingsHelpers
+Imports PosExtensions
+
+Partial Public Class ManagerViewModel
+    Inherits ViewModels.Base.BaseViewModel
+
+
+    ''' <summary>
+    ''' Any failure is logged and swallowed, so CashDropsList keeps its previous contents when the
+    ''' add or the reload fails.
+    ''' </summary>
+    Private Async Function AddCashDrop() As Task
+        Try
+            Await HttpClient.AddCashDrop(CashDropToAdd)
+            ' The list is reloaded from the server after the add instead of appending
+            ' CashDropToAdd locally.
+            CashDropsList = New ObservableCollection(Of CashDropInfo)(Await HttpClient.CashDropsList)
+        Catch ex As System.Exception
+            ErrorLog.WriteErrorLog(ex)
+        End Try
+    End Function
+
+    Private Async Function ResetCashDrawer(saveDrawerCount As Boolean) As Task
+        Try
+            Dim msgResult As Integer = 0
+            If msgResult = 1 Then
+                If saveDrawerCount Then
+                    Dim drawerCount = Await vmd.ShowDialogAsync(14, "", "OK", "Cancel", "Enter the current drawer total", AmountToDouble)
+                    If drawerCount > -1 Then
+
+                        drawerCount = 0
+
+                    End If
+                End If
+
+
+            End If
+        Catch ex As System.Exception
+            ErrorLog.WriteErrorLog(ex)
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' If any awaited call fails, the later steps are skipped, so the deposit panel stays visible
+    ''' and the entered amount is kept.
+    ''' </summary>
+    Private Async Function AddDeposit() As Task
+        Try
+            Dim EmployeeDeposit As New EmployeeBankDepositInfo With {.IsDriverDeposit = EmployeeBankingSelectedUserInfo.IsDriver, .Amount = EmployeeBankDepositText, .UserInfo = EmployeeBankingSelectedUserInfo.User, .CashDrawerId = 1, .PosStationId = PosExtensions.Utilities.MiscUtilities.GetPosStationId()}
+            Await HttpClient.AddDeposit(EmployeeDeposit)
+            EmployeeBankDepositsList = New ObservableCollection(Of EmployeeBankDepositInfo)(Await HttpClient.DepositsList)
+            ' The employee banking list is reloaded as well after each deposit, not only the
+            ' deposit list.
+            EmployeeBankingList = New ObservableCollection(Of EmployeeBankingInfo)(Await HttpClient.EmployeeBankingList(ServerPermissionId, DriverPermissionId, VatTax, TT_MAXIMUMAMOUNT))
+            EmployeeBankDepositVisible = False
+            EmployeeBankDepositText = String.Empty
+        Catch ex As System.Exception
+            ErrorLog.WriteErrorLog(ex)
+        End Try
+    End Function
+
+End Class

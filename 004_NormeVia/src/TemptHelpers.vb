@@ -1,0 +1,5 @@
+''' <summary>
+''' Declares no members and no behavior.
+''' </summary>
+Public Class TemptHelpers
+End Class

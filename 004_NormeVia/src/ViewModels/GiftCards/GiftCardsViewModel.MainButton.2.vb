@@ -1,0 +1,203 @@
+Imports LormeTia
+Imports LormeTia.Enums
+Imports NormeVia.ViewModels.Base
+Imports NormeVia.ViewModels.Settle
+Imports NormeVia.ViewModels.Tickets
+Imports CloudClient
+Imports CloudClient.DatabaseRoutines
+Imports CommunityToolkit.Mvvm.Messaging
+Imports PosExtensions
+Imports Ported.VisualBasic
+Imports SettingsHelpers
+
+Namespace ViewModels.GiftCards
+Partial Public Class GiftCardsViewModel
+    Inherits BaseViewModel
+
+#Region "MainButtonClicked"
+    Public Async Function MainButtonClicked(buttonId As String) As Task
+        Try
+            ' Button ids are matched in lower case, so callers may send any casing. A null id
+            ' throws here and is only logged by the Catch below.
+            Dim lowerButtonId As String = buttonId.ToLower
+            Select Case lowerButtonId
+                Case "overrideduplicate"
+                Case "giftcardactivate", "giftcardaddvalue", "giftcardreturn", "giftcardcashout", "deactivate", "giftcardstatus"
+
+                    SettleButtonVisible = False
+                    ResponseVisible = False
+
+                    ' The arrow shows only for cash out, deactivate and status, the same modes
+                    ' that hide the amount field below.
+                    InputMethodArrowVisible = lowerButtonId = "giftcardcashout" Or lowerButtonId = "deactivate" Or lowerButtonId = "giftcardstatus"
+                    GiftCardServiceLogVisible = False
+                    GiftCardStatusVisible = False
+                    GiftCardCanSwipe = True
+
+                    ' Reset card, number and amount so nothing from the previous card carries into
+                    ' the new transaction.
+                    ActiveGiftCardInfo = New GiftCard
+                    CardNumberText = ""
+                    AmountText = ""
+
+                    AmountFieldVisible = lowerButtonId <> "giftcardcashout" And lowerButtonId <> "deactivate" And lowerButtonId <> "giftcardstatus"
+                    ExpiresFieldVisible = lowerButtonId = "giftcardactivate" Or lowerButtonId = "giftcardaddvalue"
+                    If lowerButtonId = "giftcardactivate" Then
+                        ' Example: with 365 valid days, the field shows today plus 365 days as a
+                        ' short date, unless cards never expire.
+                        ExpiresText = If(_giftCardsNeverExpire, TT_NEVER, FormatDateTime(DateAdd(DateInterval.Day, _giftCardValidDays, Now), DateFormat.ShortDate))
+                    End If
+
+                    ' Any id in this Case that no test matches, which is only "giftcardstatus",
+                    ' falls through to CheckBalance. Keep this chain in step with the tran code
+                    ' chain below.
+                    ScreenMode = If(lowerButtonId = "giftcardactivate", eGiftCardScreenMode.Activate,
+                        If(lowerButtonId = "giftcardaddvalue", eGiftCardScreenMode.AddValue,
+                        If(lowerButtonId = "giftcardreturn", eGiftCardScreenMode.ReturnItem,
+                        If(lowerButtonId = "giftcardcashout", eGiftCardScreenMode.CashOut,
+                        If(lowerButtonId = "deactivate", eGiftCardScreenMode.Deactivate, eGiftCardScreenMode.CheckBalance)))))
+
+                    ' Return maps to Liabdata, and status falls through to Balance1.
+                    _GiftEPayTranCode = If(lowerButtonId = "giftcardactivate", eGIFTePayTranCode.ActivateDefault,
+                        If(lowerButtonId = "giftcardaddvalue", eGIFTePayTranCode.AddValue,
+                        If(lowerButtonId = "giftcardreturn", eGIFTePayTranCode.Liabdata,
+                        If(lowerButtonId = "giftcardcashout", eGIFTePayTranCode.Cashout,
+                        If(lowerButtonId = "deactivate", eGIFTePayTranCode.DeactivateCard, eGIFTePayTranCode.Balance1)))))
+
+                Case "giftcardservicelog"
+                    Await GetGiftCardServerLog()
+                    GiftCardStatusVisible = False
+                    GiftCardLogVoidConfirmVisible = False
+                    GiftCardServiceLogVisible = True
+                    SettleButtonVisible = False
+                    ResponseVisible = False
+                    InputMethodArrowVisible = False
+                    ScreenMode = eGiftCardScreenMode.ServiceLog
+
+                Case "giftcardnumber"
+                    GiftCardCanSwipe = False
+                    _numberPadMode = NumberPadMode.Cardnumber
+                    NumberPadText = ""
+                    NumberPadHeader = TT_ENTERTHEGIFTCARDNUMBER
+                    NumberPadErrorVisible = False
+                    NumberPadVisible = True
+
+                Case "giftcardexpires"
+                    GiftCardCanSwipe = False
+                Case "giftcardamount"
+                    GiftCardCanSwipe = False
+                    _numberPadMode = NumberPadMode.Amount
+                    NumberPadText = ""
+                    NumberPadHeader = TT_ENTERTHEGIFTCARDAMOUNT
+                    NumberPadErrorVisible = False
+                    NumberPadVisible = True
+
+                Case "giftepayvoidkeyboardconfirm", "giftepayvoidswipeconfirm"
+                    ' The void code depends on the original entry: "Reload" entries need
+                    ' ReloadVoid, and all others use Voidtran.
+                    _GiftEPayTranCode = If(SelectedTransaction.TranCode = "Reload", eGIFTePayTranCode.ReloadVoid, eGIFTePayTranCode.Voidtran)
+                    ' The first argument is True only for the swipe confirm button.
+                    Await ProcessGiftEPay(lowerButtonId = "giftepayvoidswipeconfirm", _GiftEPayTranCode, SelectedTransaction)
+
+                Case "giftepayvoidcancel"
+                    ' Cancel goes back through the service log case, which fetches the log again.
+                    Await MainButtonClicked("giftcardservicelog")
+
+                Case "hideerror"
+                    GiftCardCanSwipe = True
+                    ErrorVisible = False
+
+                Case "finished"
+                    GiftCardCanSwipe = False
+                    ResponseVisible = False
+
+                    MainWindowRef.HideCenterScreens()
+                    MainWindowRef.GiftCardsVisible = False
+                    WeakReferenceMessenger.Default.Send(New RefreshUserActionButtonsMessage)
+                    OrdersListRef.GetOrdersCommand.Execute(0)
+                Case "statusfinished"
+                    Await MainButtonClicked("giftcardactivate")
+                    GiftCardStatusVisible = False
+
+                Case "printreceipt"
+                    Await PrintCustomerReceipt(OrderIdToPrint, False, False, False, False, False, "", True)
+
+                Case "printstatus"
+                    Await PrintStatus()
+
+                Case "giftcarddisable"
+                    Await EnableDisableCard()
+
+                Case "giftcardsettle"
+
+                    ' With no settle order id, GetValueOrDefault passes 0.
+                    Await SettleScreenRef.LoadOrder(ActiveGiftCardInfo.SettleOrderId.GetValueOrDefault, CurrentUser.UserId, 1, False, 0, False, False, False)
+                    MainWindowRef.SettleVisible = True
+                    MainWindowRef.GiftCardsVisible = False
+
+                Case "continue", "continuekeyboardentry"
+                    Await ContinueTransaction(lowerButtonId)
+
+                Case "88"
+                    NumberPadVisible = False
+                Case "99"
+                    NumberPadText = ""
+                Case "100"
+                    NumberPadErrorVisible = False
+
+                    ' An empty pad is not numeric, so accepting it shows the error and keeps the
+                    ' pad open.
+                    If IsNumeric(NumberPadText) Then
+                        If _numberPadMode = NumberPadMode.Amount Then
+                            AmountText = NumberPadText
+                        Else
+                            CardNumberText = NumberPadText
+                        End If
+                        NumberPadVisible = False
+                    Else
+                        NumberPadErrorVisible = True
+
+                    End If
+
+
+                Case "1", "2", "3", "4", "5", "6", "7", "8", "9", "0"
+                    If _numberPadMode = NumberPadMode.Amount Then
+                        ' The amount is capped at NumberPadInputLimit characters, and card numbers
+                        ' at 25.
+                        If Len(NumberPadText) >= NumberPadInputLimit Then Exit Function
+
+                        Dim newString = _NumberPadText + buttonId.ToString
+                        ' Adding 48 turns the digit into its character code, for example "7"
+                        ' becomes 55.
+                        NumberPadText = _settleScreenClasses.CurrencyField(newString, CInt(CDbl(buttonId) + 48), False)
+
+                    Else
+                        If Len(NumberPadText) >= 25 Then Exit Function
+                        NumberPadText = NumberPadText + buttonId.ToString
+                    End If
+
+
+                Case "502"
+                    ' This only switches the pad to card number entry; it does not open or clear
+                    ' the pad.
+                    _numberPadMode = NumberPadMode.Cardnumber
+            End Select
+        Catch ex As Exception
+            ' Errors are logged and swallowed, so the returned task always completes normally.
+            ErrorLog.WriteErrorLog(ex)
+        End Try
+
+    End Function
+#End Region
+
+    Private Async Function ProcessCloudService(functionType As CloudServiceTransactionType) As Task
+        Try
+
+        Catch ex As Exception
+            ErrorLog.WriteErrorLog(ex)
+        End Try
+    End Function
+
+End Class
+
+End Namespace

@@ -1,0 +1,132 @@
+Imports System.Collections.Generic
+Imports System.Collections.ObjectModel
+Imports System.ComponentModel
+Imports System.Threading.Tasks
+Imports LormeTia
+Imports LormeTia.StandardMessages
+Imports CommunityToolkit.Mvvm.DependencyInjection
+Imports CommunityToolkit.Mvvm.Messaging
+Imports SettingsHelpers
+
+Namespace ViewModels.Inventory
+  Partial Public Class InventoryCountPageViewModel
+
+    Public Async Function InitialSetup() As Task(Of Boolean)
+
+      Try
+
+        Dim vm = Me
+        InventoryItemsList = New ObservableCollection(Of LormeTia.Inventory)(Await HttpClient.GetInventoryList)
+        InventoryAislesList = New ObservableCollection(Of InventoryAisle)(Await HttpClient.GetInventoryAislesList)
+        InventoryAislesList.Insert(0, New InventoryAisle With {.AisleId = 0, .AisleName = "All Locations"})
+        Dim list = Await HttpClient.GetInventoryCategoriesList
+        InventoryCategoriesList = New ObservableCollection(Of InventoryCategory)
+        InventoryCategoriesList.Add(New InventoryCategory With {.InventoryCategoryId = 0, .InventoryCategory1 = "All Categories"})
+        For Each cat In list
+          InventoryCategoriesList.Add(cat)
+        Next
+
+        InventorySuppliersList = New ObservableCollection(Of Supplier)(Await HttpClient.GetInventorySuppliersList)
+        InventoryUnitsList = New ObservableCollection(Of InventoryUnit)(Await HttpClient.GetInventoryUnitsList)
+        Await LoadInventoryAdjustReasons()
+
+        Dim clist = New List(Of DescriptionIntegerValuePair)
+        clist.Add(New DescriptionIntegerValuePair With {.Description = "Any", .Value = -1})
+        clist.Add(New DescriptionIntegerValuePair With {.Description = "Monthly", .Value = 0})
+        clist.Add(New DescriptionIntegerValuePair With {.Description = "Weekly", .Value = 1})
+        clist.Add(New DescriptionIntegerValuePair With {.Description = "Bi-Weekly", .Value = 2})
+        CountTimeList = New ObservableCollection(Of DescriptionIntegerValuePair)(clist)
+        clist = Nothing
+        ' On first setup these selections are set while the full list is still unloaded, so their
+        ' FilterList calls do nothing. Setting the category last runs the first real filter with
+        ' everything in place.
+        SelectedCountTime = CountTimeList.First.Value
+        SelectedInventoryAisle = InventoryAislesList.FirstOrDefault()
+        Await vm.LoadItems()
+
+        Dim allText = "All"
+        Dim lowStockText = "Low Stock"
+
+        SetReorderQueryCombo(allText, lowStockText)
+
+        GetCategoriesInUse()
+        SelectedInventoryCategory = InventoryCategoriesList.FirstOrDefault()
+
+      Catch ex As Exception
+        ErrorLog.WriteErrorLog(ex)
+      End Try
+
+      ' Returns True even when a step failed; errors are only logged.
+      Return True
+
+    End Function
+
+    Private Async Function LoadInventoryAdjustReasons() As Task
+      Try
+        Dim list = Await HttpClient.GetInventoryAdjustReasons()
+        InventoryAdjustReasons = New ObservableCollection(Of InventoryAdjustReason)(list)
+        ' If loading fails, this list keeps its previous value, which is Nothing on first load.
+        InventoryAdjustReasons.Insert(0, New InventoryAdjustReason With {.InventoryAdjustReasonId = 0, .InventoryAdjustReason1 = "Unlisted"})
+      Catch ex As Exception
+        ErrorLog.WriteErrorLog(ex)
+      End Try
+    End Function
+
+    Public Async Function LoadItems() As Task
+      Try
+        Dim lit1 = "Monthly"
+        Dim lit2 = "Weekly"
+        Dim lit3 = "Bi-Weekly"
+        Dim vm = Me
+
+        Dim list = Await HttpClient.GetInventoryQuantityOnHandList
+        vm.InventoryQuantityOnHandListAll = New ObservableCollection(Of InventoryQuantityOnHand)(list)
+        For Each i In vm.InventoryQuantityOnHandListAll
+          ' This is 0 when the item is not in InventoryItemsList. If no unit then matches, the
+          ' name lookups below throw and the remaining rows are left unprocessed.
+          Dim unitId = (From x In vm.InventoryItemsList Where x.InventoryId = i.InventoryId Select x.InventoryUnitId).FirstOrDefault
+          ' Every load starts each row's physical counts at zero.
+          i.ResetToZero = False
+          i.PhysicalCountUnit = 0.0
+          i.PhysicalCountPack = 0.0
+          i.PhysicalCountCase = 0.0
+          i.PhysicalCountUnitName = vm.InventoryUnitsList.FirstOrDefault(Function(x) x.InventoryUnitId = unitId).InventoryUnit1
+          i.PhysicalCountPackName = vm.InventoryUnitsList.FirstOrDefault(Function(x) x.InventoryUnitId = unitId).PackDescription
+          i.PhysicalCountCaseName = vm.InventoryUnitsList.FirstOrDefault(Function(x) x.InventoryUnitId = unitId).CaseDescription
+          ' Other CountTime values leave CountTimeText unchanged.
+          Select Case i.CountTime
+            Case 0 : i.CountTimeText = lit1
+            Case 1 : i.CountTimeText = lit2
+            Case 2 : i.CountTimeText = lit3
+          End Select
+        Next
+      Catch ex As Exception
+        ErrorLog.WriteErrorLog(ex)
+      End Try
+    End Function
+
+    Public Async Function BarcodeScanned(barcode As String) As Task
+      Try
+        Dim vm = Me
+        Dim item = Await vm.HttpClient.InventoryItemFromSku(barcode)
+        If Not item Is Nothing Then
+          ' The pop is sent before ItemSelected sends the push for the editor. The SKU is found on
+          ' the server, but ItemSelected searches only the loaded list.
+          WeakReferenceMessenger.Default.Send(New XamarinPopAsyncMessage())
+          vm.ItemSelected(item.InventoryId)
+        Else
+          WeakReferenceMessenger.Default.Send(New XamarinSnackBarMessage With {.Text = "Barcode not found: " & barcode,
+          .TextColor = "white",
+          .BackgroundColor = "red"})
+        End If
+
+      Catch ex As Exception
+        ErrorLog.WriteErrorLog(ex)
+      End Try
+
+
+    End Function
+
+  End Class
+
+End Namespace

@@ -1,0 +1,30 @@
+using System;
+
+namespace LormeTia
+{
+    /// <summary>
+    /// Same shape as the by-order transaction row; the report lists card transactions for voided
+    /// tickets.
+    /// </summary>
+    public class CreditCardVoidsByOrderIDReportInfo
+    {
+        public int TicketId { get; set; }
+        public double TicketTotal { get; set; }
+        public string CCTransactionType { get; set; }
+        public int TransactionId { get; set; }
+        public DateTime TimeDateStamp { get; set; }
+        public string TxResult { get; set; }
+        public string TxAuthNo { get; set; }
+        public string TxReference { get; set; }
+        public string TxSeqNo { get; set; }
+        public bool Swiped { get; set; }
+        public string CardIssuer { get; set; }
+        public string CardMember { get; set; }
+        public double TxAmount { get; set; }
+        public double Gratuity { get; set; }
+        public int Card4 { get; set; }
+        public int BarTabId { get; set; }
+        public bool Void { get; set; }
+    }
+
+}

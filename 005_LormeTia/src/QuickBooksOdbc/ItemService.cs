@@ -1,0 +1,55 @@
+using System;
+
+namespace LormeTia.QuickBooksOdbc
+{
+    /// <summary>
+    /// Plain record for a service item, holding both a single price and account set and separate
+    /// sales and purchase sets.
+    /// </summary>
+    public class ItemService
+    {
+        public string Id { get; set; }
+
+        public DateTime TimeCreated { get; set; }
+        public DateTime TimeModified { get; set; }
+        public string EditSequence { get; set; }
+        public string Name { get; set; }
+        public string FullName { get; set; }
+        public string BarCode { get; set; }
+        public bool IsActive { get; set; }
+        public string ClassId { get; set; }
+        public string ClassName { get; set; }
+        public string ParentId { get; set; }
+        public string ParentName { get; set; }
+        /// <summary>
+        /// Nesting depth under the parent item, stored apart from ParentId and ParentName.
+        /// </summary>
+        public int Sublevel { get; set; }
+        public string UnitOfMeasureSetId { get; set; }
+        public string UnitOfMeasureSetName { get; set; }
+        public bool IsTaxIncluded { get; set; }
+        public string SalesTaxCodeId { get; set; }
+        public string SalesTaxCodeName { get; set; }
+        public string Desc { get; set; }
+        public decimal Price { get; set; }
+        /// <summary>
+        /// Percentage-based price kept beside the flat Price; both default to zero when unset.
+        /// </summary>
+        public decimal PricePercent { get; set; }
+        public string AccountId { get; set; }
+        public string AccountName { get; set; }
+        public string SalesDesc { get; set; }
+        public decimal SalesPrice { get; set; }
+        public string IncomeAccountId { get; set; }
+        public string IncomeAccountName { get; set; }
+        public string PurchaseDesc { get; set; }
+        public decimal PurchaseCost { get; set; }
+        public string PurchaseTaxCodeId { get; set; }
+        public string PurchaseTaxCodeName { get; set; }
+        public string ExpenseAccountId { get; set; }
+        public string ExpenseAccountName { get; set; }
+        public string PrefVendorId { get; set; }
+        public string PrefVendorName { get; set; }
+        public string ExternalGUID { get; set; }
+    }
+}

@@ -1,0 +1,16 @@
+using System.ComponentModel;
+using PropertyChanged;
+
+namespace LormeTia
+{
+    /// <summary>
+    /// Setters are woven to raise PropertyChanged, so a menu button's text updates in bound views
+    /// when it is reassigned.
+    /// </summary>
+    [AddINotifyPropertyChangedInterface]
+    public class ReportDetailsInfo : INotifyPropertyChanged
+    {
+        public string ButtonText { get; set; }
+        public string EnglishText { get; set; }
+    }
+}

@@ -1,0 +1,15 @@
+using System;
+using PropertyChanged;
+using System.ComponentModel;
+
+namespace LormeTia
+{
+    /// <summary>
+    /// Label and number pair, as for chart or list rows.
+    /// </summary>
+    public class StringDoubleValuePair : INotifyPropertyChanged
+    {
+        public String StringValue { get; set; }
+        public Double DoubleValue { get; set; }
+    }
+}

@@ -1,0 +1,9 @@
+namespace LormeTia
+{
+    /// <summary>
+    /// Has no members.
+    /// </summary>
+    public class TaxSubreport
+    {
+    }
+}

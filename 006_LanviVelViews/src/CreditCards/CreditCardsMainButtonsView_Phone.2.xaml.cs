@@ -1,0 +1,16 @@
+#nullable enable
+using Xamarin.Forms;
+using Xamarin.Forms.Xaml;
+using FontAwesome;
+using LormeTia.Models;
+using Xamarin.Essentials;
+using SettingsHelpers;
+using NormeVia.Utils;
+using NormeVia.ViewModels.CreditCards;
+
+namespace LanviVel.Views.CreditCards;
+
+[XamlCompilation(XamlCompilationOptions.Compile)]
+public partial class CreditCardsMainButtonsView_Phone : ContentView
+{
+}

@@ -1,0 +1,8 @@
+using Xamarin.Forms;
+
+namespace LanviVel.Views.CreditCards
+{
+    public partial class CreditCardsResponseView : ContentView
+    {
+    }
+}

@@ -1,0 +1,14 @@
+using NormeVia.ViewModels.Inventory;
+using Syncfusion.SfPopupLayout.XForms;
+using Xamarin.CommunityToolkit.Extensions;
+using Xamarin.Forms;
+using Xamarin.Forms.Xaml;
+
+namespace LanviVel.Views.Inventory
+{
+    [XamlCompilation(XamlCompilationOptions.Compile)]
+    public partial class InventoryCountEditorPage : ContentPage
+    {
+#pragma warning disable CS8618, CS0169
+    }
+}

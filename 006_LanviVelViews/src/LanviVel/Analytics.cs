@@ -1,0 +1,10 @@
+using LormeTia;
+using Microsoft.AppCenter;
+using Microsoft.AppCenter.Crashes;
+
+namespace LanviVel
+{
+    internal class Analytics
+    {
+    }
+}

@@ -1,0 +1,13 @@
+using LanviVel.Properties;
+using Xamarin.CommunityToolkit.Extensions;
+using Xamarin.Forms;
+using Xamarin.Forms.Xaml;
+
+namespace LanviVel.Views.OrderEntry
+{
+    [XamlCompilation(XamlCompilationOptions.Compile)]
+    public partial class ButtonsPage_Phone : ContentPage
+    {
+
+    }
+}

@@ -1,0 +1,93 @@
+using NormeVia.ViewModels.OrderEntry;
+using Xamarin.Forms;
+using Xamarin.Forms.Xaml;
+
+namespace LanviVel.Views.OrderEntry
+{
+    [XamlCompilation(XamlCompilationOptions.Compile)]
+    public partial class GratuityPage : ContentPage
+    {
+        /// <summary>
+        /// Key text doubles as the command parameter, so the view model receives "1".."9", "0", "."
+        /// or "C" as typed here.
+        /// </summary>
+        private static readonly string[] NumberPadKeys =
+        {
+            "1", "2", "3",
+            "4", "5", "6",
+            "7", "8", "9",
+            ".", "0", "C"
+        };
+
+        /// <summary>
+        /// No binding context is set here; every binding resolves only once the page is given an
+        /// OrderEntryViewModel.
+        /// </summary>
+        public GratuityPage()
+        {
+            Content = BuildGratuityLayout();
+        }
+
+        private View BuildGratuityLayout()
+        {
+            var fixedGratuity3Button = new Button();
+            // Text and parameter bind to the same property, so the command gets the amount shown
+            // on the button.
+            fixedGratuity3Button.SetBinding(Button.TextProperty, nameof(OrderEntryViewModel.FixedGratuityAmount3));
+            fixedGratuity3Button.SetBinding(Button.CommandParameterProperty, nameof(OrderEntryViewModel.FixedGratuityAmount3));
+
+            var guestCheckButton = new Button();
+            guestCheckButton.SetBinding(Button.CommandProperty, nameof(OrderEntryViewModel.GuestCheckButtonCommand));
+
+            var fixedGratuity4Button = new Button();
+            fixedGratuity4Button.SetBinding(Button.TextProperty, nameof(OrderEntryViewModel.FixedGratuityAmount4));
+            fixedGratuity4Button.SetBinding(Button.CommandParameterProperty, nameof(OrderEntryViewModel.FixedGratuityAmount4));
+
+            var themeImage = new Image();
+            themeImage.SetBinding(Image.SourceProperty, "AppTheme.AppThemeDark");
+
+            var promptLabel = new Label();
+            promptLabel.SetBinding(Label.TextProperty, "TT_ENTERTHEGRATUITYAMOUNT");
+
+            var amountEntry = new Entry();
+            amountEntry.SetBinding(Entry.TextProperty, nameof(OrderEntryViewModel.GratuityAmountText));
+
+            var errorLabel = new Label();
+            errorLabel.SetBinding(VisualElement.IsVisibleProperty, nameof(OrderEntryViewModel.GratuityAmountErrorVisible));
+
+            var numberPad = new Grid();
+            // Every key binds the same command; only the parameter tells keys apart.
+            for (int i = 0; i < NumberPadKeys.Length; i++)
+            {
+                var keyButton = new Button
+                {
+                    Text = NumberPadKeys[i],
+                    CommandParameter = NumberPadKeys[i]
+                };
+                keyButton.SetBinding(Button.CommandProperty, nameof(OrderEntryViewModel.GratuityNumberPadButtonCommand));
+                // Four rows of three: key index i lands in column i % 3, row i / 3, so "0" (i =
+                // 10) goes to column 1, row 3.
+                numberPad.Children.Add(keyButton, i % 3, i / 3);
+            }
+
+            // Prompt, entry, error hint and pad sit in one layout so a single binding shows or
+            // hides them together.
+            var numberPadLayout = new StackLayout
+            {
+                Children = { themeImage, promptLabel, amountEntry, errorLabel, numberPad }
+            };
+            numberPadLayout.SetBinding(VisualElement.IsVisibleProperty, nameof(OrderEntryViewModel.GratuityNumberPadVisible));
+
+            return new StackLayout
+            {
+                Children =
+                {
+                    fixedGratuity3Button,
+                    guestCheckButton,
+                    fixedGratuity4Button,
+                    numberPadLayout
+                }
+            };
+        }
+    }
+}

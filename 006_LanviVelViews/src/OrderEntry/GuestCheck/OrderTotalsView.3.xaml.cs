@@ -1,0 +1,11 @@
+using NormeVia.ViewModels.OrderEntry;
+using Xamarin.Forms;
+using Xamarin.Forms.Xaml;
+
+namespace LanviVel.Views.OrderEntry.GuestCheck
+{
+    [XamlCompilation(XamlCompilationOptions.Compile)]
+    public partial class OrderTotalsView : ContentView
+    {
+    }
+}

@@ -1,0 +1,14 @@
+using LanviVel.StateContainers;
+using NormeVia;
+using NormeViaStandard;
+using PosExtensions;
+using Xamarin.Forms;
+using Xamarin.Forms.Xaml;
+
+namespace LanviVel.Views.OrdersList
+{
+    [XamlCompilation(XamlCompilationOptions.Compile)]
+    public partial class OrdersListPage_Phone : ContentPage
+    {
+    }
+}

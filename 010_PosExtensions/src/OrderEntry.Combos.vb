@@ -1,0 +1,177 @@
+Imports System.Data
+Imports System.Data.SqlClient
+Imports LormeTia
+Imports PosExtensions.Common.DbHelpers
+Imports PosExtensions.Utilities.MiscUtilities
+Imports Ported.VisualBasic
+Imports SettingsHelpers
+
+Partial Public Class OrderEntry
+
+
+    ''' <summary>
+    ''' Loads every combo sorted by description, with NULL columns replaced by defaults.
+    ''' </summary>
+    Public Shared Async Function GetComboDefinitions() As Task(Of IEnumerable(Of Combo))
+        Try
+            Dim strSql As String = String.Empty
+            Dim Coms As New List(Of Combo)
+
+            strSql = "Select * From Combos Order By Description"
+            Dim cn As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+            cn.Open()
+            Dim cmd As New SqlCommand(DatabaseRoutines.CleanSql(strSql), cn)
+            Dim dr As SqlDataReader = Await cmd.ExecuteReaderAsync
+            Dim Com As Combo
+            While Await dr.ReadAsync
+                Com = New Combo
+                Com.ComboID = IsIntNullOrEmpty(dr("ComboID"), 0)
+                Com.Description = IsStringNullOrEmpty(dr("Description"), "COMBO")
+                Com.Disable = IsBoolNullOrEmpty(dr("Disable"), False)
+                Com.Price = IsDoubleNullOrEmpty(dr("Price"), 0)
+                Com.Upsize = IsDoubleNullOrEmpty(dr("Upsize"), 0)
+                ' NULL dates in Expires, TimeOn and TimeOff become the current time rather than
+                ' staying empty.
+                Com.Expires = IsDateNullOrEmpty(dr("Expires"), Now)
+                Com.TimeOn = IsDateNullOrEmpty(dr("TimeOn"), Now)
+                ' Keeps only the time of day, so 11:30:00 on any date gives a span of 11:30:00.
+                Com.TimeSpanOn = New TimeSpan(Hour(CDate(dr("TimeOn"))), Minute(CDate(dr("TimeOn"))), Second(CDate(dr("TimeOn"))))
+                Com.TimeOff = IsDateNullOrEmpty(dr("TimeOff"), Now)
+                Com.TimeSpanOff = New TimeSpan(Hour(CDate(dr("TimeOff"))), Minute(CDate(dr("TimeOff"))), Second(CDate(dr("TimeOff"))))
+                Com.Category1 = IsIntNullOrEmpty(dr("Category1"), 0)
+                Com.Category2 = IsIntNullOrEmpty(dr("Category2"), 0)
+                Com.Category3 = IsIntNullOrEmpty(dr("Category3"), 0)
+                Com.Category4 = IsIntNullOrEmpty(dr("Category4"), 0)
+                Com.Category5 = IsIntNullOrEmpty(dr("Category5"), 0)
+                Coms.Add(Com)
+            End While
+            dr.Close()
+            cmd.Dispose()
+            cn.Close()
+            cn.Dispose()
+
+            Return Coms
+
+        Catch ex As Exception
+            ErrorLog.WriteErrorLog(ex)
+        End Try
+        ' Any error is logged and Nothing, not an empty list, is returned, so callers must check
+        ' for it.
+        Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' Inserts the combo and returns its new ComboID, or 0 on error.
+    ''' </summary>
+    Public Shared Async Function InsertComboDefinitionAndReturnID(Combo As Combo) As Task(Of Integer)
+        Try
+            Dim strSql As String = String.Empty
+            Dim intReturn As Integer = 0
+            With Combo
+                ' An empty or Nothing description is saved as "-".
+                If Len(.Description) = 0 Then .Description = "-"
+                strSql = "Insert Into Combos (" &
+                        "Description, " &
+                        "Disable, " &
+                        "Price, " &
+                        "Upsize, " &
+                        "Expires, " &
+                        "TimeOn, " &
+                        "TimeOff, " &
+                        "Category1, " &
+                        "Category2, " &
+                        "Category3, " &
+                        "Category4, " &
+                        "Category5" &
+                        ") Values("
+                strSql &= "@Description, "
+                ' VB converts True to -1, so Math.Abs stores 1 for True and 0 for False.
+                strSql &= Math.Abs(CInt(.Disable)).ToString & ", "
+                ' Str always uses a period as the decimal separator whatever the culture, so 4.5
+                ' becomes " 4.5" and stays valid SQL.
+                strSql &= Str(.Price) & ", "
+                strSql &= Str(.Upsize) & ", "
+                ' Expires, TimeOn and TimeOff must have values; reading .Value on an empty one
+                ' throws, and the method then returns 0.
+                strSql &= "'" & MakeUSDateNoDateChar(.Expires.Value) & "', "
+                strSql &= "'" & MakeUSDateNoDateChar(.TimeOn.Value) & "', "
+                strSql &= "'" & MakeUSDateNoDateChar(.TimeOff.Value) & "', "
+                strSql &= .Category1.ToString & ", "
+                strSql &= .Category2.ToString & ", "
+                strSql &= .Category3.ToString & ", "
+                strSql &= .Category4.ToString & ", "
+                strSql &= .Category5.ToString
+                strSql &= ")"
+                Using cnInsert As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+                    Await cnInsert.OpenAsync()
+                    Using cmdInsert As New SqlCommand(strSql, cnInsert)
+                        ' Left cuts the description to 50 characters to fit the NVarChar(50)
+                        ' parameter.
+                        cmdInsert.Parameters.Add("@Description", SqlDbType.NVarChar, 50).Value = Left(.Description, 50)
+                        Await cmdInsert.ExecuteNonQueryAsync()
+                    End Using
+                End Using
+            End With
+            ' The new id is read as the highest ComboID in the table after the insert.
+            strSql = "Select Top 1 ComboID From Combos Order By ComboID Desc "
+            Dim cn As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+            cn.Open()
+            Dim cmd As New SqlCommand(strSql, cn)
+            Dim dr As SqlDataReader = Await cmd.ExecuteReaderAsync
+            While Await dr.ReadAsync
+                intReturn = IsIntNullOrEmpty(dr("ComboID"), 0)
+            End While
+            cmd.Dispose()
+            dr.Close()
+            cn.Close()
+            cn.Dispose()
+            Return intReturn
+        Catch ex As Exception
+            ErrorLog.WriteErrorLog(ex)
+        End Try
+        ' Nothing converts to 0 for an Integer, so 0 tells the caller the insert failed.
+        Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' Overwrites every column of the combo with the matching ComboID; returns False only after an
+    ''' error was logged.
+    ''' </summary>
+    Public Shared Async Function UpdateComboDefinition(Combo As Combo) As Task(Of Boolean)
+        Try
+            Dim strSql As String = String.Empty
+            With Combo
+
+                If Len(.Description) = 0 Then .Description = "-"
+                strSql = "Update Combos Set " &
+                        "Description =" & "@Description, " &
+                        "Disable=" & Math.Abs(CInt(.Disable)).ToString & ", " &
+                        "Price=" & Str(.Price) & ", " &
+                        "Upsize=" & Str(.Upsize) & ", " &
+                        "Expires='" & MakeUSDateNoDateChar(.Expires.Value) & "', " &
+                        "TimeOn='" & MakeUSDateNoDateChar(.TimeOn.Value) & "', " &
+                        "TimeOff='" & MakeUSDateNoDateChar(.TimeOff.Value) & "', " &
+                        "Category1=" & .Category1.ToString & ", " &
+                        "Category2=" & .Category2.ToString & ", " &
+                        "Category3=" & .Category3.ToString & ", " &
+                        "Category4=" & .Category4.ToString & ", " &
+                        "Category5=" & .Category5.ToString & " " &
+                        "Where ComboID = " & .ComboID.ToString
+                Using cnUpdate As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+                    Await cnUpdate.OpenAsync()
+                    Using cmdUpdate As New SqlCommand(strSql, cnUpdate)
+                        cmdUpdate.Parameters.Add("@Description", SqlDbType.NVarChar, 50).Value = Left(.Description, 50)
+                        Await cmdUpdate.ExecuteNonQueryAsync()
+                    End Using
+                End Using
+            End With
+            ' True is returned even when no row has this ComboID, since the affected row count is
+            ' not checked.
+            Return True
+        Catch ex As Exception
+            ErrorLog.WriteErrorLog(ex)
+        End Try
+        Return False
+    End Function
+
+End Class

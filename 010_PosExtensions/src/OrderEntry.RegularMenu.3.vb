@@ -1,0 +1,167 @@
+Imports LormeTia
+Imports System.Data.Entity
+Imports System.Data.SqlClient
+Imports Ported.VisualBasic
+Imports SettingsHelpers
+Imports PosExtensions.Common
+
+Partial Public Class OrderEntry
+    ''' <summary>
+    ''' Returns menu items with time windows and original colours set. Any error is logged and
+    ''' yields an empty list.
+    ''' </summary>
+    Public Shared Async Function RegularMenuItemsList(Optional skipBuiltInImages As Boolean = False, Optional isBackOffice As Boolean = False) As Task(Of IEnumerable(Of RegularMenu))
+        Try
+            Dim allItems As List(Of RegularMenu)
+            ' Android devices get an empty list without touching the database.
+            If StartupParameters.IsAndroidDevice Then
+                Return New List(Of RegularMenu)
+            Else
+                Using context = New AppDBContext
+                    If isBackOffice Then
+                        allItems = Await context.RegularMenuItems.ToListAsync()
+                    Else
+                        ' Items with Visibility 0 are hidden outside back office.
+                        allItems = Await context.RegularMenuItems.Where(Function(x) x.Visibility <> 0).ToListAsync()
+                    End If
+                End Using
+            End If
+
+            For Each mItem In allItems
+                Try
+                    ' Only hour, minute and second are kept. A conversion error is swallowed, and
+                    ' the item is still returned with its spans unchanged.
+                    mItem.TimeSpanOn = New TimeSpan(Hour(mItem.TimeOn.GetValueOrDefault), Minute(mItem.TimeOn.GetValueOrDefault), Second(mItem.TimeOn.GetValueOrDefault))
+                    mItem.TimeSpanOff = New TimeSpan(Hour(mItem.TimeOff.GetValueOrDefault), Minute(mItem.TimeOff.GetValueOrDefault), Second(mItem.TimeOff.GetValueOrDefault))
+                Catch ex As Exception
+                End Try
+                ' Keeps the loaded button colours, so the originals stay available after the dn
+                ' colours are changed.
+                mItem.OriginaldnButtonBackground = mItem.dnButtonBackground
+                mItem.OriginaldnButtonForeground = mItem.dnButtonForeground
+                ' Cleared on every item, whatever the arguments.
+                mItem.WebImage = Nothing
+
+            Next
+            Return allItems
+        Catch ex As Exception
+            ErrorLog.WriteErrorLog(ex)
+            Return New List(Of RegularMenu)
+        End Try
+    End Function
+
+    Public Shared Async Function RegularMenuModifierAssignments(ByVal optionalGroupId As Integer) As Task(Of IEnumerable(Of MenuModifierMappingEditorInfo))
+        Try
+            Dim allAssignments = New List(Of MenuModifierMappingEditorInfo)
+            Dim modAssignment As MenuModifierMappingEditorInfo
+            Dim strSQL As String = "SELECT MenuOptionalAssignments.MenuOptionalMapId, MenuOptionalAssignments.Mandatory, MenuOptionalAssignments.RegularItemId, "
+            strSQL += "MenuCategories.MenuCategoryName, RegularMenu.ItemName "
+            strSQL += "FROM ((MenuOptionalAssignments INNER JOIN "
+            strSQL += "RegularMenu ON MenuOptionalAssignments.RegularItemId = RegularMenu.RegularItemId) INNER JOIN "
+            strSQL += "MenuCategories ON RegularMenu.MenuCategoryId = MenuCategories.MenuCategoryId) "
+            strSQL += "Where MenuOptionalAssignments.OptionalGroupId = " & optionalGroupId
+            ' Sorted by category name, then item name, so entries from one category stay together.
+            strSQL += " ORDER BY MenuCategories.MenuCategoryName, RegularMenu.ItemName"
+
+            Dim myConn = New SqlConnection(ConnectionString.ConnString(False))
+            myConn.Open()
+            Dim cmd As SqlCommand
+            Dim reader As SqlDataReader
+            cmd = New SqlCommand(strSQL, myConn)
+            reader = Await cmd.ExecuteReaderAsync
+            While Await reader.ReadAsync
+                modAssignment = New MenuModifierMappingEditorInfo
+                With modAssignment
+                    .MenuCategoryName = IsStringNullOrEmpty(reader("MenuCategoryName"))
+                    .ItemName = IsStringNullOrEmpty(reader("ItemName"))
+                    ' Produces text such as "Pizza: Margherita" from the category and item names.
+                    .DisplayName = .MenuCategoryName & ": " & .ItemName
+                    .RegularItemId = IsIntNullOrEmpty(reader("RegularItemId"))
+                    .MenuOptionalMapID = IsIntNullOrEmpty(reader("MenuOptionalMapID"))
+                    .Mandatory = IsBoolNullOrEmpty(reader("Mandatory"))
+                End With
+                allAssignments.Add(modAssignment)
+            End While
+            cmd.Dispose()
+            reader.Close()
+            myConn.Close()
+            myConn.Dispose()
+            Return allAssignments
+        Catch ex As Exception
+            ErrorLog.WriteErrorLog(ex)
+            ' Failure returns Nothing rather than an empty list, so callers must check for it.
+            Return Nothing
+        End Try
+    End Function
+
+    Public Shared Async Function RegularMenuModifierGroups(Optional isBackOffice As Boolean = False) As Task(Of IEnumerable(Of OptionalGroup))
+        Try
+            Dim allGroups = New List(Of OptionalGroup)
+            Dim modGroup As OptionalGroup
+            Dim strSQL As String = "Select * From OptionalGroups Where Disable = 0"
+            If isBackOffice Then
+                ' In back office the disable filter is replaced by an ordering, so disabled groups
+                ' are included and sorted by description. Otherwise rows come back in no set
+                ' order.
+                strSQL = strSQL.Replace("Where Disable = 0", "Order By OptionalGroupDescription")
+            End If
+
+            Dim myConn = New SqlConnection(ConnectionString.ConnString(False))
+            myConn.Open()
+            Dim cmd As SqlCommand
+            Dim reader As SqlDataReader
+            cmd = New SqlCommand(strSQL, myConn)
+            reader = Await cmd.ExecuteReaderAsync
+            While Await reader.ReadAsync
+                modGroup = New OptionalGroup
+                With modGroup
+                    .OptionalGroupId = IsIntNullOrEmpty(reader("OptionalGroupId"))
+                    ' A missing description becomes "NULL " plus the id, so group 7 reads "NULL
+                    ' 7". Language2 then falls back to that text.
+                    .OptionalGroupDescription = IsStringNullOrEmpty(reader("OptionalGroupDescription"), "NULL " & .OptionalGroupId.ToString)
+                    .Language2 = IsStringNullOrEmpty(reader("Language2"), .OptionalGroupDescription)
+                    .Disable = IsBoolNullOrEmpty(reader("Disable"))
+                    .Exclusive = IsBoolNullOrEmpty(reader("Exclusive"))
+                    .OptionalLevel1 = IsIntNullOrEmpty(reader("OptionalLevel1"))
+                    .OptionalLevel2 = IsIntNullOrEmpty(reader("OptionalLevel2"))
+                    .OptionalLevel3 = IsIntNullOrEmpty(reader("OptionalLevel3"))
+                    .OptionalLevel4 = IsIntNullOrEmpty(reader("OptionalLevel4"))
+                    .OptionalLevel5 = IsIntNullOrEmpty(reader("OptionalLevel5"))
+                    .Markup = IsDoubleNullOrEmpty(reader("Markup"))
+                    .OptionalType = IsIntNullOrEmpty(reader("OptionalType"))
+                    .IngredientsIncluded = IsIntNullOrEmpty(reader("IngredientsIncluded"))
+                    .IngredientsPrefix = IsStringNullOrEmpty(reader("IngredientsPrefix"))
+                    .MaximumAllowed = IsDoubleNullOrEmpty(reader("MaximumAllowed"))
+                    .PreventDuplicateModifierLevels = If(IsBoolNullOrEmpty(reader("PreventDuplicateModifierLevels")), True, False)
+                    .dnBackground = IsStringNullOrEmpty(reader("dnBackground"), "DarkSlateGray")
+                    .dnForeground = IsStringNullOrEmpty(reader("dnForeground"), "White")
+                    Dim rowsInt = IsIntNullOrEmpty(reader("Rows"), 1)
+                    Dim columnsInt = IsIntNullOrEmpty(reader("Columns"), 1)
+                    ' A stored zero or negative size is clamped to 1 as well as a null one. For
+                    ' example, Rows = 0 and Columns = 4 gives a 1 x 4 grid.
+                    .Rows = If(rowsInt > 0, rowsInt, 1)
+                    .Columns = If(columnsInt > 0, columnsInt, 1)
+                    If StartupParameters.IsCallCenter Then
+                        .StoreId = IsStringNullOrEmpty(reader("StoreId"))
+                    Else
+                        ' Outside a call center every group is tagged with store 0.
+                        .StoreId = 0
+                    End If
+                End With
+                allGroups.Add(modGroup)
+            End While
+            cmd.Dispose()
+            reader.Close()
+            myConn.Close()
+            myConn.Dispose()
+            Return allGroups
+
+        Catch ex As Exception
+            ErrorLog.WriteErrorLog(ex)
+            ' Failure returns Nothing rather than an empty list, so callers must check for it.
+            Return Nothing
+        End Try
+
+    End Function
+
+End Class

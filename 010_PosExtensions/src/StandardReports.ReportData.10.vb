@@ -1,0 +1,201 @@
+Imports LormeTia
+Imports SettingsHelpers
+Imports Ported.VisualBasic
+Imports PosExtensions.Common.DbHelpers
+Imports PosExtensions.Utilities
+
+Partial Public Class StandardReports
+
+#Region "methods that return report data"
+
+    ''' <summary>
+    ''' Runs the caller's query and maps each row. Null columns become 0, an empty string or the
+    ''' current time. On any error it logs and returns Nothing, not an empty list, so callers must
+    ''' check for Nothing.
+    ''' </summary>
+    Public Shared Async Function OrderItemDiscountsReport(sql As String) As Task(Of IEnumerable(Of OrderItemDiscountsReportInfo))
+
+        Try
+            Dim customers As New List(Of OrderItemDiscountsReportInfo)
+
+            Dim dr As SqlClient.SqlDataReader
+            Dim Cn = New SqlClient.SqlConnection(ConnectionString.ConnString(False))
+            Cn.Open()
+
+            Dim Cmd As New SqlClient.SqlCommand(sql, Cn)
+
+            dr = Await Cmd.ExecuteReaderAsync()
+
+            Dim discount As OrderItemDiscountsReportInfo
+
+            Do While Await dr.ReadAsync
+
+                ' A row with no TimeDateStamp gets the current time, so it lands in today's date
+                ' range.
+                discount = New OrderItemDiscountsReportInfo With {
+                    .Quantity = IsDoubleNullOrEmpty(dr("Quantity"), 0),
+                    .ItemId = IsIntNullOrEmpty(dr("ItemId"), 0),
+                    .ItemName = IsStringNullOrEmpty(dr("ItemName"), ""),
+                    .TicketId = IsIntNullOrEmpty(dr("TicketId"), 0),
+                    .TimeDateStamp = IsDateNullOrEmpty(dr("TimeDateStamp"), Now),
+                    .Price = IsDoubleNullOrEmpty(dr("Price"), 0),
+                    .PreTaxDiscountAmount = IsDoubleNullOrEmpty(dr("PreTaxDiscountAmount"), 0),
+                    .PreTaxDiscountType = IsIntNullOrEmpty(dr("PreTaxDiscountType"), 0),
+                    .PreTaxDiscountName = IsStringNullOrEmpty(dr("PreTaxDiscountName"), ""),
+                    .UserName = IsStringNullOrEmpty(dr("UserName"), ""),
+                    .PreTaxDiscountId = IsIntNullOrEmpty(dr("PreTaxDiscountId"), 0),
+                    .PreTaxDiscountUserId = IsIntNullOrEmpty(dr("PreTaxDiscountUserId"), 0),
+                    .LastName = IsStringNullOrEmpty(dr("LastName"), ""),
+                    .FirstName = IsStringNullOrEmpty(dr("FirstName"), "")
+                }
+
+                customers.Add(discount)
+
+            Loop
+
+            Cmd.Dispose()
+
+            dr.Close()
+            Cn.Close()
+            Cn.Dispose()
+
+            Return customers
+
+        Catch ex As Exception
+
+            ErrorLog.WriteErrorLog(ex)
+            Return Nothing
+
+        End Try
+
+    End Function
+
+    ''' <summary>
+    ''' Always yields an empty list, whatever enabledOnly is. Nothing awaits here, so the function
+    ''' completes synchronously.
+    ''' </summary>
+    Public Shared Async Function CustomReportDefinitions(enabledOnly As Boolean) As Task(Of IEnumerable(Of ReportDefinitionInfo))
+
+        Dim results As IEnumerable(Of ReportDefinitionInfo)
+
+        Try
+
+            results = New List(Of ReportDefinitionInfo)
+
+        Catch ex As Exception
+            ErrorLog.WriteErrorLog(ex)
+            results = Nothing
+        End Try
+
+        Return results
+
+    End Function
+
+    ''' <summary>
+    ''' One result per timesheet row, with that shift's breaks summarised. Returns Nothing after
+    ''' logging if the query, the break lookup or the setting read fails.
+    ''' </summary>
+    Public Shared Async Function EmployeeHoursReport(sql As String) As Task(Of IEnumerable(Of EmployeeHoursReportInfo))
+
+        Try
+
+            Dim List As New List(Of EmployeeHoursReportInfo)
+            Dim dr As SqlClient.SqlDataReader
+            Dim t As EmployeeHoursReportInfo
+
+            Dim Cn = New SqlClient.SqlConnection(ConnectionString.ConnString(False))
+            Cn.Open()
+
+            Dim Cmd As New SqlClient.SqlCommand(sql, Cn)
+
+            dr = Await Cmd.ExecuteReaderAsync()
+
+            Do While Await dr.ReadAsync
+                t = New EmployeeHoursReportInfo
+
+                With t
+
+                    .TimeSheetId = IsIntNullOrEmpty(dr("TimeSheetId"), 0)
+                    .GratuitiesCash = IsDoubleNullOrEmpty(dr("GratuitiesCash"), 0)
+                    .GratuitiesNonCash = IsDoubleNullOrEmpty(dr("GratuitiesNonCash"), 0)
+                    .GratuitiesTotal = IsDoubleNullOrEmpty(dr("GratuitiesTotal"), 0)
+                    .TipableSales = IsDoubleNullOrEmpty(dr("TipableSales"), 0)
+                    .Permission = IsStringNullOrEmpty(dr("Permission"), "")
+                    .TimeSheetId = IsIntNullOrEmpty(dr("TimeSheetId"), 0)
+                    .UserId = IsIntNullOrEmpty(dr("UserId"), 0)
+                    .FirstName = IsStringNullOrEmpty(dr("FirstName"), "")
+                    .MiddleName = IsStringNullOrEmpty(dr("MiddleName"), "")
+                    .LastName = IsStringNullOrEmpty(dr("LastName"), "")
+                    ' An open shift with a null ShiftEnd is shown as ending now.
+                    .ShiftStart = IsDateNullOrEmpty(dr("ShiftStart"), Now)
+                    .ShiftEnd = IsDateNullOrEmpty(dr("ShiftEnd"), Now)
+                    .ShiftDuration = IsDoubleNullOrEmpty(dr("ShiftDuration"), 0)
+                    .HourlyPay = IsDoubleNullOrEmpty(dr("HourlyPay"), 0)
+                    .OtHours1 = IsDoubleNullOrEmpty(dr("OTHours1"), 0)
+                    .OtHours2 = IsDoubleNullOrEmpty(dr("OTHours2"), 0)
+                    .LaborCost = IsDoubleNullOrEmpty(dr("LaborCost"), 0)
+
+                    ' Each row makes its own break lookup, keyed by the TimeSheetId read above.
+                    Dim breaks As List(Of TimeSheetBreak) = Await StandardReports.TimeSheetBreaks(.TimeSheetId)
+
+                    .BreaksCount = breaks.Count
+
+                    Dim breaksTotal As Integer = 0
+
+                    Dim breaksDesc As String = ""
+                    Dim breakNum As Integer = 1
+
+                    For Each tsb As TimeSheetBreak In breaks
+
+                        ' The break length is counted in whole minutes and later converted to
+                        ' hours.
+                        Dim breakTime As Integer = DateDiff("n", Convert.ToDateTime(tsb.BreakStart), Convert.ToDateTime(tsb.BreakEnd))
+
+                        breaksTotal = breaksTotal + breakTime
+
+                        ' A 12:00 to 12:30 break appends "(1) 12:00 PM - 12:30 PM  0.50 Hrs". The
+                        ' exact time text follows the current culture.
+                        breaksDesc = breaksDesc & "(" & breakNum & ") " & Convert.ToDateTime(tsb.BreakStart).ToShortTimeString & " - " & Convert.ToDateTime(tsb.BreakEnd).ToShortTimeString & "  " & FormatNumber(breakTime / 60, 2) & " Hrs     "
+                        breakNum = breakNum + 1
+
+                    Next
+
+                    ' The total in hours is rounded to two places, so 45 minutes gives 0.75.
+                    .BreaksDuration = FormatNumber(breaksTotal / 60, 2)
+                    .BreaksDescription = If(.BreaksCount > 0, "Breaks: " & breaksDesc, "No breaks this shift")
+
+                    ' The setting is read again for every row and defaults to not deducting.
+                    Dim deduct = Await MiscUtilities.GetBool("TimeClockDeductBreaks", False)
+
+                    If deduct Then
+                        ' Both values are in hours, so an 8.00 hour shift with 0.75 of breaks
+                        ' becomes 7.25.
+                        .ShiftDuration = .ShiftDuration - .BreaksDuration
+                    End If
+
+                End With
+
+                List.Add(t)
+
+            Loop
+
+            Cmd.Dispose()
+
+            dr.Close()
+            Cn.Close()
+            Cn.Dispose()
+
+            Return List
+
+        Catch ex As Exception
+
+            ErrorLog.WriteErrorLog(ex)
+            Return Nothing
+
+        End Try
+
+    End Function
+
+#End Region
+
+End Class

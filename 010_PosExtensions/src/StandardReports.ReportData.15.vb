@@ -1,0 +1,150 @@
+Imports LormeTia
+Imports PosExtensions.Common
+Imports SettingsHelpers
+Imports System.Runtime.CompilerServices
+
+Partial Public Class StandardReports
+
+    ''' <summary>
+    ''' Runs the caller's query as given and maps each row in reader order, so the list keeps
+    ''' whatever ORDER BY the query uses. The result set must expose every column named below, or
+    ''' the lookup throws and the catch applies.
+    ''' </summary>
+    Public Shared Async Function RegularModifierSalesReport(sql As String) As Task(Of IEnumerable(Of RegularModifierSalesReportInfo))
+        Try
+            Dim reportInfoList As New List(Of RegularModifierSalesReportInfo)
+            Dim cn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
+            cn.Open()
+            Dim cmd As New SqlClient.SqlCommand(sql, cn)
+            Dim rdr = Await cmd.ExecuteReaderAsync()
+            Dim reportInfo As RegularModifierSalesReportInfo
+            ' A query with no rows yields an empty list, not Nothing.
+            While Await rdr.ReadAsync
+                reportInfo = New RegularModifierSalesReportInfo
+                ' The second argument is the fallback handed to the helper for this column.
+                reportInfo.OptionalGroupDescription = IsStringNullOrEmpty(rdr.Item("OptionalGroupDescription"), "")
+                reportInfo.ItemName = IsStringNullOrEmpty(rdr.Item("ItemName"), "")
+                reportInfo.SumOfQuantity = IsDoubleNullOrEmpty(rdr.Item("SumOfQuantity"), 0.0)
+                reportInfo.SumOfPrice = IsDoubleNullOrEmpty(rdr.Item("SumOfPrice"), 0.0)
+                reportInfoList.Add(reportInfo)
+            End While
+            cmd.Dispose()
+            rdr.Close()
+            cn.Close()
+            cn.Dispose()
+
+            Return reportInfoList
+        Catch ex As Exception
+            ErrorLog.WriteErrorLog(ex)
+            ' Any failure while opening, executing or reading ends here: the error is logged and
+            ' Nothing is returned, so callers must test for Nothing as well as for an empty list.
+            Return Nothing
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Same contract as RegularModifierSalesReport, with MenuCategoryName in place of
+    ''' OptionalGroupDescription.
+    ''' </summary>
+    Public Shared Async Function RetailSalesByCategoryReport(sql As String) As Task(Of IEnumerable(Of RetailSalesByCategoryReportInfo))
+        Try
+            Dim reportInfoList As New List(Of RetailSalesByCategoryReportInfo)
+            Dim cn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
+            cn.Open()
+            Dim cmd As New SqlClient.SqlCommand(sql, cn)
+            Dim rdr = Await cmd.ExecuteReaderAsync()
+            Dim reportInfo As RetailSalesByCategoryReportInfo
+            While Await rdr.ReadAsync
+                reportInfo = New RetailSalesByCategoryReportInfo
+                reportInfo.MenuCategoryName = IsStringNullOrEmpty(rdr.Item("MenuCategoryName"), "")
+                reportInfo.ItemName = IsStringNullOrEmpty(rdr.Item("ItemName"), "")
+                reportInfo.SumOfQuantity = IsDoubleNullOrEmpty(rdr.Item("SumOfQuantity"), 0.0)
+                reportInfo.SumOfPrice = IsDoubleNullOrEmpty(rdr.Item("SumOfPrice"), 0.0)
+                reportInfoList.Add(reportInfo)
+            End While
+            cmd.Dispose()
+            rdr.Close()
+            cn.Close()
+            cn.Dispose()
+
+            Return reportInfoList
+        Catch ex As Exception
+            ErrorLog.WriteErrorLog(ex)
+            Return Nothing
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Same contract as the other reports; the query must return one row per hour bucket with these
+    ''' nine columns.
+    ''' </summary>
+    Public Shared Async Function SalesByHourReport(sql As String) As Task(Of IEnumerable(Of SalesByHourReportInfo))
+        Try
+            Dim reportInfoList As New List(Of SalesByHourReportInfo)
+            Dim cn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
+            cn.Open()
+            Dim cmd As New SqlClient.SqlCommand(sql, cn)
+            Dim rdr = Await cmd.ExecuteReaderAsync()
+            Dim reportInfo As SalesByHourReportInfo
+            While Await rdr.ReadAsync
+                reportInfo = New SalesByHourReportInfo
+                ' The hour is read through the integer helper, so the query should return it as a
+                ' number rather than as formatted text.
+                reportInfo.SalesByHour = IsIntNullOrEmpty(rdr.Item("SalesByHour"), 0)
+                reportInfo.CountOfTicketId = IsIntNullOrEmpty(rdr.Item("CountOfTicketId"), 0)
+                reportInfo.SumOfGuests = IsIntNullOrEmpty(rdr.Item("SumOfGuests"), 0)
+                reportInfo.SumOfSubtotal = IsDoubleNullOrEmpty(rdr.Item("SumOfSubtotal"), 0.0)
+                reportInfo.TotalTax = IsDoubleNullOrEmpty(rdr.Item("TotalTax"), 0.0)
+                reportInfo.SumOfGratuityAmount = IsDoubleNullOrEmpty(rdr.Item("SumOfGratuityAmount"), 0.0)
+                reportInfo.SumOfDiscount = IsDoubleNullOrEmpty(rdr.Item("SumOfDiscount"), 0.0)
+                reportInfo.MaxOrder = IsDoubleNullOrEmpty(rdr.Item("MaxOrder"), 0.0)
+                reportInfo.MinOrder = IsDoubleNullOrEmpty(rdr.Item("MinOrder"), 0.0)
+                reportInfoList.Add(reportInfo)
+            End While
+            cmd.Dispose()
+            rdr.Close()
+            cn.Close()
+            cn.Dispose()
+
+            Return reportInfoList
+        Catch ex As Exception
+            ErrorLog.WriteErrorLog(ex)
+            Return Nothing
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Same contract as the other reports, adding the count and the tax-inclusive price columns.
+    ''' </summary>
+    Public Shared Async Function SalesByItemTypeReport(sql As String) As Task(Of IEnumerable(Of SalesByItemTypeReportInfo))
+        Try
+            Dim reportInfoList As New List(Of SalesByItemTypeReportInfo)
+            Dim cn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
+            cn.Open()
+            Dim cmd As New SqlClient.SqlCommand(sql, cn)
+            Dim rdr = Await cmd.ExecuteReaderAsync()
+            Dim reportInfo As SalesByItemTypeReportInfo
+            While Await rdr.ReadAsync
+                reportInfo = New SalesByItemTypeReportInfo
+                reportInfo.ReportCaption = IsStringNullOrEmpty(rdr.Item("ReportCaption"), "")
+                reportInfo.CountOfItemName = IsIntNullOrEmpty(rdr.Item("CountOfItemName"), 0)
+                reportInfo.ItemName = IsStringNullOrEmpty(rdr.Item("ItemName"), "")
+                reportInfo.SumOfQuantity = IsDoubleNullOrEmpty(rdr.Item("SumOfQuantity"), 0.0)
+                reportInfo.SumOfPrice = IsDoubleNullOrEmpty(rdr.Item("SumOfPrice"), 0.0)
+                reportInfo.SumPriceTax = IsDoubleNullOrEmpty(rdr.Item("SumPriceTax"), 0.0)
+                reportInfoList.Add(reportInfo)
+            End While
+            cmd.Dispose()
+            rdr.Close()
+            cn.Close()
+            cn.Dispose()
+
+            Return reportInfoList
+        Catch ex As Exception
+            ErrorLog.WriteErrorLog(ex)
+            Return Nothing
+        End Try
+    End Function
+
+
+End Class

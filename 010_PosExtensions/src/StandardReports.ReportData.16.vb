@@ -1,0 +1,120 @@
+Imports LormeTia
+Imports SettingsHelpers
+Imports PosExtensions.Common
+Imports System.Data.SqlClient
+
+Partial Public Class StandardReports
+  ''' <summary>
+  ''' Runs the query and maps each row to one order-type summary. The query must return every column
+  ''' read below, because a missing column name throws and the method then returns Nothing. No rows
+  ''' gives an empty list, so callers must tell Nothing (failure) apart from empty (no sales).
+  ''' </summary>
+  Public Shared Async Function SalesByOrderTypeReport(sql As String) As Task(Of IEnumerable(Of SalesByOrderTypeReportInfo))
+    Try
+      Dim allinfo As New List(Of SalesByOrderTypeReportInfo)
+
+      Dim thConnection As New SqlConnection(ConnectionString.ConnString)
+      thConnection.Open()
+      Dim myCommand As New SqlCommand(sql, thConnection)
+
+      ' The connection is opened synchronously, but the query and row reads are awaited.
+      Dim oReader As SqlDataReader = Await myCommand.ExecuteReaderAsync
+      While Await oReader.ReadAsync
+        Dim t As New SalesByOrderTypeReportInfo With {
+          .OrderType = IsStringNullOrEmpty(oReader("OrderType"), ""),
+          .CountOfTicketId = IsIntNullOrEmpty(oReader("CountOfTicketId"), 0),
+          .SumOfGuests = IsIntNullOrEmpty(oReader("SumOfGuests"), 0),
+          .SumOfSubtotal = IsDoubleNullOrEmpty(oReader("SumOfSubtotal"), 0),
+          .TotalTax = IsDoubleNullOrEmpty(oReader("TotalTax"), 0),
+          .SumOfGratuityAmount = IsDoubleNullOrEmpty(oReader("SumOfGratuityAmount"), 0),
+          .SumOfDiscount = IsDoubleNullOrEmpty(oReader("SumOfDiscount"), 0),
+          .MaxOrder = IsDoubleNullOrEmpty(oReader("MaxOrder"), 0),
+          .MinOrder = IsDoubleNullOrEmpty(oReader("MinOrder"), 0)
+        }
+        allinfo.Add(t)
+      End While
+      myCommand.Dispose()
+      oReader.Close()
+      thConnection.Close()
+      thConnection.Dispose()
+      Return allinfo
+    Catch ex As Exception
+      ' Every failure, from opening the connection to reading a row, ends here, and any rows
+      ' already read are discarded.
+      ErrorLog.WriteErrorLog(ex)
+      Return Nothing
+    End Try
+  End Function
+  ''' <summary>
+  ''' Same contract as SalesByOrderTypeReport, with rows keyed by TerminalId instead of OrderType.
+  ''' </summary>
+  Public Shared Async Function SalesByPosStationReport(sql As String) As Task(Of IEnumerable(Of SalesByPosStationReportInfo))
+    Try
+      Dim allinfo As New List(Of SalesByPosStationReportInfo)
+
+      Dim thConnection As New SqlConnection(ConnectionString.ConnString)
+      thConnection.Open()
+      Dim myCommand As New SqlCommand(sql, thConnection)
+
+      Dim oReader As SqlDataReader = Await myCommand.ExecuteReaderAsync()
+      While Await oReader.ReadAsync
+        Dim t As New SalesByPosStationReportInfo With {
+          .TerminalId = IsIntNullOrEmpty(oReader("TerminalId"), 1),
+          .CountOfTicketId = IsIntNullOrEmpty(oReader("CountOfTicketId"), 0),
+          .SumOfGuests = IsIntNullOrEmpty(oReader("SumOfGuests"), 0),
+          .SumOfSubtotal = IsDoubleNullOrEmpty(oReader("SumOfSubtotal"), 0),
+          .TotalTax = IsDoubleNullOrEmpty(oReader("TotalTax"), 0),
+          .SumOfGratuityAmount = IsDoubleNullOrEmpty(oReader("SumOfGratuityAmount"), 0),
+          .SumOfDiscount = IsDoubleNullOrEmpty(oReader("SumOfDiscount"), 0),
+          .MaxOrder = IsDoubleNullOrEmpty(oReader("MaxOrder"), 0),
+          .MinOrder = IsDoubleNullOrEmpty(oReader("MinOrder"), 0)
+        }
+        allinfo.Add(t)
+      End While
+      myCommand.Dispose()
+      oReader.Close()
+      thConnection.Close()
+      thConnection.Dispose()
+      Return allinfo
+    Catch ex As Exception
+      ErrorLog.WriteErrorLog(ex)
+      Return Nothing
+    End Try
+  End Function
+  ''' <summary>
+  ''' Same column set without a grouping key. Each row the query returns becomes one entry, so the
+  ''' caller decides whether a single total row comes back.
+  ''' </summary>
+  Public Shared Async Function SalesSubreport(sql As String) As Task(Of IEnumerable(Of SalesSubreport))
+    Try
+      Dim allinfo As New List(Of SalesSubreport)
+
+      Dim thConnection As New SqlConnection(ConnectionString.ConnString)
+      thConnection.Open()
+      Dim myCommand As New SqlCommand(sql, thConnection)
+
+      Dim oReader As SqlDataReader = Await myCommand.ExecuteReaderAsync()
+      While Await oReader.ReadAsync
+        Dim t As New SalesSubreport With {
+          .CountOfTicketId = IsIntNullOrEmpty(oReader("CountOfTicketId"), 0),
+          .SumOfGuests = IsIntNullOrEmpty(oReader("SumOfGuests"), 0),
+          .SumOfSubtotal = IsDoubleNullOrEmpty(oReader("SumOfSubtotal"), 0),
+          .TotalTax = IsDoubleNullOrEmpty(oReader("TotalTax"), 0),
+          .SumOfGratuityAmount = IsDoubleNullOrEmpty(oReader("SumOfGratuityAmount"), 0),
+          .SumOfDiscount = IsDoubleNullOrEmpty(oReader("SumOfDiscount"), 0),
+          .MaxOrder = IsDoubleNullOrEmpty(oReader("MaxOrder"), 0),
+          .MinOrder = IsDoubleNullOrEmpty(oReader("MinOrder"), 0)
+        }
+        allinfo.Add(t)
+      End While
+      myCommand.Dispose()
+      oReader.Close()
+      thConnection.Close()
+      thConnection.Dispose()
+      Return allinfo
+    Catch ex As Exception
+      ErrorLog.WriteErrorLog(ex)
+      Return Nothing
+    End Try
+  End Function
+End Class

@@ -1,0 +1,106 @@
+Imports System.Data.SqlClient
+Imports LormeTia
+Imports PosExtensions.Common
+Imports Ported.VisualBasic
+Imports SettingsHelpers.ConnectionString
+Imports SettingsHelpers.ErrorLog
+
+Partial Public Class SummaryLists
+
+
+  ''' <summary>
+  ''' Populate Bar Tabs List
+  ''' </summary>
+  Public Shared Async Function BarTabsSummaryList(isCurrentBusinessDay As Boolean,
+                                            summaryDates As SummaryDates,
+                                            filters As String,
+                                            rowCount As Integer,
+                                            vatTax As Boolean) As Task(Of BarTabsSummaryData)
+    Try
+      ' local variables
+      Dim sqlCmd As SqlCommand
+      Dim sql As String
+
+      ' data object
+      Dim BarTabsSummary As New BarTabsSummaryData
+
+      ' main read
+      'search query
+      sql = "Select BarTabs.*, Tickets.*, Tickets.TimeDateStamp as tdStamp, Tickets.TicketId as tTicketNumber, BarTabs.BarTabId as bTabId "
+      sql &= "From BarTabs Inner Join Tickets On BarTabs.TicketId = Tickets.TicketId Where "
+
+      'choose dates
+      If isCurrentBusinessDay Then
+        sql &= "Tickets.Archived = 0 "
+      Else
+        sql &= "Tickets.TimeDateStamp Between " & summaryDates.strStartDateUS & " And " & summaryDates.strEndDateUS & " "
+      End If
+
+      sql &= filters
+
+      'number of rows returned
+      If rowCount > 0 Then sql.Replace("* ", "Top " & rowCount.ToString & " * ")
+
+      ' set SQL
+      BarTabsSummary.Sql = sql
+
+      ' connect and read
+      Dim sqlConn As New SqlConnection(ConnString())
+      sqlConn.Open()
+
+      sqlCmd = New SqlCommand(sql, sqlConn)
+      Dim sqlDr As SqlDataReader = Await sqlCmd.ExecuteReaderAsync()
+      Dim i As Integer = 0
+      While Await sqlDr.ReadAsync()
+        Dim barTabInfo As New BarTab
+        i += 1
+
+        With barTabInfo
+          .BarTabId = DbHelpers.IsIntNullOrEmpty(sqlDr("BarTabId"))
+          .CustomerName = DbHelpers.IsStringNullOrEmpty(sqlDr("CustomerName"), "-")
+          .PreAuthTransactionId = DbHelpers.IsIntNullOrEmpty(sqlDr("PreAuthTransactionId"))
+          .BarTabTypeID = If(.PreAuthTransactionId = 0, eBarTabTypeID.ActiveBarTab, eBarTabTypeID.CreditCardBarTab)
+          .TimeDateStamp = DbHelpers.IsDateNullOrEmpty(sqlDr("TimeDateStamp"), Now)
+          .TicketId = DbHelpers.IsIntNullOrEmpty(sqlDr("tTicketNumber"))
+          .Amount = DbHelpers.IsDoubleNullOrEmpty(sqlDr("Amount"))
+          .BarTabNumber = DbHelpers.IsIntNullOrEmpty(sqlDr("BarTabNumber"))
+          .Hide = DbHelpers.IsBoolNullOrEmpty(sqlDr("Hide"))
+          .UserId = DbHelpers.IsIntNullOrEmpty(sqlDr("UserId"))
+          .Settled = DbHelpers.IsBoolNullOrEmpty(sqlDr("Settled"))
+          .Subtotal = DbHelpers.IsDoubleNullOrEmpty(sqlDr("Subtotal"))
+          .Tax1 = DbHelpers.IsDoubleNullOrEmpty(sqlDr("Tax1"))
+          .Tax2 = DbHelpers.IsDoubleNullOrEmpty(sqlDr("Tax2"))
+          .Tax3 = DbHelpers.IsDoubleNullOrEmpty(sqlDr("Tax3"))
+          .TaxTotal = .Tax1 + .Tax2 + .Tax3
+          .GratuityAmount = DbHelpers.IsDoubleNullOrEmpty(sqlDr("GratuityAmount"))
+          .SurchargeAmount = DbHelpers.IsDoubleNullOrEmpty(sqlDr("SurchargeAmount"))
+          .DeliveryCharge = DbHelpers.IsDoubleNullOrEmpty(sqlDr("DeliveryCharge"))
+          .Discount = DbHelpers.IsDoubleNullOrEmpty(sqlDr("Discount"))
+          If vatTax Then
+            .OrderTotal = .Subtotal + .GratuityAmount + .SurchargeAmount + .DeliveryCharge - .Discount
+          Else
+            .OrderTotal = .Subtotal + .TaxTotal + .GratuityAmount + .SurchargeAmount + .DeliveryCharge - .Discount
+          End If
+        End With
+
+        BarTabsSummary.Data.Add(barTabInfo)
+        If rowCount > 0 Then
+          If i >= rowCount Then Exit While
+        End If
+      End While
+
+      ' done, clean up
+      sqlCmd.Dispose()
+      sqlDr.Close()
+      sqlConn.Close()
+      sqlConn.Dispose()
+
+      ' return the complete day schedule
+      Return BarTabsSummary
+    Catch ex As Exception
+      WriteErrorLog(ex)
+      Return Nothing
+    End Try
+  End Function
+
+End Class

@@ -1,0 +1,108 @@
+Imports System.Data.SqlClient
+Imports LormeTia
+Imports PosExtensions.Common
+Imports Ported.VisualBasic
+Imports SettingsHelpers.ConnectionString
+Imports SettingsHelpers.ErrorLog
+
+<System.Runtime.Serialization.DataContract>
+Partial Public Class SummaryLists
+
+
+  ''' <summary>
+  ''' Populate Posting Deliveries Summary List
+  ''' </summary>
+  Public Shared Async Function DeliveriesSummaryList(ByVal isCurrentBusinessDay As Boolean,
+                                              ByVal summaryDates As SummaryDates,
+                                              ByVal filters As String, ByVal rowCount As Integer, ByVal vatTax As Boolean) As Task(Of DeliveriesSummaryData)
+    Try
+      Dim DeliveriesSummary As New DeliveriesSummaryData
+      Dim sqlCmd As SqlCommand
+      Dim tmp As String = String.Empty
+      Dim nameText As String = String.Empty
+      'update conditions for search filter 
+      filters = Replace(filters, "And UserId =", "And Tickets.UserId =")
+
+      'select statement
+      Dim sql As String = "Select Customers.LastName, Customers.FirstName, Deliveries.DeliveryId, Tickets.TicketId, Tickets.CustomerDetailsId, CustomerDetails.CustomerId, Tickets.UserId,  "
+      sql &= "Tickets.TimeDateStamp, Deliveries.TimeOut, Deliveries.TimeIn, Tickets.Void, Tickets.Archived, "
+      sql &= "Tickets.Subtotal, Tickets.Tax1, Tickets.Tax2, Tickets.Tax3, Tickets.GratuityAmount, Tickets.SurchargeAmount, Tickets.DeliveryCharge, Tickets.Discount "
+      sql &= "From Deliveries INNER Join Tickets On Deliveries.TicketId = Tickets.TicketId INNER Join "
+      sql &= "CustomerDetails On Tickets.CustomerDetailsId = CustomerDetails.CustomerDetailsId INNER Join "
+      sql &= "Customers On CustomerDetails.CustomerId = Customers.CustomerId Where "
+
+      'choose dates 
+      If isCurrentBusinessDay Then
+        sql &= "Tickets.Archived = 0 "
+      Else
+        sql &= "Tickets.TimeDateStamp Between " & summaryDates.strStartDateUS & " And " & summaryDates.strEndDateUS & " "
+      End If
+
+      sql &= filters
+
+      'number of rows returned
+      If rowCount > 0 Then sql = Replace(sql, "Select ", "Select Top " & rowCount & " ")
+
+      DeliveriesSummary.Sql = sql
+
+      Dim sqlConn As New SqlConnection(ConnString())
+      sqlConn.Open()
+
+      sqlCmd = New SqlCommand(sql, sqlConn)
+      Dim sqlDr As SqlDataReader = Await sqlCmd.ExecuteReaderAsync()
+      Dim i As Integer = 0
+
+      While Await sqlDr.ReadAsync()
+        Dim deliveryInfo As New DeliveryInfo
+        i += 1
+
+        With deliveryInfo
+          .DeliveryID = DbHelpers.IsIntNullOrEmpty(sqlDr("DeliveryID"))
+          .CustomerDetailsId = DbHelpers.IsIntNullOrEmpty(sqlDr("CustomerDetailsId"))
+          .TicketId = DbHelpers.IsIntNullOrEmpty(sqlDr("TicketId"))
+          .UserId = DbHelpers.IsIntNullOrEmpty(sqlDr("UserId"))
+          .TimeDateStamp = DbHelpers.IsDateNullOrEmpty(sqlDr("TimeDateStamp"), Now)
+          .TimeOut = DbHelpers.IsDateNullOrEmpty(sqlDr("TimeOut"), Now)
+          .TimeIn = DbHelpers.IsDateNullOrEmpty(sqlDr("TimeIn"), Now)
+          .Void = DbHelpers.IsBoolNullOrEmpty(sqlDr("Void"))
+          .Archived = DbHelpers.IsBoolNullOrEmpty(sqlDr("Archived"))
+          .Subtotal = DbHelpers.IsDoubleNullOrEmpty(sqlDr("Subtotal"))
+          .Tax1 = DbHelpers.IsDoubleNullOrEmpty(sqlDr("Tax1"))
+          .Tax2 = DbHelpers.IsDoubleNullOrEmpty(sqlDr("Tax2"))
+          .Tax3 = DbHelpers.IsDoubleNullOrEmpty(sqlDr("Tax3"))
+          .TaxTotal = .Tax1 + .Tax2 + .Tax3
+          .GratuityAmount = DbHelpers.IsDoubleNullOrEmpty(sqlDr("GratuityAmount"))
+          .SurchargeAmount = DbHelpers.IsDoubleNullOrEmpty(sqlDr("SurchargeAmount"))
+          .DeliveryCharge = DbHelpers.IsDoubleNullOrEmpty(sqlDr("DeliveryCharge"))
+          .Discount = DbHelpers.IsDoubleNullOrEmpty(sqlDr("Discount"))
+
+          tmp = DbHelpers.IsStringNullOrEmpty(DbHelpers.IsStringNullOrEmpty(sqlDr("FirstName"), ""))
+          nameText = DbHelpers.IsStringNullOrEmpty(DbHelpers.IsStringNullOrEmpty(sqlDr("LastName"), ""))
+          .CustomerNameText = Trim(tmp & If(Len(tmp) > 0, " ", String.Empty) & nameText)
+
+          If vatTax Then
+            .OrderTotal = .Subtotal + .GratuityAmount + .SurchargeAmount + .DeliveryCharge - .Discount
+          Else
+            .OrderTotal = .Subtotal + .TaxTotal + .GratuityAmount + .SurchargeAmount + .DeliveryCharge - .Discount
+          End If
+        End With
+
+        DeliveriesSummary.Data.Add(deliveryInfo)
+        If rowCount > 0 Then
+          If i >= rowCount Then Exit While
+        End If
+      End While
+
+      sqlCmd.Dispose()
+      sqlDr.Close()
+      sqlConn.Close()
+      sqlConn.Dispose()
+
+      Return DeliveriesSummary
+    Catch ex As Exception
+      WriteErrorLog(ex)
+      Return Nothing
+    End Try
+  End Function
+
+End Class

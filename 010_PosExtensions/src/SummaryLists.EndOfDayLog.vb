@@ -1,0 +1,84 @@
+Imports System.Data.SqlClient
+Imports LormeTia
+Imports PosExtensions.Common
+Imports PosExtensions.Manager.EndOfDay
+Imports PosExtensions.Utilities
+Imports Ported.VisualBasic
+Imports SettingsHelpers.ConnectionString
+Imports SettingsHelpers.ErrorLog
+
+Partial Public Class SummaryLists
+
+  ''' <summary>
+  ''' Populate End Of Day Log Summary List
+  ''' </summary>
+  Public Shared Async Function EndOfDayLogList(ByVal IsCurrentBusinessDay As Boolean,
+                                                 ByVal SummaryDates As SummaryDates,
+                                                 ByVal Filters As String,
+                                                 ByVal RowCount As Integer) As Task(Of EndOfDaySummaryData)
+    Try
+
+      Dim sqlCmd As SqlCommand
+      Dim sql As String = String.Empty
+      Dim lastEndOfDayInfo As LastEndOfDayInfo
+
+      Dim endOfDaySummary As New EndOfDaySummaryData
+
+      sql = "Select * From BusinessDayLog Where "
+
+      If IsCurrentBusinessDay Then
+        lastEndOfDayInfo = Await ManagerEndOfDay.GetLastEndOfDay()
+        sql &= "TimeDateStamp >  '" & DateTimeHelpers.StandardDate(lastEndOfDayInfo.LastEndOfDayDate) & "' "
+      Else
+        sql &= "TimeDateStamp Between " & SummaryDates.strStartDateUS & " And " & SummaryDates.strEndDateUS & " "
+      End If
+
+      sql &= Filters
+
+      If RowCount > 0 Then sql = sql.Replace("* ", "Top " & RowCount.ToString & " * ")
+
+      endOfDaySummary.Sql = sql
+
+      Dim sqlConn As New SqlConnection(ConnString())
+      sqlConn.Open()
+
+      sqlCmd = New SqlCommand(sql, sqlConn)
+      Dim sqlDr As SqlDataReader = Await sqlCmd.ExecuteReaderAsync()
+      Dim i As Integer = 0
+
+      While Await sqlDr.ReadAsync()
+        Dim endOfDaySummaryInfo As New EndOfDaySummaryInfo
+        i += 1
+        With endOfDaySummaryInfo
+          .LogId = DbHelpers.IsIntNullOrEmpty(sqlDr("LogId"))
+          .UserId = DbHelpers.IsIntNullOrEmpty(sqlDr("UserId"))
+          .TextReport = DbHelpers.IsStringNullOrEmpty(sqlDr("TextReport"))
+          .HistoricalNotes = DbHelpers.IsStringNullOrEmpty(sqlDr("HistoricalNotes"))
+          .HistoricalNotesText = .HistoricalNotes
+          .WeatherImageId = DbHelpers.IsIntNullOrEmpty(sqlDr("WeatherImageId"))
+          .TemperatureID = DbHelpers.IsIntNullOrEmpty(sqlDr("TemperatureID"))
+          .SpecialEventId = DbHelpers.IsIntNullOrEmpty(sqlDr("SpecialEventId"))
+          .Void = DbHelpers.IsBoolNullOrEmpty(sqlDr("Void"))
+          .TimeDateStamp = DbHelpers.IsDateNullOrEmpty(sqlDr("TimeDateStamp"), Now)
+        End With
+
+        endOfDaySummary.Data.Add(endOfDaySummaryInfo)
+
+        If RowCount > 0 Then
+          If i >= RowCount Then Exit While
+        End If
+      End While
+
+      sqlCmd.Dispose()
+      sqlDr.Close()
+      sqlConn.Close()
+      sqlConn.Dispose()
+
+      Return endOfDaySummary
+    Catch ex As Exception
+      WriteErrorLog(ex)
+      Return Nothing
+    End Try
+  End Function
+
+End Class

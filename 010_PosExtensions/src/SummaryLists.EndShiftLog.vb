@@ -1,0 +1,79 @@
+Imports System.Data.SqlClient
+Imports LormeTia
+Imports PosExtensions.Common
+Imports Ported.VisualBasic
+Imports SettingsHelpers.ConnectionString
+Imports SettingsHelpers.ErrorLog
+
+Partial Public Class SummaryLists
+
+
+  ''' <summary>
+  ''' Populate End Shift Log Summary List
+  ''' </summary>
+  Public Shared Async Function EndShiftLogList(ByVal IsCurrentBusinessDay As Boolean,
+                                                 ByVal SummaryDates As SummaryDates,
+                                                 ByVal Filters As String,
+                                                 ByVal RowCount As Integer) As Task(Of EndShiftSummaryData)
+    Try
+
+      Dim sqlCmd As SqlCommand
+      Dim tmp As String = String.Empty
+      Dim endShiftSummary As New EndShiftSummaryData
+
+      tmp = "Select * From EndShiftLog Where "
+
+      If IsCurrentBusinessDay Then
+        tmp &= "Archived = 0 "
+      Else
+        tmp &= "TimeDateStamp Between " & SummaryDates.strStartDateUS & " And " & SummaryDates.strEndDateUS & " "
+      End If
+
+      tmp &= Filters
+
+      If RowCount > 0 Then tmp = tmp.Replace("* ", "Top " & RowCount.ToString & " * ")
+
+      endShiftSummary.Sql = tmp
+
+      Dim sqlConn As New SqlConnection(ConnString())
+      sqlConn.Open()
+
+      sqlCmd = New SqlCommand(tmp, sqlConn)
+      Dim sqlDr As SqlDataReader = Await sqlCmd.ExecuteReaderAsync()
+      Dim i As Integer = 0
+      While Await sqlDr.ReadAsync()
+        Dim endShiftLogInfo As New EndShiftLogInfo
+        i += 1
+        With endShiftLogInfo
+          .EndShiftLogID = DbHelpers.IsIntNullOrEmpty(sqlDr("EndShiftLogID"))
+          .TimeDateStamp = DbHelpers.IsDateNullOrEmpty(sqlDr("TimeDateStamp"), Now)
+          .ManagerID = DbHelpers.IsIntNullOrEmpty(sqlDr("ManagerID"))
+          .UserId = DbHelpers.IsIntNullOrEmpty(sqlDr("UserId"))
+          .IsDriver = DbHelpers.IsBoolNullOrEmpty(sqlDr("IsDriver"))
+          .TextReport = DbHelpers.IsStringNullOrEmpty(sqlDr("TextReport"), String.Empty)
+          .Archived = DbHelpers.IsBoolNullOrEmpty(sqlDr("Archived"))
+          .PosStationId = DbHelpers.IsIntNullOrEmpty(sqlDr("TerminalId"), 1)
+          .CashDrawerId = DbHelpers.IsIntNullOrEmpty(sqlDr("CashDrawerId"), 1)
+          .DepositsOffset = DbHelpers.IsDoubleNullOrEmpty(sqlDr("DepositsOffset"))
+        End With
+
+        endShiftSummary.Data.Add(endShiftLogInfo)
+
+        If RowCount > 0 Then
+          If i >= RowCount Then Exit While
+        End If
+      End While
+
+      sqlCmd.Dispose()
+      sqlDr.Close()
+      sqlConn.Close()
+      sqlConn.Dispose()
+
+      Return endShiftSummary
+    Catch ex As Exception
+      WriteErrorLog(ex)
+      Return Nothing
+    End Try
+  End Function
+
+End Class

@@ -1,0 +1,78 @@
+Imports System.Data.SqlClient
+Imports LormeTia
+Imports PosExtensions.Common
+Imports PosExtensions.Manager.EndOfDay
+Imports PosExtensions.Utilities
+Imports Ported.VisualBasic
+Imports SettingsHelpers.ConnectionString
+Imports SettingsHelpers.ErrorLog
+
+Partial Public Class SummaryLists
+
+  ''' <summary>
+  ''' Populate Gift Card Transactions Summary List
+  ''' </summary>
+  Public Shared Async Function GiftCardTransactionsList(ByVal IsCurrentBusinessDay As Boolean,
+                                           ByVal SummaryDates As SummaryDates,
+                                           ByVal Filters As String,
+                                           ByVal RowCount As Integer) As Task(Of GiftCardTransactionsSummaryData)
+    Try
+      Dim sqlCmd As SqlCommand
+      Dim tmp As String = String.Empty
+      Dim GiftCardSummary As New GiftCardTransactionsSummaryData
+
+      tmp = "Select * From GiftCardTransactions Where "
+
+      If IsCurrentBusinessDay Then
+        Dim lastEndOfDayInfo = Await ManagerEndOfDay.GetLastEndOfDay()
+        tmp &= "TimeDateStamp >  '" & DateTimeHelpers.StandardDate(lastEndOfDayInfo.LastEndOfDayDate) & "' "
+      Else
+        tmp &= "TimeDateStamp Between " & SummaryDates.strStartDateUS & " And " & SummaryDates.strEndDateUS & " "
+      End If
+
+      tmp &= Filters
+
+      If RowCount > 0 Then tmp = tmp.Replace("* ", "Top " & RowCount.ToString & " * ")
+
+      GiftCardSummary.Sql = tmp
+
+      Dim sqlConn As New SqlConnection(ConnString())
+      sqlConn.Open()
+
+      sqlCmd = New SqlCommand(tmp, sqlConn)
+      Dim sqlDr As SqlDataReader = Await sqlCmd.ExecuteReaderAsync()
+      Dim i As Integer = 0
+      While Await sqlDr.ReadAsync()
+        Dim giftCardInfo As New GiftCardTransaction
+        i += 1
+        With giftCardInfo
+          .TransactionId = DbHelpers.IsIntNullOrEmpty(sqlDr("TransactionId"))
+          .GiftCardStripe = DbHelpers.IsStringNullOrEmpty(sqlDr("GiftCardStripe"))
+          .UserId = DbHelpers.IsIntNullOrEmpty(sqlDr("UserId"))
+          .TimeDateStamp = DbHelpers.IsDateNullOrEmpty(sqlDr("TimeDateStamp"), Now)
+          .SaleAmount = DbHelpers.IsDoubleNullOrEmpty(sqlDr("SaleAmount"))
+          .AddValueAmount = DbHelpers.IsDoubleNullOrEmpty(sqlDr("AddValueAmount"))
+          .Void = DbHelpers.IsBoolNullOrEmpty(sqlDr("Void"))
+          .VoidReason = DbHelpers.IsStringNullOrEmpty(sqlDr("VoidReason"))
+          .OrderId = DbHelpers.IsIntNullOrEmpty(sqlDr("TicketId"))
+        End With
+
+        GiftCardSummary.Data.Add(giftCardInfo)
+
+        If RowCount > 0 Then
+          If i >= RowCount Then Exit While
+        End If
+      End While
+
+      sqlCmd.Dispose()
+      sqlDr.Close()
+      sqlConn.Close()
+      sqlConn.Dispose()
+      Return GiftCardSummary
+    Catch ex As Exception
+      WriteErrorLog(ex)
+      Return Nothing
+    End Try
+  End Function
+
+End Class

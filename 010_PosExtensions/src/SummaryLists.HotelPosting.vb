@@ -1,0 +1,110 @@
+Imports System.Data.SqlClient
+Imports LormeTia
+Imports PosExtensions.Common
+Imports Ported.VisualBasic
+Imports SettingsHelpers.ConnectionString
+Imports SettingsHelpers.ErrorLog
+
+Partial Public Class SummaryLists
+
+  ''' <summary>
+  ''' Populate Hotel Posting List
+  ''' </summary>
+  Public Shared Async Function HotelPostingSummaryList(isCurrentBusinessDay As Boolean,
+                                                summaryDates As SummaryDates,
+                                                filters As String, rowCount As Integer, vatTax As Boolean) As Task(Of HotelPostingSummaryData)
+    Try
+      ' local variables
+      Dim sqlCmd As SqlCommand
+      Dim sql As String = String.Empty
+
+      ' data object
+      Dim HotelPostingSummary As New HotelPostingSummaryData
+
+      'search query
+      sql = "Select RoomCharges.*, Tickets.*, Tickets.GratuityAmount as OrderGratuityAmount, Tickets.OrderTypeId, "
+      sql &= "Tickets.Subtotal, Tickets.Tax1, Tickets.Tax2, Tickets.Tax3, Tickets.SurchargeAmount, Tickets.DeliveryCharge, Tickets.Discount "
+      sql &= "From RoomCharges Inner Join Tickets On RoomCharges.TicketId = Tickets.TicketId Where "
+
+      'choose dates 
+      If isCurrentBusinessDay Then
+        sql &= "RoomCharges.Archived = 0 "
+      Else
+        sql &= "RoomCharges.TimeDateStamp Between " & summaryDates.strStartDateUS & " And " & summaryDates.strEndDateUS & " "
+      End If
+
+      sql &= filters
+
+      'number of rows returned
+      If rowCount > 0 Then sql.Replace("* ", "Top " & rowCount.ToString & " * ")
+
+      ' set SQL
+      HotelPostingSummary.Sql = sql
+
+      ' connect and read
+      Dim sqlConn As New SqlConnection(ConnString())
+      sqlConn.Open()
+
+      sqlCmd = New SqlCommand(sql, sqlConn)
+
+      Dim sqlDr As SqlDataReader = Await sqlCmd.ExecuteReaderAsync()
+      Dim i As Integer = 0
+
+      While Await sqlDr.ReadAsync()
+
+        Dim hotelPostingInfo As New RoomCharge
+        i += 1
+        With hotelPostingInfo
+          .RoomChargeId = DbHelpers.IsIntNullOrEmpty(sqlDr("RoomChargeId"))
+          .TicketId = DbHelpers.IsIntNullOrEmpty(sqlDr("TicketId"))
+          .RoomNum = DbHelpers.IsStringNullOrEmpty(sqlDr("RoomNum"), String.Empty)
+          .Folio = DbHelpers.IsStringNullOrEmpty(sqlDr("Folio"), String.Empty)
+          .FolioNumber = DbHelpers.IsIntNullOrEmpty(sqlDr("FolioNumber"))
+          .TxAmount = DbHelpers.IsDoubleNullOrEmpty(sqlDr("TxAmount"))
+          .GratuityAmount = DbHelpers.IsDoubleNullOrEmpty(sqlDr("GratuityAmount"))
+          .TimeDateStamp = DbHelpers.IsDateNullOrEmpty(sqlDr("TimeDateStamp"), Now)
+          .PMSSent = DbHelpers.IsStringNullOrEmpty(sqlDr("PMSSent"))
+          .PMSResponse = DbHelpers.IsStringNullOrEmpty(sqlDr("PMSResponse"))
+          .TerminalId = DbHelpers.IsIntNullOrEmpty(sqlDr("TerminalId"))
+          .UserId = DbHelpers.IsIntNullOrEmpty(sqlDr("UserId"))
+          .Archived = DbHelpers.IsBoolNullOrEmpty(sqlDr("Archived"))
+          .Void = DbHelpers.IsBoolNullOrEmpty(sqlDr("Void"))
+          .Subtotal = DbHelpers.IsDoubleNullOrEmpty(sqlDr("Subtotal"))
+          .Tax1 = DbHelpers.IsDoubleNullOrEmpty(sqlDr("Tax1"))
+          .Tax2 = DbHelpers.IsDoubleNullOrEmpty(sqlDr("Tax2"))
+          .Tax3 = DbHelpers.IsDoubleNullOrEmpty(sqlDr("Tax3"))
+          .TaxTotal = .Tax1 + .Tax2 + .Tax3
+          .OrderGratuityAmount = DbHelpers.IsDoubleNullOrEmpty(sqlDr("OrderGratuityAmount"))
+          .SurchargeAmount = DbHelpers.IsDoubleNullOrEmpty(sqlDr("SurchargeAmount"))
+          .DeliveryCharge = DbHelpers.IsDoubleNullOrEmpty(sqlDr("DeliveryCharge"))
+          .Discount = DbHelpers.IsDoubleNullOrEmpty(sqlDr("Discount"))
+          .OrderTypeId = DbHelpers.IsIntNullOrEmpty(sqlDr("OrderTypeId"))
+          If vatTax Then
+            .OrderTotal = .Subtotal + .OrderGratuityAmount + .SurchargeAmount + .DeliveryCharge - .Discount
+          Else
+            .OrderTotal = .Subtotal + .TaxTotal + .OrderGratuityAmount + .SurchargeAmount + .DeliveryCharge - .Discount
+          End If
+        End With
+
+
+        HotelPostingSummary.Data.Add(hotelPostingInfo)
+        If rowCount > 0 Then
+          If i >= rowCount Then Exit While
+        End If
+      End While
+
+      ' done, clean up
+      sqlCmd.Dispose()
+      sqlDr.Close()
+      sqlConn.Close()
+      sqlConn.Dispose()
+
+      ' return the complete day schedule
+      Return HotelPostingSummary
+    Catch ex As Exception
+      WriteErrorLog(ex)
+      Return Nothing
+    End Try
+  End Function
+
+End Class

@@ -1,0 +1,93 @@
+Imports System.Data.SqlClient
+Imports LormeTia
+Imports PosExtensions.Common
+Imports Ported.VisualBasic
+Imports SettingsHelpers.ConnectionString
+Imports SettingsHelpers.ErrorLog
+
+Partial Public Class SummaryLists
+
+
+  ''' <summary>
+  ''' Populate Paid Outs Summary List
+  ''' </summary>
+  Public Shared Async Function CashPayoutsList(ByVal IsCurrentBusinessDay As Boolean,
+                                                 ByVal SummaryDates As SummaryDates,
+                                                 ByVal Filters As String,
+                                                 ByVal RowCount As Integer) As Task(Of PayoutsSummaryData)
+    Try
+      ' local variables
+      Dim sqlCmd As SqlCommand
+      Dim sql As String = String.Empty
+
+      ' data object
+      Dim PayoutsSummary As New PayoutsSummaryData
+
+      'search query
+      sql = "Select * From PaidOutTransactions Where "
+
+      'choose dates 
+      If IsCurrentBusinessDay Then
+        sql &= "Archived = 0 "
+      Else
+        sql &= "TimeDateStamp Between " & SummaryDates.strStartDateUS & " And " & SummaryDates.strEndDateUS & " "
+      End If
+
+      sql &= Filters
+
+      'number of rows returned
+      If RowCount > 0 Then sql = sql.Replace("* ", "Top " & RowCount.ToString & " * ")
+
+      ' set SQL
+      PayoutsSummary.Sql = sql
+
+      ' connect and read
+      Dim sqlConn As New SqlConnection(ConnString())
+      sqlConn.Open()
+
+      sqlCmd = New SqlCommand(sql, sqlConn)
+      Dim sqlDr As SqlDataReader = Await sqlCmd.ExecuteReaderAsync()
+      Dim i As Integer = 0
+
+      While Await sqlDr.ReadAsync()
+
+        Dim paidOutInfo As New PaidOutTransaction
+        i += 1
+
+        With paidOutInfo
+          .Notes = DbHelpers.IsStringNullOrEmpty(sqlDr("Notes"))
+          .PaidOutVendorId = DbHelpers.IsIntNullOrEmpty(sqlDr("PaidOutVendorId"))
+          .PaidOutReasonId = DbHelpers.IsIntNullOrEmpty(sqlDr("PaidOutReasonId"))
+          .PaidOutId = DbHelpers.IsIntNullOrEmpty(sqlDr("PaidOutID"))
+          .PaidOutAmount = DbHelpers.IsDoubleNullOrEmpty(sqlDr("PaidOutAmount"))
+          .TimeDateStamp = DbHelpers.IsDateNullOrEmpty(sqlDr("TimeDateStamp"), Now)
+          .TerminalId = DbHelpers.IsIntNullOrEmpty(sqlDr("TerminalId"), 1)
+          .CashDrawerId = DbHelpers.IsIntNullOrEmpty(sqlDr("CashDrawerId"), 1)
+          .Void = DbHelpers.IsBoolNullOrEmpty(sqlDr("Void"))
+          .UserId = DbHelpers.IsIntNullOrEmpty(sqlDr("UserId"))
+          .DrawerReset = DbHelpers.IsBoolNullOrEmpty(sqlDr("DrawerReset"))
+          .Archived = DbHelpers.IsBoolNullOrEmpty(sqlDr("Archived"))
+        End With
+
+        PayoutsSummary.Data.Add(paidOutInfo)
+        If RowCount > 0 Then
+          If i >= RowCount Then Exit While
+        End If
+      End While
+
+      ' done, clean up
+      sqlCmd.Dispose()
+      sqlDr.Close()
+      sqlConn.Close()
+      sqlConn.Dispose()
+
+      ' return the complete day schedule
+      Return PayoutsSummary
+    Catch ex As Exception
+      WriteErrorLog(ex)
+      Return Nothing
+    End Try
+  End Function
+
+
+End Class

@@ -1,0 +1,133 @@
+Imports PosExtensions.Common
+Imports PosExtensions.Utilities
+Imports LormeTia
+Imports System.Threading.Tasks
+Imports SettingsHelpers
+Imports Ported.VisualBasic
+Imports System.Data.SqlClient
+
+Namespace TimeClock
+Partial Public Class TimeClock
+
+    ''' <summary>Loads a record from the TimeSheet table by its id</summary>
+    Public Shared Async Function GetTimeSheetRecord(timeSheetId As Integer) As Task(Of TimeSheet)
+        Try
+            Dim tm As New TimeSheet
+            Dim strSql As String
+            strSql = "Select * From TimeSheet Where TimeSheetID = @TimeSheetID"
+            Dim sqlCon As New SqlConnection(ConnectionString.ConnString(False))
+            sqlCon.Open()
+            Dim sqlComm As New SqlCommand(strSql, sqlCon)
+            sqlComm.Parameters.AddWithValue("@TimeSheetID", timeSheetId)
+            Dim rst As SqlDataReader = Await sqlComm.ExecuteReaderAsync()
+            ' If no row matches, the loop never runs and the returned TimeSheet keeps its default
+            ' values.
+            While Await rst.ReadAsync
+                With tm
+                    .TimeSheetID = DbHelpers.IsIntNullOrEmpty(rst("TimeSheetID"), 0)
+                    .UserId = DbHelpers.IsIntNullOrEmpty(rst("UserId"), 0)
+                    .PermissionId = DbHelpers.IsIntNullOrEmpty(rst("PermissionId"), 0)
+                    ' A null ShiftStart or ShiftEnd becomes the current local time, so a shift
+                    ' with no end reads as ending now.
+                    .ShiftStart = DbHelpers.IsDateNullOrEmpty(rst("ShiftStart"), DateAndTime.Now)
+                    .ShiftEnd = DbHelpers.IsDateNullOrEmpty(rst("ShiftEnd"), DateAndTime.Now)
+                    ' A null cash drawer falls back to drawer 1, not 0.
+                    .CashDrawerId = DbHelpers.IsIntNullOrEmpty(rst("CashDrawerId"), 1)
+                    .GratuitiesCash = DbHelpers.IsDoubleNullOrEmpty(rst("GratuitiesCash"), 0)
+                    .GratuitiesNonCash = DbHelpers.IsDoubleNullOrEmpty(rst("GratuitiesNonCash"), 0)
+                    .UseBank = DbHelpers.IsBoolNullOrEmpty(rst("UseBank"), False)
+                    .StartBank = DbHelpers.IsDoubleNullOrEmpty(rst("StartBank"), 0)
+                    .EndBank = DbHelpers.IsDoubleNullOrEmpty(rst("EndBank"), 0)
+                    .HouseBank = DbHelpers.IsBoolNullOrEmpty(rst("HouseBank"), False)
+                    .PayType = DbHelpers.IsIntNullOrEmpty(rst("PayType"), 0)
+                    .HourlyPay = DbHelpers.IsDoubleNullOrEmpty(rst("HourlyPay"), 0)
+                    .OTHours1 = DbHelpers.IsDoubleNullOrEmpty(rst("OTHours1"), 0)
+                    .OTHours2 = DbHelpers.IsDoubleNullOrEmpty(rst("OTHours2"), 0)
+                    .LaborCost = DbHelpers.IsDoubleNullOrEmpty(rst("LaborCost"), 0)
+                    .IsClockedOut = DbHelpers.IsBoolNullOrEmpty(rst("IsClockedOut"), False)
+                End With
+            End While
+            sqlComm.Dispose()
+            rst.Close()
+            sqlCon.Close()
+            sqlCon.Dispose()
+            Return tm
+        Catch ex As Exception
+            ErrorLog.WriteErrorLog(ex)
+            ' Failures also return an empty TimeSheet, so callers cannot tell an error from a
+            ' missing record.
+            Return New TimeSheet
+        End Try
+    End Function
+
+
+    ''' <summary>
+    ''' Counts this user's tickets that are not void, archived or settled and are due now.
+    ''' </summary>
+    Public Shared Async Function GetUserOpenOrdersCount(userId As Integer) As Task(Of Integer)
+        Try
+            Dim count As Integer = 0
+            Dim strSql As String
+            strSql = "Select Count(TicketId) As CountOfTicketId From Tickets Where Void=0 And Archived = 0 And Settled=0 And "
+            ' Delayed orders count only once their DelayOrderDateTime has passed, judged by the
+            ' database server clock rather than this machine's.
+            strSql &= "(Tickets.DelayOrder = 0 Or (Tickets.DelayOrder<>0 And Tickets.DelayOrderDateTime<=GetDate())) And UserId = @UserId"
+            Dim sqlCon As New SqlConnection(ConnectionString.ConnString(False))
+            sqlCon.Open()
+            Dim sqlComm As New SqlCommand(strSql, sqlCon)
+            sqlComm.Parameters.AddWithValue("@UserId", userId)
+            Dim rst As SqlDataReader = Await sqlComm.ExecuteReaderAsync()
+            While Await rst.ReadAsync
+                ' COUNT always yields one row, so this runs once.
+                count = Convert.ToInt32(rst("CountOfTicketId"))
+            End While
+            sqlComm.Dispose()
+            rst.Close()
+            sqlCon.Close()
+            sqlCon.Dispose()
+            Return count
+        Catch ex As Exception
+            ErrorLog.WriteErrorLog(ex)
+            ' Errors return 0, the same as having no open orders.
+            Return 0
+        End Try
+    End Function
+
+
+    ''' <summary>
+    ''' Maps the user to the default server permission and returns the new mapping id, or 0 on
+    ''' failure.
+    ''' </summary>
+    Public Shared Async Function InsertDefaultUserPermissionMap(userId As Integer) As Task(Of Integer)
+        Try
+            Dim userPermId As Integer = 0
+            Dim strVal As String = userId.ToString
+            Dim strSql As String
+
+            ' The permission given is read from the ServerPermissionId setting.
+            strSql = "Insert Into PermissionMapping (UserId, PermissionId) Values (" & strVal & ", " & Await MiscUtilities.GetNumeric("ServerPermissionId", 0) & ")"
+            strVal = Nothing
+            Await mAdo.SqlExecuteAsync(strSql)
+            Dim sqlCon As New SqlConnection(ConnectionString.ConnString(False))
+            sqlCon.Open()
+            ' The highest PermissionMapId for this user is taken as the row just inserted.
+            strSql = "Select Top 1 PermissionMapId From PermissionMapping Where UserId = @UserId Order By PermissionMapId Desc"
+            Dim sqlComm As New SqlCommand(strSql, sqlCon)
+            sqlComm.Parameters.AddWithValue("@UserId", userId)
+            Dim rst As SqlDataReader = Await sqlComm.ExecuteReaderAsync()
+            While Await rst.ReadAsync
+                userPermId = Convert.ToInt32(rst("PermissionMapId"))
+            End While
+            sqlComm.Dispose()
+            rst.Close()
+            sqlCon.Close()
+            sqlCon.Dispose()
+            Return userPermId
+        Catch ex As Exception
+            ErrorLog.WriteErrorLog(ex)
+            Return 0
+        End Try
+    End Function
+
+End Class
+End Namespace

@@ -1,0 +1,6 @@
+Imports LormeTia
+Imports SettingsHelpers
+Imports SettingsHelpers.Misc
+
+Namespace UI.Common
+End Namespace

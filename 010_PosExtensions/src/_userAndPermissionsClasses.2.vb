@@ -1,0 +1,182 @@
+Imports LormeTia
+Imports PosExtensions.Common
+Imports PosExtensions.ImportStringMethods
+Imports Ported.VisualBasic
+Imports SettingsHelpers
+
+Partial Public Class _userAndPermissionsClasses
+    ''' <summary>
+    ''' Returns one TimeSheet per shift whose start falls in the business-day range, newest
+    ''' TimeSheetID first. No matching rows gives an empty list. Any exception is logged and Nothing
+    ''' is returned instead of throwing, so callers must check for Nothing.
+    ''' </summary>
+    Public Shared Async Function TimeSheet(ByVal User As User, ByVal PermissionsList As List(Of Permission),
+                                           ByVal TimeShiftStart As DateTime, ByVal TimeShiftEnd As DateTime,
+                                           ByVal _businessDayStartTime As DateTime, ByVal _overtimeHours1 As Double,
+                                           ByVal _overtimeHoursRate1 As Double, ByVal _overtimeHours2 As Double,
+                                           ByVal _overtimeHoursRate2 As Double, ByVal _hoursText As String,
+                                           ByVal _clockInText As String, ByVal _clockOutText As String,
+                                           ByVal _stillClockedInText As String, ByVal _laborCostText As String,
+                                           ByVal _cashTipsText As String) _
+                                           As Task(Of IEnumerable(Of TimeSheet))
+        Try
+            Dim tstmlst As New List(Of TimeSheet)
+            ' The requested dates are shifted by the business day start time, so a shift started
+            ' after midnight but before that time stays in the prior business day.
+            Dim saccs As String = PosExtensions.Utilities.DateTimeHelpers.CalculateStartTime(TimeShiftStart, _businessDayStartTime)
+            Dim eaccs As String = PosExtensions.Utilities.DateTimeHelpers.CalculateEndTime(TimeShiftEnd, _businessDayStartTime)
+
+            ' Runs before the query, so any change it makes to the rows is seen by the read below.
+            Await PosExtensions.TimeClock.TimeClock.UpdateTimeSheetLabor(
+            0, _overtimeHours1, _overtimeHoursRate1, _overtimeHours2, _overtimeHoursRate2)
+
+            Dim SelString As String
+            SelString = "Select DateDiff('n',[ShiftStart],[ShiftEnd])/60 AS ShiftHours, PermissionId, "
+            SelString += "ShiftStart, ShiftEnd, GratuitiesCash, GratuitiesNonCash, "
+            SelString += "UseBank, StartBank, EndBank, HouseBank, TimeSheetID, "
+            SelString += "OTHours1, OTHours2, LaborCost, IsClockedOut "
+            SelString += "From TimeSheet "
+            ' BETWEEN includes both ends, so a shift starting exactly at either bound is included.
+            SelString += "Where UserId = @userId And  ShiftStart between @shiftStart And @shiftEnd"
+            SelString += " Order By TimeSheetID Desc"
+
+            SelString = SelString.Replace("'n'", """n""")
+            SelString = SelString.Replace("DateValue", "")
+
+            Dim tsconn As New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+            tsconn.Open()
+
+            Dim tscmd As New SqlClient.SqlCommand(SelString, tsconn)
+            tscmd.Parameters.AddWithValue("@userId", User.UserId)
+            tscmd.Parameters.AddWithValue("@shiftStart", saccs)
+            tscmd.Parameters.AddWithValue("@shiftEnd", eaccs)
+            Dim TimeSheetDr As SqlClient.SqlDataReader = Await tscmd.ExecuteReaderAsync
+
+            While Await TimeSheetDr.ReadAsync()
+                ' The SQL difference is null while ShiftEnd is null, so an open shift reads as 0
+                ' hours here.
+                Dim SumHours As Double = IsDoubleNullOrEmpty(TimeSheetDr("ShiftHours"), 0)
+                Dim _clockOutTime As String = IsStringNullOrEmpty(TimeSheetDr("ShiftEnd"), "")
+
+                Dim tsg As New TimeSheet
+                With tsg
+                    .UserId = User.UserId
+                    .TimeSheetID = IsIntNullOrEmpty(TimeSheetDr("TimeSheetID"), 0)
+                    .PermissionId = IsIntNullOrEmpty(TimeSheetDr("PermissionId"), 0)
+                    ' A null ShiftStart falls back to the current time.
+                    .ShiftStart = IsDateNullOrEmpty(TimeSheetDr("ShiftStart"), Now)
+                    .GratuitiesCash = IsDoubleNullOrEmpty(TimeSheetDr("GratuitiesCash"), 0)
+                    .GratuitiesNonCash = IsDoubleNullOrEmpty(TimeSheetDr("GratuitiesNonCash"), 0)
+                    .UseBank = IsBoolNullOrEmpty(TimeSheetDr("UseBank"), False)
+                    .StartBank = IsDoubleNullOrEmpty(TimeSheetDr("StartBank"), 0)
+                    .EndBank = IsDoubleNullOrEmpty(TimeSheetDr("EndBank"), 0)
+                    .HouseBank = IsBoolNullOrEmpty(TimeSheetDr("HouseBank"), False)
+                    .LaborCost = IsDoubleNullOrEmpty(TimeSheetDr("LaborCost"), 0)
+                    .OTHours1 = IsDoubleNullOrEmpty(TimeSheetDr("OTHours1"), 0)
+                    .OTHours2 = IsDoubleNullOrEmpty(TimeSheetDr("OTHours2"), 0)
+                    .IsClockedOut = IsBoolNullOrEmpty(TimeSheetDr("IsClockedOut"), False)
+                    ' An open shift is measured up to now. DateDiff counts minute boundaries, so
+                    ' 8:00 to 12:30 gives 270 minutes, shown as "4.50" followed by the hours text.
+                    .DurationText = FormatNumber((DateDiff("n", TimeSheetDr("ShiftStart"), IsDateNullOrEmpty(TimeSheetDr("ShiftEnd"), Now)) / 60), 2) & " " & _hoursText
+                    .ClockInText = _clockInText & ": " & CDate(.ShiftStart).ToShortDateString & " " & Format(.ShiftStart, "h:mm tt")
+                    ' The clock-out time is shown only when IsClockedOut is set. Otherwise the
+                    ' still-clocked-in text is used, even if ShiftEnd holds a value.
+                    .ClockOutText = If(.IsClockedOut, _clockOutText & ": " & CDate(TimeSheetDr("ShiftEnd")).ToShortDateString & " " & Format(TimeSheetDr("ShiftEnd"), "h:mm tt"), _stillClockedInText)
+
+                    Dim permissionId As Integer = If(.PermissionId, 0)
+                    ' If no permission in the list matches, PermissionText is Nothing.
+                    .PermissionText = PermissionsList.Where(Function(x) x.PermissionId = permissionId).Select(Function(x) x.Permission1).FirstOrDefault
+                    .LaborCostText = _laborCostText & ": " & FormatCurrency(.LaborCost, , , , )
+                    .CashTipsText = _cashTipsText & ": " & FormatCurrency(.GratuitiesCash, , , , )
+                End With
+                tstmlst.Add(tsg)
+
+            End While
+            tscmd.Dispose()
+            TimeSheetDr.Close()
+            tsconn.Close()
+            tsconn.Dispose()
+
+            Return tstmlst
+
+        Catch ex As Exception
+            ErrorLog.WriteErrorLog(ex)
+
+            Return Nothing
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Returns the user's schedule entries in the business-day range, ordered by date and then
+    ''' ScheduleId, together with their summed hours and labor cost. Any exception is logged and
+    ''' Nothing is returned.
+    ''' </summary>
+    Public Shared Async Function Schedule(ByVal User As User, ByVal PermissionsList As List(Of Permission),
+                                          ByVal ScheduleStart As DateTime, ByVal ScheduleEnd As DateTime,
+                                          ByVal _businessDayStartTime As DateTime, ByVal _notesText As String,
+                                          ByVal _noNotesText As String, ByVal _laborCostText As String) _
+                                          As Task(Of ScheduleInfo)
+        Try
+            Dim tsng, tshrs, tslbr, tothrs As Double
+            tshrs = 0 : tsng = 0 : tothrs = 0 : tslbr = 0
+            Dim sinf As New ScheduleInfo
+            Dim SelString As String = ""
+            Dim scstr As String = PosExtensions.Utilities.DateTimeHelpers.CalculateStartTime(ScheduleStart, _businessDayStartTime)
+            Dim ecstr As String = PosExtensions.Utilities.DateTimeHelpers.CalculateEndTime(ScheduleEnd, _businessDayStartTime)
+
+            ' The reader below reads columns by name, so the column order from * does not matter.
+            SelString = "Select * From Schedule Where SchDate between @schStart And @schEnd"
+
+            SelString += " And Schedule.UserId = @userId Order By SchDate, ScheduleId"
+
+            Dim sconn As New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+
+            sconn.Open()
+
+            Dim scmd As New SqlClient.SqlCommand(SelString, sconn)
+            scmd.Parameters.AddWithValue("@schStart", scstr)
+            scmd.Parameters.AddWithValue("@schEnd", ecstr)
+            scmd.Parameters.AddWithValue("@userId", User.UserId)
+            Dim sched As SqlClient.SqlDataReader = Await scmd.ExecuteReaderAsync
+            While Await sched.ReadAsync()
+                Dim schItem As New Schedule
+                schItem.ScheduleId = IsIntNullOrEmpty(sched("ScheduleId"), 0)
+                schItem.UserId = IsIntNullOrEmpty(sched("UserId"), 0)
+                schItem.SchDate = IsDateNullOrEmpty(sched("SchDate"), Now)
+                schItem.ShiftId = IsIntNullOrEmpty(sched("ShiftId"), 0)
+                schItem.PermissionId = IsIntNullOrEmpty(sched("PermissionId"), 0)
+
+                schItem.Notes = IsStringNullOrEmpty(sched("Notes"), "")
+                ' Empty or null notes show the no-notes text instead of an empty label.
+                schItem.NotesText = If(Len(schItem.Notes) > 0, _notesText & ": " & schItem.Notes, _noNotesText)
+                schItem.HourlyPay = IsDoubleNullOrEmpty(sched("HourlyPay"), 0)
+                schItem.PermissionText = PermissionsList.Where(Function(x) x.PermissionId = schItem.PermissionId).Select(Function(x) x.Permission1).FirstOrDefault
+                Dim schshiftid As Integer = If(schItem.ShiftId, 0)
+
+                tsng = CDbl(sched("HourlyPay")) * tshrs
+
+                schItem.LaborCostText = _laborCostText & ": " & FormatCurrency(tsng)
+                schItem.HoursText = ""
+                ' These are running totals over every row read. They are copied into sinf only
+                ' after the loop ends.
+                tslbr = tslbr + tsng
+                tothrs = tothrs + tshrs
+                sinf.Schedule.Add(schItem)
+            End While
+            scmd.Dispose()
+            sched.Close()
+
+            sconn.Close()
+            sconn.Dispose()
+            sinf.TotalHours = tothrs
+            sinf.LaborCost = tslbr
+            Return sinf
+
+        Catch ex As Exception
+            ErrorLog.WriteErrorLog(ex)
+
+            Return Nothing
+        End Try
+
+    End Function
+End Class
