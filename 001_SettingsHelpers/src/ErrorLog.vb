@@ -65,7 +65,7 @@ Public Class ErrorLog
 
         Try
             Dim errorMessage As String = " " & vbCrLf & vbCrLf
-            errorMessage &= String.Format("{0} {1}", Ported.VisualBasic.Strings.Replace(Ported.VisualBasic.Strings.Replace(productName, ".99", ""), ", Culture=neutral, PublicKeyToken=null", ""), vbCrLf)
+            errorMessage &= String.Format("{0} {1}", Microsoft.VisualBasic.Strings.Replace(Microsoft.VisualBasic.Strings.Replace(productName, ".99", ""), ", Culture=neutral, PublicKeyToken=null", ""), vbCrLf)
             errorMessage &= String.Format("Time: {0}{1}", DateTime.Now, vbCrLf)
             errorMessage &= String.Format("OS: {0}{1}", WindowsVersion, vbCrLf)
             errorMessage &= String.Format("Err Num: {0}{1}", errNum, vbCrLf)
@@ -73,12 +73,12 @@ Public Class ErrorLog
             ' Inner exception, member, path, line and stack trace lines are added only when
             ' present. Caller info left at its defaults therefore adds nothing.
             If innerException IsNot Nothing AndAlso innerException.Length > 0 Then errorMessage &= String.Format("Inner Exc: {0}{1}", innerException, vbCrLf)
-            If Ported.VisualBasic.Strings.Len(memberName) > 0 Then errorMessage &= String.Format("Target Site: {0}{1}", memberName, vbCrLf)
+            If Microsoft.VisualBasic.Strings.Len(memberName) > 0 Then errorMessage &= String.Format("Target Site: {0}{1}", memberName, vbCrLf)
             ' The local build folder is replaced with "." so reported paths come out relative.
-            If Ported.VisualBasic.Strings.Len(sourceFilePath) > 0 Then errorMessage &= String.Format("Path: {0}{1}", Ported.VisualBasic.Strings.Replace(sourceFilePath, "C:\Users\PosUser\Desktop\Welsanex9\.Net Projects", "."), vbCrLf)
+            If Microsoft.VisualBasic.Strings.Len(sourceFilePath) > 0 Then errorMessage &= String.Format("Path: {0}{1}", Microsoft.VisualBasic.Strings.Replace(sourceFilePath, "C:\Users\PosUser\Desktop\Welsanex9\.Net Projects", "."), vbCrLf)
             If sourceLineNumber > 0 Then errorMessage &= String.Format("Line Number: {0}{1}", sourceLineNumber, vbCrLf)
 
-            If Ported.VisualBasic.Strings.Len(errStackTrace) > 0 Then errorMessage &= String.Format("Stack Trace: {0}{1}", Ported.VisualBasic.Strings.Replace(errStackTrace, "C:\Users\PosUser\Desktop\Welsanex9\.Net Projects", "."), vbCrLf)
+            If Microsoft.VisualBasic.Strings.Len(errStackTrace) > 0 Then errorMessage &= String.Format("Stack Trace: {0}{1}", Microsoft.VisualBasic.Strings.Replace(errStackTrace, "C:\Users\PosUser\Desktop\Welsanex9\.Net Projects", "."), vbCrLf)
             ' Log errors to AppCenter 
             Microsoft.AppCenter.Crashes.Crashes.TrackError(CType(exc, Exception))
 
@@ -154,9 +154,9 @@ Public Class ErrorLog
 
             ' Existence check and creation use the path without its trailing backslash. The
             ' returned path keeps the backslash so callers can append a file name directly.
-            If Not Directory.Exists(Ported.VisualBasic.Strings.Left(logFolder, logFolder.Length - 1)) Then
+            If Not Directory.Exists(Microsoft.VisualBasic.Strings.Left(logFolder, logFolder.Length - 1)) Then
 
-                Dim x As DirectoryInfo = Directory.CreateDirectory(Ported.VisualBasic.Strings.Left(logFolder, logFolder.Length - 1))
+                Dim x As DirectoryInfo = Directory.CreateDirectory(Microsoft.VisualBasic.Strings.Left(logFolder, logFolder.Length - 1))
 
             End If
 

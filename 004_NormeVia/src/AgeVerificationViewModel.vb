@@ -10,7 +10,7 @@ Imports NormeVia.Common
 Imports NormeVia.ViewModels.Base
 Imports CommunityToolkit.Mvvm.Input
 Imports Xamarin.Forms
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Public Class AgeVerificationViewModel : Inherits BaseViewModel
     Private _minimumVerificationAge As Integer

@@ -12,7 +12,7 @@ Imports System.Net.Http.Headers
 Imports PosExtensions
 Imports PosExtensions.Cloudbeds
 Imports PosExtensions.Utilities
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports NormeVia.ViewModels.Base
 
 Partial Public Class CloudbedsViewModel

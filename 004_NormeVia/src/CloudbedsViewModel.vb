@@ -14,7 +14,7 @@ Imports PosExtensions
 Imports PosExtensions.Cloudbeds
 Imports PosExtensions.Utilities
 Imports System.Runtime.CompilerServices
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports NormeVia.ViewModels.Base
 
 Partial Public Class CloudbedsViewModel

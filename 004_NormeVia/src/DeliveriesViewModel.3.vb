@@ -10,7 +10,7 @@ Imports NormeVia.ViewModels.Base
 Imports System.Net.Http
 Imports MobileEntities
 Imports Newtonsoft.Json
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Partial Public Class DeliveriesViewModel
     Inherits BaseViewModel

@@ -57,7 +57,7 @@ Partial Public Class DeliveriesViewModel
                     order.Total = orderTicket.Total
                     ' The name is trimmed and cut to 255 characters. A customer with no first name
                     ' gives "Smith", not " Smith".
-                    order.CustomerName = Ported.VisualBasic.Strings.Left(Trim(orderTicket.Customer.FirstName & " " & orderTicket.Customer.LastName), 255)
+                    order.CustomerName = Microsoft.VisualBasic.Strings.Left(Trim(orderTicket.Customer.FirstName & " " & orderTicket.Customer.LastName), 255)
                     order.Address = Trim(orderTicket.CustomerDetails.StreetNumber & " " & orderTicket.CustomerDetails.Street)
                     order.Address2 = orderTicket.CustomerDetails.Street2
                     order.Address3 = orderTicket.CustomerDetails.Street3

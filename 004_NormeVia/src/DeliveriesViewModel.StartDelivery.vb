@@ -3,7 +3,7 @@ Imports LormeTia.StandardMessages
 Imports NormeVia.ViewModels.Base
 Imports CommunityToolkit.Mvvm.Messaging
 Imports CommunityToolkit.Mvvm.DependencyInjection
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports PosExtensions
 Imports SettingsHelpers
 Imports Xamarin.Essentials

@@ -1,7 +1,7 @@
 Imports System.Collections.ObjectModel
 Imports LormeTia
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Partial Public Class ManagerViewModel
     Private Async Function EmployeeBankDepositNumberPadButtonClicked(ButtonId As Int32) As Task

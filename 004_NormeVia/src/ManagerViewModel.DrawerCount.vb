@@ -1,7 +1,7 @@
 Imports LormeTia
 Imports SettingsHelpers
 Imports PosExtensions
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports Xamarin.Forms
 Partial Public Class ManagerViewModel
     Inherits Global.NormeVia.ViewModels.Base.BaseViewModel

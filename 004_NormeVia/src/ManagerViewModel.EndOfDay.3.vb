@@ -6,7 +6,7 @@ Imports PosExtensions
 Imports System.Threading.Tasks
 Imports System.Collections.ObjectModel
 Imports CommunityToolkit.Mvvm.Messaging
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Partial Public Class ManagerViewModel
     Inherits BaseViewModel

@@ -1,6 +1,6 @@
 Imports LormeTia
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Partial Public Class ManagerViewModel
 

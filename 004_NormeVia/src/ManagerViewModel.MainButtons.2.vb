@@ -297,7 +297,7 @@ Partial Public Class ManagerViewModel
 
                     ' The ID is the button suffix, so "TEMPERATURE4" gives 4. Only 1 to 5 get a
                     ' text below, so TEMPERATURE6 keeps whatever TemperatureIDText held before.
-                    EndOfDayInfo.TemperatureID = CInt(Ported.VisualBasic.Strings.Replace(buttonId, "TEMPERATURE", String.Empty, 1, -1, Ported.VisualBasic.CompareMethod.Binary))
+                    EndOfDayInfo.TemperatureID = CInt(Microsoft.VisualBasic.Strings.Replace(buttonId, "TEMPERATURE", String.Empty, 1, -1, Microsoft.VisualBasic.CompareMethod.Binary))
                     ' call the server to update this information in the database for the end of day object passed in
                     Await HttpClient.UpdateTemperature(EndOfDayInfo)
                     ' bind to view
@@ -409,7 +409,7 @@ Partial Public Class ManagerViewModel
                 Case "CASHDROPDRAWERSELECT1",
                     "CASHDROPDRAWERSELECT2"
                     ' pull the number from the buttonId and save to CashDropToAdd
-                    CashDropToAdd.CashDrawerId = CInt(Ported.VisualBasic.Strings.Replace(buttonId, "CASHDROPDRAWERSELECT", String.Empty, 1, -1, Ported.VisualBasic.CompareMethod.Binary))
+                    CashDropToAdd.CashDrawerId = CInt(Microsoft.VisualBasic.Strings.Replace(buttonId, "CASHDROPDRAWERSELECT", String.Empty, 1, -1, Microsoft.VisualBasic.CompareMethod.Binary))
                     ' set the Text value for the drawer name
                     CashDropToAdd.CashDrawerIdText = "CASH DRAWER " & CashDropToAdd.CashDrawerId.ToString()
                     CashDropsVisible = True

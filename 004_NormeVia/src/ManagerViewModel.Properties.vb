@@ -4,7 +4,7 @@ Imports System.Runtime.CompilerServices
 Imports LormeTia
 Imports NormeVia.ViewModels.Base
 Imports PosExtensions
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 Imports Xamarin.Forms
 

@@ -1,6 +1,6 @@
 Imports System.IO
 Imports LormeTia
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 
 Partial Public Class MapControlViewModel

@@ -10,7 +10,7 @@ Imports CommunityToolkit.Mvvm.Messaging
 Imports System.Collections.ObjectModel
 Imports System.Windows.Input
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Partial Public Class OnScreenKeyboardViewModel
     Inherits BaseViewModel
 

@@ -14,7 +14,7 @@ Imports NormeVia.ViewModels
 Imports System.Windows.Markup
 Imports CommunityToolkit.Mvvm.Messaging
 Imports CommunityToolkit.Mvvm.Input
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports Xamarin.Essentials
 Imports Xamarin.Forms
 

@@ -1,6 +1,6 @@
 Imports PosExtensionsStandard
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Module ReceiptFormat
 

@@ -4,7 +4,7 @@ Imports LormeTia
 Imports HttpClientAPI
 Imports Newtonsoft.Json
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Partial Public Class Repository
     Implements INotifyPropertyChanged

@@ -5,7 +5,7 @@ Imports AmigoPosInterfaces.CloudApis
 Imports AmigoPosInterfaces.Locals
 Imports AmigoPosInterfaces.OpenApis
 Imports PosExtensions
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Partial Public Class Repository
     Implements INotifyPropertyChanged, IRepository

@@ -2,7 +2,7 @@ Imports System.ComponentModel
 Imports System.Runtime.CompilerServices
 Imports LormeTia
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Partial Public Class Repository
     Implements INotifyPropertyChanged
     Implements IRepository

@@ -1,5 +1,5 @@
 Imports LormeTia
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports DalneTra
 
 Partial Public Class Repository

@@ -3,7 +3,7 @@ Imports LormeTia.StandardMessages
 Imports CommunityToolkit.Mvvm.Messaging
 Imports PosExtensions
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Partial Public Class ReservationsViewModel
     Inherits NormeVia.ViewModels.Base.BaseViewModel

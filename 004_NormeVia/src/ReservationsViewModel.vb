@@ -7,7 +7,7 @@ Imports PosExtensions
 Imports PosExtensions.Utilities
 Imports LormeTia.StandardMessages
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Partial Public Class ReservationsViewModel
     Inherits NormeVia.ViewModels.Base.BaseViewModel

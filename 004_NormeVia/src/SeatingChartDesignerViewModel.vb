@@ -7,7 +7,7 @@ Imports CommunityToolkit.Mvvm.Messaging
 Imports SettingsHelpers
 Imports PosExtensions
 Imports PosExtensions.Utilities
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Partial Public Class SeatingChartDesignerViewModel
     Inherits BaseViewModel

@@ -19,7 +19,7 @@ Imports NormeVia.ViewModels.OrderEntry
 Imports NormeVia.ViewModels
 Imports PosExtensions
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Imports Xamarin.Forms
 Imports Xamarin.Forms.Shapes

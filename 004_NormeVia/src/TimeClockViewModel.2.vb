@@ -117,7 +117,7 @@ Partial Public Class TimeClockViewModel
             reportText &= CenterLineRpt((TT_CLOCKEDINSINCE)) & Environment.NewLine
             ' The slip shows the time it was printed, read from the device clock, not a time
             ' stored on the time sheet.
-            reportText &= CenterLineRpt(Ported.VisualBasic.Strings.FormatDateTime(Ported.VisualBasic.DateAndTime.Now)) & Environment.NewLine & Environment.NewLine & Environment.NewLine
+            reportText &= CenterLineRpt(Microsoft.VisualBasic.Strings.FormatDateTime(Microsoft.VisualBasic.DateAndTime.Now)) & Environment.NewLine & Environment.NewLine & Environment.NewLine
             reportText &= CenterLineRpt((TT_CLOCKOUTATENDOFSHIFT)) & Environment.NewLine
             PrintMiniReport(reportText, "Clock In")
 

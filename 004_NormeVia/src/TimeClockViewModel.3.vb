@@ -25,7 +25,7 @@ Partial Public Class TimeClockViewModel
                 tipsDeclarationInfo.TotalMinimumPercentageText = timeClockTipsDeclarationPercentage & "%"
                 ' Percentage is a whole number, e.g. 200 in sales at 15 gives 200 * 15 * 0.01 =
                 ' 30.00.
-                tipsDeclarationInfo.TotalTipsMinimum = Ported.VisualBasic.Strings.FormatNumber(tipsDeclarationInfo.TipableSales * timeClockTipsDeclarationPercentage * 0.01, 2)
+                tipsDeclarationInfo.TotalTipsMinimum = Microsoft.VisualBasic.Strings.FormatNumber(tipsDeclarationInfo.TipableSales * timeClockTipsDeclarationPercentage * 0.01, 2)
                 ' Goes negative when non-cash tips exceed the minimum, e.g. 30.00 - 45 = -15.
                 tipsDeclarationInfo.CashTipsMinimum = tipsDeclarationInfo.TotalTipsMinimum - tipsDeclarationInfo.NonCashTips
             End If

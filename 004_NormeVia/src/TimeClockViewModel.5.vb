@@ -5,7 +5,7 @@ Imports Communitytoolkit.Mvvm
 Imports Communitytoolkit.mvvm.Messaging
 Imports Microsoft.VisualBasic.FileIO.FileSystem
 Imports PosExtensions.Utilities
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports Syncfusion.XForms.Popup
 Imports SettingsHelpers
 Partial Public Class TimeClockViewModel

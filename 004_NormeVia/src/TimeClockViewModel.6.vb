@@ -6,7 +6,7 @@ Imports HttpClientAPI
 Imports PosExtensionsStandard
 Imports SettingsHelpers
 Imports Xamarin.Forms
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Partial Public Class TimeClockViewModel : Inherits ViewModels.Base.BaseViewModel
 
 #Region "Time Clock Commands"
@@ -72,7 +72,7 @@ Partial Public Class TimeClockViewModel : Inherits ViewModels.Base.BaseViewModel
     Private Async Function ClockOut() As Task(Of Integer)
         Try
             ' Formats the current time, for example 2:05 PM.
-            Dim sDate = Ported.VisualBasic.Strings.Format(Ported.VisualBasic.DateAndTime.Now, "h:mm tt")
+            Dim sDate = Microsoft.VisualBasic.Strings.Format(Microsoft.VisualBasic.DateAndTime.Now, "h:mm tt")
             Dim message As New NotificationMessageInfo With {.MessageType = NotificationMessageType.Information}
             message.Message = CurrentUser.FullNameFirstLast & " " & TT_CLOCKEDOUTAT & " " & sDate
             message.Title = TT_CLOCKOUT

@@ -8,7 +8,7 @@ Imports CloudClient
 Imports CommunityToolkit.Mvvm.Messaging
 Imports Microsoft.AppCenter.Analytics
 Imports Newtonsoft.Json
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 Imports LormeTia
 

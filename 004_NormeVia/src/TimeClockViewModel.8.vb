@@ -6,7 +6,7 @@ Imports NormeVia.ViewModels.Base
 Imports CommunityToolkit.Mvvm.Messaging
 Imports HttpClientAPI
 Imports PosExtensions
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 Imports Xamarin.Forms
 

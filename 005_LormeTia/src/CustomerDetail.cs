@@ -405,16 +405,16 @@ namespace LormeTia
                 {
                     // The | operator does not short-circuit, so all three tests run for every
                     // character.
-                    if (Ported.VisualBasic.Information.IsNumeric(Ported.VisualBasic.Strings.Mid(Distance, i, 1)) | Ported.VisualBasic.Strings.Mid(Distance, i, 1) == "." | Ported.VisualBasic.Strings.Mid(Distance, i, 1) == ",")
-                        distance += Ported.VisualBasic.Strings.Mid(Distance, i, 1);
+                    if (Microsoft.VisualBasic.Information.IsNumeric(Microsoft.VisualBasic.Strings.Mid(Distance, i, 1)) | Microsoft.VisualBasic.Strings.Mid(Distance, i, 1) == "." | Microsoft.VisualBasic.Strings.Mid(Distance, i, 1) == ",")
+                        distance += Microsoft.VisualBasic.Strings.Mid(Distance, i, 1);
                 }
                 // With no digits left, as with an empty Distance, the stripped text is not numeric
                 // and the background is Transparent.
-                if (!Ported.VisualBasic.Information.IsNumeric(distance))
+                if (!Microsoft.VisualBasic.Information.IsNumeric(distance))
                 {
                     DistanceDurationTextBG = "Transparent";
                 }
-                else if (Ported.VisualBasic.CompilerServices.Conversions.ToLong(distance) > 5L)
+                else if (Microsoft.VisualBasic.CompilerServices.Conversions.ToLong(distance) > 5L)
                 {
                     DistanceDurationTextBG = "DimGray";
                 }

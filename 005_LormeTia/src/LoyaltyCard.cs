@@ -6,7 +6,7 @@ using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using System.ComponentModel;
 using Xamarin.Forms;
-using Ported.VisualBasic;
+using Microsoft.VisualBasic;
 
 namespace LormeTia
 {

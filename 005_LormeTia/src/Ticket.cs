@@ -1,6 +1,6 @@
 namespace LormeTia
 {
-    using Ported.VisualBasic;
+    using Microsoft.VisualBasic;
     using SettingsHelpers;
     using System;
     using System.Collections;

@@ -1,4 +1,4 @@
-using Ported.VisualBasic;
+using Microsoft.VisualBasic;
 using SettingsHelpers;
 using System;
 using System.Collections;

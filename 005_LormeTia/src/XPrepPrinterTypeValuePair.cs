@@ -1,4 +1,4 @@
-using Ported.VisualBasic.CompilerServices;
+using Microsoft.VisualBasic.CompilerServices;
 using System;
 
 namespace LormeTia

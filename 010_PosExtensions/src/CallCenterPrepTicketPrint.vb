@@ -1,4 +1,4 @@
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports LormeTia
 Imports SettingsHelpers
 Public Class CallCenterPrepTicketPrint

@@ -1,7 +1,7 @@
 Imports LormeTia
 Imports System.Data.Entity
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Public Class CallCenterUtilities
 

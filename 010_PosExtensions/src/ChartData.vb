@@ -1,7 +1,7 @@
 Imports SettingsHelpers
 Imports LormeTia
 Imports PosExtensions.Utilities
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Public Class ChartData
     ''' <summary>

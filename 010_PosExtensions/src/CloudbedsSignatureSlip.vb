@@ -1,4 +1,4 @@
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports System.Data.SqlClient
 Imports LormeTia.Enums
 Imports PosExtensions.Utilities

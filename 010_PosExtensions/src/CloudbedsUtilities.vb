@@ -1,5 +1,5 @@
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports Newtonsoft.Json
 Imports LormeTia
 Imports System.Data.Entity

@@ -2,7 +2,7 @@ Imports LormeTia
 Imports LormeTia.Common
 Imports LormeTia.Enums
 Imports LormeTia.MiscellaneousWrappers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers.ErrorLog
 Imports PosExtensions.Common.DbHelpers
 Imports PosExtensions.Utilities

@@ -31,22 +31,22 @@ Partial Public Class CreditCards
 
                 'Update gratuity (postauth always is sent with zero gratuity value).
                 If response.IsDCDirect Then
-                    sql = "Update CreditCardTransactions Set Gratuity = " & Ported.VisualBasic.Conversion.Str(response.AmountGratuity) & " Where Void = 0 And TicketId = " & response.InvoiceNo & " And TxReference = '" & If(response.RefNo, "").Replace("'", "''") & "'"
+                    sql = "Update CreditCardTransactions Set Gratuity = " & Microsoft.VisualBasic.Conversion.Str(response.AmountGratuity) & " Where Void = 0 And TicketId = " & response.InvoiceNo & " And TxReference = '" & If(response.RefNo, "").Replace("'", "''") & "'"
                 Else
-                    sql = "Update CreditCardTransactions Set Gratuity = " & Ported.VisualBasic.Conversion.Str(response.AmountGratuity) & " Where Void = 0 And TicketId = " & response.InvoiceNo & " And TxAuthNo = '" & If(response.OriginalTxAuthNo, "").Replace("'", "''") & "'"
+                    sql = "Update CreditCardTransactions Set Gratuity = " & Microsoft.VisualBasic.Conversion.Str(response.AmountGratuity) & " Where Void = 0 And TicketId = " & response.InvoiceNo & " And TxAuthNo = '" & If(response.OriginalTxAuthNo, "").Replace("'", "''") & "'"
                 End If
                 Await mAdo.SqlExecuteAsync(sql)
             Else
-                If Ported.VisualBasic.Information.IsNumeric(Ported.VisualBasic.Strings.Right(datacapResponse.AcctNo, 4)) Then card4 = Ported.VisualBasic.Strings.Right(datacapResponse.AcctNo, 4) Else card4 = "0000"
+                If Microsoft.VisualBasic.Information.IsNumeric(Microsoft.VisualBasic.Strings.Right(datacapResponse.AcctNo, 4)) Then card4 = Microsoft.VisualBasic.Strings.Right(datacapResponse.AcctNo, 4) Else card4 = "0000"
             End If
 #End Region
 
-            If Ported.VisualBasic.Strings.Len(Ported.VisualBasic.Strings.Trim(datacapResponse.AcqRefData)) = 0 Then datacapResponse.AcqRefData = "Acq000"
-            If Ported.VisualBasic.Strings.Len(Ported.VisualBasic.Strings.Trim(datacapResponse.RecordNo)) = 0 Then datacapResponse.RecordNo = "Rec000" 'data cap doesn't use acq data.
+            If Microsoft.VisualBasic.Strings.Len(Microsoft.VisualBasic.Strings.Trim(datacapResponse.AcqRefData)) = 0 Then datacapResponse.AcqRefData = "Acq000"
+            If Microsoft.VisualBasic.Strings.Len(Microsoft.VisualBasic.Strings.Trim(datacapResponse.RecordNo)) = 0 Then datacapResponse.RecordNo = "Rec000" 'data cap doesn't use acq data.
 
             datacapResponse.CardMember = datacapResponse.CardMember.Replace("'", "`")
             datacapResponse.CardMember = datacapResponse.CardMember.Replace("#", String.Empty)
-            If Not Ported.VisualBasic.Information.IsNumeric(datacapResponse.AmountGratuity) Then datacapResponse.AmountGratuity = 0
+            If Not Microsoft.VisualBasic.Information.IsNumeric(datacapResponse.AmountGratuity) Then datacapResponse.AmountGratuity = 0
             datacapResponse.AcqRefData = datacapResponse.AcqRefData.Replace("'", "''")
             datacapResponse.RecordNo = datacapResponse.RecordNo.Replace("'", "''")
             datacapResponse.XMLRequest = datacapResponse.XMLRequest.Replace("'", "''")
@@ -61,13 +61,13 @@ Partial Public Class CreditCards
             sql &= If(datacapResponse.AuthCode, "").Replace("'", "''") & "', '"
             sql &= If(datacapResponse.RefNo, "").Replace("'", "''") & "', "
             sql &= 0 & ","
-            sql &= Ported.VisualBasic.Conversion.Str(0) & ","
+            sql &= Microsoft.VisualBasic.Conversion.Str(0) & ","
             sql &= datacapResponse.InvoiceNo.ToString & ","
             sql &= Math.Abs(CInt(datacapResponse.IsSwiped)).ToString & ",'"
             sql &= If(datacapResponse.CardType, "").Replace("'", "''") & "','"
             sql &= datacapResponse.CardMember & "',"
-            sql &= Ported.VisualBasic.Conversion.Str(datacapResponse.ZenraRexChargeAmount) & ","
-            sql &= Ported.VisualBasic.Conversion.Str(datacapResponse.AmountGratuity) & ", " & card4.ToString & ", GetDate(),'" ' don't normalize with "N" flag.
+            sql &= Microsoft.VisualBasic.Conversion.Str(datacapResponse.ZenraRexChargeAmount) & ","
+            sql &= Microsoft.VisualBasic.Conversion.Str(datacapResponse.AmountGratuity) & ", " & card4.ToString & ", GetDate(),'" ' don't normalize with "N" flag.
             sql &= datacapResponse.AcqRefData & "', '"
             sql &= datacapResponse.RecordNo & "', "
             sql &= datacapResponse.OperatorID.ToString & ", "

@@ -32,7 +32,7 @@ Partial Public Class CreditCards
     Public Shared Async Function SaveSignatureSlip(orderId As Integer, signatureSlip As String) As Task(Of Boolean)
         Try
             Using db As New AppDBContext
-                db.OrderNotes.Add(New OrderNote() With {.DateTimeStamp = Ported.VisualBasic.DateAndTime.Now, .IsReceived = True, .Note = "---signature-slip---" & signatureSlip, .PrinterId = 1, .StoreId = String.Empty, .TicketId = orderId})
+                db.OrderNotes.Add(New OrderNote() With {.DateTimeStamp = Microsoft.VisualBasic.DateAndTime.Now, .IsReceived = True, .Note = "---signature-slip---" & signatureSlip, .PrinterId = 1, .StoreId = String.Empty, .TicketId = orderId})
                 Await db.SaveChangesAsync()
             End Using
             Return True

@@ -2,7 +2,7 @@ Imports System.Timers
 Imports Newtonsoft.Json
 Imports System.Data.SqlClient
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports PosExtensions.OrderEntry
 Imports PosExtensions.CreditCards
 Imports LormeTia

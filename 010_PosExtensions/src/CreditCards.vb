@@ -3,7 +3,7 @@ Imports LormeTia
 Imports GoogleApi.Entities.Search.Video.Common
 Imports GoogleApi.Entities.Translate.Request
 Imports Newtonsoft.Json
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports PosExtensions.CardKnoxEntities
 Imports PosExtensions.Common.DbHelpers
 Imports PosExtensions.CreditCardEnums

@@ -1,8 +1,8 @@
 Imports System.Data.Entity
 Imports System.IO
 Imports LormeTia
-Imports Ported.VisualBasic
-Imports Ported.VisualBasic.FileIO
+Imports Microsoft.VisualBasic
+Imports Microsoft.VisualBasic.FileIO
 Imports SettingsHelpers
 
 Public Class CreditCardsLog

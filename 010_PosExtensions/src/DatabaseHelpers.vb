@@ -1,7 +1,7 @@
 Imports System.Data.SqlClient
 Imports SettingsHelpers
 Imports LormeTia
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports CommunityToolkit.Mvvm.Messaging
 Imports PosExtensions.Common
 

@@ -1,5 +1,5 @@
 Imports PosExtensions.Utilities
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 
 Public Module DatabaseRoutines

@@ -4,7 +4,7 @@ Imports System.Data.SqlClient
 Imports SettingsHelpers
 Imports PosExtensions.Common
 Imports System.Runtime.CompilerServices
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 ''' <summary>
 ''' Cash banking for servers and drivers. Server and driver deposits live in two tables with the

@@ -3,7 +3,7 @@ Imports LormeTia
 Imports LormeTia.Enums
 Imports PosExtensions.Common
 Imports PosExtensions.Utilities
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 
 ''' <summary>

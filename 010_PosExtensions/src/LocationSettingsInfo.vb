@@ -1,5 +1,5 @@
-Imports Ported.VisualBasic
-Imports Ported.VisualBasic.ApplicationServices
+Imports Microsoft.VisualBasic
+Imports Microsoft.VisualBasic.ApplicationServices
 Imports System.Collections.ObjectModel
 Imports System.ComponentModel
 Imports System.Configuration

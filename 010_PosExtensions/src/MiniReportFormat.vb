@@ -1,4 +1,4 @@
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 
 Public Class MiniReportFormat

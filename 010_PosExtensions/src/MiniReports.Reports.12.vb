@@ -4,7 +4,7 @@ Imports System.Data.SqlClient
 Imports SettingsHelpers
 Imports PosExtensions.Utilities
 Imports System.Threading.Tasks
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Partial Public Class MiniReports
 

@@ -42,13 +42,13 @@ Partial Public Class MiniReports
 					strReportText &= vbCr & MiniReportFormat.ExpandLineRpt(" " & Await _translations.TranStr(Enums.eScreenID.ReportEnglish, "SERVER") & ":", Await MiscUtilities.UserFirstLastInitial(CInt(myReader("UserId"))))
 					strReportText &= vbCr & MiniReportFormat.ExpandLineRpt(" " & Await _translations.TranStr(Enums.eScreenID.ReportEnglish, "REFUND BY") & ":", Await MiscUtilities.UserFirstLastInitial(CInt(myReader("VoidUserId"))))
 					strReportText &= vbCr & MiniReportFormat.ExpandLineRpt(" " & Await _translations.TranStr(Enums.eScreenID.ReportEnglish, "REASON") & ":", Await TempRoutinesNeedToUpdate.RefundReasonFromRefundId(CInt(myReader("RefundId"))))
-					strReportText &= vbCr & MiniReportFormat.ExpandLineRpt(" " & Await _translations.TranStr(Enums.eScreenID.ReportEnglish, "TOTAL") & ":", Ported.VisualBasic.Strings.FormatCurrency(CDbl(myReader("TicketAmount")))) & vbCr
+					strReportText &= vbCr & MiniReportFormat.ExpandLineRpt(" " & Await _translations.TranStr(Enums.eScreenID.ReportEnglish, "TOTAL") & ":", Microsoft.VisualBasic.Strings.FormatCurrency(CDbl(myReader("TicketAmount")))) & vbCr
 				Loop
 
 				If total > 0 Then
 					'subtotal
 					strReportText &= vbCr & MiniReportFormat.DashedLineRpt() & vbCr
-					strReportText &= MiniReportFormat.ExpandLineRpt("     " & Await _translations.TranStr(Enums.eScreenID.ReportEnglish, "REPORT TOTAL"), Ported.VisualBasic.Strings.FormatCurrency(total)) & vbCr & MiniReportFormat.DashedLineRpt() & vbCr
+					strReportText &= MiniReportFormat.ExpandLineRpt("     " & Await _translations.TranStr(Enums.eScreenID.ReportEnglish, "REPORT TOTAL"), Microsoft.VisualBasic.Strings.FormatCurrency(total)) & vbCr & MiniReportFormat.DashedLineRpt() & vbCr
 				End If
 			Else
 				strReportText &= vbCr & MiniReportFormat.CenterLineRpt(Await _translations.TranStr(Enums.eScreenID.ReportEnglish, "NO REFUNDS FOUND"), 40)

@@ -1,4 +1,4 @@
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports System.Data.Entity
 Imports SettingsHelpers
 Imports LormeTia

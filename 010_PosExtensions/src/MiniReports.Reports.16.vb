@@ -3,7 +3,7 @@ Imports LormeTia.Enums
 Imports PosExtensions.MiniReport.Common
 Imports PosExtensions.Common.DbHelpers
 Imports PosExtensions.Utilities
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers.ConnectionString
 Imports SettingsHelpers.ErrorLog
 Imports System.Data.Common

@@ -62,7 +62,7 @@ Partial Public Class MiniReports
 
                         grandTotal += sumOfPrice
 
-                        reportText = $"{reportText}{MiniReportFormat.ExpandLineRpt($"   {r.RevenueCenter1}", Ported.VisualBasic.Strings.FormatCurrency(sumOfPrice))}" & vbCr
+                        reportText = $"{reportText}{MiniReportFormat.ExpandLineRpt($"   {r.RevenueCenter1}", Microsoft.VisualBasic.Strings.FormatCurrency(sumOfPrice))}" & vbCr
                     End If
 
                     vCmd.Dispose()
@@ -97,7 +97,7 @@ Partial Public Class MiniReports
                 grandTotal += sumOfPrice
 
                 If sumOfPrice > 0 Then
-                    reportText = $"{reportText}{MiniReportFormat.ExpandLineRpt($"   {Await _translations.TranStr(eScreenID.Reports, "UNASSIGNED")}", Ported.VisualBasic.Strings.FormatCurrency(sumOfPrice))}" & vbCr
+                    reportText = $"{reportText}{MiniReportFormat.ExpandLineRpt($"   {Await _translations.TranStr(eScreenID.Reports, "UNASSIGNED")}", Microsoft.VisualBasic.Strings.FormatCurrency(sumOfPrice))}" & vbCr
                 End If
             End If
 
@@ -108,7 +108,7 @@ Partial Public Class MiniReports
 
             If hasAnyOrders Then
                 reportText &= $"{MiniReportFormat.ExpandLineRpt(String.Empty, "==========")}" & vbCr
-                reportText &= MiniReportFormat.ExpandLineRpt(String.Empty, Ported.VisualBasic.Strings.FormatCurrency(grandTotal))
+                reportText &= MiniReportFormat.ExpandLineRpt(String.Empty, Microsoft.VisualBasic.Strings.FormatCurrency(grandTotal))
                 reportText &= vbCr
             Else
                 reportText = vbCr

@@ -4,7 +4,7 @@ Option Strict On
 
 Imports LormeTia
 Imports LormeTia.Enums
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 Imports PosExtensions.Utilities
 

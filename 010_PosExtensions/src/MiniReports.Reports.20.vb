@@ -128,8 +128,8 @@ Partial Public Class MiniReports
                         ' The name is cut to 15 characters to keep the line width.
                         strSqlText = strSqlText & vbCr &
                                      MiniReportFormat.ExpandLineRpt(
-                                        "   " & Ported.VisualBasic.Strings.Left(TheUserName, 15) & " (#" & TheUserId.ToString() & ")",
-                                        Ported.VisualBasic.Strings.FormatCurrency(Total(TheUserId)))
+                                        "   " & Microsoft.VisualBasic.Strings.Left(TheUserName, 15) & " (#" & TheUserId.ToString() & ")",
+                                        Microsoft.VisualBasic.Strings.FormatCurrency(Total(TheUserId)))
                     End If
 
                 End If

@@ -1,7 +1,7 @@
 Imports System.Data.SqlClient
 Imports Microsoft.VisualBasic.Devices
 Imports LormeTia
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 Imports SettingsHelpers.ConnectionString
 

@@ -5,7 +5,7 @@ Imports LormeTia
 Imports PosExtensions.Utilities
 Imports SettingsHelpers
 Imports PosExtensions.Helpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Partial Public Class MiniReports
 
 

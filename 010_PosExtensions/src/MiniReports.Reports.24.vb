@@ -1,7 +1,7 @@
 Imports System.Data.SqlClient
 Imports LormeTia
 Imports LormeTia.Enums
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports PosExtensions.Common
 Imports PosExtensions.MiniReportFormat
 Imports SettingsHelpers

@@ -3,7 +3,7 @@ Imports LormeTia.Enums
 Imports SettingsHelpers
 Imports PosExtensions.Utilities
 Imports System.Data.SqlClient
-Imports Ported.VisualBasic.Strings
+Imports Microsoft.VisualBasic.Strings
 
 Partial Public Class MiniReports
 

@@ -4,8 +4,8 @@ Imports LormeTia
 Imports System.Data.SqlClient
 Imports AmigoPos
 Imports SettingsHelpers
-Imports Ported.VisualBasic.[Global]
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic.[Global]
+Imports Microsoft.VisualBasic
 Partial Public Class MiniReports
 
 

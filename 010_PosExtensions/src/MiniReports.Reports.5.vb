@@ -1,6 +1,6 @@
 Imports LormeTia
 Imports LormeTia.Enums
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 
 Partial Public Class MiniReports

@@ -51,29 +51,29 @@ Partial Public Class MiniReports
                     sLine = sLine & vbCr & ExpandLineRpt(" " & Await _translations.TranStr(eScreenID.Printing, "ORDER") & "# " & Convert.ToString(rdr("TicketId")), Await _miniReportHelpers.GetOrderTypeNameFromID(Convert.ToInt32(rdr("OrderTypeId"))))
                     sLine = sLine & vbCr & ExpandLineRpt(" " & Await _translations.TranStr(eScreenID.Printing, "SERVER") & ":", Await PosExtensions.Utilities.MiscUtilities.UserFirstLastInitial(Convert.ToInt32(rdr("UserId"))))
                     If PosExtensions.Common.DbHelpers.IsDBNullStd(rdr("ItemName")) = False Then
-                        sLine = sLine & vbCr & ExpandLineRpt(" " & Await _translations.TranStr(eScreenID.Printing, "ITEM") & ":", Ported.VisualBasic.Strings.Left(Convert.ToString(rdr("ItemName")), 20))
+                        sLine = sLine & vbCr & ExpandLineRpt(" " & Await _translations.TranStr(eScreenID.Printing, "ITEM") & ":", Microsoft.VisualBasic.Strings.Left(Convert.ToString(rdr("ItemName")), 20))
                     End If
 
-                    sLine = sLine & vbCr & ExpandLineRpt(" " & Await _translations.TranStr(eScreenID.Printing, "ORIGINAL PRICE") & ":", Ported.VisualBasic.Strings.FormatCurrency(rdr("OriginalPrice")))
-                    sLine = sLine & vbCr & ExpandLineRpt(" " & Await _translations.TranStr(eScreenID.Printing, "New PRICE") & ":", Ported.VisualBasic.Strings.FormatCurrency(rdr("Price")))
+                    sLine = sLine & vbCr & ExpandLineRpt(" " & Await _translations.TranStr(eScreenID.Printing, "ORIGINAL PRICE") & ":", Microsoft.VisualBasic.Strings.FormatCurrency(rdr("OriginalPrice")))
+                    sLine = sLine & vbCr & ExpandLineRpt(" " & Await _translations.TranStr(eScreenID.Printing, "New PRICE") & ":", Microsoft.VisualBasic.Strings.FormatCurrency(rdr("Price")))
                     sLine = sLine & vbCr & ExpandLineRpt(" " & Await _translations.TranStr(eScreenID.Printing, "QUANTITY") & ":", Convert.ToString(rdr("Quantity")))
 
                     dDifference = (Convert.ToDouble(rdr("OriginalPrice")) - Convert.ToDouble(rdr("Price"))) * Convert.ToDouble(rdr("Quantity"))
                     dTotalDifference += dDifference
 
                     If dDifference > 0 Then
-                        sLine = sLine & vbCr & ExpandLineRpt(" " & Await _translations.TranStr(eScreenID.Printing, "DIFFERENCE") & ":", "- " & Ported.VisualBasic.Strings.FormatCurrency(Math.Abs(dDifference)).ToString) & vbCr
+                        sLine = sLine & vbCr & ExpandLineRpt(" " & Await _translations.TranStr(eScreenID.Printing, "DIFFERENCE") & ":", "- " & Microsoft.VisualBasic.Strings.FormatCurrency(Math.Abs(dDifference)).ToString) & vbCr
                     Else
-                        sLine = sLine & vbCr & ExpandLineRpt(" " & Await _translations.TranStr(eScreenID.Printing, "DIFFERENCE") & ":", "+ " & Ported.VisualBasic.Strings.FormatCurrency(Math.Abs(dDifference)).ToString) & vbCr
+                        sLine = sLine & vbCr & ExpandLineRpt(" " & Await _translations.TranStr(eScreenID.Printing, "DIFFERENCE") & ":", "+ " & Microsoft.VisualBasic.Strings.FormatCurrency(Math.Abs(dDifference)).ToString) & vbCr
                     End If
 
 
                 Loop
                 sLine = sLine & vbCr & DashedLineRpt() & vbCr
                 If dTotalDifference > 0 Then
-                    sLine = sLine & ExpandLineRpt("     " & Await _translations.TranStr(eScreenID.Printing, "TOTAL DIFFERENCE"), "- " & Ported.VisualBasic.Strings.FormatCurrency(Math.Abs(dTotalDifference)).ToString) & vbCr
+                    sLine = sLine & ExpandLineRpt("     " & Await _translations.TranStr(eScreenID.Printing, "TOTAL DIFFERENCE"), "- " & Microsoft.VisualBasic.Strings.FormatCurrency(Math.Abs(dTotalDifference)).ToString) & vbCr
                 Else
-                    sLine = sLine & ExpandLineRpt("     " & Await _translations.TranStr(eScreenID.Printing, "TOTAL DIFFERENCE"), "+ " & Ported.VisualBasic.Strings.FormatCurrency(Math.Abs(dTotalDifference)).ToString) & vbCr
+                    sLine = sLine & ExpandLineRpt("     " & Await _translations.TranStr(eScreenID.Printing, "TOTAL DIFFERENCE"), "+ " & Microsoft.VisualBasic.Strings.FormatCurrency(Math.Abs(dTotalDifference)).ToString) & vbCr
                 End If
 
                 sLine = sLine & DashedLineRpt() & vbCr

@@ -2,7 +2,7 @@ Imports System.Data.SqlClient
 Imports LormeTia
 Imports LormeTia.Enums
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Partial Public Class MiniReports
 

@@ -1,6 +1,6 @@
 Imports System.Data.SqlClient
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports PosExtensions.Utilities
 Imports LormeTia
 Imports LormeTia.Enums

@@ -6,7 +6,7 @@ Imports LormeTia
 Imports SettingsHelpers
 Imports System.Threading.Tasks
 Imports System.Text.Json
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Partial Public Class MiniReports
 

@@ -5,7 +5,7 @@ Imports System.Transactions
 Imports LormeTia
 Imports LormeTia.Enums
 Imports LormeTia.StaticFunctions
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 
 Partial Public Class MiniReportsManagerScreen

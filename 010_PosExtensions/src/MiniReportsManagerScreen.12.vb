@@ -2,7 +2,7 @@ Imports System.Security
 Imports System.Data.Entity
 Imports LormeTia
 Imports LormeTia.Enums
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 Imports PosExtensions.Common
 Imports PosExtensions.TicketFunctionsScreen

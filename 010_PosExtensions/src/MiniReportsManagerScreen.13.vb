@@ -1,5 +1,5 @@
 Imports LormeTia.Enums
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports LormeTia
 Imports SettingsHelpers
 Imports System.Net.Sockets

@@ -96,7 +96,7 @@ Partial Public Class MiniReportsManagerScreen
                         sReportText = sReportText & vbCr & MiniReportFormat.ExpandLineRpt(
                             "   " & Await Utilities.MiscUtilities.UserFullNameFirstLast(userIncrement) &
                             " (#" & userIncrement.ToString & ")", _
-                            Ported.VisualBasic.Strings.FormatCurrency(sumEmployeeItemsSoldByUserByIndex(userIncrement))) & vbCrLf
+                            Microsoft.VisualBasic.Strings.FormatCurrency(sumEmployeeItemsSoldByUserByIndex(userIncrement))) & vbCrLf
                     End If
 
                 End If

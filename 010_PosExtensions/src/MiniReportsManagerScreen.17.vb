@@ -1,7 +1,7 @@
 Imports System.Data.SqlClient
 Imports LormeTia
 Imports LormeTia.Enums
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports PosExtensions.MiniReportFormat
 Imports PosExtensions.CreditCardHelpers
 Imports PosExtensions._translations

@@ -5,7 +5,7 @@ Imports PosExtensions.Enums
 Imports SettingsHelpers.ConnectionString
 Imports SettingsHelpers
 Imports PosExtensions.Utilities
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Partial Public Class MiniReportsManagerScreen
 
     Public Async Function CreditCardGratuitiesReport() As Task(Of MiniReportInfo)

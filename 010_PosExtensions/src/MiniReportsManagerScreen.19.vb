@@ -2,7 +2,7 @@ Imports SettingsHelpers
 Imports System.Data.SqlClient
 Imports LormeTia
 Imports System.Linq
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Partial Public Class MiniReportsManagerScreen
 

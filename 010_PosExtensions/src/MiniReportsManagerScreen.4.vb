@@ -2,7 +2,7 @@ Imports LormeTia
 Imports LormeTia.Enums
 Imports LormeTia.PosEntities
 Imports System.Data.SqlClient
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports PosExtensionsStandard
 Imports PosExtensions.EntityExtensions
 Imports PosExtensions.Utilities

@@ -3,7 +3,7 @@ Imports LormeTia
 Imports LormeTia.TouchPos
 Imports GoogleApi
 Imports Newtonsoft.Json
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports PosExtensions.ChargeAccounts
 Imports PosExtensions.Common
 Imports PosExtensions.Dining

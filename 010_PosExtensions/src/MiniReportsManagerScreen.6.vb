@@ -46,19 +46,19 @@ Partial Public Class MiniReportsManagerScreen
                     Dim sItemName As String
                     ' Names are cut to 20 characters after a leading space so each row fits the
                     ' narrow receipt.
-                    sItemName = " " & Ported.VisualBasic.Strings.Left(sdr.Item("ItemName"), 20)
+                    sItemName = " " & Microsoft.VisualBasic.Strings.Left(sdr.Item("ItemName"), 20)
 
-                    Dim sQty As String = Ported.VisualBasic.Strings.FormatNumber(sdr.Item("SumOfQtyUsed"), 2)
+                    Dim sQty As String = Microsoft.VisualBasic.Strings.FormatNumber(sdr.Item("SumOfQtyUsed"), 2)
 
 
                     sResults &= vbCr & MiniReportFormat.ExpandLineRpt(sItemName, sQty & " " & Await _miniReportHelpers.GetInvUnitAbb(sdr.Item("InventoryId")))
 
-                    Dim sCost As String = " " & Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "Cost") & ": " & Ported.VisualBasic.Strings.FormatCurrency(CDbl(sdr.Item("SumOfCost")))
+                    Dim sCost As String = " " & Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "Cost") & ": " & Microsoft.VisualBasic.Strings.FormatCurrency(CDbl(sdr.Item("SumOfCost")))
 
                     Dim sInStock = Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "In Stock")
 
                     Dim qty As Double = Await InventoryHelpers.GetInventoryItemQuantityRemaining(sdr.Item("InventoryId"))
-                    Dim sPull As String = Ported.VisualBasic.Strings.FormatNumber(qty, 2)
+                    Dim sPull As String = Microsoft.VisualBasic.Strings.FormatNumber(qty, 2)
                     Dim sUnit As String = Await _miniReportHelpers.GetInvUnitAbb(sdr.Item("InventoryId"))
 
                     sResults &= vbCr & MiniReportFormat.ExpandLineRpt(sCost, " " & sInStock & ": " & sPull & " " & sUnit) & vbCrLf
@@ -72,7 +72,7 @@ Partial Public Class MiniReportsManagerScreen
 
                 Dim sText = sResults
                 ' The total line is centred to a width of 40 characters.
-                sResults = sText & MiniReportFormat.CenterLineRpt(Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "TOTAL COST") & ": " & Ported.VisualBasic.Strings.FormatCurrency(dSum), 40) & vbCrLf
+                sResults = sText & MiniReportFormat.CenterLineRpt(Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "TOTAL COST") & ": " & Microsoft.VisualBasic.Strings.FormatCurrency(dSum), 40) & vbCrLf
             End If
             sdr.Close()
             SqlComm.Dispose()

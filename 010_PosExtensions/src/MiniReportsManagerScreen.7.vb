@@ -2,7 +2,7 @@ Imports LormeTia
 Imports LormeTia.Enums
 Imports System.Data.SqlClient
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports PosExtensions.Utilities
 Partial Public Class MiniReportsManagerScreen
 

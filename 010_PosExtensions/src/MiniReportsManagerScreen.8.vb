@@ -58,14 +58,14 @@ Partial Public Class MiniReportsManagerScreen
                     txtLine &= vbCr & MiniReportFormat.ExpandLineRpt(reportTitle, tempReason)
 
                     reportTitle = " " & Await _translations.TranStr(eScreenID.All, "TOTAL") & ":"
-                    txtLine &= vbCr & MiniReportFormat.ExpandLineRpt(reportTitle, Ported.VisualBasic.Strings.FormatCurrency(dr("TicketAmount"))) & vbCrLf
+                    txtLine &= vbCr & MiniReportFormat.ExpandLineRpt(reportTitle, Microsoft.VisualBasic.Strings.FormatCurrency(dr("TicketAmount"))) & vbCrLf
 
                 Loop
                 ' The grand total block appears only when the summed amount is above zero.
                 If voidTotal > 0 Then
                     txtLine &= vbCrLf & MiniReportFormat.DashedLineRpt() & vbCrLf
                     Dim reportTitle As String = Await _translations.TranStr(eScreenID.All, "REPORT TOTAL")
-                    txtLine &= MiniReportFormat.ExpandLineRpt("     " & reportTitle, Ported.VisualBasic.Strings.FormatCurrency((voidTotal))) & vbCrLf
+                    txtLine &= MiniReportFormat.ExpandLineRpt("     " & reportTitle, Microsoft.VisualBasic.Strings.FormatCurrency((voidTotal))) & vbCrLf
                     txtLine &= MiniReportFormat.DashedLineRpt() & vbCrLf
                 End If
             Else

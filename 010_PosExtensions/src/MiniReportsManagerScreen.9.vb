@@ -1,7 +1,7 @@
 Imports LormeTia
 Imports LormeTia.Enums
 Imports System.Data.SqlClient
-Imports Ported.VisualBasic.Strings
+Imports Microsoft.VisualBasic.Strings
 
 Partial Public Class MiniReportsManagerScreen
 

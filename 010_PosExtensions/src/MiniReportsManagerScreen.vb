@@ -5,7 +5,7 @@ Imports LormeTia
 Imports LormeTia.Enums
 Imports SettingsHelpers
 Imports PosExtensions.Common
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Partial Public Class MiniReportsManagerScreen
     'this class is for mini reports single sample SQL statements not built in reports

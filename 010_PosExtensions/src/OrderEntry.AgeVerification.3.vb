@@ -1,6 +1,6 @@
 Imports System.Data.SqlClient
 Imports LormeTia
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports PosExtensions.Common
 Imports SettingsHelpers
 

@@ -24,7 +24,7 @@ Partial Public Class OrderEntry
                 Sql = Sql & .DayOfWeek.ToString & ", "
                 ' A PriceMethod or flag with no value throws here, and the method then returns 0.
                 Sql = Sql & .PriceMethod.Value.ToString & ", "
-                Sql = Sql & Ported.VisualBasic.Conversion.Str(.Amount) & ", "
+                Sql = Sql & Microsoft.VisualBasic.Conversion.Str(.Amount) & ", "
                 Sql = Sql & Math.Abs(CInt(.ApplyDiscountOptionals.Value)).ToString & ", "
                 Sql = Sql & Math.Abs(CInt(.ShowOnList.Value)).ToString & ", "
                 Sql = Sql & Math.Abs(CInt(.Disable.Value)).ToString

@@ -4,7 +4,7 @@ Imports PosExtensions.Common
 Imports System.Runtime
 Imports System.Data.Entity
 Imports LormeTia
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Partial Public Class OrderEntry
 

@@ -1,6 +1,6 @@
 Imports System.Data.Entity
 Imports LormeTia
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports PosExtensions.Utilities
 Imports SettingsHelpers
 

@@ -1,7 +1,7 @@
 Imports SettingsHelpers
 Imports System.Data
 Imports System.Data.SqlClient
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Partial Public Class OrderEntry
 

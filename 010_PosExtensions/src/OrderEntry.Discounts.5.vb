@@ -2,7 +2,7 @@ Imports LormeTia
 Imports System.Data.Entity
 Imports SettingsHelpers
 Imports PosExtensions.Utilities
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Partial Public Class OrderEntry
 

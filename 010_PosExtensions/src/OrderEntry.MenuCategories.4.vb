@@ -1,4 +1,4 @@
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports LormeTia
 Imports SettingsHelpers
 Imports System.Data.SqlClient

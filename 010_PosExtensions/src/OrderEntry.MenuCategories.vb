@@ -3,7 +3,7 @@ Imports LormeTia
 Imports System.Data.Entity
 Imports System.IO
 Imports System.Runtime.CompilerServices
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Partial Public Class OrderEntry
     ''' <summary>
     ''' Day1..Day7 follow Weekday with Sunday first: Day1 is Sunday, Day7 Saturday. An unset day

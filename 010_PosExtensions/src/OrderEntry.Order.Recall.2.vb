@@ -2,7 +2,7 @@ Imports System.Data.SqlClient
 Imports LormeTia
 Imports SettingsHelpers
 Imports PosExtensions.Common
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Partial Public Class OrderEntry
     ''' <summary>
     ''' Returns the ticket with this number. If no row matches, it returns an empty Ticket rather

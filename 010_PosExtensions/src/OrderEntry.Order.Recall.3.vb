@@ -3,7 +3,7 @@ Imports System.Linq
 Imports System.Data.SqlClient
 Imports SettingsHelpers
 Imports PosExtensions.Common
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Partial Public Class OrderEntry
 

@@ -51,13 +51,13 @@ Partial Public Class OrderEntry
         If SettingsHelpers.StartupParameters.IsCallCenter() = False Then
           sql = "Insert Into DiscountsLog (DiscountId,TicketId,TotalItems,TotalAmount,TaxRateId, UserId) "
           sql += "Values (" & discount.DiscountId.ToString & ", " & orderId.ToString & ", " & discount.TotalItems.ToString _
-              & ", " & Ported.VisualBasic.Conversion.Str(discount.TotalAmount) & ", " & discount.TaxRateId.ToString & ", " & discount.UserId & ")"
+              & ", " & Microsoft.VisualBasic.Conversion.Str(discount.TotalAmount) & ", " & discount.TaxRateId.ToString & ", " & discount.UserId & ")"
         Else
           ' Call-center mode also records StoreId; single quotes in it are doubled so the value
           ' stays one SQL string literal.
           sql = "Insert Into DiscountsLog (DiscountId,TicketId,TotalItems,TotalAmount,TaxRateId, UserId, StoreId) "
           sql += "Values (" & discount.DiscountId.ToString & ", " & orderId.ToString & ", " & discount.TotalItems.ToString _
-              & ", " & Ported.VisualBasic.Conversion.Str(discount.TotalAmount) & ", " & discount.TaxRateId.ToString & ", " & discount.UserId & ", '" & Replace(storeId, "'", "''") & "')"
+              & ", " & Microsoft.VisualBasic.Conversion.Str(discount.TotalAmount) & ", " & discount.TaxRateId.ToString & ", " & discount.UserId & ", '" & Replace(storeId, "'", "''") & "')"
         End If
 
         Await mAdo.SqlExecuteAsync(sql)

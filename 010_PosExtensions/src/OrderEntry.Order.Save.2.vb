@@ -5,8 +5,8 @@ Imports System.Data.SqlClient
 Imports LormeTia
 Imports PosExtensions.Common
 Imports System.ComponentModel
-Imports Ported.VisualBasic
-Imports Ported.VisualBasic.CompilerServices
+Imports Microsoft.VisualBasic
+Imports Microsoft.VisualBasic.CompilerServices
 Imports PosExtensions.CompanySettings
 Imports PosExtensions.CustomerFunctions
 Partial Public Class OrderEntry

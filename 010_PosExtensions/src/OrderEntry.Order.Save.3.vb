@@ -1,6 +1,6 @@
 Imports LormeTia
 Imports PosExtensions_Standard.AmigoEnums
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 
 Partial Public Class OrderEntry

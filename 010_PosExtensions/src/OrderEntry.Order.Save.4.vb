@@ -3,7 +3,7 @@
 Imports System.ComponentModel.DataAnnotations.Schema
 Imports System.Linq.Expressions
 Imports LormeTia
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports PosExtensions.Utilities
 
 #End Region

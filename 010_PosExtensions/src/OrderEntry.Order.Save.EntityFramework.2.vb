@@ -1,5 +1,5 @@
 Imports LormeTia
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 Imports PosExtensions.Common
 Imports PosExtensions.Utilities

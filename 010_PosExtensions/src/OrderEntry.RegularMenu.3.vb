@@ -1,7 +1,7 @@
 Imports LormeTia
 Imports System.Data.Entity
 Imports System.Data.SqlClient
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 Imports PosExtensions.Common
 

@@ -109,12 +109,12 @@ Partial Public Class OrderEntry
                     ' A missing time becomes midnight, taken from Date.MinValue, which gives a
                     ' TimeSpanOn of 00:00:00.
                     Dim onTime = IsDateNullOrEmpty(dr("TimeOn"), Date.MinValue.ToShortTimeString)
-                    .TimeSpanOn = New TimeSpan(Ported.VisualBasic.DateAndTime.Hour(onTime), Ported.VisualBasic.DateAndTime.Minute(onTime), Ported.VisualBasic.DateAndTime.Second(onTime))
+                    .TimeSpanOn = New TimeSpan(Microsoft.VisualBasic.DateAndTime.Hour(onTime), Microsoft.VisualBasic.DateAndTime.Minute(onTime), Microsoft.VisualBasic.DateAndTime.Second(onTime))
                     ' TimeSpanOn keeps the seconds but this text does not; a stored 14:30:45 gives
                     ' 14:30:45 there and a culture-formatted short time here, such as "2:30 PM".
                     .TimeOn = onTime.ToShortTimeString
                     Dim offTime = IsDateNullOrEmpty(dr("TimeOff"), Date.MinValue.ToShortTimeString)
-                    .TimeSpanOff = New TimeSpan(Ported.VisualBasic.DateAndTime.Hour(offTime), Ported.VisualBasic.DateAndTime.Minute(offTime), Ported.VisualBasic.DateAndTime.Second(offTime))
+                    .TimeSpanOff = New TimeSpan(Microsoft.VisualBasic.DateAndTime.Hour(offTime), Microsoft.VisualBasic.DateAndTime.Minute(offTime), Microsoft.VisualBasic.DateAndTime.Second(offTime))
                     .TimeOff = offTime.ToShortTimeString
                     .Availability = IsIntNullOrEmpty(dr("Availability"), 0)
                     .WebImageId = IsIntNullOrEmpty(dr("WebImageId"), 0)

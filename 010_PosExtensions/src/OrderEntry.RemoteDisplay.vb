@@ -1,5 +1,5 @@
 Imports System.Threading.Tasks
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 
 Partial Public Class OrderEntry

@@ -1,5 +1,5 @@
 Imports System.Data.SqlClient
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Public Module OrderFunctions
 

@@ -1,7 +1,7 @@
 Imports System.Data.SqlClient
 Imports LormeTia
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Public Class PmsData
     Public Shared Async Function RoomChargeInsertAndReturnId(orderId As Integer, roomNumber As String, folio As String, folioNumber As Integer, amount As Double, gratuityAmount As Double, pmsResponse As String, pmsSent As String, userId As Integer, posStationId As Integer) As Task(Of Integer)

@@ -1,5 +1,5 @@
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 ''' <summary>
 ''' Each setting returns a default only when reading throws. A value that is read is returned as is.

@@ -1,6 +1,6 @@
 Imports SettingsHelpers
 Imports LormeTia
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 ''' <summary>
 ''' Builds prep-ticket text for one printer at a time. Each builder reads the printer's mode on

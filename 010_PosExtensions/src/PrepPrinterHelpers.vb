@@ -56,7 +56,7 @@ Public Class PrepPrinterHelpers
             ' Control bytes and quote characters become text tokens, so the ticket text can be
             ' stored or passed on without raw control codes. For example, "A'B#" becomes
             ' "A&quote&B&pound&". A line feed becomes "&a&" and ESC becomes "&bbbb&".
-            result = prepText.Replace(Ported.VisualBasic.Strings.ChrW(0), "&0&").Replace(Ported.VisualBasic.Strings.ChrW(1), "&1&").Replace(Ported.VisualBasic.Strings.ChrW(10), "&a&").Replace(Ported.VisualBasic.Strings.ChrW(27), "&bbbb&").Replace(Ported.VisualBasic.Strings.ChrW(29), "&d&").Replace("'", "&quote&").Replace("#", "&pound&")
+            result = prepText.Replace(Microsoft.VisualBasic.Strings.ChrW(0), "&0&").Replace(Microsoft.VisualBasic.Strings.ChrW(1), "&1&").Replace(Microsoft.VisualBasic.Strings.ChrW(10), "&a&").Replace(Microsoft.VisualBasic.Strings.ChrW(27), "&bbbb&").Replace(Microsoft.VisualBasic.Strings.ChrW(29), "&d&").Replace("'", "&quote&").Replace("#", "&pound&")
             Return result
         Catch ex As Exception
             ' On failure the input comes back unchanged, unlike CleanNameAddress, which returns an
@@ -71,7 +71,7 @@ Public Class PrepPrinterHelpers
             ' The position is 1-based, so printer 1 reads the first character. With "0101",
             ' printers 2 and 4 match. Any character other than "1", or any error, counts as not
             ' selected.
-            Return Ported.VisualBasic.Strings.Mid(labelPrinterString, printerId, 1) = "1"
+            Return Microsoft.VisualBasic.Strings.Mid(labelPrinterString, printerId, 1) = "1"
         Catch ex As Exception
             SettingsHelpers.ErrorLog.WriteErrorLog(ex)
             Return False
@@ -81,7 +81,7 @@ Public Class PrepPrinterHelpers
         Try
             ' The rule is the same as for the label printer string: position printerId, 1-based,
             ' and only "1" counts as selected.
-            Return Ported.VisualBasic.Strings.Mid(prepPrinterString, printerId, 1) = "1"
+            Return Microsoft.VisualBasic.Strings.Mid(prepPrinterString, printerId, 1) = "1"
         Catch ex As Exception
             SettingsHelpers.ErrorLog.WriteErrorLog(ex)
             Return False

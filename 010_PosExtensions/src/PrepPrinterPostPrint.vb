@@ -1,4 +1,4 @@
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Public Class PrepPrinterPostPrint
     Public Shared Sub PrepPrinterPostPrintCommand(RemotePrinterId As Integer)

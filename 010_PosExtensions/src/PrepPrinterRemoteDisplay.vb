@@ -1,4 +1,4 @@
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Public Class PrepPrinterRemoteDisplay
     Public Shared Async Function RemoteDisplayMenuItem(Quantity As Integer, ItemName As String, IsOptional As Boolean, RemoteDisplayId As Integer,

@@ -1,7 +1,7 @@
 Imports LormeTia
 Imports SettingsHelpers
 Imports PosExtensions.Utilities.MiscUtilities
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports System.Data.Entity
 
 Public Class PriceRulesHelpers

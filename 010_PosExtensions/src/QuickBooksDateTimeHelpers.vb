@@ -1,6 +1,6 @@
 Imports PosExtensions.Utilities
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Friend Class QuickBooksDateTimeHelpers
     Public Shared Async Function CalculateStartTime(ByVal startDate As Date) As Task(Of String)

@@ -2,7 +2,7 @@ Imports System.Data.Entity
 Imports System.Data.SqlClient
 Imports System.Threading.Tasks
 Imports LormeTia
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports PosExtensions.Common
 Imports SettingsHelpers
 

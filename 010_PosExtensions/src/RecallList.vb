@@ -1,7 +1,7 @@
 Imports LormeTia
 Imports System.Data.SqlClient
 Imports System.Data.Entity
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers.ApplicationSettings
 
 Public Class RecallList

@@ -1,5 +1,5 @@
 Imports LormeTia
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Partial Public Class ReceiptTemplate
 

@@ -2,7 +2,7 @@ Imports LormeTia
 Imports PosExtensions.Common
 Imports SettingsHelpers
 Imports System.Data.SqlClient
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Public Class RemoteDisplay
 

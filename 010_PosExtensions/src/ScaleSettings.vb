@@ -45,7 +45,7 @@ Public Class ScaleSettings
             ' A missing or non-numeric value falls back to port 1. CInt rounds half to even, so a
             ' stored 2.5 gives 2 and 3.5 gives 4.
             Dim port = RegRead("Peripherals\Scale", "CommPort")
-            If Ported.VisualBasic.Information.IsNumeric(port) Then
+            If Microsoft.VisualBasic.Information.IsNumeric(port) Then
                 Return CInt(port)
             Else
                 Return 1
@@ -65,7 +65,7 @@ Public Class ScaleSettings
             ' Uses the same rule as the port: 1 when the value is missing or non-numeric, or when
             ' reading throws.
             Dim port = RegRead("Peripherals\Scale", "Interface")
-            If Ported.VisualBasic.Information.IsNumeric(port) Then
+            If Microsoft.VisualBasic.Information.IsNumeric(port) Then
                 Return CInt(port)
             Else
                 Return 1
@@ -84,7 +84,7 @@ Public Class ScaleSettings
 
             ' A missing or non-numeric multiplier gives 1. CDbl keeps fractions, so 0.5 stays 0.5.
             Dim multiplier = RegRead("Peripherals\Scale", "WeightMultiplier")
-            If Ported.VisualBasic.Information.IsNumeric(multiplier) Then
+            If Microsoft.VisualBasic.Information.IsNumeric(multiplier) Then
                 Return CDbl(multiplier)
             Else
                 Return 1
@@ -121,7 +121,7 @@ Public Class ScaleSettings
             Dim scaleResponseLength = RegRead("Peripherals\Scale", "WeightResponseLength")
 
             ' A missing or non-numeric length gives 0.
-            If Ported.VisualBasic.Information.IsNumeric(scaleResponseLength) Then
+            If Microsoft.VisualBasic.Information.IsNumeric(scaleResponseLength) Then
                 Return CInt(scaleResponseLength)
             Else
                 Return 0

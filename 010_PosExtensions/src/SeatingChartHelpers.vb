@@ -1,10 +1,10 @@
 Imports System.Data.Entity
-Imports Ported.VisualBasic
-Imports Ported.VisualBasic.Conversion
-Imports Ported.VisualBasic.DateAndTime
-Imports Ported.VisualBasic.Information
-Imports Ported.VisualBasic.Strings
-Imports VB = Ported.VisualBasic.Strings
+Imports Microsoft.VisualBasic
+Imports Microsoft.VisualBasic.Conversion
+Imports Microsoft.VisualBasic.DateAndTime
+Imports Microsoft.VisualBasic.Information
+Imports Microsoft.VisualBasic.Strings
+Imports VB = Microsoft.VisualBasic.Strings
 
 Public Class SeatingChartHelpers
 

@@ -3,7 +3,7 @@ Imports LormeTia
 Imports LormeTia.Enums
 Imports PosExtensions.OrderFunctions
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports PosExtensions.Utilities
 
 Partial Public Class ServerLiabilityReport

@@ -1,7 +1,7 @@
 Imports LormeTia
 Imports LormeTia.Enums
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports PosExtensions.Utilities
 
 Partial Public Class ServerLiabilityReport

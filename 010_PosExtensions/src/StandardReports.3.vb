@@ -161,7 +161,7 @@ Partial Public Class StandardReports
                     .InvoiceNumber = DbHelpers.IsStringNullOrEmpty(sqlDr.Item("InvoiceNumber"), "")
                     ' Now is passed as the second argument here, and it is evaluated afresh for
                     ' each row.
-                    .TimeDateStamp = DbHelpers.IsDateNullOrEmpty(sqlDr.Item("TimeDateStamp"), Ported.VisualBasic.DateAndTime.Now)
+                    .TimeDateStamp = DbHelpers.IsDateNullOrEmpty(sqlDr.Item("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
                     .ReceivedBy = DbHelpers.IsStringNullOrEmpty(sqlDr.Item("ReceivedBy"), "")
 
                     .InventoryUnitAbbreviation = DbHelpers.IsStringNullOrEmpty(sqlDr.Item("InventoryUnitAbbreviation"), "")

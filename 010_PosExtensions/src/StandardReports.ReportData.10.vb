@@ -1,6 +1,6 @@
 Imports LormeTia
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports PosExtensions.Common.DbHelpers
 Imports PosExtensions.Utilities
 

@@ -3,7 +3,7 @@ Imports System.Data.SqlClient
 Imports LormeTia
 Imports PosExtensions.Common
 Imports PosExtensions.InventoryModule
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 
 Partial Public Class StandardReports

@@ -6,7 +6,7 @@ Imports PosExtensions.Common
 Imports PosExtensions.Utilities
 Imports SettingsHelpers
 Imports SettingsHelpers.ConnectionString
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Partial Public Class StandardReports
 
     ''' <summary>

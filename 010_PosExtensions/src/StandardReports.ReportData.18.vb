@@ -1,7 +1,7 @@
 Imports LormeTia
 Imports System.Data.SqlClient
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Partial Public Class StandardReports
     Private Shared Async Function PaymentMethod(orderId As Integer) As Task(Of String)

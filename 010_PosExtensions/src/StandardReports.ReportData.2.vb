@@ -60,7 +60,7 @@ Partial Public Class StandardReports
                 rq.CashDrawerId = IsIntNullOrEmpty(data("CashDrawerId"), 0)
                 ' Now is evaluated again for each row, so a row without a stamp shows the time it
                 ' was read.
-                rq.TimeDateStamp = IsDateNullOrEmpty(data("TimeDateStamp"), Ported.VisualBasic.DateAndTime.Now)
+                rq.TimeDateStamp = IsDateNullOrEmpty(data("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
                 rq.LastName = IsStringNullOrEmpty(data("LastName"), "")
                 rq.FirstName = IsStringNullOrEmpty(data("FirstName"), "")
                 ' Detail stores Amount as Decimal by converting the Double read. The voids report
@@ -96,7 +96,7 @@ Partial Public Class StandardReports
                 rq.TicketId = IsIntNullOrEmpty(data("TicketId"), 0)
                 rq.TerminalId = IsIntNullOrEmpty(data("TerminalId"), 0)
                 rq.CashDrawerId = IsIntNullOrEmpty(data("CashDrawerId"), 0)
-                rq.TimeDateStamp = IsDateNullOrEmpty(data("TimeDateStamp"), Ported.VisualBasic.DateAndTime.Now)
+                rq.TimeDateStamp = IsDateNullOrEmpty(data("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
                 rq.LastName = IsStringNullOrEmpty(data("LastName"), "")
                 rq.FirstName = IsStringNullOrEmpty(data("FirstName"), "")
                 rq.Amount = IsDoubleNullOrEmpty(data("Amount"), 0.0)

@@ -32,7 +32,7 @@ Partial Public Class StandardReports
                 data.CashDrawerId = IsIntNullOrEmpty(reader("CashDrawerId"), 0)
                 ' A null stamp falls back to the time of the run, so such rows sort and group
                 ' under the current moment rather than a fixed date.
-                data.TimeDateStamp = IsDateNullOrEmpty(reader("TimeDateStamp"), Ported.VisualBasic.DateAndTime.Now)
+                data.TimeDateStamp = IsDateNullOrEmpty(reader("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
                 data.LastName = IsStringNullOrEmpty(reader("LastName"), "")
                 data.FirstName = IsStringNullOrEmpty(reader("FirstName"), "")
                 data.Amount = IsDoubleNullOrEmpty(reader("Amount"), 0)
@@ -102,7 +102,7 @@ Partial Public Class StandardReports
             While Await reader.ReadAsync
                 Dim data = New PayoutsByDateReportInfo
                 data.PaidOutId = IsIntNullOrEmpty(reader("PaidOutId"), 0)
-                data.TxDate = IsDateNullOrEmpty(reader("TxDate"), Ported.VisualBasic.DateAndTime.Now)
+                data.TxDate = IsDateNullOrEmpty(reader("TxDate"), Microsoft.VisualBasic.DateAndTime.Now)
                 data.Cashier = IsStringNullOrEmpty(reader("Cashier"), "")
                 data.PaidOutReason = IsStringNullOrEmpty(reader("PaidOutReason"), "")
                 data.PaidOutVendor = IsStringNullOrEmpty(reader("PaidOutVendor"), "")
@@ -141,7 +141,7 @@ Partial Public Class StandardReports
                 data.FirstName = IsStringNullOrEmpty(reader("FirstName"), "")
                 data.MiddleName = IsStringNullOrEmpty(reader("MiddleName"), "")
                 data.ActionDescription = IsStringNullOrEmpty(reader("ActionDescription"), "")
-                data.TimeDateStamp = IsDateNullOrEmpty(reader("TimeDateStamp"), Ported.VisualBasic.DateAndTime.Now)
+                data.TimeDateStamp = IsDateNullOrEmpty(reader("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
                 data.TicketId = IsIntNullOrEmpty(reader("TicketId"), 0)
                 ' Unlike the other ids, a missing station defaults to 1, not 0, so such actions
                 ' are reported against station 1.

@@ -36,7 +36,7 @@ Partial Public Class StandardReports
                     ' A null hire date becomes the current time at the moment the row is read.
                     ' Rows without a date therefore show when the report ran, and two such rows
                     ' may differ slightly.
-                    .DateHired = IsDateNullOrEmpty(ReportInfoReader("DateHired"), Ported.VisualBasic.DateAndTime.Now)
+                    .DateHired = IsDateNullOrEmpty(ReportInfoReader("DateHired"), Microsoft.VisualBasic.DateAndTime.Now)
                     .UserName = IsStringNullOrEmpty(ReportInfoReader("UserName"), "")
                     ' Null ids come back as 0, so a zero id cannot be told apart from a missing
                     ' one.
@@ -57,12 +57,12 @@ Partial Public Class StandardReports
                     .Region = IsStringNullOrEmpty(ReportInfoReader("Region"), "")
                     .PostalCode = IsStringNullOrEmpty(ReportInfoReader("PostalCode"), "")
                     .Phone = IsStringNullOrEmpty(ReportInfoReader("Phone"), "")
-                    .Birthdate = IsDateNullOrEmpty(ReportInfoReader("BirthDate"), Ported.VisualBasic.DateAndTime.Now)
+                    .Birthdate = IsDateNullOrEmpty(ReportInfoReader("BirthDate"), Microsoft.VisualBasic.DateAndTime.Now)
                     .NationalIdNumber = IsStringNullOrEmpty(ReportInfoReader("NationalIdNumber"), "")
                     .Released = IsBoolNullOrEmpty(ReportInfoReader("Released"), False)
                     ' A null release date also reads as the current time, so this date alone does
                     ' not show whether the employee was released. The Released flag carries that.
-                    .DateReleased = IsDateNullOrEmpty(ReportInfoReader("DateReleased"), Ported.VisualBasic.DateAndTime.Now)
+                    .DateReleased = IsDateNullOrEmpty(ReportInfoReader("DateReleased"), Microsoft.VisualBasic.DateAndTime.Now)
                     .ReasonReleased = IsStringNullOrEmpty(ReportInfoReader("ReasonReleased"), "")
                     .LanguageId = IsIntNullOrEmpty(ReportInfoReader("LanguageId"), 0)
                     .Notes = IsStringNullOrEmpty(ReportInfoReader("Notes"), "")
@@ -118,7 +118,7 @@ Partial Public Class StandardReports
                     .OrderType = IsStringNullOrEmpty(ReportInfoReader("OrderType"), "")
                     ' A null time stamp becomes the time this row was read, so ordering or
                     ' filtering by it after loading can mix real and substituted times.
-                    .TimeDateStamp = IsDateNullOrEmpty(ReportInfoReader("TimeDateStamp"), Ported.VisualBasic.DateAndTime.Now)
+                    .TimeDateStamp = IsDateNullOrEmpty(ReportInfoReader("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
                     .UserId = IsIntNullOrEmpty(ReportInfoReader("UserId"), 0)
                 End With
                 dt.Add(reportInfoItem)
@@ -167,7 +167,7 @@ Partial Public Class StandardReports
                     .ItemTypeDescription = IsStringNullOrEmpty(ReportInfoReader("ItemTypeDescription"), "")
                     .Price = IsDoubleNullOrEmpty(ReportInfoReader("Price"), 0D)
                     .RemovedItemReason = IsStringNullOrEmpty(ReportInfoReader("RemovedItemReason"), "")
-                    .TimeDateStamp = IsDateNullOrEmpty(ReportInfoReader("TimeDateStamp"), Ported.VisualBasic.DateAndTime.Now)
+                    .TimeDateStamp = IsDateNullOrEmpty(ReportInfoReader("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
                 End With
                 dt.Add(reportInfoItem)
             End While

@@ -1,7 +1,7 @@
 Imports LormeTia
 Imports System.Data.SqlClient
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports PosExtensions.Common
 
 Partial Public Class StandardReports

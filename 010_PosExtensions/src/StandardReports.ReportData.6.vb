@@ -33,7 +33,7 @@ Partial Public Class StandardReports
                 i.TransactionId = IsIntNullOrEmpty(reader("TransactionId"), 0)
                 ' A missing stamp becomes the time this row is read, so such rows sort and filter
                 ' as if they just happened.
-                i.TimeDateStamp = IsDateNullOrEmpty(reader("TimeDateStamp"), Ported.VisualBasic.DateAndTime.Now)
+                i.TimeDateStamp = IsDateNullOrEmpty(reader("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
                 i.TxResult = IsStringNullOrEmpty(reader("TxResult"), "")
                 i.TxAuthNo = IsStringNullOrEmpty(reader("TxAuthNo"), "")
                 i.TxReference = IsStringNullOrEmpty(reader("TxReference"), "")
@@ -86,7 +86,7 @@ Partial Public Class StandardReports
                 i.TicketTotal = IsDoubleNullOrEmpty(reader("TicketTotal"), 0)
                 i.CCTransactionType = IsStringNullOrEmpty(reader("CCTransactionType"), "")
                 i.TransactionId = IsIntNullOrEmpty(reader("TransactionId"), 0)
-                i.TimeDateStamp = IsDateNullOrEmpty(reader("TimeDateStamp"), Ported.VisualBasic.DateAndTime.Now)
+                i.TimeDateStamp = IsDateNullOrEmpty(reader("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
                 i.TxResult = IsStringNullOrEmpty(reader("TxResult"), "")
                 i.TxAuthNo = IsStringNullOrEmpty(reader("TxAuthNo"), "")
                 i.TxReference = IsStringNullOrEmpty(reader("TxReference"), "")
@@ -133,7 +133,7 @@ Partial Public Class StandardReports
 
                 i.TicketId = IsIntNullOrEmpty(reader("TicketId"), 0)
                 i.CCTransactionType = IsStringNullOrEmpty(reader("CCTransactionType"), "")
-                i.TimeDateStamp = IsDateNullOrEmpty(reader("TimeDateStamp"), Ported.VisualBasic.DateAndTime.Now)
+                i.TimeDateStamp = IsDateNullOrEmpty(reader("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
                 i.TxResult = IsStringNullOrEmpty(reader("TxResult"), "")
                 i.TxSeqNo = IsStringNullOrEmpty(reader("TxSeqNo"), "")
                 i.Swiped = IsBoolNullOrEmpty(reader("Swiped"), False)

@@ -1,7 +1,7 @@
 Imports System.Data.SqlClient
 Imports LormeTia
 Imports PosExtensions.Common.DbHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 
 Partial Public Class StandardReports

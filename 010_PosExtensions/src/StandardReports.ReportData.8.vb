@@ -1,7 +1,7 @@
 Imports System.Data.Common
 Imports SettingsHelpers
 Imports LormeTia
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 
 Partial Public Class StandardReports

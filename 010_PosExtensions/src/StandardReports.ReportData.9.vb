@@ -32,10 +32,10 @@ Partial Public Class StandardReports
                     ' A null date becomes the time that row is read, not a fixed marker. Rows with
                     ' no start or end date show the current moment, and that moment can differ
                     ' from row to row.
-                    .StartDate = IsDateNullOrEmpty(reader.Item("StartDate"), Ported.VisualBasic.DateAndTime.Now)
-                    .EndDate = IsDateNullOrEmpty(reader.Item("EndDate"), Ported.VisualBasic.DateAndTime.Now)
-                    .StartTime = IsDateNullOrEmpty(reader.Item("StartTime"), Ported.VisualBasic.DateAndTime.Now)
-                    .EndTime = IsDateNullOrEmpty(reader.Item("EndTime"), Ported.VisualBasic.DateAndTime.Now)
+                    .StartDate = IsDateNullOrEmpty(reader.Item("StartDate"), Microsoft.VisualBasic.DateAndTime.Now)
+                    .EndDate = IsDateNullOrEmpty(reader.Item("EndDate"), Microsoft.VisualBasic.DateAndTime.Now)
+                    .StartTime = IsDateNullOrEmpty(reader.Item("StartTime"), Microsoft.VisualBasic.DateAndTime.Now)
+                    .EndTime = IsDateNullOrEmpty(reader.Item("EndTime"), Microsoft.VisualBasic.DateAndTime.Now)
                     .OrderMinimum = IsDoubleNullOrEmpty(reader.Item("OrderMinimum"), 0D)
                     .OrderTypeId = IsIntNullOrEmpty(reader.Item("OrderTypeId"), 0)
                     .IdenticalDiscountsPerTicket = IsIntNullOrEmpty(reader.Item("IdenticalDiscountsPerTicket"), 0)
@@ -75,7 +75,7 @@ Partial Public Class StandardReports
                 Dim record = New DiscountDetailsReportInfo
                 With record
                     .TicketId = IsIntNullOrEmpty(reader.Item("TicketId"), 0)
-                    .TimeDateStamp = IsDateNullOrEmpty(reader.Item("TimeDateStamp"), Ported.VisualBasic.DateAndTime.Now)
+                    .TimeDateStamp = IsDateNullOrEmpty(reader.Item("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
                     .UserName = IsStringNullOrEmpty(reader.Item("UserName"), "")
                     .DiscountName = IsStringNullOrEmpty(reader.Item("DiscountName"), "")
                     .TotalAmount = IsDoubleNullOrEmpty(reader.Item("TotalAmount"), 0D)
@@ -107,7 +107,7 @@ Partial Public Class StandardReports
                 Dim record = New OneTimeDiscountsReportInfo
                 With record
                     .TicketId = IsIntNullOrEmpty(reader.Item("TicketId"), 0)
-                    .TimeDateStamp = IsDateNullOrEmpty(reader.Item("TimeDateStamp"), Ported.VisualBasic.DateAndTime.Now)
+                    .TimeDateStamp = IsDateNullOrEmpty(reader.Item("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
                     .UserName = IsStringNullOrEmpty(reader.Item("UserName"), "")
                     .TotalAmount = IsDoubleNullOrEmpty(reader.Item("TotalAmount"), 0D)
                 End With

@@ -1,7 +1,7 @@
 Imports LormeTia
 Imports SettingsHelpers
 Imports System.Data.Entity
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Public Class StreetAddressList
 

@@ -1,7 +1,7 @@
 Imports System.IO
 Imports System.Security.Cryptography
 Imports System.Text
-Imports Ported.VisualBasic.Strings
+Imports Microsoft.VisualBasic.Strings
 Imports SettingsHelpers.ErrorLog
 
 Public Class StringEncryptionHelpers

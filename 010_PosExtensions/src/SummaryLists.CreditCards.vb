@@ -3,7 +3,7 @@ Imports LormeTia
 Imports PosExtensions.Common
 Imports PosExtensions.Manager.EndOfDay
 Imports PosExtensions.Utilities
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers.ConnectionString
 Imports SettingsHelpers.ErrorLog
 

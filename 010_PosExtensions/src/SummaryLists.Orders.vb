@@ -3,7 +3,7 @@ Imports System.Data.SqlClient
 Imports System.Threading.Tasks
 Imports LormeTia
 Imports PosExtensions.Common
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers.ConnectionString
 Imports SettingsHelpers.ErrorLog
 

@@ -1,6 +1,6 @@
 Imports System.Net.Sockets
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Public Class UdpReceiver
     ' ReSharper disable once InconsistentNaming
     Private _lastPacket As String

@@ -1,5 +1,5 @@
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Public Class _barcodeScannerSettings
 
 

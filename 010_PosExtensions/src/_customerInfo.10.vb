@@ -4,7 +4,7 @@ Imports System.Data.SqlClient
 Imports System.Runtime.InteropServices
 Imports System.Text
 Imports Newtonsoft.Json
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers.ConnectionString
 Imports SettingsHelpers.ErrorLog
 

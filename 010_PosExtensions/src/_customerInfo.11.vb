@@ -3,7 +3,7 @@ Imports SettingsHelpers
 Imports System.Data.SqlClient
 Imports PosExtensions.Common
 Imports PosExtensions.Utilities
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Partial Public Class _customerInfo
 

@@ -5,8 +5,8 @@ Imports LormeTia
 Imports System.Data.Entity.Infrastructure
 Imports PosExtensions.Utilities
 Imports SettingsHelpers.ErrorLog
-Imports Ported.VisualBasic.Conversion
-Imports Ported.VisualBasic.Strings
+Imports Microsoft.VisualBasic.Conversion
+Imports Microsoft.VisualBasic.Strings
 
 Partial Public Class _customerInfo
 

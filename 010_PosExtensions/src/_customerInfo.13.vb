@@ -1,7 +1,7 @@
 Imports System.ComponentModel.DataAnnotations
 Imports System.Data.SqlClient
 Imports LormeTia
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports PosExtensions.Common.DialogResults
 Imports PosExtensions.Customers
 Imports PosExtensions.DevicesCommon

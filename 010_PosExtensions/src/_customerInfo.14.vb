@@ -2,7 +2,7 @@ Imports System.Data.SqlClient
 Imports LormeTia
 Imports PosExtensions.Common
 Imports PosExtensions.Utilities
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 
 Partial Public Class _customerInfo

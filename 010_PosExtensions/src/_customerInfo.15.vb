@@ -2,7 +2,7 @@ Imports System.Data.Entity
 Imports System.Data.SqlClient
 Imports LormeTia
 Imports LormeTia.Enums
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports PosExtensions.Common
 Imports SettingsHelpers
 

@@ -4,7 +4,7 @@ Imports System.Linq
 Imports GoogleApi.Entities.Maps.Places.QueryAutocomplete.Request
 Imports SettingsHelpers
 Imports Xamarin.Essentials
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports LormeTia
 Imports PosExtensions.Common
 Imports PosExtensions.Utilities

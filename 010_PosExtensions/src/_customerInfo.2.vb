@@ -1,6 +1,6 @@
 Imports PosExtensions.Common
 Imports PosExtensions.Utilities
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 Imports LormeTia
 Imports System.Data.SqlClient

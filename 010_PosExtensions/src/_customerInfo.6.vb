@@ -3,7 +3,7 @@ Imports SettingsHelpers
 Imports System.Data.SqlClient
 Imports System.Data.Entity
 Imports PosExtensions.Common.DbHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Partial Public Class _customerInfo
     ''' <summary>

@@ -6,7 +6,7 @@ Imports PosExtensions.Common
 Imports System.Text.Json
 Imports System.Threading.Tasks.Task
 Imports System.Data.SqlClient
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Partial Public Class _customerInfo
 

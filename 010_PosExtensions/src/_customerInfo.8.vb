@@ -5,7 +5,7 @@ Imports LormeTia
 Imports System.Data.SqlClient
 Imports PosExtensions.PosExtensions
 Imports System.Linq.Expressions
-Imports Ported.VisualBasic.Strings
+Imports Microsoft.VisualBasic.Strings
 
 Partial Public Class _customerInfo
 

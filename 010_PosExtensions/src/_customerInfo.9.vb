@@ -57,11 +57,11 @@ Partial Public Class _customerInfo
                 strSql &= deliveryZone.ButtonPosition.ToString & ", "
                 strSql &= "@InsertZoneName, "
                 strSql &= "@InsertZoneDescription, "
-                strSql &= String.Empty & Ported.VisualBasic.Conversion.Str(.ZoneCharge).ToString & ", "
+                strSql &= String.Empty & Microsoft.VisualBasic.Conversion.Str(.ZoneCharge).ToString & ", "
                 strSql &= String.Empty & .TaxRateId.ToString & ", "
                 ' VB's True is -1, so negating and taking Abs gives 1 for True and 0 for False.
                 strSql &= String.Empty & Math.Abs(-.Disable.Value).ToString & ", "
-                strSql &= String.Empty & Ported.VisualBasic.Conversion.Str(.FreeLimit).ToString & " "
+                strSql &= String.Empty & Microsoft.VisualBasic.Conversion.Str(.FreeLimit).ToString & " "
                 strSql &= ")"
             End With
             Using insertConnection As New SqlConnection(ConnString(False))

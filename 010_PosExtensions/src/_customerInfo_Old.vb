@@ -1,7 +1,7 @@
 Imports SettingsHelpers
 Imports System.Data.SqlClient
 Imports LormeTia
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Partial Public Class _customerInfo
     ''' <summary>

@@ -1,6 +1,6 @@
 Imports SettingsHelpers
 Imports System.Data.SqlClient
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Public Class _databaseBackup
     Public Shared Function DBBackupMethod() As eDBBackupMethod
         Try

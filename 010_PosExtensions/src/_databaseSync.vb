@@ -1,6 +1,6 @@
 Imports SettingsHelpers
 Imports System.Data.SqlClient
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports PosExtensions.Utilities
 Public Class _databaseSync
     Public Shared Async Function DatabaseUpdateRequired(posStationId As Integer) As Task(Of Boolean)

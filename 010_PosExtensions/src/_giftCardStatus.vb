@@ -1,7 +1,7 @@
 Imports System.Data.SqlClient
 Imports LormeTia.Enums
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports PosExtensions.Common
 Imports PosExtensions.GiftCardUtilities
 Imports PosExtensions.Utilities

@@ -52,7 +52,7 @@ Public Class _HtmlTemplates
                     ' NULL columns become 0 or an empty string, so no field of an item is null.
                     .TemplateID = CInt(If(Not IsDBNullStd(reader("TemplateID")), reader("TemplateID"), 0))
                     ' Only the name is trimmed. The template text keeps its whitespace.
-                    .TemplateName = Ported.VisualBasic.Strings.Trim(CStr(If(Not IsDBNullStd(reader("TemplateName")), reader("TemplateName"), "")))
+                    .TemplateName = Microsoft.VisualBasic.Strings.Trim(CStr(If(Not IsDBNullStd(reader("TemplateName")), reader("TemplateName"), "")))
                     .Template = CType(If(Not IsDBNullStd(reader("Template")), reader("Template"), ""), String)
                     ' Every doubled single quote is read back as one, so It''s becomes It's.
                     .Template = .Template.Replace("''", "'")

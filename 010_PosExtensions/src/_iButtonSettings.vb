@@ -1,4 +1,4 @@
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Public Class _iButtonSettings
     Public Shared Function IButtonAdapterName() As String
 

@@ -5,7 +5,7 @@ Imports System.Text.Json.Serialization
 Imports System.Data.Entity
 Imports LormeTia
 Imports LormeTia.Enums
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports PosExtensions.Common
 Imports PosExtensions.Database
 Imports SettingsHelpers

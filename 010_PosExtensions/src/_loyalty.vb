@@ -2,7 +2,7 @@ Imports System.Data.SqlClient
 Imports LormeTia
 Imports LormeTia.Enums
 Imports LormeTia.ModelsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 Imports PosExtensions.Common
 Imports PosExtensions.Utilities

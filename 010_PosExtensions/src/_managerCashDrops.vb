@@ -1,7 +1,7 @@
 Imports SettingsHelpers
 Imports LormeTia
 Imports PosExtensions.Utilities
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Public Class _managerCashDrops
     Public Shared Async Function CashDropsList() As Task(Of IEnumerable(Of CashDropInfo))
         Try

@@ -2,7 +2,7 @@ Imports System.Threading.Tasks 'PLEASE LEAVE THIS IMPORT
 Imports System.Data.SqlClient
 Imports LormeTia.Enums
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 ''' <summary>
 ''' Shared helpers for the mini reports. Every method logs any exception and returns an empty string

@@ -1,7 +1,7 @@
 Imports LormeTia.Enums
 Imports PosExtensions.Utilities
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Public Class _pmsLog
 
     'Returns the full path to the PMS log file, renaming the old log file if nessesary

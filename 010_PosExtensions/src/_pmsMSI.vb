@@ -1,6 +1,6 @@
 Imports PosExtensions.Utilities
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Public Class _pmsMSI
 

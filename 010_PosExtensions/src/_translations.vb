@@ -1,7 +1,7 @@
 Imports System.Data.SqlClient
 Imports LormeTia
-Imports Ported.VisualBasic.Strings
-Imports Ported.VisualBasic.Information
+Imports Microsoft.VisualBasic.Strings
+Imports Microsoft.VisualBasic.Information
 Imports SettingsHelpers
 
 Public Class _translations

@@ -1,7 +1,7 @@
 Imports LormeTia
 Imports PosExtensions.Common
 Imports PosExtensions.ImportStringMethods
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 
 Partial Public Class _userAndPermissionsClasses

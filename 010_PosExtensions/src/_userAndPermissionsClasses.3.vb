@@ -47,10 +47,10 @@ Partial Public Class _userAndPermissionsClasses
                     .TicketId = Common.DbHelpers.IsIntNullOrEmpty(_reader("TicketId"), 0)
                     .PosStationId = Common.DbHelpers.IsIntNullOrEmpty(_reader("PosStationId"), 0)
                     ' A null stamp falls back to the current time when the row is read.
-                    .TimeDateStamp = Common.DbHelpers.IsDateNullOrEmpty(_reader("TimeDateStamp"), Ported.VisualBasic.DateAndTime.Now)
+                    .TimeDateStamp = Common.DbHelpers.IsDateNullOrEmpty(_reader("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
                     ' Stays Nothing when the action id is not in UserActionsList.
                     .ActionText = (From x In UserActionsList Where x.Value = .ActionID Select x.Description).FirstOrDefault
-                    .DateTimeText = Ported.VisualBasic.Strings.FormatDateTime(.TimeDateStamp, Ported.VisualBasic.DateFormat.GeneralDate)
+                    .DateTimeText = Microsoft.VisualBasic.Strings.FormatDateTime(.TimeDateStamp, Microsoft.VisualBasic.DateFormat.GeneralDate)
                     .StationIDText = _stationText & " " & .PosStationId
                     ' A ticket id of 0, including a null one, leaves the order text empty.
                     .OrderIdText = (If(.TicketId > 0, _orderIdText & " " & .TicketId, ""))

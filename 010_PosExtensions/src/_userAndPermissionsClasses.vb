@@ -13,7 +13,7 @@ Partial Public Class _userAndPermissionsClasses
                         ' For "Ana" and "Ruiz" the names are "Ana Ruiz", "Ruiz Ana" and "Ana R".
                         .FullNameFirstLast = .FirstName & " " & .LastName
                         .FullNameLastFirst = .LastName & " " & .FirstName
-                        .NameFirstLastInitial = .FirstName & " " & Ported.VisualBasic.Strings.Left(.LastName, 1)
+                        .NameFirstLastInitial = .FirstName & " " & Microsoft.VisualBasic.Strings.Left(.LastName, 1)
                         ' Each lookup is awaited in turn while the context is still open.
                         .CashDrawerAssignment = Await GetCurrentUserCashDrawerAssignment(.UserId)
                         .CurrentPermissionId = Await CurrentUserPermissionId(userId)
@@ -87,9 +87,9 @@ Partial Public Class _userAndPermissionsClasses
                 For Each userItem In userList
                     userItem.FullNameFirstLast = userItem.FirstName & " " & userItem.LastName
                     userItem.FullNameLastFirst = userItem.LastName & " " & userItem.FirstName
-                    userItem.NameFirstLastInitial = userItem.FirstName & " " & Ported.VisualBasic.Strings.Left(userItem.LastName, 1)
+                    userItem.NameFirstLastInitial = userItem.FirstName & " " & Microsoft.VisualBasic.Strings.Left(userItem.LastName, 1)
                     ' A blank or whitespace-only serial is replaced with display text.
-                    If Ported.VisualBasic.Strings.Len(Ported.VisualBasic.Strings.Trim(userItem.iButtonSN)) = 0 Then userItem.iButtonSN = "iBUTTON NOT ASSIGNED"
+                    If Microsoft.VisualBasic.Strings.Len(Microsoft.VisualBasic.Strings.Trim(userItem.iButtonSN)) = 0 Then userItem.iButtonSN = "iBUTTON NOT ASSIGNED"
                     ' Makes one awaited lookup per user, one after another.
                     userItem.CashDrawerAssignment = Await GetCurrentUserCashDrawerAssignment(userItem.UserId)
                 Next

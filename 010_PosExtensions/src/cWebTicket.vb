@@ -1,4 +1,4 @@
-Imports Ported.VisualBasic.DateAndTime
+Imports Microsoft.VisualBasic.DateAndTime
 
 ''' <summary>
 ''' This is a plain data holder with no validation. Callers must keep totals, taxes and flags

@@ -4,7 +4,7 @@ Imports System.Data
 Imports System.Data.SqlClient
 Imports System.Data.SqlClient.SqlConnection
 Imports System.Text
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 
 ''' <summary>

@@ -1,6 +1,6 @@
 Imports LormeTia.Enums
-Imports Ported.VisualBasic.Strings
-Imports Ported.VisualBasic.Information
+Imports Microsoft.VisualBasic.Strings
+Imports Microsoft.VisualBasic.Information
 Imports SettingsHelpers.ErrorLog
 
 Public Module mCurrencySymbol

@@ -1,6 +1,6 @@
 Imports System.Data.SqlClient
 Imports SettingsHelpers.ErrorLog
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Public Module mMiscFunctions
 

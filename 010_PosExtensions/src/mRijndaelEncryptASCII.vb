@@ -1,6 +1,6 @@
 Imports System.IO
 Imports System.Security.Cryptography
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Public Class mRijndaelEncryptASCII
 

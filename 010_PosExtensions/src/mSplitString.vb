@@ -1,5 +1,5 @@
-Imports Ported.VisualBasic.Strings
-Imports Ported.VisualBasic.Information
+Imports Microsoft.VisualBasic.Strings
+Imports Microsoft.VisualBasic.Information
 Imports SettingsHelpers.ErrorLog
 
 Public Module mSplitString

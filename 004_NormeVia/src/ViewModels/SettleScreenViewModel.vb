@@ -67,7 +67,7 @@ Partial Public Class SettleScreenViewModel
             Select Case PosExtensions._giftCards.GiftCardMethod
                 Case PosExtensions.eGiftCardMethod.WelsanexCentral
                     ' Surrounding spaces are removed before the card is looked up.
-                    Dim id As String = Ported.VisualBasic.Strings.Trim(IDEnteredText)
+                    Dim id As String = Microsoft.VisualBasic.Strings.Trim(IDEnteredText)
 
                     Await PrintGiftCard(id)
                 Case Else

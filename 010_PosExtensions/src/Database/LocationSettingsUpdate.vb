@@ -251,7 +251,7 @@ Public Class LocationSettingsUpdate
                               settingInfo.Name.ToString & "', " & settingInfo.CategoryID.ToString & ", " & Math.Abs(CType(settingInfo.BooleanValue, Integer)).ToString & ", '" & settingInfo.Description.ToString & "', " & settingInfo.HelpID.ToString & ", NewId())"
                     ElseIf dbTableName = "LocationSettingsNumeric" Then
                         sql = "Insert Into " & dbTableName & " (SettingKey, LocationSettingsTypeId, SettingValue, Description, HelpID, RowGuid) Values ('" &
-                              settingInfo.Name.ToString & "', " & settingInfo.CategoryID.ToString & ", " & Ported.VisualBasic.Conversion.Str(settingInfo.NumericValue) & ", '" & settingInfo.Description.ToString & "', " & settingInfo.HelpID.ToString & ", NewId())"
+                              settingInfo.Name.ToString & "', " & settingInfo.CategoryID.ToString & ", " & Microsoft.VisualBasic.Conversion.Str(settingInfo.NumericValue) & ", '" & settingInfo.Description.ToString & "', " & settingInfo.HelpID.ToString & ", NewId())"
                     Else
                         sql = "Insert Into " & dbTableName & " (SettingKey, LocationSettingsTypeId, SettingValue, Description, HelpID, RowGuid) Values ('" &
                               settingInfo.Name.ToString & "', " & settingInfo.CategoryID.ToString & ", " & settingInfo.StringValue.ToString & ", '" & settingInfo.Description.ToString & "', " & settingInfo.HelpID.ToString & ", NewId())"

@@ -1,7 +1,7 @@
 Imports LormeTia
 Imports SettingsHelpers
 Imports PosExtensions.Utilities
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 
 Namespace Google_Maps

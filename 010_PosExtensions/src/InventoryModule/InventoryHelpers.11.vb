@@ -1,6 +1,6 @@
 Imports LormeTia
 Imports SettingsHelpers
-Imports Ported.VisualBasic.Conversion
+Imports Microsoft.VisualBasic.Conversion
 Imports PosExtensions.Utilities
 Imports PosExtensions.Common
 Imports PosExtensions.PrintUtilities.Printing

@@ -2,7 +2,7 @@ Imports LormeTia
 Imports System.Data.SqlClient
 Imports System.Data.Entity
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports PosExtensions.BusinessDayModule
 Imports PosExtensions.Utilities
 Imports PosExtensions.Common

@@ -2,7 +2,7 @@ Imports System.Data.SqlClient
 Imports LormeTia
 Imports PosExtensions.Common
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Namespace InventoryModule
 Partial Public Class InventoryHelpers

@@ -7,7 +7,7 @@ Imports PosExtensions.Products
 Imports GoogleApi.Entities.Maps.Common
 Imports GoogleApi.Entities.Maps.Geocoding.Address.Request
 Imports GoogleApi
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SharedPosData
 
 Namespace InventoryModule

@@ -1,7 +1,7 @@
 Imports PosExtensions.Common.DbHelpers
 Imports LormeTia
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports System.Data.Entity
 Namespace InventoryModule
 Partial Public Class InventoryHelpers

@@ -4,7 +4,7 @@ Imports System.Data.Entity
 Imports PosExtensions.Common
 Imports SettingsHelpers
 Imports LormeTia.POS.Tickets
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Namespace InventoryModule
 Partial Public Class InventoryHelpers

@@ -2,7 +2,7 @@ Imports System.Text.Json
 Imports LormeTia
 Imports LormeTia.Enums
 Imports PosExtensions.Common
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 
 Namespace InventoryModule

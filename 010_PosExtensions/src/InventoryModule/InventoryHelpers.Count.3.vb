@@ -1,7 +1,7 @@
 Imports System.Data.SqlClient
 Imports LormeTia
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Namespace InventoryModule
 

@@ -1,5 +1,5 @@
 Imports LormeTia
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports System.Data.SqlClient
 Imports PosExtensions.Common.DbHelpers
 Imports PosExtensions.Sync.DbSyncHelpers

@@ -3,7 +3,7 @@
 Imports System.Data.SqlClient
 Imports SettingsHelpers
 Imports PosExtensions.Common
-Imports Ported.VisualBasic.Conversion
+Imports Microsoft.VisualBasic.Conversion
 
 Imports PosExtensions.Common.DbHelpers
 Imports SettingsHelpers.ConnectionString

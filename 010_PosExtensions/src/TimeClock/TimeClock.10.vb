@@ -3,7 +3,7 @@ Imports System.Data.Entity
 Imports Microsoft.Win32
 Imports PosExtensions.Comped
 Imports Ported.FormsPort
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports PosExtensions.Messaging
 Imports SettingsHelpers
 Imports System.Data.SqlClient

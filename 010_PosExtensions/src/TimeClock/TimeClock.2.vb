@@ -3,7 +3,7 @@ Imports PosExtensions.Utilities
 Imports LormeTia
 Imports System.Threading.Tasks
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports System.Data.SqlClient
 
 Namespace TimeClock

@@ -3,7 +3,7 @@ Imports System.Text.Json
 Imports System.Xml.Serialization
 Imports LormeTia
 Imports GoogleApi.Entities.Interfaces
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports PosExtensions.Common
 Imports PosExtensions.Utilities
 Imports SettingsHelpers

@@ -1,7 +1,7 @@
 Option Strict Off
 
 Imports LormeTia
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports PosExtensions.Common
 Imports PosExtensions.Utilities
 Imports SettingsHelpers

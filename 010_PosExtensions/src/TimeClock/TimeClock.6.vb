@@ -3,7 +3,7 @@ Imports System.Data.SqlClient
 Imports PosExtensions.Utilities
 Imports LormeTia
 Imports System.Threading.Tasks
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Namespace TimeClock
 Partial Public Class TimeClock
 

@@ -25,7 +25,7 @@ Namespace TimeClock
         End Function
         Public Shared Async Function UserClockInDateTime(ByVal userId As Integer) As Task(Of Date)
             Try
-                Dim now As Date = Ported.VisualBasic.DateAndTime.Now
+                Dim now As Date = Microsoft.VisualBasic.DateAndTime.Now
                 Dim str As String = "Select ShiftStart From TimeSheet Where ShiftEnd Is Null And UserId = @UserId"
                 Dim myConn As SqlConnection = New SqlConnection(ConnectionString.ConnString(False))
                 myConn.Open()
@@ -46,7 +46,7 @@ Namespace TimeClock
             Catch ex As Exception
                 ErrorLog.WriteErrorLog(ex)
                 ' The current time doubles as the fallback on error.
-                Return Ported.VisualBasic.DateAndTime.Now
+                Return Microsoft.VisualBasic.DateAndTime.Now
             End Try
         End Function
         Public Shared Async Function TimeSheetEntriesExist(ByVal permissionId As Integer) As Task(Of Boolean)

@@ -2,7 +2,7 @@ Imports System.Data.SqlClient
 Imports System.Data.Entity
 Imports LormeTia
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports PosExtensions.Common.DbHelpers
 Imports PosExtensions.Utilities.DateTimeHelpers
 

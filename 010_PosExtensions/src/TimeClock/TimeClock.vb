@@ -2,7 +2,7 @@ Imports System.Data.Entity
 Imports System.Data.SqlClient
 Imports LormeTia
 Imports PosExtensions.Common
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 
 Namespace TimeClock

@@ -1,6 +1,6 @@
 Imports LormeTia
 Imports LormeTia.Enums
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports PosExtensions.Common
 Imports SettingsHelpers
 Imports System.Data.Entity

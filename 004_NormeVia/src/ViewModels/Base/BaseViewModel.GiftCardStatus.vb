@@ -2,7 +2,7 @@ Imports System.Threading.Tasks
 Imports NormeVia.ViewModels.Base
 Imports CloudClient
 Imports Newtonsoft.Json.Linq
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports PosExtensions
 Imports SettingsHelpers
 

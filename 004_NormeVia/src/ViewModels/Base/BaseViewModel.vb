@@ -296,7 +296,7 @@ Namespace ViewModels.Base
                 ' so the casing and any Chr(34) wrapping of the service's plain reply do not
                 ' change which branch runs. A null reply throws here and is handled by the catch
                 ' below.
-                x = x.ToLower.Replace(Ported.VisualBasic.Strings.Chr(34), String.Empty)
+                x = x.ToLower.Replace(Microsoft.VisualBasic.Strings.Chr(34), String.Empty)
 
                 Select Case x
                     Case "ok"

@@ -7,7 +7,7 @@ Imports CommunityToolkit.Mvvm.Messaging
 Imports NormeVia.ViewModels.Base
 Imports SettingsHelpers
 Imports PosExtensions
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Namespace ViewModels.CreditCards
 Partial Public Class CreditCardsViewModel

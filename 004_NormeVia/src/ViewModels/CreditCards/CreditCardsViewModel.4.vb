@@ -9,7 +9,7 @@ Imports CommunityToolkit.Mvvm.Input
 Imports CommunityToolkit.Mvvm.Messaging
 Imports HttpClientAPI
 Imports Microsoft.VisualBasic.FileIO
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports PosExtensions.CreditCardHelpers
 Imports SettingsHelpers
 Imports Xamarin.Forms

@@ -7,7 +7,7 @@ Imports HttpClientAPI
 Imports Newtonsoft.Json
 Imports PosExtensions
 Imports PosExtensions.CreditCardHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports NormeVia.ViewModels.Base
 Imports CommunityToolkit.Mvvm.Input
 Imports PosExtensions.WelsanexLogging.eWelsanexScreenItemId

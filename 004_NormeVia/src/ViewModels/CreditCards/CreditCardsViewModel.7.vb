@@ -5,7 +5,7 @@ Imports NormeVia.ViewModels.Base.ZalrinorPosModels
 Imports NormeVia.ViewModels.Orders
 Imports CommunityToolkit.Mvvm.Input
 Imports CommunityToolkit.Mvvm.Messaging
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers.ErrorLog
 
 Namespace ViewModels.CreditCards

@@ -1,5 +1,5 @@
 Imports LormeTia
-Imports Ported.VisualBasic.Strings
+Imports Microsoft.VisualBasic.Strings
 Imports PosExtensions
 Imports PosExtensions.CreditCardHelpers
 Imports PosExtensions.SharedMethods

@@ -3,7 +3,7 @@ Imports System.Runtime.CompilerServices
 Imports LormeTia
 Imports PosExtensions
 Imports PosExtensions.Utilities
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 
 Namespace ViewModels.CreditCards

@@ -2,7 +2,7 @@ Imports System.Runtime.InteropServices
 Imports LormeTia
 Imports LormeTia.Enums
 Imports HttpClientAPI
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports PosExtensions
 Imports PosExtensions.CreditCardHelpers
 Imports PosExtensions.DCDirectTransaction

@@ -1,6 +1,6 @@
 Imports LormeTia
 Imports LormeTia.User.Enums
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports PosExtensions
 Imports PosExtensions.Utilities
 Imports SettingsHelpers

@@ -3,7 +3,7 @@ Imports NormeVia.ViewModels.Base
 Imports NormeVia.ViewModels.V2Orders
 Imports PosExtensions
 Imports PosExtensions.Utilities
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 
 Namespace ViewModels.CreditCards

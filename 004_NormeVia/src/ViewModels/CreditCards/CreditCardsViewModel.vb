@@ -3,7 +3,7 @@ Imports System.Windows.Input
 Imports LormeTia
 Imports LormeTia.Enums
 Imports NormeVia.ViewModels.Base
-Imports Ported.VisualBasic.Strings
+Imports Microsoft.VisualBasic.Strings
 Imports SettingsHelpers
 
 Namespace ViewModels.CreditCards

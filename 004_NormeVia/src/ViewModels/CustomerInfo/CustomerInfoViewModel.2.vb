@@ -267,7 +267,7 @@ Partial Public Class CustomerInfoViewModel
 
             ' Strip the scanner terminator before storing, so the field and anything bound to it
             ' hold only the scanned code.
-            value = Ported.VisualBasic.Strings.Replace(value, wedgeScannerTerminator, "")
+            value = Microsoft.VisualBasic.Strings.Replace(value, wedgeScannerTerminator, "")
 
             _customerAccountBarcode = value
             OnPropertyChanged("CustomerAccountBarcode")

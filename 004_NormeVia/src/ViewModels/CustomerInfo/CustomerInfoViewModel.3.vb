@@ -7,7 +7,7 @@ Imports CommunityToolkit.Mvvm.Messaging
 Imports CommunityToolkit.Mvvm.Input
 Imports PosExtensions
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Namespace ViewModels.CustomerInfo
 
@@ -478,8 +478,8 @@ Namespace ViewModels.CustomerInfo
                 address = address & SelectedCustomerDetail.City.Trim & " "
                 address &= SelectedCustomerDetail.PostalCode.Trim
 
-                If Ported.VisualBasic.Strings.Len(Ported.VisualBasic.Strings.Trim(Dataservice.DeliveryMapSettings.DeliveryMapLocationSuffix)) > 0 Then
-                    address &= " " & Ported.VisualBasic.Strings.Trim(Dataservice.DeliveryMapSettings.DeliveryMapLocationSuffix)
+                If Microsoft.VisualBasic.Strings.Len(Microsoft.VisualBasic.Strings.Trim(Dataservice.DeliveryMapSettings.DeliveryMapLocationSuffix)) > 0 Then
+                    address &= " " & Microsoft.VisualBasic.Strings.Trim(Dataservice.DeliveryMapSettings.DeliveryMapLocationSuffix)
                 End If
 
                 Dim distanceResults As GoogleDistanceResult = GoogleDistance.GetDistance(address, Dataservice.DeliveryMapSettings, TT_INVALIDADDRESS)
@@ -488,7 +488,7 @@ Namespace ViewModels.CustomerInfo
                 SelectedCustomerDetail.Geocode = distanceResults.Geocode
                 SelectedCustomerDetail.DistanceDurationText = distanceResults.Distance.ToString
 
-                If Ported.VisualBasic.Strings.Len(SelectedCustomerDetail.Duration) > 0 Then
+                If Microsoft.VisualBasic.Strings.Len(SelectedCustomerDetail.Duration) > 0 Then
                     SelectedCustomerDetail.DistanceDurationText &= " / " & SelectedCustomerDetail.Duration
                 End If
                 distanceResults = Nothing

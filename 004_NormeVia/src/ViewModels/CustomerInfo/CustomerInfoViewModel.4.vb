@@ -8,7 +8,7 @@ Imports NormeVia.General
 Imports NormeVia.ViewModels.OrderEntry
 Imports SettingsHelpers
 Imports CommunityToolkit.Mvvm.Input
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Namespace ViewModels.CustomerInfo
 Partial Public Class CustomerInfoViewModel

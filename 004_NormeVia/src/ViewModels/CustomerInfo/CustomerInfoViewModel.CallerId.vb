@@ -5,7 +5,7 @@ Imports LormeTia.StandardMessages
 Imports NormeVia.ViewModels.Base
 Imports NormeVia.ViewModels.CustomerInfo
 Imports CommunityToolkit.Mvvm.Messaging
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 
 Namespace ViewModels.CustomerInfo

@@ -7,7 +7,7 @@ Imports NormeVia.ViewModels.CoreEnums
 Imports CommunityToolkit.Mvvm.Input
 Imports PosExtensions
 Imports PosExtensions.Utilities
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 
 Namespace ViewModels.CustomerInfo

@@ -1,6 +1,6 @@
 Imports PosExtensions.CustomExtensions
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Namespace ViewModels.CustomerInfo
 Partial Public Class CustomerInfoViewModel

@@ -2,7 +2,7 @@ Imports CommunityToolkit.Mvvm.Messaging
 Imports LormeTia
 Imports LormeTia.StandardMessages
 Imports NormeVia.ViewModels.Base
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports PosExtensions._customerInfo
 Imports SettingsHelpers
 Namespace ViewModels.CustomerInfo

@@ -1,7 +1,7 @@
 Imports LormeTia
 Imports LormeTia.DataServiceDTOs
 Imports NormeVia.Utilities
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 
 Namespace ViewModels.CustomerInfo

@@ -6,7 +6,7 @@ Imports NormeVia.ViewModels.Base
 Imports CommunityToolkit.Mvvm.Input
 Imports CommunityToolkit.Mvvm.Messaging
 Imports LormeTia.ReportPrintMessenger
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports PosExtensions
 Imports SettingsHelpers
 

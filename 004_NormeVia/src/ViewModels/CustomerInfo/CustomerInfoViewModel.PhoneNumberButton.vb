@@ -2,7 +2,7 @@ Imports LormeTia.StandardMessages
 Imports CommunityToolkit.Mvvm.Messaging
 Imports LormeTia
 Imports NormeVia.ViewModels.Base
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 Namespace ViewModels.CustomerInfo
 Partial Public Class CustomerInfoViewModel

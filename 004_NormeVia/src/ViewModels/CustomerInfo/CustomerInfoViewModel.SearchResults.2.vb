@@ -1,6 +1,6 @@
 Imports LormeTia
 Imports PosExtensions
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 
 Namespace ViewModels.CustomerInfo

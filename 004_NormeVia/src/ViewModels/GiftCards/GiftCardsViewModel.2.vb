@@ -5,7 +5,7 @@ Imports NormeVia.ViewModels.Base
 Imports CommunityToolkit.Mvvm.Input
 Imports CommunityToolkit.Mvvm.Messaging
 Imports PosExtensions
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers.ErrorLog
 
 Namespace ViewModels.GiftCards

@@ -4,7 +4,7 @@ Imports LormeTia.Enums
 Imports NormeVia.ViewModels.Base
 Imports SettingsHelpers
 Imports PosExtensions
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Namespace ViewModels.GiftCards
 Partial Public Class GiftCardsViewModel

@@ -2,7 +2,7 @@ Imports System.Collections.ObjectModel
 Imports LormeTia
 Imports LormeTia.DataServiceDTOs
 Imports CloudClient
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers.ErrorLog
 
 

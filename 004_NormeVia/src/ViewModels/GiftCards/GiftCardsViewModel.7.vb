@@ -5,7 +5,7 @@ Imports NormeVia.Parameters
 Imports NormeVia.ViewModels.Base
 Imports CloudClient.DatabaseRoutines
 Imports HttpClientAPI
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports PosExtensions
 Imports PosExtensionsStandard
 Imports SettingsHelpers

@@ -3,7 +3,7 @@ Imports LormeTia
 Imports CloudClient
 Imports CloudClient.DatabaseRoutines
 Imports CommunityToolkit.Mvvm.Messaging
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 
 Namespace ViewModels.GiftCards

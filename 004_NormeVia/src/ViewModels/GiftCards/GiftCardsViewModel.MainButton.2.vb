@@ -7,7 +7,7 @@ Imports CloudClient
 Imports CloudClient.DatabaseRoutines
 Imports CommunityToolkit.Mvvm.Messaging
 Imports PosExtensions
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 
 Namespace ViewModels.GiftCards

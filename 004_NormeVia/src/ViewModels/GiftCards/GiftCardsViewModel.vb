@@ -7,7 +7,7 @@ Imports CloudClient
 Imports CommunityToolkit.Mvvm.Input
 Imports PosExtensionsStandard
 Imports HttpClientAPI
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 Imports Xamarin.Forms
 

@@ -6,7 +6,7 @@ Imports LormeTia.StandardMessages
 Imports NormeVia.ViewModels.BarcodeScannerPage
 Imports CommunityToolkit.Mvvm.DependencyInjection
 Imports CommunityToolkit.Mvvm.Messaging
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 
 Namespace ViewModels.Inventory

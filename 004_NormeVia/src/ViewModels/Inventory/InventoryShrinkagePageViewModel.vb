@@ -11,7 +11,7 @@ Imports CommunityToolkit.Mvvm.DependencyInjection
 Imports CommunityToolkit.Mvvm.Input
 Imports CommunityToolkit.Mvvm.Messaging
 Imports Newtonsoft.Json
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 
 Namespace ViewModels.Inventory

@@ -4,7 +4,7 @@ Imports LormeTia.StandardMessages
 Imports PosExtensions
 Imports SettingsHelpers
 Imports CommunityToolkit.Mvvm.Messaging
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Namespace ViewModels.OrderEntry
 Partial Public Class OrderEntryViewModel

@@ -135,7 +135,7 @@ Partial Public Class OrderEntryViewModel
                     Dim amountText As String = String.Empty
                     ' The length limit is checked before the digit is appended, so a full field
                     ' ignores further digits.
-                    If Ported.VisualBasic.Strings.Len(GratuityAmountText) < NumberPadInputLimit Then
+                    If Microsoft.VisualBasic.Strings.Len(GratuityAmountText) < NumberPadInputLimit Then
                         amountText = GratuityAmountText & buttonId.ToString()
                         ' Adding 48 turns the digit into its character code for CurrencyField, so
                         ' "7" becomes 55.
@@ -237,15 +237,15 @@ Partial Public Class OrderEntryViewModel
                 .Qty = itemQty
                 ' Prices are rounded to two decimals through FormatNumber before storage. For
                 ' example, 3 * 0.333 stores 1.00 rather than 0.999.
-                .PriceEach = CDbl(Ported.VisualBasic.Strings.FormatNumber(containerCharge, 2, Ported.VisualBasic.TriState.UseDefault, Ported.VisualBasic.TriState.UseDefault, Ported.VisualBasic.TriState.UseDefault))
-                .PriceTotal = CDbl(Ported.VisualBasic.Strings.FormatNumber(itemQty * containerCharge, 2, Ported.VisualBasic.TriState.UseDefault, Ported.VisualBasic.TriState.UseDefault, Ported.VisualBasic.TriState.UseDefault))
+                .PriceEach = CDbl(Microsoft.VisualBasic.Strings.FormatNumber(containerCharge, 2, Microsoft.VisualBasic.TriState.UseDefault, Microsoft.VisualBasic.TriState.UseDefault, Microsoft.VisualBasic.TriState.UseDefault))
+                .PriceTotal = CDbl(Microsoft.VisualBasic.Strings.FormatNumber(itemQty * containerCharge, 2, Microsoft.VisualBasic.TriState.UseDefault, Microsoft.VisualBasic.TriState.UseDefault, Microsoft.VisualBasic.TriState.UseDefault))
                 .OriginalPrice = .PriceEach
                 .PrepText = .ItemName
                 .PreptextLanguage2 = .ItemName
                 ' The shared guid ties this charge to its parent item.
                 .OrderItemGuid = SelectedOrderItem.OrderItemGuid
                 .InventoryAdjust = 1
-                PoleDisplayOutput(.ItemName, Ported.VisualBasic.Strings.FormatCurrency(.PriceTotal, -1, Ported.VisualBasic.TriState.UseDefault, Ported.VisualBasic.TriState.UseDefault, Ported.VisualBasic.TriState.UseDefault), False)
+                PoleDisplayOutput(.ItemName, Microsoft.VisualBasic.Strings.FormatCurrency(.PriceTotal, -1, Microsoft.VisualBasic.TriState.UseDefault, Microsoft.VisualBasic.TriState.UseDefault, Microsoft.VisualBasic.TriState.UseDefault), False)
             End With
             ' This requires a selected item. Without one, an exception is logged and nothing is
             ' added.
@@ -269,15 +269,15 @@ Partial Public Class OrderEntryViewModel
                 .Qty = itemQty
                 ' Rounding works the same way as in AddTakeout: the unit and total are each
                 ' rounded to two decimals.
-                .PriceEach = CDbl(Ported.VisualBasic.Strings.FormatNumber(bottleDeposit, 2, Ported.VisualBasic.TriState.UseDefault, Ported.VisualBasic.TriState.UseDefault, Ported.VisualBasic.TriState.UseDefault))
-                .PriceTotal = CDbl(Ported.VisualBasic.Strings.FormatNumber(itemQty * bottleDeposit, 2, Ported.VisualBasic.TriState.UseDefault, Ported.VisualBasic.TriState.UseDefault, Ported.VisualBasic.TriState.UseDefault))
+                .PriceEach = CDbl(Microsoft.VisualBasic.Strings.FormatNumber(bottleDeposit, 2, Microsoft.VisualBasic.TriState.UseDefault, Microsoft.VisualBasic.TriState.UseDefault, Microsoft.VisualBasic.TriState.UseDefault))
+                .PriceTotal = CDbl(Microsoft.VisualBasic.Strings.FormatNumber(itemQty * bottleDeposit, 2, Microsoft.VisualBasic.TriState.UseDefault, Microsoft.VisualBasic.TriState.UseDefault, Microsoft.VisualBasic.TriState.UseDefault))
                 .OriginalPrice = .PriceEach
                 .PrepText = .ItemName
                 .PreptextLanguage2 = .ItemName
                 ' The shared guid ties the deposit to its parent item.
                 .OrderItemGuid = SelectedOrderItem.OrderItemGuid
                 .InventoryAdjust = 1
-                PoleDisplayOutput(.ItemName, Ported.VisualBasic.Strings.FormatCurrency(.PriceTotal, -1, Ported.VisualBasic.TriState.UseDefault, Ported.VisualBasic.TriState.UseDefault, Ported.VisualBasic.TriState.UseDefault), False)
+                PoleDisplayOutput(.ItemName, Microsoft.VisualBasic.Strings.FormatCurrency(.PriceTotal, -1, Microsoft.VisualBasic.TriState.UseDefault, Microsoft.VisualBasic.TriState.UseDefault, Microsoft.VisualBasic.TriState.UseDefault), False)
             End With
             SelectedOrderItem.Modifiers.Add(depositItem)
             ResetModifierLevels()

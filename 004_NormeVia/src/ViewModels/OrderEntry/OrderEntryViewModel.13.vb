@@ -6,7 +6,7 @@ Imports CloudAPI.ApiCalls
 Imports CommunityToolkit.Mvvm.Messaging
 Imports Newtonsoft.Json
 Imports PosExtensions.Utilities
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Namespace ViewModels.OrderEntry
     Partial Public Class OrderEntryViewModel

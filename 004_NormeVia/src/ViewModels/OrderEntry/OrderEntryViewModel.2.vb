@@ -10,7 +10,7 @@ Imports PosHardwareLibraries
 Imports SettingsHelpers
 Imports DataAccess
 Imports LormeTia.HttpClientEntities
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Namespace ViewModels.OrderEntry
 Partial Public Class OrderEntryViewModel

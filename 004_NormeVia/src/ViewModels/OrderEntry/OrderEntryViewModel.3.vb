@@ -7,7 +7,7 @@ Imports NormeVia.ViewModels.Base
 Imports CommunityToolkit.Mvvm.Messaging
 Imports Newtonsoft.Json
 Imports PosExtensions.Utilities
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 Imports Syncfusion.XForms.PopupLayout
 

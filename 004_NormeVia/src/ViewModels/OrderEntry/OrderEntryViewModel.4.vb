@@ -28,7 +28,7 @@ Partial Public Class OrderEntryViewModel
             comboDiscountQty.ItemType = eItemTypeId.comboDiscount
             comboDiscountQty.TaxRateId = 1 'Set to one, as RSS Management will take care of it
             comboDiscountQty.Modifiers = New ObservableCollection(Of TicketDetail)
-            comboDiscountQty.HoldTime = Ported.VisualBasic.DateAndTime.Now
+            comboDiscountQty.HoldTime = Microsoft.VisualBasic.DateAndTime.Now
             With comboDiscountQty
                 .OrderItemGuid = Guid.NewGuid.ToString
                 .PrepPrinterString = "0000000000"

@@ -2,7 +2,7 @@ Imports LormeTia
 Imports NormeVia.ViewModels.Base
 Imports CommunityToolkit.Mvvm.Messaging
 Imports PosExtensions.Utilities
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 
 Namespace ViewModels.OrderEntry

@@ -3,7 +3,7 @@ Imports LormeTia.Enums
 Imports LormeTia.StandardMessages
 Imports NormeVia.ViewModels.Base
 Imports CommunityToolkit.Mvvm.Messaging
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 
 Namespace ViewModels.OrderEntry

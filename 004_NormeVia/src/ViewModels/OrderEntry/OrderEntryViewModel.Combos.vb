@@ -79,7 +79,7 @@ NextCombo:
             For Each c In combos
                 ' Dates are compared as short dates only, so a combo stays valid through the whole
                 ' of its Expires day.
-                If c.Disable <> True AndAlso MiscUtilities.IsInTimeRange(c.TimeSpanOn, c.TimeSpanOff) AndAlso CType(Ported.VisualBasic.Strings.FormatDateTime(Ported.VisualBasic.DateAndTime.Now, Ported.VisualBasic.DateFormat.ShortDate), Date) <= CType(Ported.VisualBasic.Strings.FormatDateTime(c.Expires, Ported.VisualBasic.DateFormat.ShortDate), Date) Then
+                If c.Disable <> True AndAlso MiscUtilities.IsInTimeRange(c.TimeSpanOn, c.TimeSpanOff) AndAlso CType(Microsoft.VisualBasic.Strings.FormatDateTime(Microsoft.VisualBasic.DateAndTime.Now, Microsoft.VisualBasic.DateFormat.ShortDate), Date) <= CType(Microsoft.VisualBasic.Strings.FormatDateTime(c.Expires, Microsoft.VisualBasic.DateFormat.ShortDate), Date) Then
 
                     ' A category of 0 means the slot is unused, so it counts as already filled.
                     found1 = (c.Category1 = 0)

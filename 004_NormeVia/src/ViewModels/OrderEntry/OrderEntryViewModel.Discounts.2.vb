@@ -2,7 +2,7 @@ Imports System.Collections.ObjectModel
 Imports LormeTia
 Imports NormeVia.ViewModels.Base
 Imports NormeVia.ViewModels.OrderEntry
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports PosExtensions
 Imports PosExtensions.Utilities
 

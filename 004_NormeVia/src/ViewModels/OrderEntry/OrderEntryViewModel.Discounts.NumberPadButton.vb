@@ -3,7 +3,7 @@ Imports PosExtensions._settleScreenClasses
 Imports LormeTia
 Imports LormeTia.Enums
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports CommunityToolkit.Mvvm.Messaging
 
 Namespace ViewModels.OrderEntry

@@ -4,7 +4,7 @@ Imports LormeTia
 Imports NormeVia.ViewModels.Base
 Imports CommunityToolkit.Mvvm.Input
 Imports CommunityToolkit.Mvvm.Messaging
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers.ErrorLog
 
 Namespace ViewModels.OrderEntry

@@ -2,7 +2,7 @@ Imports System.Collections.ObjectModel
 Imports LormeTia
 Imports LormeTia.Enums
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports NormeVia.OrderEntry.Helper
 Imports NormeVia.ViewModels.OrderEntry.Dtos
 

@@ -5,7 +5,7 @@ Imports CloudClient
 Imports CommunityToolkit.Mvvm.Messaging
 Imports HttpClientAPI
 Imports Newtonsoft.Json
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports PosExtensions
 Imports SettingsHelpers
 Imports Xamarin.Essentials

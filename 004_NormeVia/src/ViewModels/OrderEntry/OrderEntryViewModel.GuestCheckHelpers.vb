@@ -5,7 +5,7 @@ Imports LormeTia.StandardMessages
 Imports NormeVia.ViewModels.Base
 Imports CommunityToolkit.Mvvm.Messaging
 Imports Dataservice
-Imports Ported.VisualBasic.Strings
+Imports Microsoft.VisualBasic.Strings
 Imports PosExtensionsStandard
 Imports SettingsHelpers
 

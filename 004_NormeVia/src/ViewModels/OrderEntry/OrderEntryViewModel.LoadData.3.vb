@@ -48,8 +48,8 @@ Partial Public Class OrderEntryViewModel
                 menuCat.ItemName = menuCat.MenuCategoryName
                 ' Only the time of day is kept. A missing TimeOn or TimeOff becomes 00:00:00, so
                 ' two missing times count as equal.
-                menuCat.TimeSpanOn = New TimeSpan(Ported.VisualBasic.DateAndTime.Hour(menuCat.TimeOn.GetValueOrDefault()), Ported.VisualBasic.DateAndTime.Minute(menuCat.TimeOn.GetValueOrDefault()), Ported.VisualBasic.DateAndTime.Second(menuCat.TimeOn.GetValueOrDefault()))
-                menuCat.TimeSpanOff = New TimeSpan(Ported.VisualBasic.DateAndTime.Hour(menuCat.TimeOff.GetValueOrDefault()), Ported.VisualBasic.DateAndTime.Minute(menuCat.TimeOff.GetValueOrDefault()), Ported.VisualBasic.DateAndTime.Second(menuCat.TimeOff.GetValueOrDefault()))
+                menuCat.TimeSpanOn = New TimeSpan(Microsoft.VisualBasic.DateAndTime.Hour(menuCat.TimeOn.GetValueOrDefault()), Microsoft.VisualBasic.DateAndTime.Minute(menuCat.TimeOn.GetValueOrDefault()), Microsoft.VisualBasic.DateAndTime.Second(menuCat.TimeOn.GetValueOrDefault()))
+                menuCat.TimeSpanOff = New TimeSpan(Microsoft.VisualBasic.DateAndTime.Hour(menuCat.TimeOff.GetValueOrDefault()), Microsoft.VisualBasic.DateAndTime.Minute(menuCat.TimeOff.GetValueOrDefault()), Microsoft.VisualBasic.DateAndTime.Second(menuCat.TimeOff.GetValueOrDefault()))
                 If Not MiscUtilities.IsColorNotAsync(menuCat.dnButtonBackground) Then
                     menuCat.dnButtonBackground = "DarkSlateGray"
                 End If

@@ -4,7 +4,7 @@ Imports LormeTia.Enums
 Imports NormeVia.ViewModelHelpers
 Imports Microsoft.AppCenter.Analytics
 Imports PosExtensions
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 
 Namespace ViewModels.OrderEntry

@@ -2,7 +2,7 @@ Imports System.Collections.ObjectModel
 Imports LormeTia
 Imports SettingsHelpers
 Imports PosExtensions.Utilities
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Namespace ViewModels.OrderEntry
 Partial Public Class OrderEntryViewModel
     Inherits ViewModels.Base.BaseViewModel

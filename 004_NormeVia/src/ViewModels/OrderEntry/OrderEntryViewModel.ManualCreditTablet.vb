@@ -4,7 +4,7 @@ Imports LormeTia.StandardMessages
 Imports SettingsHelpers.ErrorLog
 Imports CommunityToolkit.Mvvm.Messaging
 Imports PosExtensions.Utilities
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Namespace ViewModels.OrderEntry
 Partial Public Class OrderEntryViewModel : Inherits BaseViewModel

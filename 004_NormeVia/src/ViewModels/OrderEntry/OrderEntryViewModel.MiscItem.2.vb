@@ -3,7 +3,7 @@ Imports LormeTia
 Imports LormeTia.Enums
 Imports LormeTia.StandardMessages
 Imports CommunityToolkit.Mvvm.Messaging
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 
 

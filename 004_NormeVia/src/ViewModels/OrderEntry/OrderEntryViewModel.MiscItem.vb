@@ -10,7 +10,7 @@ Imports LormeTia.StandardMessages
 Imports NormeVia.ViewModels.Base
 Imports CommunityToolkit.Mvvm.Messaging
 Imports PosExtensions
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Namespace ViewModels.OrderEntry
     Partial Public Class OrderEntryViewModel

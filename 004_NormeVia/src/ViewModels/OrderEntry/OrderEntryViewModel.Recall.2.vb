@@ -2,7 +2,7 @@ Imports System.Collections.ObjectModel
 Imports LormeTia
 Imports LormeTia.Enums
 Imports NormeVia.ViewModels.Base
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 Namespace ViewModels.OrderEntry
 Partial Public Class OrderEntryViewModel

@@ -2,7 +2,7 @@ Imports System.Collections.ObjectModel
 
 Imports LormeTia.Enums
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports LormeTia
 
 Namespace ViewModels.OrderEntry

@@ -7,7 +7,7 @@ Imports CommunityToolkit.Mvvm.Messaging.Messages
 Imports MobileEntities
 Imports PosExtensions.Utilities
 Imports Newtonsoft.Json
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports Xamarin.Essentials
 Imports SettingsHelpers
 Namespace ViewModels.OrderEntry

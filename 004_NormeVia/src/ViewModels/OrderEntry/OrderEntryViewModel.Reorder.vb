@@ -51,7 +51,7 @@ Partial Public Class OrderEntryViewModel
                 End If
 
                 If DisplayPriceOnMenuItemButtons Then
-                    menuItem.PriceDisplay = Ported.VisualBasic.Strings.FormatCurrency(SpecialPriceRegularMenuItem(menuItem))
+                    menuItem.PriceDisplay = Microsoft.VisualBasic.Strings.FormatCurrency(SpecialPriceRegularMenuItem(menuItem))
                 Else
                     menuItem.PriceDisplay = ""
                 End If

@@ -4,7 +4,7 @@ Imports CommunityToolkit.Mvvm.Messaging
 Imports HttpClientAPI
 Imports Newtonsoft.Json
 Imports PosExtensions
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Namespace ViewModels.OrderEntry
     Partial Public Class OrderEntryViewModel

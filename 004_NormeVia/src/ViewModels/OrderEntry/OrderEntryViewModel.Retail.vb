@@ -7,7 +7,7 @@ Imports LormeTia.Enums
 Imports LormeTia.StandardMessages
 Imports CommunityToolkit.Mvvm.Messaging
 Imports PosExtensions.Utilities
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers.ErrorLog
 
 Namespace ViewModels.OrderEntry

@@ -2,7 +2,7 @@ Imports System.Collections.ObjectModel
 Imports WelsanexLogging
 Imports LormeTia
 Imports CommunityToolkit.Mvvm.Messaging
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 Imports PosExtensions
 Imports PosExtensions.Utilities

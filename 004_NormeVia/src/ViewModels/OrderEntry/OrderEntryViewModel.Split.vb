@@ -9,7 +9,7 @@ Imports PosExtensions
 Imports CommunityToolkit.Mvvm.Input
 Imports SettingsHelpers
 Imports PosExtensions.Utilities
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports Xamarin.Forms
 
 Namespace ViewModels.OrderEntry

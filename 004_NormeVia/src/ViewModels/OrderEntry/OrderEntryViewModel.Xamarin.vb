@@ -1,7 +1,7 @@
 Imports Newtonsoft.Json
 Imports System.Windows.Input
 Imports Syncfusion
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports LormeTia
 Imports CommunityToolkit.Mvvm.Input
 Imports CommunityToolkit.Mvvm.Messaging

@@ -53,11 +53,11 @@ Namespace ViewModels.Settle
                 ' balance due.
                 If IsNumeric(_creditManualGratuityText) Then
                     Dim duoProcessingFee = CDbl(_creditManualGratuityText)
-                    CreditManualTotalText = Ported.VisualBasic.Strings.FormatCurrency(duoProcessingFee + CurrentOrder.BalanceDue)
+                    CreditManualTotalText = Microsoft.VisualBasic.Strings.FormatCurrency(duoProcessingFee + CurrentOrder.BalanceDue)
                 Else
                     ' A blank or invalid gratuity still resets the total, so a value left over
                     ' from an earlier valid entry does not stay on screen.
-                    CreditManualTotalText = Ported.VisualBasic.Strings.FormatCurrency(CurrentOrder.BalanceDue)
+                    CreditManualTotalText = Microsoft.VisualBasic.Strings.FormatCurrency(CurrentOrder.BalanceDue)
                 End If
 
                 ' Notification is raised after the total is updated, so bound views already see

@@ -5,7 +5,7 @@ Imports System.Collections.ObjectModel
 Imports PosExtensions
 Imports PosExtensions.Utilities
 Imports Microsoft.VisualBasic
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports System.Drawing
 Imports System.Globalization
 Imports Newtonsoft.Json

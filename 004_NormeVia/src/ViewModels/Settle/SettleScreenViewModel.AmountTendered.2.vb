@@ -3,7 +3,7 @@ Imports CommunityToolkit.Mvvm.Input
 Imports PosExtensions.FoodService
 Imports PosExtensions
 Imports PosExtensions.BusinessClient
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 Imports System
 

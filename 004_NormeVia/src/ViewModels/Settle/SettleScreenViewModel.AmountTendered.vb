@@ -1,6 +1,6 @@
 Imports PosExtensionsStandard.Extensions
 Imports System.Globalization
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Namespace ViewModels.Settle
     Partial Public Class SettleScreenViewModel

@@ -12,7 +12,7 @@ Imports MobileEntities.Enums
 Imports PosExtensions
 Imports PosExtensions.Extensions.Device
 Imports NormeVia.Scripting
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports CommunityToolkit.Mvvm.Messaging
 
 Namespace ViewModels.Settle

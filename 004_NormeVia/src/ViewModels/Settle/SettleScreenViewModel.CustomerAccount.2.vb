@@ -3,7 +3,7 @@ Imports LormeTia.Enums
 Imports CommunityToolkit.Mvvm.Messaging
 Imports SettingsHelpers
 Imports PosExtensions
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Namespace ViewModels.Settle
     Partial Public Class SettleScreenViewModel

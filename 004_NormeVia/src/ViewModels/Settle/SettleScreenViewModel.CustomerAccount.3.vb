@@ -3,7 +3,7 @@ Imports LormeTia
 Imports NormeVia.ViewModels.Base
 Imports SettingsHelpers
 Imports PosExtensions.Utilities
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Namespace ViewModels.Settle
 

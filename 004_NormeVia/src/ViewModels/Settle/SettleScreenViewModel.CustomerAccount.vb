@@ -2,7 +2,7 @@ Imports LormeTia
 Imports PosExtensionsStandard.Extensions
 Imports Xamarin.Essentials
 Imports Xamarin.Forms
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Namespace ViewModels.Settle
     Partial Public Class SettleScreenViewModel

@@ -1,7 +1,7 @@
 Imports LormeTia
 Imports PosExtensionsStandard.Extensions
 Imports System.Collections.ObjectModel
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Namespace ViewModels.Settle
     Partial Public Class SettleScreenViewModel

@@ -2,7 +2,7 @@ Imports LormeTia
 Imports CommunityToolkit.Mvvm.DependencyInjection
 Imports CommunityToolkit.Mvvm.Messaging
 Imports PosExtensions.Utilities
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 Imports Xamarin.Forms
 

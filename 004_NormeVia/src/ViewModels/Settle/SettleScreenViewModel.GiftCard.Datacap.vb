@@ -1,6 +1,6 @@
 Imports LormeTia
 Imports CloudClient
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports PosExtensions
 Imports PosExtensions.Utilities
 Imports PosExtensions.Utilities.MiscUtilities

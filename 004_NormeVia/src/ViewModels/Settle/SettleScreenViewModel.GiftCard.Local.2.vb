@@ -1,7 +1,7 @@
 Imports LormeTia
 Imports CommunityToolkit.Mvvm.Messaging
 Imports HttpClientAPI
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers.ErrorLog
 Imports PosExtensions.Utilities.MiscUtilities
 

@@ -18,7 +18,7 @@ Partial Public Class SettleScreenViewModel
             Select Case buttonId
                 Case 99
                     If IDEnteredText.Length > 0 Then
-                        IDEnteredText = Ported.VisualBasic.Strings.Left(IDEnteredText, IDEnteredText.Length - 1)
+                        IDEnteredText = Microsoft.VisualBasic.Strings.Left(IDEnteredText, IDEnteredText.Length - 1)
                     End If
 
                 Case 502 'pass, do nothing

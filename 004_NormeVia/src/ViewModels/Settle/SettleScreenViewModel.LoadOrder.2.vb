@@ -4,7 +4,7 @@ Imports PosExtensions.Utilities
 Imports SettingsHelpers
 Imports CloudClient
 Imports HttpClientAPI
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 
 Namespace ViewModels.Settle

@@ -5,7 +5,7 @@ Imports CloudClient
 Imports CloudClient.Base
 Imports CommunityToolkit.Mvvm.Messaging
 Imports PosExtensions
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 Imports Xamarin.Forms
 Imports _Translations = PosExtensions._translations

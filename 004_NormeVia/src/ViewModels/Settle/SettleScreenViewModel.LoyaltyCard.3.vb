@@ -5,7 +5,7 @@ Imports SettingsHelpers
 Imports NormeVia.ViewModels.Base
 Imports MobileEntities
 Imports HttpClientAPI
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Namespace ViewModels.Settle
 Partial Public Class SettleScreenViewModel

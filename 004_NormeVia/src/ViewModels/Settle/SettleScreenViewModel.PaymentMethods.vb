@@ -1,5 +1,5 @@
 Imports LormeTia
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports PosExtensions
 Imports SettingsHelpers
 Imports System.Globalization

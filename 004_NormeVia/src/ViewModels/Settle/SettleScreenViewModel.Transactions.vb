@@ -484,9 +484,9 @@ Partial Public Class SettleScreenViewModel
 			' because both branches read its BalanceDue.
 			If IsNumeric(_customPaymentCurrencyField) AndAlso SelectedTransactionType.AddCurrencyFieldToTotal Then
 				' Add the custom payment currency amount to Balance Due
-				CustomPaymentTotalField = Ported.VisualBasic.Strings.FormatCurrency(CDbl(_customPaymentCurrencyField) + CurrentOrder.BalanceDue)
+				CustomPaymentTotalField = Microsoft.VisualBasic.Strings.FormatCurrency(CDbl(_customPaymentCurrencyField) + CurrentOrder.BalanceDue)
 			Else
-				CustomPaymentTotalField = Ported.VisualBasic.Strings.FormatCurrency(CurrentOrder.BalanceDue)
+				CustomPaymentTotalField = Microsoft.VisualBasic.Strings.FormatCurrency(CurrentOrder.BalanceDue)
 			End If
 		End Set
 	End Property

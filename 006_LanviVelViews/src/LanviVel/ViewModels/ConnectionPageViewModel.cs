@@ -9,7 +9,7 @@ using CommunityToolkit.Mvvm.ComponentModel;
 using CommunityToolkit.Mvvm.Input;
 using Microsoft.AppCenter.Crashes;
 using Newtonsoft.Json;
-using Ported.VisualBasic;
+using Microsoft.VisualBasic;
 using Xamarin.Forms;
 
 namespace LanviVel.ViewModels

@@ -1,5 +1,5 @@
 Imports Microsoft.Win32
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 Imports PosExtensions.Database.Ado
 Imports PosExtensions.Database.Extensions.General

@@ -106,7 +106,7 @@ Partial Public Class DatabaseVersionCheck
             rs.Close()
             cn.Close()
             cn.Dispose()
-            If Ported.VisualBasic.Strings.Len(constraintName) > 0 Then
+            If Microsoft.VisualBasic.Strings.Len(constraintName) > 0 Then
                 ' Doubling "]" keeps each name inside its brackets.
                 qry = $"Alter Table [{tableName.Replace("]", "]]")}] Drop Constraint [{constraintName.Replace("]", "]]")}]"
                 Await mAdo.SqlExecuteAsync(qry)

@@ -1,6 +1,6 @@
 Imports System.Data.SqlClient
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports PosExtensions.Database.Concurrency.Helpers
 
 Namespace Database.Concurrency

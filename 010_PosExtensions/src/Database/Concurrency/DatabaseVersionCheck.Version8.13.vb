@@ -64,7 +64,7 @@ Partial Public Class DatabaseVersionCheck
             ' This runs after the logo insert, so the id put in place of {{ImageId}} is read once
             ' that row exists.
             Dim imageId = Await NewImageId()
-            newTemplate = Ported.VisualBasic.Strings.Replace(newTemplate, "{{ImageId}}", imageId.ToString)
+            newTemplate = Microsoft.VisualBasic.Strings.Replace(newTemplate, "{{ImageId}}", imageId.ToString)
             Dim orderItemsTml = ReceiptTemplate.DefaultTemplate(ReceiptTemplate.DefaultTemplateType.OrderItems)
             Dim paymentsTml = ReceiptTemplate.DefaultTemplate(ReceiptTemplate.DefaultTemplateType.Payments)
             Dim discountDetailsIm = ReceiptTemplate.DefaultTemplate(ReceiptTemplate.DefaultTemplateType.DiscountDetails)

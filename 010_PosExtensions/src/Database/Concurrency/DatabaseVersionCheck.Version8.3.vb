@@ -221,7 +221,7 @@ Partial Public Class DatabaseVersionCheck
 
                 ' The registry value may be missing or not a number. CDbl would throw on it, so
                 ' anything other than a positive number means there is no login image to keep.
-                If Ported.VisualBasic.Information.IsNumeric(OldLoginScreenImageId) AndAlso CDbl(OldLoginScreenImageId) > 0 Then
+                If Microsoft.VisualBasic.Information.IsNumeric(OldLoginScreenImageId) AndAlso CDbl(OldLoginScreenImageId) > 0 Then
 
                     Dim OldImage = Await Images.FirstOrDefaultAsync(Function(x) x.ImageId = CDbl(OldLoginScreenImageId))
 

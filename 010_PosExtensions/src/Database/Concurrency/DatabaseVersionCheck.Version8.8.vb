@@ -100,7 +100,7 @@ Partial Public Class DatabaseVersionCheck
                 For x = 1 To 10
                     Dim CodePage As String = RegistryHelpers.RegRead("Peripherals\RemotePrinter" & x, "PrinterCodePage")
                     ' A missing or non-numeric registry value is stored as code page 0.
-                    If Ported.VisualBasic.Information.IsNumeric(CodePage) = False Then CodePage = 0
+                    If Microsoft.VisualBasic.Information.IsNumeric(CodePage) = False Then CodePage = 0
                     With dba.PrepPrinterDeviceSettings
                         Dim Setting As New PrepPrinterDeviceSetting
                         Dim n As String

@@ -2,7 +2,7 @@ Imports LormeTia
 Imports LormeTia.Enums
 Imports PosExtensions.Common
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports System.Data.SqlClient
 
 

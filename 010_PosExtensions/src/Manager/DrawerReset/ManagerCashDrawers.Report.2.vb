@@ -49,7 +49,7 @@ Partial Public Class ManagerCashDrawers
                 While Await SqlRd.ReadAsync
 
                     reportText &= MiniReportFormat.ExpandLineRpt(
-                                    "   " & SqlRd("TransactionType") & "(" & SqlRd("CountOfTxID") & ")", Ported.VisualBasic.Strings.FormatCurrency(SqlRd("SumOfTxAmount"))) & vbCr
+                                    "   " & SqlRd("TransactionType") & "(" & SqlRd("CountOfTxID") & ")", Microsoft.VisualBasic.Strings.FormatCurrency(SqlRd("SumOfTxAmount"))) & vbCr
 
                     ' Type 2 lines are followed by a note, whatever cashOnly is set to.
                     If SqlRd("TransactionTypeId") = 2 Then
@@ -114,7 +114,7 @@ Partial Public Class ManagerCashDrawers
                     text = Await _translations.TranStr(LormeTia.Enums.eScreenID.Main, "ORDER")
                     reportText &= MiniReportFormat.ExpandLineRpt("   " & text & " #" & SqlRd("TicketId"), SqlRd("OrderType")) & vbCr
 
-                    reportText &= MiniReportFormat.ExpandLineRpt("   " + SqlRd("TransactionType"), Ported.VisualBasic.Strings.FormatCurrency(SqlRd("Amount"))) & vbCr
+                    reportText &= MiniReportFormat.ExpandLineRpt("   " + SqlRd("TransactionType"), Microsoft.VisualBasic.Strings.FormatCurrency(SqlRd("Amount"))) & vbCr
                     reportText &= MiniReportFormat.CenterLineRpt("-", 40) & vbCr
                 End While
 

@@ -1,5 +1,5 @@
 Imports LormeTia.Enums
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers.ConnectionString
 Imports SettingsHelpers.ErrorLog
 Imports System.Data.Common

@@ -15,7 +15,7 @@ Partial Public Class ManagerCashDrawers
             Dim sql As String =
                 "Insert Into DrawerResetLog (TerminalId, CashDrawerId, CashInDrawer, TicketCount, UserId, TextReport, BusinessDayLogId) "
 
-            sql &= "Values (" & cashDrawerResetInfo.PosStationId & ", " & cashDrawerResetInfo.CashDrawerId & "," & Ported.VisualBasic.Conversion.Str(cashDrawerResetInfo.CashInDrawer)
+            sql &= "Values (" & cashDrawerResetInfo.PosStationId & ", " & cashDrawerResetInfo.CashDrawerId & "," & Microsoft.VisualBasic.Conversion.Str(cashDrawerResetInfo.CashInDrawer)
 
             Dim s2 As String = sql
 
@@ -174,7 +174,7 @@ Partial Public Class ManagerCashDrawers
                 While Await Dr.ReadAsync()
                     outMessage &= MiniReportFormat.ExpandLineRpt(
                         "   " & Await PosExtensions.Utilities.MiscUtilities.UserFirstLastInitial(CInt(Dr("UserId"))),
-                        Ported.VisualBasic.Strings.FormatCurrency(Dr("Amount"))) & vbCr
+                        Microsoft.VisualBasic.Strings.FormatCurrency(Dr("Amount"))) & vbCr
                 End While
                 outMessage &= MiniReportFormat.DashedLineRpt()
                 outMessage &= vbCr

@@ -1,6 +1,6 @@
 Imports System.Data.Common
 Imports System.Data.SqlClient
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports PosExtensions.Utilities
 Imports SettingsHelpers
 

@@ -1,7 +1,7 @@
 Imports SettingsHelpers
 Imports PosExtensions.DatabaseAccessLayer
 Imports LormeTia
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Namespace Manager.DrawerReset
 

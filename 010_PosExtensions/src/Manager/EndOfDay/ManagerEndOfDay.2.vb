@@ -5,7 +5,7 @@ Imports System.Threading.Tasks
 Imports LormeTia.Enums
 Imports LormeTia
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Namespace Manager.EndOfDay
 Partial Public Class ManagerEndOfDay
 

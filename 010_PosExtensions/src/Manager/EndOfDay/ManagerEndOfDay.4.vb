@@ -1,6 +1,6 @@
 Imports LormeTia
 Imports System.Data.Entity
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers.ErrorLog
 
 Namespace Manager.EndOfDay

@@ -1,7 +1,7 @@
 Imports LormeTia
 Imports LormeTia.Enums
 Imports PosExtensions.Manager.EndOfDay
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers.ConnectionString
 Imports SettingsHelpers.ErrorLog
 

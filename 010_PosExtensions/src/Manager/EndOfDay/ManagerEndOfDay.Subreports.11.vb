@@ -4,7 +4,7 @@ Imports SettingsHelpers.LoginSession
 Imports LormeTia.Enums
 Imports System.Data.SqlClient
 Imports PosExtensions.Manager.TickerHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports PosExtensions.Common
 
 Namespace Manager.EndOfDay

@@ -34,7 +34,7 @@ Partial Public Class ManagerEndOfDay
                 End While
                 If (SumOfSurchargeAmount > 0) Then
                     Rpt &= vbCr & MiniReportFormat.SubreportHeader(Await _translations.TranStr(eScreenID.RptHeaders, "SURCHARGES")) & vbCr
-                    Rpt &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.RptHeaders, "TOTAL"), Ported.VisualBasic.Strings.FormatCurrency(SumOfSurchargeAmount)) & vbCr
+                    Rpt &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.RptHeaders, "TOTAL"), Microsoft.VisualBasic.Strings.FormatCurrency(SumOfSurchargeAmount)) & vbCr
                 End If
             End If
             PayCmd.Dispose()

@@ -1,6 +1,6 @@
 Imports System.Data.SqlClient
 Imports LormeTia.Enums
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Namespace Manager.EndOfDay
 Partial Public Class ManagerEndOfDay
 

@@ -56,13 +56,13 @@ Partial Public Class ManagerEndOfDay
                     '------ the order #
                     returnstr = returnstr & MiniReportFormat.ExpandLineRpt("   " & labelid & " #" & rdr.Item("TicketId"), currentusername) & Environment.NewLine
                     '------ the item name
-                    returnstr = returnstr & MiniReportFormat.ExpandLineRpt("   " & rdr.Item("ItemName") & " " & "(" & rdr.Item("Quantity") & ")", Ported.VisualBasic.Strings.FormatCurrency(rdr.Item("Price"), -1, Ported.VisualBasic.TriState.UseDefault, Ported.VisualBasic.TriState.UseDefault, Ported.VisualBasic.TriState.UseDefault)) & Environment.NewLine
+                    returnstr = returnstr & MiniReportFormat.ExpandLineRpt("   " & rdr.Item("ItemName") & " " & "(" & rdr.Item("Quantity") & ")", Microsoft.VisualBasic.Strings.FormatCurrency(rdr.Item("Price"), -1, Microsoft.VisualBasic.TriState.UseDefault, Microsoft.VisualBasic.TriState.UseDefault, Microsoft.VisualBasic.TriState.UseDefault)) & Environment.NewLine
                     '------ the discount name
-                    returnstr = returnstr & MiniReportFormat.ExpandLineRpt("   " & Convert.ToString(rdr.Item("PreTaxDiscountName")), Ported.VisualBasic.Strings.FormatCurrency(discountamount, -1, Ported.VisualBasic.TriState.UseDefault, Ported.VisualBasic.TriState.UseDefault, Ported.VisualBasic.TriState.UseDefault)) & Environment.NewLine
+                    returnstr = returnstr & MiniReportFormat.ExpandLineRpt("   " & Convert.ToString(rdr.Item("PreTaxDiscountName")), Microsoft.VisualBasic.Strings.FormatCurrency(discountamount, -1, Microsoft.VisualBasic.TriState.UseDefault, Microsoft.VisualBasic.TriState.UseDefault, Microsoft.VisualBasic.TriState.UseDefault)) & Environment.NewLine
                     returnstr = returnstr & Environment.NewLine
                 End While
                 returnstr = returnstr & MiniReportFormat.ExpandLineRpt(String.Empty, "==========") & ControlChars.Cr
-                returnstr = returnstr & MiniReportFormat.ExpandLineRpt(String.Empty, Ported.VisualBasic.Strings.FormatCurrency(currentamount, -1, Ported.VisualBasic.TriState.UseDefault, Ported.VisualBasic.TriState.UseDefault, Ported.VisualBasic.TriState.UseDefault))
+                returnstr = returnstr & MiniReportFormat.ExpandLineRpt(String.Empty, Microsoft.VisualBasic.Strings.FormatCurrency(currentamount, -1, Microsoft.VisualBasic.TriState.UseDefault, Microsoft.VisualBasic.TriState.UseDefault, Microsoft.VisualBasic.TriState.UseDefault))
                 returnstr = returnstr & Environment.NewLine
             End If
             cmd.Dispose()
@@ -134,13 +134,13 @@ Partial Public Class ManagerEndOfDay
                     '------ the order #
                     returnstr = returnstr & MiniReportFormat.ExpandLineRpt("   " & labelid & " #" & rdr.Item("TicketId"), currentusername) & Environment.NewLine
                     '------ the item name
-                    returnstr = returnstr & MiniReportFormat.ExpandLineRpt("   " & rdr.Item("ItemName") & " " & "(" & rdr.Item("Quantity") & ")", Ported.VisualBasic.Strings.FormatCurrency(rdr.Item("Price"), -1, Ported.VisualBasic.TriState.UseDefault, Ported.VisualBasic.TriState.UseDefault, Ported.VisualBasic.TriState.UseDefault)) & Environment.NewLine
+                    returnstr = returnstr & MiniReportFormat.ExpandLineRpt("   " & rdr.Item("ItemName") & " " & "(" & rdr.Item("Quantity") & ")", Microsoft.VisualBasic.Strings.FormatCurrency(rdr.Item("Price"), -1, Microsoft.VisualBasic.TriState.UseDefault, Microsoft.VisualBasic.TriState.UseDefault, Microsoft.VisualBasic.TriState.UseDefault)) & Environment.NewLine
                     '------ the discount name
-                    returnstr = returnstr & MiniReportFormat.ExpandLineRpt("   " & discountname, Ported.VisualBasic.Strings.FormatCurrency((discountamount), -1, Ported.VisualBasic.TriState.UseDefault, Ported.VisualBasic.TriState.UseDefault, Ported.VisualBasic.TriState.UseDefault)) & Environment.NewLine
+                    returnstr = returnstr & MiniReportFormat.ExpandLineRpt("   " & discountname, Microsoft.VisualBasic.Strings.FormatCurrency((discountamount), -1, Microsoft.VisualBasic.TriState.UseDefault, Microsoft.VisualBasic.TriState.UseDefault, Microsoft.VisualBasic.TriState.UseDefault)) & Environment.NewLine
                     returnstr = returnstr & Environment.NewLine
                 End While
                 returnstr = returnstr & MiniReportFormat.ExpandLineRpt(String.Empty, "==========") & Environment.NewLine
-                returnstr = returnstr & MiniReportFormat.ExpandLineRpt(String.Empty, Ported.VisualBasic.Strings.FormatCurrency(currentamount, -1, Ported.VisualBasic.TriState.UseDefault, Ported.VisualBasic.TriState.UseDefault, Ported.VisualBasic.TriState.UseDefault))
+                returnstr = returnstr & MiniReportFormat.ExpandLineRpt(String.Empty, Microsoft.VisualBasic.Strings.FormatCurrency(currentamount, -1, Microsoft.VisualBasic.TriState.UseDefault, Microsoft.VisualBasic.TriState.UseDefault, Microsoft.VisualBasic.TriState.UseDefault))
                 returnstr = returnstr & Environment.NewLine
             End If
             cmd.Dispose()

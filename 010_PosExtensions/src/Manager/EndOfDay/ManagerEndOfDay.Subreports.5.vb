@@ -2,7 +2,7 @@ Imports LormeTia
 Imports SettingsHelpers
 Imports System.Data.SqlClient
 Imports LormeTia.Enums
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Namespace Manager.EndOfDay
 Partial Public Class ManagerEndOfDay

@@ -50,7 +50,7 @@ Namespace Manager.EndOfDay
 							salesSubTotal += Convert.ToDouble(reader("SumOfPrice"))
 						Loop
 						rcTotal += salesSubTotal
-						functionReturnValue &= MiniReportFormat.ExpandLineRpt("   " & revenueCenter.RevenueCenter1, Ported.VisualBasic.Strings.FormatCurrency(salesSubTotal, -1, Ported.VisualBasic.TriState.UseDefault, Ported.VisualBasic.TriState.UseDefault, Ported.VisualBasic.TriState.UseDefault)) & vbCr
+						functionReturnValue &= MiniReportFormat.ExpandLineRpt("   " & revenueCenter.RevenueCenter1, Microsoft.VisualBasic.Strings.FormatCurrency(salesSubTotal, -1, Microsoft.VisualBasic.TriState.UseDefault, Microsoft.VisualBasic.TriState.UseDefault, Microsoft.VisualBasic.TriState.UseDefault)) & vbCr
 					End If
 					cmd.Dispose()
 					reader.Close()
@@ -81,7 +81,7 @@ Namespace Manager.EndOfDay
 					' A non-positive unassigned amount is left off the printout but still added to
 					' the grand total.
 					If itemSubTotal > 0 Then
-						functionReturnValue &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.EndShift, "UNASSIGNED"), Ported.VisualBasic.Strings.FormatCurrency(itemSubTotal, -1, Ported.VisualBasic.TriState.UseDefault, Ported.VisualBasic.TriState.UseDefault, Ported.VisualBasic.TriState.UseDefault)) & vbCr
+						functionReturnValue &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.EndShift, "UNASSIGNED"), Microsoft.VisualBasic.Strings.FormatCurrency(itemSubTotal, -1, Microsoft.VisualBasic.TriState.UseDefault, Microsoft.VisualBasic.TriState.UseDefault, Microsoft.VisualBasic.TriState.UseDefault)) & vbCr
 					End If
 				End If
 				cmd.Dispose()
@@ -91,7 +91,7 @@ Namespace Manager.EndOfDay
 
 				If printRc Then ' Show total
 					functionReturnValue &= MiniReportFormat.ExpandLineRpt(String.Empty, "==========") & vbCr
-					functionReturnValue &= MiniReportFormat.ExpandLineRpt(String.Empty, Ported.VisualBasic.Strings.FormatCurrency(rcTotal, -1, Ported.VisualBasic.TriState.UseDefault, Ported.VisualBasic.TriState.UseDefault, Ported.VisualBasic.TriState.UseDefault))
+					functionReturnValue &= MiniReportFormat.ExpandLineRpt(String.Empty, Microsoft.VisualBasic.Strings.FormatCurrency(rcTotal, -1, Microsoft.VisualBasic.TriState.UseDefault, Microsoft.VisualBasic.TriState.UseDefault, Microsoft.VisualBasic.TriState.UseDefault))
 					functionReturnValue &= vbCr
 				Else
 					' The header added before the loop is dropped as well, so an empty report has
@@ -129,7 +129,7 @@ Namespace Manager.EndOfDay
 									Dim totalQuantity As Integer = Convert.ToInt32(reader("TotalQuantity"))
 									Dim sumOfPrice As Double = Convert.ToDouble(reader("SumOfPrice"))
 									subTotal += sumOfPrice
-									sbItemList.AppendLine(MiniReportFormat.ExpandLineRpt(String.Format("   {0} ({1})", itemName, totalQuantity), Ported.VisualBasic.Strings.FormatCurrency(sumOfPrice, -1, Ported.VisualBasic.TriState.UseDefault, Ported.VisualBasic.TriState.UseDefault, Ported.VisualBasic.TriState.UseDefault)))
+									sbItemList.AppendLine(MiniReportFormat.ExpandLineRpt(String.Format("   {0} ({1})", itemName, totalQuantity), Microsoft.VisualBasic.Strings.FormatCurrency(sumOfPrice, -1, Microsoft.VisualBasic.TriState.UseDefault, Microsoft.VisualBasic.TriState.UseDefault, Microsoft.VisualBasic.TriState.UseDefault)))
 								Loop
 							End If
 							' With no rows this gives empty text and a zero total, the same result

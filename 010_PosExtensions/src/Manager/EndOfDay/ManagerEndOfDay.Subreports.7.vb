@@ -1,6 +1,6 @@
 Imports LormeTia
 Imports LormeTia.Enums
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 Imports System.Data.SqlClient
 Imports PosExtensions.Utilities

@@ -1,7 +1,7 @@
 Imports System.Data.SqlClient
 Imports LormeTia.Enums
 Imports PosExtensions.Common
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 
 Namespace Manager.EndOfDay

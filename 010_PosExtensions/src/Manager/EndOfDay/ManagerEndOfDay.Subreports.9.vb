@@ -52,7 +52,7 @@ Partial Public Class ManagerEndOfDay
                     amt = Await OrderFunctions.GetTicketTotal(Convert.ToInt32(MyReader.Item("TicketId")), vatTax)
                     dOrders = dOrders + amt
                     rStr = rStr & _
-                            MiniReportFormat.ExpandLineRpt("   #" & Convert.ToString(MyReader.Item("TicketId")) & " " & sDate, Ported.VisualBasic.Strings.FormatCurrency(amt)) & vbCr
+                            MiniReportFormat.ExpandLineRpt("   #" & Convert.ToString(MyReader.Item("TicketId")) & " " & sDate, Microsoft.VisualBasic.Strings.FormatCurrency(amt)) & vbCr
 
                 Loop
 
@@ -60,7 +60,7 @@ Partial Public Class ManagerEndOfDay
                 rStr = rStr & _
                         MiniReportFormat.ExpandLineRpt(String.Empty, "==========") & vbCr
                 rStr = rStr & _
-                        MiniReportFormat.ExpandLineRpt(String.Empty, Ported.VisualBasic.Strings.FormatCurrency(dOrders))
+                        MiniReportFormat.ExpandLineRpt(String.Empty, Microsoft.VisualBasic.Strings.FormatCurrency(dOrders))
                 rStr = rStr & vbCr
 
             End If

@@ -1,6 +1,6 @@
 Imports System.Data.SqlClient
 Imports LormeTia.Enums
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 Imports SettingsHelpers
 
 Namespace Manager.EndOfDay

@@ -1,7 +1,7 @@
 Imports System.Data.Entity
 Imports LormeTia
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Namespace Devices.Printers.PrepTicketServer
     Partial Public Class PrepTicketServer

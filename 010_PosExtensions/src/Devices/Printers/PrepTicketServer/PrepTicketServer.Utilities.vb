@@ -1,5 +1,5 @@
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Namespace Devices.Printers.PrepTicketServer
     Partial Public Class PrepTicketServer

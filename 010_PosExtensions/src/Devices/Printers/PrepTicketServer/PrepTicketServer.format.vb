@@ -1,6 +1,6 @@
 Imports LormeTia
 Imports SettingsHelpers
-Imports Ported.VisualBasic
+Imports Microsoft.VisualBasic
 
 Namespace Devices.Printers.PrepTicketServer
     Partial Public Class PrepTicketServer
