@@ -28,7 +28,7 @@ Public Class AppDBContext
     Public Property TicketDetails() As DbSet(Of TicketDetail)
     Public Property Taxes() As DbSet(Of Tax)
     Public Property Review() As DbSet(Of Review)
-    Public Property PosUsers() As DbSet(Of PosUser)
+    Public Property PosUsers() As DbSet(Of User)
     Public Property PosCustomers() As DbSet(Of PosCustomer)
     Public Property PosCustomerDetails() As DbSet(Of PosCustomerDetail)
     Public Property Customers() As DbSet(Of Customer)
@@ -49,7 +49,7 @@ Public Class AppDBContext
             ' Any entity not listed here uses the default pluralized class name as its table.
             modelBuilder.Entity(Of PosCustomer).ToTable("Customers")
             modelBuilder.Entity(Of PosCustomerDetail).ToTable("CustomerDetails")
-            modelBuilder.Entity(Of PosUser).ToTable("Users")
+            modelBuilder.Entity(Of User).ToTable("Users")
             modelBuilder.Entity(Of RegularMenuItem).ToTable("RegularMenu")
             modelBuilder.Entity(Of LocationSettingBoolean).ToTable("LocationSettingsBoolean")
             modelBuilder.Entity(Of LocationSettingNumeric).ToTable("LocationSettingsNumeric")

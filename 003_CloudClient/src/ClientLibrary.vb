@@ -5,7 +5,7 @@ Imports System.Threading
 Imports LormeTia
 Imports CommunityToolkit.Mvvm.Messaging
 Imports DatabaseRoutines
-Imports Messaging
+Imports CloudClient.Messaging
 Imports Newtonsoft.Json
 Imports Newtonsoft.Json.Linq
 Imports SettingsHelpers
@@ -31,8 +31,8 @@ Public Class ClientLibrary
     ''' <summary>
     ''' Accepts a server certificate only when the TLS handshake reported no policy errors.
     ''' </summary>
-    Function ValidateCertificate(sender As Object, certification As Security.Cryptography.X509Certificates.X509Certificate,
-                                 chain As Security.Cryptography.X509Certificates.X509Chain, sslPolicyErrors As Net.Security.SslPolicyErrors) As Boolean
+    Function ValidateCertificate(sender As Object, certification As System.Security.Cryptography.X509Certificates.X509Certificate,
+                                 chain As System.Security.Cryptography.X509Certificates.X509Chain, sslPolicyErrors As Net.Security.SslPolicyErrors) As Boolean
         Return sslPolicyErrors = Net.Security.SslPolicyErrors.None
     End Function
 

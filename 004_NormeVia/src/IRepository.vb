@@ -101,8 +101,8 @@ Public Interface IRepository
     ''' These commands are settable, so a consumer can replace the command a bound button runs.
     ''' Views bound to the old instance keep it until the binding is re-evaluated.
     ''' </summary>
-    Property ShowMenuItemEditorCommand() As Windows.Input.ICommand
-    Property HideEditorCommand() As Windows.Input.ICommand
+    Property ShowMenuItemEditorCommand() As ICommand
+    Property HideEditorCommand() As ICommand
     ''' <summary>
     ''' Boolean properties read False until something assigns them.
     ''' </summary>

@@ -5,7 +5,6 @@ Imports NormeVia.ViewModels
 Partial Public Class ManagerViewModel
 	Inherits NormeVia.ViewModels.Base.BaseViewModel
 
-	Property EventPricingSelectedID As Integer
 	Private Sub GetEventPricing()
 		Try
 			' Blocks until the list arrives. A failed request surfaces here and is logged below.
@@ -42,7 +41,5 @@ Partial Public Class ManagerViewModel
 		End Try
 	End Sub
 
-	Property EventPricingAutomatic As ObservableCollection(Of EventPricing)
-	Property EventPricingManual As ObservableCollection(Of EventPricing)
 
 End Class

@@ -612,15 +612,15 @@ Partial Public Class ManagerViewModel
                 ' POS application, a reboot or a full shutdown.
                 Case "SHUTDOWNPOS"
                     ' need to shutdown the pos application
-                    WeakReferenceMessenger.Default.Send(New ShutdownMessage() With {.ShutdownType = ShutdownTypeEnumeration.ZenraRex})
+                    WeakReferenceMessenger.Default.Send(New ShutdownMessage() With {.ShutdownType = eShutDown.CloseApp})
 
                 Case "REBOOTWINDOWS"
                     ' shutdown windows and then reboot
-                    WeakReferenceMessenger.Default.Send(New ShutdownMessage() With {.ShutdownType = ShutdownTypeEnumeration.Reboot})
+                    WeakReferenceMessenger.Default.Send(New ShutdownMessage() With {.ShutdownType = eShutDown.RebootWindows})
 
                 Case "SHUTDOWNWINDOWS"
                     ' shutdown windows
-                    WeakReferenceMessenger.Default.Send(New ShutdownMessage() With {.ShutdownType = ShutdownTypeEnumeration.Shutdown})
+                    WeakReferenceMessenger.Default.Send(New ShutdownMessage() With {.ShutdownType = eShutDown.ShutdownWindows})
 
                 Case "EXTERNALAPP1"
                     ' The configured command is started, then the screen returns to the logo.

@@ -9,7 +9,7 @@ Partial Public Class Repository
     ''' Every property below follows one pattern. The getter returns the field as stored. The setter
     ''' stores and announces only a real change, so bound screens refresh once for each new wording.
     ''' </summary>
-    Public Property TT_ITEMQUANTITYERROR As String
+    Public Property TT_ITEMQUANTITYERROR As String Implements IRepository.TT_ITEMQUANTITYERROR
         Get
             Return _TT_ITEMQUANTITYERROR
         End Get
@@ -38,7 +38,7 @@ Partial Public Class Repository
     ''' Same pattern as TT_ITEMQUANTITYERROR: exact comparison, then store, then notify with this
     ''' property's own key. Keep all three names identical when editing.
     ''' </summary>
-    Public Property TT_ITEMSALESREPORT As String
+    Public Property TT_ITEMSALESREPORT As String Implements IRepository.TT_ITEMSALESREPORT
         Get
             Return _TT_ITEMSALESREPORT
         End Get
@@ -51,7 +51,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_ITEMSKUSTARTSWITH As String
+    Public Property TT_ITEMSKUSTARTSWITH As String Implements IRepository.TT_ITEMSKUSTARTSWITH
         Get
             Return _TT_ITEMSKUSTARTSWITH
         End Get
@@ -64,7 +64,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_JOBTYPE As String
+    Public Property TT_JOBTYPE As String Implements IRepository.TT_JOBTYPE
         Get
             Return _TT_JOBTYPE
         End Get
@@ -81,7 +81,7 @@ Partial Public Class Repository
     ''' The underscore between KEYBOARD and ENTRY is part of the name, unlike TT_KEYEDENTRY below.
     ''' The field, the property and the KnownProperties key all carry it and must keep matching.
     ''' </summary>
-    Public Property TT_KEYBOARD_ENTRY As String
+    Public Property TT_KEYBOARD_ENTRY As String Implements IRepository.TT_KEYBOARD_ENTRY
         Get
             Return _TT_KEYBOARD_ENTRY
         End Get
@@ -98,7 +98,7 @@ Partial Public Class Repository
     ''' TT_KEYEDENTRY is a separate entry from TT_KEYBOARD_ENTRY and TT_MANUALENTRY. Setting one
     ''' announces that one alone, so screens bound to the others keep their wording.
     ''' </summary>
-    Public Property TT_KEYEDENTRY As String
+    Public Property TT_KEYEDENTRY As String Implements IRepository.TT_KEYEDENTRY
         Get
             Return _TT_KEYEDENTRY
         End Get
@@ -111,7 +111,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_LANDLINE As String
+    Public Property TT_LANDLINE As String Implements IRepository.TT_LANDLINE
         Get
             Return _TT_LANDLINE
         End Get
@@ -128,7 +128,7 @@ Partial Public Class Repository
     ''' Like its neighbours, this stores only the string it is given. Nothing here records, reads or
     ''' formats a barcode.
     ''' </summary>
-    Public Property TT_LASTBARCODESCANNED As String
+    Public Property TT_LASTBARCODESCANNED As String Implements IRepository.TT_LASTBARCODESCANNED
         Get
             Return _TT_LASTBARCODESCANNED
         End Get
@@ -145,7 +145,7 @@ Partial Public Class Repository
     ''' TT_LASTENDOFDAY, TT_LASTRESET, TT_LASTUPDATED and TT_LASTUSED store only the string they are
     ''' given. No date or time is read, formatted or compared here.
     ''' </summary>
-    Public Property TT_LASTENDOFDAY As String
+    Public Property TT_LASTENDOFDAY As String Implements IRepository.TT_LASTENDOFDAY
         Get
             Return _TT_LASTENDOFDAY
         End Get
@@ -158,7 +158,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_LASTNAME As String
+    Public Property TT_LASTNAME As String Implements IRepository.TT_LASTNAME
         Get
             Return _TT_LASTNAME
         End Get
@@ -171,7 +171,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_LASTORDER As String
+    Public Property TT_LASTORDER As String Implements IRepository.TT_LASTORDER
         Get
             Return _TT_LASTORDER
         End Get
@@ -184,7 +184,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_LASTRESET As String
+    Public Property TT_LASTRESET As String Implements IRepository.TT_LASTRESET
         Get
             Return _TT_LASTRESET
         End Get
@@ -197,7 +197,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_LASTUPDATED As String
+    Public Property TT_LASTUPDATED As String Implements IRepository.TT_LASTUPDATED
         Get
             Return _TT_LASTUPDATED
         End Get
@@ -210,7 +210,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_LASTUSED As String
+    Public Property TT_LASTUSED As String Implements IRepository.TT_LASTUSED
         Get
             Return _TT_LASTUSED
         End Get
@@ -223,7 +223,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_LATE As String
+    Public Property TT_LATE As String Implements IRepository.TT_LATE
         Get
             Return _TT_LATE
         End Get
@@ -241,7 +241,7 @@ Partial Public Class Repository
     ''' differ in letters, not just in case. A member spelled TT_LATER could not be added beside
     ''' this one. Keep the mixed-case spelling wherever this name is written out.
     ''' </summary>
-    Public Property TT_Later As String
+    Public Property TT_Later As String Implements IRepository.TT_Later
         Get
             Return _TT_Later
         End Get
@@ -256,7 +256,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_LEFTONTAB As String
+    Public Property TT_LEFTONTAB As String Implements IRepository.TT_LEFTONTAB
         Get
             Return _TT_LEFTONTAB
         End Get
@@ -269,7 +269,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_LICENSE As String
+    Public Property TT_LICENSE As String Implements IRepository.TT_LICENSE
         Get
             Return _TT_LICENSE
         End Get
@@ -282,7 +282,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_LICENSESTATUS As String
+    Public Property TT_LICENSESTATUS As String Implements IRepository.TT_LICENSESTATUS
         Get
             Return _TT_LICENSESTATUS
         End Get
@@ -299,7 +299,7 @@ Partial Public Class Repository
     ''' This is stored as text only. Setting it changes the wording shown, and nothing here changes
     ''' any colour.
     ''' </summary>
-    Public Property TT_LIGHTBACKGROUND As String
+    Public Property TT_LIGHTBACKGROUND As String Implements IRepository.TT_LIGHTBACKGROUND
         Get
             Return _TT_LIGHTBACKGROUND
         End Get
@@ -312,7 +312,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_LIMIT As String
+    Public Property TT_LIMIT As String Implements IRepository.TT_LIMIT
         Get
             Return _TT_LIMIT
         End Get
@@ -329,7 +329,7 @@ Partial Public Class Repository
     ''' The singular and plural texts are independent entries. Updating TT_LINEITEMDISCOUNT does not
     ''' update TT_LINEITEMDISCOUNTS, so both need setting when the wording of either changes.
     ''' </summary>
-    Public Property TT_LINEITEMDISCOUNT As String
+    Public Property TT_LINEITEMDISCOUNT As String Implements IRepository.TT_LINEITEMDISCOUNT
         Get
             Return _TT_LINEITEMDISCOUNT
         End Get
@@ -342,7 +342,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_LINEITEMDISCOUNTS As String
+    Public Property TT_LINEITEMDISCOUNTS As String Implements IRepository.TT_LINEITEMDISCOUNTS
         Get
             Return _TT_LINEITEMDISCOUNTS
         End Get
@@ -355,7 +355,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_LOCATE As String
+    Public Property TT_LOCATE As String Implements IRepository.TT_LOCATE
         Get
             Return _TT_LOCATE
         End Get
@@ -368,7 +368,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_LOCATIONNAME As String
+    Public Property TT_LOCATIONNAME As String Implements IRepository.TT_LOCATIONNAME
         Get
             Return _TT_LOCATIONNAME
         End Get
@@ -381,7 +381,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_LOG As String
+    Public Property TT_LOG As String Implements IRepository.TT_LOG
         Get
             Return _TT_LOG
         End Get
@@ -398,7 +398,7 @@ Partial Public Class Repository
     ''' No check rejects Nothing or empty text. Whatever is set, Nothing included, is stored, and it
     ''' is announced only when it differs from the current value.
     ''' </summary>
-    Public Property TT_LOGIN As String
+    Public Property TT_LOGIN As String Implements IRepository.TT_LOGIN
         Get
             Return _TT_LOGIN
         End Get
@@ -411,7 +411,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_LOGINID As String
+    Public Property TT_LOGINID As String Implements IRepository.TT_LOGINID
         Get
             Return _TT_LOGINID
         End Get
@@ -424,7 +424,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_LOGOUT As String
+    Public Property TT_LOGOUT As String Implements IRepository.TT_LOGOUT
         Get
             Return _TT_LOGOUT
         End Get
@@ -441,7 +441,7 @@ Partial Public Class Repository
     ''' This is a single string with no placeholders filled in here. Any wording the caller sets is
     ''' stored exactly as given.
     ''' </summary>
-    Public Property TT_LOGOUTCONFIRMATION As String
+    Public Property TT_LOGOUTCONFIRMATION As String Implements IRepository.TT_LOGOUTCONFIRMATION
         Get
             Return _TT_LOGOUTCONFIRMATION
         End Get
@@ -454,7 +454,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_LOOKUP As String
+    Public Property TT_LOOKUP As String Implements IRepository.TT_LOOKUP
         Get
             Return _TT_LOOKUP
         End Get
@@ -467,7 +467,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_LOWINVENTORYACTUAL As String
+    Public Property TT_LOWINVENTORYACTUAL As String Implements IRepository.TT_LOWINVENTORYACTUAL
         Get
             Return _TT_LOWINVENTORYACTUAL
         End Get
@@ -480,7 +480,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_LOWINVENTORYESTIMATE As String
+    Public Property TT_LOWINVENTORYESTIMATE As String Implements IRepository.TT_LOWINVENTORYESTIMATE
         Get
             Return _TT_LOWINVENTORYESTIMATE
         End Get
@@ -493,7 +493,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_LOYALTY As String
+    Public Property TT_LOYALTY As String Implements IRepository.TT_LOYALTY
         Get
             Return _TT_LOYALTY
         End Get
@@ -506,7 +506,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_LOYALTYCARD As String
+    Public Property TT_LOYALTYCARD As String Implements IRepository.TT_LOYALTYCARD
         Get
             Return _TT_LOYALTYCARD
         End Get
@@ -519,7 +519,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_LOYALTYCARDOUTOFFUNDS As String
+    Public Property TT_LOYALTYCARDOUTOFFUNDS As String Implements IRepository.TT_LOYALTYCARDOUTOFFUNDS
         Get
             Return _TT_LOYALTYCARDOUTOFFUNDS
         End Get
@@ -532,7 +532,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_LOYALTYCARDSUMMARY As String
+    Public Property TT_LOYALTYCARDSUMMARY As String Implements IRepository.TT_LOYALTYCARDSUMMARY
         Get
             Return _TT_LOYALTYCARDSUMMARY
         End Get
@@ -545,7 +545,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_MANAGER As String
+    Public Property TT_MANAGER As String Implements IRepository.TT_MANAGER
         Get
             Return _TT_MANAGER
         End Get
@@ -558,7 +558,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_MANAGETABLES As String
+    Public Property TT_MANAGETABLES As String Implements IRepository.TT_MANAGETABLES
         Get
             Return _TT_MANAGETABLES
         End Get
@@ -575,7 +575,7 @@ Partial Public Class Repository
     ''' TT_MANDATORYGRATUITIES and TT_MANDATORYTIPS are separate texts with separate keys. Neither
     ''' setter touches the other.
     ''' </summary>
-    Public Property TT_MANDATORYGRATUITIES As String
+    Public Property TT_MANDATORYGRATUITIES As String Implements IRepository.TT_MANDATORYGRATUITIES
         Get
             Return _TT_MANDATORYGRATUITIES
         End Get
@@ -588,7 +588,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_MANDATORYMODIFIERNOTSELECTED As String
+    Public Property TT_MANDATORYMODIFIERNOTSELECTED As String Implements IRepository.TT_MANDATORYMODIFIERNOTSELECTED
         Get
             Return _TT_MANDATORYMODIFIERNOTSELECTED
         End Get
@@ -601,7 +601,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_MANDATORYTIPS As String
+    Public Property TT_MANDATORYTIPS As String Implements IRepository.TT_MANDATORYTIPS
         Get
             Return _TT_MANDATORYTIPS
         End Get
@@ -618,7 +618,7 @@ Partial Public Class Repository
     ''' TT_MANUALCARDENTRY, TT_MANUALCREDITCARDENTRY, TT_MANUALENTRY and TT_MANUALWEIGHTENTRY each
     ''' hold their own wording. Changing one announces only that property.
     ''' </summary>
-    Public Property TT_MANUALCARDENTRY As String
+    Public Property TT_MANUALCARDENTRY As String Implements IRepository.TT_MANUALCARDENTRY
         Get
             Return _TT_MANUALCARDENTRY
         End Get
@@ -631,7 +631,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_MANUALCREDITCARDENTRY As String
+    Public Property TT_MANUALCREDITCARDENTRY As String Implements IRepository.TT_MANUALCREDITCARDENTRY
         Get
             Return _TT_MANUALCREDITCARDENTRY
         End Get
@@ -644,7 +644,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_MANUALENTRY As String
+    Public Property TT_MANUALENTRY As String Implements IRepository.TT_MANUALENTRY
         Get
             Return _TT_MANUALENTRY
         End Get
@@ -657,7 +657,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_MANUALWEIGHTENTRY As String
+    Public Property TT_MANUALWEIGHTENTRY As String Implements IRepository.TT_MANUALWEIGHTENTRY
         Get
             Return _TT_MANUALWEIGHTENTRY
         End Get
@@ -670,7 +670,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_MAP As String
+    Public Property TT_MAP As String Implements IRepository.TT_MAP
         Get
             Return _TT_MAP
         End Get
@@ -687,7 +687,7 @@ Partial Public Class Repository
     ''' TT_MAXIMUMAMOUNT is held as a String like every other text here. Nothing in this class
     ''' parses it or compares it as a number.
     ''' </summary>
-    Public Property TT_MAXIMUMAMOUNT As String
+    Public Property TT_MAXIMUMAMOUNT As String Implements IRepository.TT_MAXIMUMAMOUNT
         Get
             Return _TT_MAXIMUMAMOUNT
         End Get
@@ -700,7 +700,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_MENUITEMCOUNTERS As String
+    Public Property TT_MENUITEMCOUNTERS As String Implements IRepository.TT_MENUITEMCOUNTERS
         Get
             Return _TT_MENUITEMCOUNTERS
         End Get
@@ -717,7 +717,7 @@ Partial Public Class Repository
     ''' This is an independent text, not built from TT_MENUITEMCOUNTERS. A change to the counters
     ''' title leaves this description as it was.
     ''' </summary>
-    Public Property TT_MENUITEMCOUNTERSDESCRIPTION As String
+    Public Property TT_MENUITEMCOUNTERSDESCRIPTION As String Implements IRepository.TT_MENUITEMCOUNTERSDESCRIPTION
         Get
             Return _TT_MENUITEMCOUNTERSDESCRIPTION
         End Get
@@ -730,7 +730,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_MESSAGE As String
+    Public Property TT_MESSAGE As String Implements IRepository.TT_MESSAGE
         Get
             Return _TT_MESSAGE
         End Get
@@ -747,7 +747,7 @@ Partial Public Class Repository
     ''' TT_MESSAGES is its own text and is not derived from TT_MESSAGE. No plural form is built here
     ''' from a singular one.
     ''' </summary>
-    Public Property TT_MESSAGES As String
+    Public Property TT_MESSAGES As String Implements IRepository.TT_MESSAGES
         Get
             Return _TT_MESSAGES
         End Get
@@ -764,7 +764,7 @@ Partial Public Class Repository
     ''' TT_MINIMUMAGEREQUIRED, TT_MINIMUMGUESTS and TT_MINIMUMPHONENUMBERLENGTH name limits but hold
     ''' only wording. No number is parsed, checked or enforced by these setters.
     ''' </summary>
-    Public Property TT_MINIMUMAGEREQUIRED As String
+    Public Property TT_MINIMUMAGEREQUIRED As String Implements IRepository.TT_MINIMUMAGEREQUIRED
         Get
             Return _TT_MINIMUMAGEREQUIRED
         End Get
@@ -782,7 +782,7 @@ Partial Public Class Repository
     ''' comparison is ordinal, so even identical wording set on both raises one notification for
     ''' each property.
     ''' </summary>
-    Public Property TT_MINIMUMCASHTIPSDECLARATION As String
+    Public Property TT_MINIMUMCASHTIPSDECLARATION As String Implements IRepository.TT_MINIMUMCASHTIPSDECLARATION
         Get
             Return _TT_MINIMUMCASHTIPSDECLARATION
         End Get
@@ -795,7 +795,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_MINIMUMGUESTS As String
+    Public Property TT_MINIMUMGUESTS As String Implements IRepository.TT_MINIMUMGUESTS
         Get
             Return _TT_MINIMUMGUESTS
         End Get
@@ -808,7 +808,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_MINIMUMPHONENUMBERLENGTH As String
+    Public Property TT_MINIMUMPHONENUMBERLENGTH As String Implements IRepository.TT_MINIMUMPHONENUMBERLENGTH
         Get
             Return _TT_MINIMUMPHONENUMBERLENGTH
         End Get
@@ -821,7 +821,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_MINIMUMTIPSDECLARATION As String
+    Public Property TT_MINIMUMTIPSDECLARATION As String Implements IRepository.TT_MINIMUMTIPSDECLARATION
         Get
             Return _TT_MINIMUMTIPSDECLARATION
         End Get
@@ -834,7 +834,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_MINIREPORTS As String
+    Public Property TT_MINIREPORTS As String Implements IRepository.TT_MINIREPORTS
         Get
             Return _TT_MINIREPORTS
         End Get
@@ -850,7 +850,7 @@ Partial Public Class Repository
     ''' <summary>
     ''' This holds a single string. Nothing here chooses a singular or plural form from a count.
     ''' </summary>
-    Public Property TT_MINUTES As String
+    Public Property TT_MINUTES As String Implements IRepository.TT_MINUTES
         Get
             Return _TT_MINUTES
         End Get
@@ -863,7 +863,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_MISC As String
+    Public Property TT_MISC As String Implements IRepository.TT_MISC
         Get
             Return _TT_MISC
         End Get
@@ -876,7 +876,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_MISCITEM As String
+    Public Property TT_MISCITEM As String Implements IRepository.TT_MISCITEM
         Get
             Return _TT_MISCITEM
         End Get
@@ -893,7 +893,7 @@ Partial Public Class Repository
     ''' Last property in this region. A text added after it still needs its own field in the list
     ''' above and its own KnownProperties key, or the setter has nothing to store into or announce.
     ''' </summary>
-    Public Property TT_MISCMODIFIER As String
+    Public Property TT_MISCMODIFIER As String Implements IRepository.TT_MISCMODIFIER
         Get
             Return _TT_MISCMODIFIER
         End Get

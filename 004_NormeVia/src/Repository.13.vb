@@ -7,7 +7,7 @@ Partial Public Class Repository
     ''' shape exactly, because a setter that skips the notification leaves bound screens showing the
     ''' old text.
     ''' </summary>
-    Public Property TT_MOBILEDEVICES As String
+    Public Property TT_MOBILEDEVICES As String Implements IRepository.TT_MOBILEDEVICES
         Get
             Return _TT_MOBILEDEVICES
         End Get
@@ -33,7 +33,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_MOBILEPHONE As String
+    Public Property TT_MOBILEPHONE As String Implements IRepository.TT_MOBILEPHONE
         Get
             Return _TT_MOBILEPHONE
         End Get
@@ -46,7 +46,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_MODERATE As String
+    Public Property TT_MODERATE As String Implements IRepository.TT_MODERATE
         Get
             Return _TT_MODERATE
         End Get
@@ -59,7 +59,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_MODIFIER As String
+    Public Property TT_MODIFIER As String Implements IRepository.TT_MODIFIER
         Get
             Return _TT_MODIFIER
         End Get
@@ -76,7 +76,7 @@ Partial Public Class Repository
     ''' NameOf keeps the declared casing, so this property's notification carries "TT_My" in mixed
     ''' case, unlike the upper-case names around it.
     ''' </summary>
-    Public Property TT_My As String
+    Public Property TT_My As String Implements IRepository.TT_My
         Get
             Return _TT_My
         End Get
@@ -89,7 +89,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_MYORDERS As String
+    Public Property TT_MYORDERS As String Implements IRepository.TT_MYORDERS
         Get
             Return _TT_MYORDERS
         End Get
@@ -102,7 +102,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_NAME As String
+    Public Property TT_NAME As String Implements IRepository.TT_NAME
         Get
             Return _TT_NAME
         End Get
@@ -119,7 +119,7 @@ Partial Public Class Repository
     ''' The underscore inside TT_NAME_CONTAINS belongs to the name, and the event argument carries
     ''' it exactly as declared.
     ''' </summary>
-    Public Property TT_NAME_CONTAINS As String
+    Public Property TT_NAME_CONTAINS As String Implements IRepository.TT_NAME_CONTAINS
         Get
             Return _TT_NAME_CONTAINS
         End Get
@@ -132,7 +132,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_NAMEORADDRESS As String
+    Public Property TT_NAMEORADDRESS As String Implements IRepository.TT_NAMEORADDRESS
         Get
             Return _TT_NAMEORADDRESS
         End Get
@@ -145,7 +145,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_NEVER As String
+    Public Property TT_NEVER As String Implements IRepository.TT_NEVER
         Get
             Return _TT_NEVER
         End Get
@@ -162,7 +162,7 @@ Partial Public Class Repository
     ''' TT_NEW and the TT_NEW... captions after it are separate properties with separate fields.
     ''' Changing this one raises no event for TT_NEWADDRESS, TT_NEWORDER or any other.
     ''' </summary>
-    Public Property TT_NEW As String
+    Public Property TT_NEW As String Implements IRepository.TT_NEW
         Get
             Return _TT_NEW
         End Get
@@ -175,7 +175,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_NEWADDRESS As String
+    Public Property TT_NEWADDRESS As String Implements IRepository.TT_NEWADDRESS
         Get
             Return _TT_NEWADDRESS
         End Get
@@ -188,7 +188,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_NEWADDRESSCONFIRM As String
+    Public Property TT_NEWADDRESSCONFIRM As String Implements IRepository.TT_NEWADDRESSCONFIRM
         Get
             Return _TT_NEWADDRESSCONFIRM
         End Get
@@ -201,7 +201,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_NEWCUSTOMER As String
+    Public Property TT_NEWCUSTOMER As String Implements IRepository.TT_NEWCUSTOMER
         Get
             Return _TT_NEWCUSTOMER
         End Get
@@ -214,7 +214,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_NEWCUSTOMERLOCATION As String
+    Public Property TT_NEWCUSTOMERLOCATION As String Implements IRepository.TT_NEWCUSTOMERLOCATION
         Get
             Return _TT_NEWCUSTOMERLOCATION
         End Get
@@ -227,7 +227,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_NEWDELIVERY As String
+    Public Property TT_NEWDELIVERY As String Implements IRepository.TT_NEWDELIVERY
         Get
             Return _TT_NEWDELIVERY
         End Get
@@ -240,7 +240,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_NEWITEM As String
+    Public Property TT_NEWITEM As String Implements IRepository.TT_NEWITEM
         Get
             Return _TT_NEWITEM
         End Get
@@ -253,7 +253,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_NEWMESSAGE As String
+    Public Property TT_NEWMESSAGE As String Implements IRepository.TT_NEWMESSAGE
         Get
             Return _TT_NEWMESSAGE
         End Get
@@ -266,7 +266,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_NEWORDER As String
+    Public Property TT_NEWORDER As String Implements IRepository.TT_NEWORDER
         Get
             Return _TT_NEWORDER
         End Get
@@ -279,7 +279,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_NEWORDERASSIGNLOYALTYCARD As String
+    Public Property TT_NEWORDERASSIGNLOYALTYCARD As String Implements IRepository.TT_NEWORDERASSIGNLOYALTYCARD
         Get
             Return _TT_NEWORDERASSIGNLOYALTYCARD
         End Get
@@ -296,7 +296,7 @@ Partial Public Class Repository
     ''' TT_NEWORDERBUTTONS and TT_NEWORDERBUTTONSBACKGROUND are also independent, so setting one
     ''' leaves the other's field and listeners untouched.
     ''' </summary>
-    Public Property TT_NEWORDERBUTTONS As String
+    Public Property TT_NEWORDERBUTTONS As String Implements IRepository.TT_NEWORDERBUTTONS
         Get
             Return _TT_NEWORDERBUTTONS
         End Get
@@ -309,7 +309,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_NEWORDERBUTTONSBACKGROUND As String
+    Public Property TT_NEWORDERBUTTONSBACKGROUND As String Implements IRepository.TT_NEWORDERBUTTONSBACKGROUND
         Get
             Return _TT_NEWORDERBUTTONSBACKGROUND
         End Get
@@ -322,7 +322,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_NEWQUANTITY As String
+    Public Property TT_NEWQUANTITY As String Implements IRepository.TT_NEWQUANTITY
         Get
             Return _TT_NEWQUANTITY
         End Get
@@ -335,7 +335,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_NEWRESERVATION As String
+    Public Property TT_NEWRESERVATION As String Implements IRepository.TT_NEWRESERVATION
         Get
             Return _TT_NEWRESERVATION
         End Get
@@ -348,7 +348,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_NEWWAITINGLISTENTRY As String
+    Public Property TT_NEWWAITINGLISTENTRY As String Implements IRepository.TT_NEWWAITINGLISTENTRY
         Get
             Return _TT_NEWWAITINGLISTENTRY
         End Get
@@ -361,7 +361,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_NEXT As String
+    Public Property TT_NEXT As String Implements IRepository.TT_NEXT
         Get
             Return _TT_NEXT
         End Get
@@ -378,7 +378,7 @@ Partial Public Class Repository
     ''' For example, assigning "no" while "No" is stored replaces the field and notifies, since
     ''' ordinal comparison sees different characters.
     ''' </summary>
-    Public Property TT_NO As String
+    Public Property TT_NO As String Implements IRepository.TT_NO
         Get
             Return _TT_NO
         End Get
@@ -391,7 +391,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_NOBALANCEDUE As String
+    Public Property TT_NOBALANCEDUE As String Implements IRepository.TT_NOBALANCEDUE
         Get
             Return _TT_NOBALANCEDUE
         End Get
@@ -404,7 +404,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_NOCHANGEDUE As String
+    Public Property TT_NOCHANGEDUE As String Implements IRepository.TT_NOCHANGEDUE
         Get
             Return _TT_NOCHANGEDUE
         End Get
@@ -417,7 +417,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_NOCUSTOMERASSIGNED As String
+    Public Property TT_NOCUSTOMERASSIGNED As String Implements IRepository.TT_NOCUSTOMERASSIGNED
         Get
             Return _TT_NOCUSTOMERASSIGNED
         End Get
@@ -430,7 +430,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_NODEVICEHISTORYFOUND As String
+    Public Property TT_NODEVICEHISTORYFOUND As String Implements IRepository.TT_NODEVICEHISTORYFOUND
         Get
             Return _TT_NODEVICEHISTORYFOUND
         End Get
@@ -443,7 +443,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_NOJOBSASSIGNED As String
+    Public Property TT_NOJOBSASSIGNED As String Implements IRepository.TT_NOJOBSASSIGNED
         Get
             Return _TT_NOJOBSASSIGNED
         End Get
@@ -456,7 +456,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_NOLINEITEMDISCOUNTSETFOR As String
+    Public Property TT_NOLINEITEMDISCOUNTSETFOR As String Implements IRepository.TT_NOLINEITEMDISCOUNTSETFOR
         Get
             Return _TT_NOLINEITEMDISCOUNTSETFOR
         End Get
@@ -469,7 +469,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_NOLOYALTYCARD As String
+    Public Property TT_NOLOYALTYCARD As String Implements IRepository.TT_NOLOYALTYCARD
         Get
             Return _TT_NOLOYALTYCARD
         End Get
@@ -482,7 +482,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_NONCASHGRATUITIES As String
+    Public Property TT_NONCASHGRATUITIES As String Implements IRepository.TT_NONCASHGRATUITIES
         Get
             Return _TT_NONCASHGRATUITIES
         End Get
@@ -495,7 +495,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_NONCASHTIPS As String
+    Public Property TT_NONCASHTIPS As String Implements IRepository.TT_NONCASHTIPS
         Get
             Return _TT_NONCASHTIPS
         End Get
@@ -508,7 +508,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_NONCASHTIPSDETAIL As String
+    Public Property TT_NONCASHTIPSDETAIL As String Implements IRepository.TT_NONCASHTIPSDETAIL
         Get
             Return _TT_NONCASHTIPSDETAIL
         End Get
@@ -521,7 +521,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_NONCASHTIPSREPORT As String
+    Public Property TT_NONCASHTIPSREPORT As String Implements IRepository.TT_NONCASHTIPSREPORT
         Get
             Return _TT_NONCASHTIPSREPORT
         End Get
@@ -534,7 +534,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_NORECEIPT As String
+    Public Property TT_NORECEIPT As String Implements IRepository.TT_NORECEIPT
         Get
             Return _TT_NORECEIPT
         End Get
@@ -547,7 +547,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_NORECORDS As String
+    Public Property TT_NORECORDS As String Implements IRepository.TT_NORECORDS
         Get
             Return _TT_NORECORDS
         End Get
@@ -560,7 +560,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_NOREGISTEREDDEVICESDEFINED As String
+    Public Property TT_NOREGISTEREDDEVICESDEFINED As String Implements IRepository.TT_NOREGISTEREDDEVICESDEFINED
         Get
             Return _TT_NOREGISTEREDDEVICESDEFINED
         End Get
@@ -573,7 +573,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_NOREWARDSCARD As String
+    Public Property TT_NOREWARDSCARD As String Implements IRepository.TT_NOREWARDSCARD
         Get
             Return _TT_NOREWARDSCARD
         End Get
@@ -586,7 +586,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_NOSALE As String
+    Public Property TT_NOSALE As String Implements IRepository.TT_NOSALE
         Get
             Return _TT_NOSALE
         End Get
@@ -599,7 +599,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_NOSHOW As String
+    Public Property TT_NOSHOW As String Implements IRepository.TT_NOSHOW
         Get
             Return _TT_NOSHOW
         End Get
@@ -612,7 +612,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_NOTCLOCKEDIN As String
+    Public Property TT_NOTCLOCKEDIN As String Implements IRepository.TT_NOTCLOCKEDIN
         Get
             Return _TT_NOTCLOCKEDIN
         End Get
@@ -629,7 +629,7 @@ Partial Public Class Repository
     ''' TT_NOTE and TT_NOTES share a prefix but not storage, and each notifies only under its own
     ''' name.
     ''' </summary>
-    Public Property TT_NOTE As String
+    Public Property TT_NOTE As String Implements IRepository.TT_NOTE
         Get
             Return _TT_NOTE
         End Get
@@ -642,7 +642,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_NOTES As String
+    Public Property TT_NOTES As String Implements IRepository.TT_NOTES
         Get
             Return _TT_NOTES
         End Get
@@ -655,7 +655,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_NOTIP As String
+    Public Property TT_NOTIP As String Implements IRepository.TT_NOTIP
         Get
             Return _TT_NOTIP
         End Get
@@ -668,7 +668,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_NOTIPADDED As String
+    Public Property TT_NOTIPADDED As String Implements IRepository.TT_NOTIPADDED
         Get
             Return _TT_NOTIPADDED
         End Get
@@ -681,7 +681,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_NOTVOIDSALEPRESSADDBUTTON As String
+    Public Property TT_NOTVOIDSALEPRESSADDBUTTON As String Implements IRepository.TT_NOTVOIDSALEPRESSADDBUTTON
         Get
             Return _TT_NOTVOIDSALEPRESSADDBUTTON
         End Get
@@ -697,7 +697,7 @@ Partial Public Class Repository
     ''' <summary>
     ''' Like TT_My, this property keeps mixed casing, and the event argument is exactly "TT_Now".
     ''' </summary>
-    Public Property TT_Now As String
+    Public Property TT_Now As String Implements IRepository.TT_Now
         Get
             Return _TT_Now
         End Get
@@ -710,7 +710,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_NUMBER As String
+    Public Property TT_NUMBER As String Implements IRepository.TT_NUMBER
         Get
             Return _TT_NUMBER
         End Get
@@ -723,7 +723,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_OCCASION As String
+    Public Property TT_OCCASION As String Implements IRepository.TT_OCCASION
         Get
             Return _TT_OCCASION
         End Get
@@ -736,7 +736,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_OF As String
+    Public Property TT_OF As String Implements IRepository.TT_OF
         Get
             Return _TT_OF
         End Get
@@ -749,7 +749,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_OK As String
+    Public Property TT_OK As String Implements IRepository.TT_OK
         Get
             Return _TT_OK
         End Get
@@ -762,7 +762,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_ONETIMEDISCOUNT As String
+    Public Property TT_ONETIMEDISCOUNT As String Implements IRepository.TT_ONETIMEDISCOUNT
         Get
             Return _TT_ONETIMEDISCOUNT
         End Get
@@ -775,7 +775,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_ONETIMEPRICECHANGEFOR As String
+    Public Property TT_ONETIMEPRICECHANGEFOR As String Implements IRepository.TT_ONETIMEPRICECHANGEFOR
         Get
             Return _TT_ONETIMEPRICECHANGEFOR
         End Get
@@ -788,7 +788,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_OPEN As String
+    Public Property TT_OPEN As String Implements IRepository.TT_OPEN
         Get
             Return _TT_OPEN
         End Get
@@ -801,7 +801,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_OPENDELIVERIES As String
+    Public Property TT_OPENDELIVERIES As String Implements IRepository.TT_OPENDELIVERIES
         Get
             Return _TT_OPENDELIVERIES
         End Get
@@ -814,7 +814,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_OPENORDER As String
+    Public Property TT_OPENORDER As String Implements IRepository.TT_OPENORDER
         Get
             Return _TT_OPENORDER
         End Get
@@ -831,7 +831,7 @@ Partial Public Class Repository
     ''' TT_OPENORDERS, TT_OPENORDERSCOUNT and TT_OPENORDERSTOTAL each hold plain String values. The
     ''' setter does not parse or format them, so whatever text is assigned is stored as given.
     ''' </summary>
-    Public Property TT_OPENORDERS As String
+    Public Property TT_OPENORDERS As String Implements IRepository.TT_OPENORDERS
         Get
             Return _TT_OPENORDERS
         End Get
@@ -844,7 +844,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_OPENORDERSCOUNT As String
+    Public Property TT_OPENORDERSCOUNT As String Implements IRepository.TT_OPENORDERSCOUNT
         Get
             Return _TT_OPENORDERSCOUNT
         End Get
@@ -857,7 +857,7 @@ Partial Public Class Repository
             End If
         End Set
     End Property
-    Public Property TT_OPENORDERSTOTAL As String
+    Public Property TT_OPENORDERSTOTAL As String Implements IRepository.TT_OPENORDERSTOTAL
         Get
             Return _TT_OPENORDERSTOTAL
         End Get

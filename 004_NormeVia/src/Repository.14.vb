@@ -8,7 +8,7 @@ Partial Public Class Repository
     ''' notify. A new text should keep that order and pass the property's own name, not the field's,
     ''' to RaisePropertyChanged.
     ''' </summary>
-    Public Property TT_OPENPREAUTH As String
+    Public Property TT_OPENPREAUTH As String Implements IRepository.TT_OPENPREAUTH
         Get
             ' The stored value is returned as is, with no fallback text substituted, so a text
             ' that was never assigned reads as Nothing.
@@ -32,7 +32,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_OPENPREAUTHCOUNT As String
+    Public Property TT_OPENPREAUTHCOUNT As String Implements IRepository.TT_OPENPREAUTHCOUNT
         Get
             Return _TT_OPENPREAUTHCOUNT
         End Get
@@ -43,7 +43,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_OPENPREAUTHREPORT As String
+    Public Property TT_OPENPREAUTHREPORT As String Implements IRepository.TT_OPENPREAUTHREPORT
         Get
             Return _TT_OPENPREAUTHREPORT
         End Get
@@ -54,7 +54,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_OPENPREAUTHS As String
+    Public Property TT_OPENPREAUTHS As String Implements IRepository.TT_OPENPREAUTHS
         Get
             Return _TT_OPENPREAUTHS
         End Get
@@ -65,7 +65,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_OPENTABS As String
+    Public Property TT_OPENTABS As String Implements IRepository.TT_OPENTABS
         Get
             Return _TT_OPENTABS
         End Get
@@ -76,7 +76,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_OPENTHECAMERAAPPANDSCANTHEQRCODE As String
+    Public Property TT_OPENTHECAMERAAPPANDSCANTHEQRCODE As String Implements IRepository.TT_OPENTHECAMERAAPPANDSCANTHEQRCODE
         Get
             Return _TT_OPENTHECAMERAAPPANDSCANTHEQRCODE
         End Get
@@ -87,7 +87,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_OPTIONS As String
+    Public Property TT_OPTIONS As String Implements IRepository.TT_OPTIONS
         Get
             Return _TT_OPTIONS
         End Get
@@ -98,7 +98,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_ORDER As String
+    Public Property TT_ORDER As String Implements IRepository.TT_ORDER
         Get
             Return _TT_ORDER
         End Get
@@ -109,7 +109,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_ORDERDETAILS As String
+    Public Property TT_ORDERDETAILS As String Implements IRepository.TT_ORDERDETAILS
         Get
             Return _TT_ORDERDETAILS
         End Get
@@ -120,7 +120,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_ORDERENTRYSCREENFUNCTIONBUTTONS As String
+    Public Property TT_ORDERENTRYSCREENFUNCTIONBUTTONS As String Implements IRepository.TT_ORDERENTRYSCREENFUNCTIONBUTTONS
         Get
             Return _TT_ORDERENTRYSCREENFUNCTIONBUTTONS
         End Get
@@ -131,7 +131,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_ORDERENTRYSCREENSETTINGS As String
+    Public Property TT_ORDERENTRYSCREENSETTINGS As String Implements IRepository.TT_ORDERENTRYSCREENSETTINGS
         Get
             Return _TT_ORDERENTRYSCREENSETTINGS
         End Get
@@ -142,7 +142,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_ORDERENTRYSCREENSETTLEBUTTONS As String
+    Public Property TT_ORDERENTRYSCREENSETTLEBUTTONS As String Implements IRepository.TT_ORDERENTRYSCREENSETTLEBUTTONS
         Get
             Return _TT_ORDERENTRYSCREENSETTLEBUTTONS
         End Get
@@ -153,7 +153,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_ORDERENTRYSCREENSUBMITBUTTON As String
+    Public Property TT_ORDERENTRYSCREENSUBMITBUTTON As String Implements IRepository.TT_ORDERENTRYSCREENSUBMITBUTTON
         Get
             Return _TT_ORDERENTRYSCREENSUBMITBUTTON
         End Get
@@ -164,7 +164,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_ORDERHASTRANSACTIONS As String
+    Public Property TT_ORDERHASTRANSACTIONS As String Implements IRepository.TT_ORDERHASTRANSACTIONS
         Get
             Return _TT_ORDERHASTRANSACTIONS
         End Get
@@ -175,7 +175,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_ORDERHISTORY As String
+    Public Property TT_ORDERHISTORY As String Implements IRepository.TT_ORDERHISTORY
         Get
             Return _TT_ORDERHISTORY
         End Get
@@ -186,7 +186,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_ORDERID As String
+    Public Property TT_ORDERID As String Implements IRepository.TT_ORDERID
         Get
             Return _TT_ORDERID
         End Get
@@ -197,7 +197,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_ORDERMANAGEMENT As String
+    Public Property TT_ORDERMANAGEMENT As String Implements IRepository.TT_ORDERMANAGEMENT
         Get
             Return _TT_ORDERMANAGEMENT
         End Get
@@ -208,7 +208,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_ORDERMODIFIEDATANOTHERSTATION As String
+    Public Property TT_ORDERMODIFIEDATANOTHERSTATION As String Implements IRepository.TT_ORDERMODIFIEDATANOTHERSTATION
         Get
             Return _TT_ORDERMODIFIEDATANOTHERSTATION
         End Get
@@ -219,7 +219,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_ORDERNAME As String
+    Public Property TT_ORDERNAME As String Implements IRepository.TT_ORDERNAME
         Get
             Return _TT_ORDERNAME
         End Get
@@ -230,7 +230,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_ORDERNO As String
+    Public Property TT_ORDERNO As String Implements IRepository.TT_ORDERNO
         Get
             Return _TT_ORDERNO
         End Get
@@ -241,7 +241,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_ORDERNOTES As String
+    Public Property TT_ORDERNOTES As String Implements IRepository.TT_ORDERNOTES
         Get
             Return _TT_ORDERNOTES
         End Get
@@ -256,7 +256,7 @@ Partial Public Class Repository
     ''' This name keeps its mixed casing. NameOf yields "TT_OrderNotFound" exactly, so the notified
     ''' name differs from the all-capital form used by the surrounding texts.
     ''' </summary>
-    Public Property TT_OrderNotFound As String
+    Public Property TT_OrderNotFound As String Implements IRepository.TT_OrderNotFound
         Get
             Return _TT_OrderNotFound
         End Get
@@ -267,7 +267,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_ORDERNUMBER As String
+    Public Property TT_ORDERNUMBER As String Implements IRepository.TT_ORDERNUMBER
         Get
             Return _TT_ORDERNUMBER
         End Get
@@ -278,7 +278,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_ORDEROPTIONS As String
+    Public Property TT_ORDEROPTIONS As String Implements IRepository.TT_ORDEROPTIONS
         Get
             Return _TT_ORDEROPTIONS
         End Get
@@ -289,7 +289,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_ORDERS As String
+    Public Property TT_ORDERS As String Implements IRepository.TT_ORDERS
         Get
             Return _TT_ORDERS
         End Get
@@ -300,7 +300,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_ORDERSPLITINTO As String
+    Public Property TT_ORDERSPLITINTO As String Implements IRepository.TT_ORDERSPLITINTO
         Get
             Return _TT_ORDERSPLITINTO
         End Get
@@ -311,7 +311,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_ORDERSTHISTRIP As String
+    Public Property TT_ORDERSTHISTRIP As String Implements IRepository.TT_ORDERSTHISTRIP
         Get
             Return _TT_ORDERSTHISTRIP
         End Get
@@ -322,7 +322,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_ORDERSTODAY As String
+    Public Property TT_ORDERSTODAY As String Implements IRepository.TT_ORDERSTODAY
         Get
             Return _TT_ORDERSTODAY
         End Get
@@ -333,7 +333,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_ORDERSUMMARY As String
+    Public Property TT_ORDERSUMMARY As String Implements IRepository.TT_ORDERSUMMARY
         Get
             Return _TT_ORDERSUMMARY
         End Get
@@ -344,7 +344,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_ORDERTOTAL As String
+    Public Property TT_ORDERTOTAL As String Implements IRepository.TT_ORDERTOTAL
         Get
             Return _TT_ORDERTOTAL
         End Get
@@ -355,7 +355,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_ORDERTRANSFERRED As String
+    Public Property TT_ORDERTRANSFERRED As String Implements IRepository.TT_ORDERTRANSFERRED
         Get
             Return _TT_ORDERTRANSFERRED
         End Get
@@ -366,7 +366,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_ORDERTYPE As String
+    Public Property TT_ORDERTYPE As String Implements IRepository.TT_ORDERTYPE
         Get
             Return _TT_ORDERTYPE
         End Get
@@ -377,7 +377,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_ORDERTYPES As String
+    Public Property TT_ORDERTYPES As String Implements IRepository.TT_ORDERTYPES
         Get
             Return _TT_ORDERTYPES
         End Get
@@ -388,7 +388,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_ORDERVOIDS As String
+    Public Property TT_ORDERVOIDS As String Implements IRepository.TT_ORDERVOIDS
         Get
             Return _TT_ORDERVOIDS
         End Get
@@ -399,7 +399,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_ORIGINALQUANTITY As String
+    Public Property TT_ORIGINALQUANTITY As String Implements IRepository.TT_ORIGINALQUANTITY
         Get
             Return _TT_ORIGINALQUANTITY
         End Get
@@ -410,7 +410,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_OTHERSETTINGS As String
+    Public Property TT_OTHERSETTINGS As String Implements IRepository.TT_OTHERSETTINGS
         Get
             Return _TT_OTHERSETTINGS
         End Get
@@ -425,7 +425,7 @@ Partial Public Class Repository
     ''' As with TT_OrderNotFound, the notified name is "TT_Out" in this exact casing, not the
     ''' all-capital form.
     ''' </summary>
-    Public Property TT_Out As String
+    Public Property TT_Out As String Implements IRepository.TT_Out
         Get
             Return _TT_Out
         End Get
@@ -436,7 +436,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_OVERBARTABLIMIT As String
+    Public Property TT_OVERBARTABLIMIT As String Implements IRepository.TT_OVERBARTABLIMIT
         Get
             Return _TT_OVERBARTABLIMIT
         End Get
@@ -447,7 +447,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_OVERRIDEDUPLICATETRANSACTION As String
+    Public Property TT_OVERRIDEDUPLICATETRANSACTION As String Implements IRepository.TT_OVERRIDEDUPLICATETRANSACTION
         Get
             Return _TT_OVERRIDEDUPLICATETRANSACTION
         End Get
@@ -458,7 +458,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_PAGER As String
+    Public Property TT_PAGER As String Implements IRepository.TT_PAGER
         Get
             Return _TT_PAGER
         End Get
@@ -469,7 +469,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_PAID As String
+    Public Property TT_PAID As String Implements IRepository.TT_PAID
         Get
             Return _TT_PAID
         End Get
@@ -480,7 +480,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_PASSWORD As String
+    Public Property TT_PASSWORD As String Implements IRepository.TT_PASSWORD
         Get
             Return _TT_PASSWORD
         End Get
@@ -491,7 +491,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_PAYATDELIVERY As String
+    Public Property TT_PAYATDELIVERY As String Implements IRepository.TT_PAYATDELIVERY
         Get
             Return _TT_PAYATDELIVERY
         End Get
@@ -502,7 +502,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_PAYATPICKUP As String
+    Public Property TT_PAYATPICKUP As String Implements IRepository.TT_PAYATPICKUP
         Get
             Return _TT_PAYATPICKUP
         End Get
@@ -513,7 +513,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_PAYMENT As String
+    Public Property TT_PAYMENT As String Implements IRepository.TT_PAYMENT
         Get
             Return _TT_PAYMENT
         End Get
@@ -524,7 +524,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_PAYMENTAMOUNT As String
+    Public Property TT_PAYMENTAMOUNT As String Implements IRepository.TT_PAYMENTAMOUNT
         Get
             Return _TT_PAYMENTAMOUNT
         End Get
@@ -535,7 +535,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_PAYMENTMETHOD As String
+    Public Property TT_PAYMENTMETHOD As String Implements IRepository.TT_PAYMENTMETHOD
         Get
             Return _TT_PAYMENTMETHOD
         End Get
@@ -546,7 +546,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_PAYOUT As String
+    Public Property TT_PAYOUT As String Implements IRepository.TT_PAYOUT
         Get
             Return _TT_PAYOUT
         End Get
@@ -557,7 +557,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_PAYOUTNOTE As String
+    Public Property TT_PAYOUTNOTE As String Implements IRepository.TT_PAYOUTNOTE
         Get
             Return _TT_PAYOUTNOTE
         End Get
@@ -568,7 +568,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_PCNAME As String
+    Public Property TT_PCNAME As String Implements IRepository.TT_PCNAME
         Get
             Return _TT_PCNAME
         End Get
@@ -579,7 +579,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_PERCENT As String
+    Public Property TT_PERCENT As String Implements IRepository.TT_PERCENT
         Get
             Return _TT_PERCENT
         End Get
@@ -590,7 +590,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_PERCENTAGE As String
+    Public Property TT_PERCENTAGE As String Implements IRepository.TT_PERCENTAGE
         Get
             Return _TT_PERCENTAGE
         End Get
@@ -601,7 +601,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_PERCENTAGEDISCOUNT As String
+    Public Property TT_PERCENTAGEDISCOUNT As String Implements IRepository.TT_PERCENTAGEDISCOUNT
         Get
             Return _TT_PERCENTAGEDISCOUNT
         End Get
@@ -612,7 +612,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_PHONE As String
+    Public Property TT_PHONE As String Implements IRepository.TT_PHONE
         Get
             Return _TT_PHONE
         End Get
@@ -623,7 +623,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_PHONENUMBER As String
+    Public Property TT_PHONENUMBER As String Implements IRepository.TT_PHONENUMBER
         Get
             Return _TT_PHONENUMBER
         End Get
@@ -634,7 +634,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_PHONENUMBERBLOCKED As String
+    Public Property TT_PHONENUMBERBLOCKED As String Implements IRepository.TT_PHONENUMBERBLOCKED
         Get
             Return _TT_PHONENUMBERBLOCKED
         End Get
@@ -645,7 +645,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_PHONENUMBERERROR As String
+    Public Property TT_PHONENUMBERERROR As String Implements IRepository.TT_PHONENUMBERERROR
         Get
             Return _TT_PHONENUMBERERROR
         End Get
@@ -656,7 +656,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_PICKONLYONE As String
+    Public Property TT_PICKONLYONE As String Implements IRepository.TT_PICKONLYONE
         Get
             Return _TT_PICKONLYONE
         End Get
@@ -667,7 +667,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_PINLOGIN As String
+    Public Property TT_PINLOGIN As String Implements IRepository.TT_PINLOGIN
         Get
             Return _TT_PINLOGIN
         End Get
@@ -678,7 +678,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_PLEASEREPLYTOCONFIRMYOURRESERVATION As String
+    Public Property TT_PLEASEREPLYTOCONFIRMYOURRESERVATION As String Implements IRepository.TT_PLEASEREPLYTOCONFIRMYOURRESERVATION
         Get
             Return _TT_PLEASEREPLYTOCONFIRMYOURRESERVATION
         End Get
@@ -689,7 +689,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_PLEASEWAIT As String
+    Public Property TT_PLEASEWAIT As String Implements IRepository.TT_PLEASEWAIT
         Get
             Return _TT_PLEASEWAIT
         End Get

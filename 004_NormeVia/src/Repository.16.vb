@@ -16,7 +16,7 @@ Partial Public Class Repository
     ''' a change with this property's own key. A new caption should copy the whole block and change
     ''' all three names together.
     ''' </summary>
-    Public Property TT_REFUNDCONFIRMATIONMESSAGE As String
+    Public Property TT_REFUNDCONFIRMATIONMESSAGE As String Implements IRepository.TT_REFUNDCONFIRMATIONMESSAGE
         Get
             Return _TT_REFUNDCONFIRMATIONMESSAGE
         End Get
@@ -40,7 +40,7 @@ Partial Public Class Repository
     ''' Raises a change only for its own key. A caption built from the refund confirmation message
     ''' above is not refreshed by setting this property.
     ''' </summary>
-    Public Property TT_REFUNDS As String
+    Public Property TT_REFUNDS As String Implements IRepository.TT_REFUNDS
         Get
             Return _TT_REFUNDS
         End Get
@@ -51,7 +51,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_REGION As String
+    Public Property TT_REGION As String Implements IRepository.TT_REGION
         Get
             Return _TT_REGION
         End Get
@@ -62,7 +62,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_REGISTEREDDEVICES As String
+    Public Property TT_REGISTEREDDEVICES As String Implements IRepository.TT_REGISTEREDDEVICES
         Get
             Return _TT_REGISTEREDDEVICES
         End Get
@@ -73,7 +73,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_REGULARMENU As String
+    Public Property TT_REGULARMENU As String Implements IRepository.TT_REGULARMENU
         Get
             Return _TT_REGULARMENU
         End Get
@@ -84,7 +84,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_REGULARPRICE As String
+    Public Property TT_REGULARPRICE As String Implements IRepository.TT_REGULARPRICE
         Get
             Return _TT_REGULARPRICE
         End Get
@@ -99,7 +99,7 @@ Partial Public Class Repository
     ''' This property and the two remaining-amount captions below are separate properties with
     ''' separate keys. Setting one never raises a change for the other two.
     ''' </summary>
-    Public Property TT_REMAINING As String
+    Public Property TT_REMAINING As String Implements IRepository.TT_REMAINING
         Get
             Return _TT_REMAINING
         End Get
@@ -114,7 +114,7 @@ Partial Public Class Repository
     ''' Separate from the plain remaining caption above and the balance caption below. A screen
     ''' bound to this one refreshes only when this setter stores new text.
     ''' </summary>
-    Public Property TT_REMAININGAMOUNT As String
+    Public Property TT_REMAININGAMOUNT As String Implements IRepository.TT_REMAININGAMOUNT
         Get
             Return _TT_REMAININGAMOUNT
         End Get
@@ -128,7 +128,7 @@ Partial Public Class Repository
     ''' <summary>
     ''' Separate from both remaining captions above. Each of the three keeps its own field and key.
     ''' </summary>
-    Public Property TT_REMAININGBALANCE As String
+    Public Property TT_REMAININGBALANCE As String Implements IRepository.TT_REMAININGBALANCE
         Get
             Return _TT_REMAININGBALANCE
         End Get
@@ -139,7 +139,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_REMOVEFROMLIST As String
+    Public Property TT_REMOVEFROMLIST As String Implements IRepository.TT_REMOVEFROMLIST
         Get
             Return _TT_REMOVEFROMLIST
         End Get
@@ -150,7 +150,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_REMOVEITEM As String
+    Public Property TT_REMOVEITEM As String Implements IRepository.TT_REMOVEITEM
         Get
             Return _TT_REMOVEITEM
         End Get
@@ -161,7 +161,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_REORDER As String
+    Public Property TT_REORDER As String Implements IRepository.TT_REORDER
         Get
             Return _TT_REORDER
         End Get
@@ -172,7 +172,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_REPORTS As String
+    Public Property TT_REPORTS As String Implements IRepository.TT_REPORTS
         Get
             Return _TT_REPORTS
         End Get
@@ -183,7 +183,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_REPRINTPREP As String
+    Public Property TT_REPRINTPREP As String Implements IRepository.TT_REPRINTPREP
         Get
             Return _TT_REPRINTPREP
         End Get
@@ -194,7 +194,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_REQUIRED As String
+    Public Property TT_REQUIRED As String Implements IRepository.TT_REQUIRED
         Get
             Return _TT_REQUIRED
         End Get
@@ -209,7 +209,7 @@ Partial Public Class Repository
     ''' The date, id, list, start-date and end-date reservation captions each hold their own text
     ''' and key. Updating one leaves the others as they were.
     ''' </summary>
-    Public Property TT_RESERVATIONDATE As String
+    Public Property TT_RESERVATIONDATE As String Implements IRepository.TT_RESERVATIONDATE
         Get
             Return _TT_RESERVATIONDATE
         End Get
@@ -220,7 +220,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_RESERVATIONID As String
+    Public Property TT_RESERVATIONID As String Implements IRepository.TT_RESERVATIONID
         Get
             Return _TT_RESERVATIONID
         End Get
@@ -231,7 +231,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_RESERVATIONS As String
+    Public Property TT_RESERVATIONS As String Implements IRepository.TT_RESERVATIONS
         Get
             Return _TT_RESERVATIONS
         End Get
@@ -242,7 +242,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_RESERVATIONSENDDATE As String
+    Public Property TT_RESERVATIONSENDDATE As String Implements IRepository.TT_RESERVATIONSENDDATE
         Get
             Return _TT_RESERVATIONSENDDATE
         End Get
@@ -253,7 +253,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_RESERVATIONSSTARTDATE As String
+    Public Property TT_RESERVATIONSSTARTDATE As String Implements IRepository.TT_RESERVATIONSSTARTDATE
         Get
             Return _TT_RESERVATIONSSTARTDATE
         End Get
@@ -268,7 +268,7 @@ Partial Public Class Repository
     ''' This property and the shorter reset-drawer caption below are two properties. Each needs its
     ''' own assignment when the language changes, or one of them keeps the old text.
     ''' </summary>
-    Public Property TT_RESETCASHDRAWER As String
+    Public Property TT_RESETCASHDRAWER As String Implements IRepository.TT_RESETCASHDRAWER
         Get
             Return _TT_RESETCASHDRAWER
         End Get
@@ -283,7 +283,7 @@ Partial Public Class Repository
     ''' Independent of the cash-drawer reset caption above. Setting this one does not touch that
     ''' field or raise its key.
     ''' </summary>
-    Public Property TT_RESETDRAWER As String
+    Public Property TT_RESETDRAWER As String Implements IRepository.TT_RESETDRAWER
         Get
             Return _TT_RESETDRAWER
         End Get
@@ -297,7 +297,7 @@ Partial Public Class Repository
     ''' <summary>
     ''' Holds its own text apart from the two drawer reset captions above, with its own key.
     ''' </summary>
-    Public Property TT_RESETREQUIRED As String
+    Public Property TT_RESETREQUIRED As String Implements IRepository.TT_RESETREQUIRED
         Get
             Return _TT_RESETREQUIRED
         End Get
@@ -308,7 +308,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_RESETTODEFAULTCOLORS As String
+    Public Property TT_RESETTODEFAULTCOLORS As String Implements IRepository.TT_RESETTODEFAULTCOLORS
         Get
             Return _TT_RESETTODEFAULTCOLORS
         End Get
@@ -319,7 +319,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_RETAIL As String
+    Public Property TT_RETAIL As String Implements IRepository.TT_RETAIL
         Get
             Return _TT_RETAIL
         End Get
@@ -330,7 +330,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_RETAILINVENTORYVERIFICATION As String
+    Public Property TT_RETAILINVENTORYVERIFICATION As String Implements IRepository.TT_RETAILINVENTORYVERIFICATION
         Get
             Return _TT_RETAILINVENTORYVERIFICATION
         End Get
@@ -341,7 +341,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_RETAILITEMS As String
+    Public Property TT_RETAILITEMS As String Implements IRepository.TT_RETAILITEMS
         Get
             Return _TT_RETAILITEMS
         End Get
@@ -352,7 +352,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_RETRIEVINGFOLIOS As String
+    Public Property TT_RETRIEVINGFOLIOS As String Implements IRepository.TT_RETRIEVINGFOLIOS
         Get
             Return _TT_RETRIEVINGFOLIOS
         End Get
@@ -367,7 +367,7 @@ Partial Public Class Repository
     ''' This caption and the message caption below are stored separately. A screen that shows both
     ''' is refreshed once for each setter that actually changes text.
     ''' </summary>
-    Public Property TT_RETURNTOINVENTORY As String
+    Public Property TT_RETURNTOINVENTORY As String Implements IRepository.TT_RETURNTOINVENTORY
         Get
             Return _TT_RETURNTOINVENTORY
         End Get
@@ -382,7 +382,7 @@ Partial Public Class Repository
     ''' Longer message text paired with the caption above. The ordinal check still compares the full
     ''' string, so any single character change raises a notification.
     ''' </summary>
-    Public Property TT_RETURNTOINVENTORYMESSAGE As String
+    Public Property TT_RETURNTOINVENTORYMESSAGE As String Implements IRepository.TT_RETURNTOINVENTORYMESSAGE
         Get
             Return _TT_RETURNTOINVENTORYMESSAGE
         End Get
@@ -393,7 +393,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_RETURNTOORDER As String
+    Public Property TT_RETURNTOORDER As String Implements IRepository.TT_RETURNTOORDER
         Get
             Return _TT_RETURNTOORDER
         End Get
@@ -408,7 +408,7 @@ Partial Public Class Repository
     ''' The rewards, rewards-app and rewards-card captions are three properties. A language switch
     ''' has to assign each one for all of them to refresh.
     ''' </summary>
-    Public Property TT_REWARDS As String
+    Public Property TT_REWARDS As String Implements IRepository.TT_REWARDS
         Get
             Return _TT_REWARDS
         End Get
@@ -419,7 +419,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_REWARDSAPPSCANTHEQRCODE As String
+    Public Property TT_REWARDSAPPSCANTHEQRCODE As String Implements IRepository.TT_REWARDSAPPSCANTHEQRCODE
         Get
             Return _TT_REWARDSAPPSCANTHEQRCODE
         End Get
@@ -430,7 +430,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_REWARDSCARD As String
+    Public Property TT_REWARDSCARD As String Implements IRepository.TT_REWARDSCARD
         Get
             Return _TT_REWARDSCARD
         End Get
@@ -444,7 +444,7 @@ Partial Public Class Repository
     ''' <summary>
     ''' The room, room charge, room name and room settings captions each raise only their own key.
     ''' </summary>
-    Public Property TT_ROOM As String
+    Public Property TT_ROOM As String Implements IRepository.TT_ROOM
         Get
             Return _TT_ROOM
         End Get
@@ -455,7 +455,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_ROOMCHARGE As String
+    Public Property TT_ROOMCHARGE As String Implements IRepository.TT_ROOMCHARGE
         Get
             Return _TT_ROOMCHARGE
         End Get
@@ -466,7 +466,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_ROOMNAME As String
+    Public Property TT_ROOMNAME As String Implements IRepository.TT_ROOMNAME
         Get
             Return _TT_ROOMNAME
         End Get
@@ -477,7 +477,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_ROOMSETTINGS As String
+    Public Property TT_ROOMSETTINGS As String Implements IRepository.TT_ROOMSETTINGS
         Get
             Return _TT_ROOMSETTINGS
         End Get
@@ -488,7 +488,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_ROUTE As String
+    Public Property TT_ROUTE As String Implements IRepository.TT_ROUTE
         Get
             Return _TT_ROUTE
         End Get
@@ -499,7 +499,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_RUNENDOFDAY As String
+    Public Property TT_RUNENDOFDAY As String Implements IRepository.TT_RUNENDOFDAY
         Get
             Return _TT_RUNENDOFDAY
         End Get
@@ -510,7 +510,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_SALE As String
+    Public Property TT_SALE As String Implements IRepository.TT_SALE
         Get
             Return _TT_SALE
         End Get
@@ -521,7 +521,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_SALESTODATE As String
+    Public Property TT_SALESTODATE As String Implements IRepository.TT_SALESTODATE
         Get
             Return _TT_SALESTODATE
         End Get
@@ -532,7 +532,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_SALESTOTAL As String
+    Public Property TT_SALESTOTAL As String Implements IRepository.TT_SALESTOTAL
         Get
             Return _TT_SALESTOTAL
         End Get
@@ -547,7 +547,7 @@ Partial Public Class Repository
     ''' This plain save caption is separate from the other save captions that follow. Assigning it
     ''' does not refresh them.
     ''' </summary>
-    Public Property TT_SAVE As String
+    Public Property TT_SAVE As String Implements IRepository.TT_SAVE
         Get
             Return _TT_SAVE
         End Get
@@ -558,7 +558,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_SAVEANDDONOTSHOWAGAIN As String
+    Public Property TT_SAVEANDDONOTSHOWAGAIN As String Implements IRepository.TT_SAVEANDDONOTSHOWAGAIN
         Get
             Return _TT_SAVEANDDONOTSHOWAGAIN
         End Get
@@ -573,7 +573,7 @@ Partial Public Class Repository
     ''' Compared ordinally like every other caption. Text that differs only in letter case from the
     ''' stored value still replaces it and notifies.
     ''' </summary>
-    Public Property TT_SAVEANYWAYOVERWRITECHANGES As String
+    Public Property TT_SAVEANYWAYOVERWRITECHANGES As String Implements IRepository.TT_SAVEANYWAYOVERWRITECHANGES
         Get
             Return _TT_SAVEANYWAYOVERWRITECHANGES
         End Get
@@ -584,7 +584,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_SAVECHANGES As String
+    Public Property TT_SAVECHANGES As String Implements IRepository.TT_SAVECHANGES
         Get
             Return _TT_SAVECHANGES
         End Get
@@ -595,7 +595,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_SAVENOTES As String
+    Public Property TT_SAVENOTES As String Implements IRepository.TT_SAVENOTES
         Get
             Return _TT_SAVENOTES
         End Get
@@ -606,7 +606,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_SAVEPAYMENT As String
+    Public Property TT_SAVEPAYMENT As String Implements IRepository.TT_SAVEPAYMENT
         Get
             Return _TT_SAVEPAYMENT
         End Get
@@ -617,7 +617,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_SCALEWEIGHT As String
+    Public Property TT_SCALEWEIGHT As String Implements IRepository.TT_SCALEWEIGHT
         Get
             Return _TT_SCALEWEIGHT
         End Get
@@ -628,7 +628,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_SCANTHEBARCODEORENTERTHEORDERNUMBER As String
+    Public Property TT_SCANTHEBARCODEORENTERTHEORDERNUMBER As String Implements IRepository.TT_SCANTHEBARCODEORENTERTHEORDERNUMBER
         Get
             Return _TT_SCANTHEBARCODEORENTERTHEORDERNUMBER
         End Get
@@ -639,7 +639,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_SCANTHEEMPLOYEEBADGE As String
+    Public Property TT_SCANTHEEMPLOYEEBADGE As String Implements IRepository.TT_SCANTHEEMPLOYEEBADGE
         Get
             Return _TT_SCANTHEEMPLOYEEBADGE
         End Get
@@ -654,7 +654,7 @@ Partial Public Class Repository
     ''' This caption and the scheduled caption below are different properties with different keys,
     ''' despite the close names.
     ''' </summary>
-    Public Property TT_SCHEDULE As String
+    Public Property TT_SCHEDULE As String Implements IRepository.TT_SCHEDULE
         Get
             Return _TT_SCHEDULE
         End Get
@@ -669,7 +669,7 @@ Partial Public Class Repository
     ''' Independent of the schedule caption above. Setting both to the same text still stores and
     ''' notifies each one separately.
     ''' </summary>
-    Public Property TT_SCHEDULED As String
+    Public Property TT_SCHEDULED As String Implements IRepository.TT_SCHEDULED
         Get
             Return _TT_SCHEDULED
         End Get
@@ -684,7 +684,7 @@ Partial Public Class Repository
     ''' The plain search caption is separate from the search-by captions below. Each of those keeps
     ''' its own field and key.
     ''' </summary>
-    Public Property TT_SEARCH As String
+    Public Property TT_SEARCH As String Implements IRepository.TT_SEARCH
         Get
             Return _TT_SEARCH
         End Get
@@ -695,7 +695,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_SEARCHBYITEM As String
+    Public Property TT_SEARCHBYITEM As String Implements IRepository.TT_SEARCHBYITEM
         Get
             Return _TT_SEARCHBYITEM
         End Get
@@ -706,7 +706,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_SEARCHBYNAME As String
+    Public Property TT_SEARCHBYNAME As String Implements IRepository.TT_SEARCHBYNAME
         Get
             Return _TT_SEARCHBYNAME
         End Get
@@ -717,7 +717,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_SEARCHBYORDERNUMBER As String
+    Public Property TT_SEARCHBYORDERNUMBER As String Implements IRepository.TT_SEARCHBYORDERNUMBER
         Get
             Return _TT_SEARCHBYORDERNUMBER
         End Get
@@ -728,7 +728,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_SEARCHBYPLU As String
+    Public Property TT_SEARCHBYPLU As String Implements IRepository.TT_SEARCHBYPLU
         Get
             Return _TT_SEARCHBYPLU
         End Get
@@ -739,7 +739,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_SEARCHBYSKU As String
+    Public Property TT_SEARCHBYSKU As String Implements IRepository.TT_SEARCHBYSKU
         Get
             Return _TT_SEARCHBYSKU
         End Get
@@ -750,7 +750,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_SEARCHMENUITEMS As String
+    Public Property TT_SEARCHMENUITEMS As String Implements IRepository.TT_SEARCHMENUITEMS
         Get
             Return _TT_SEARCHMENUITEMS
         End Get
@@ -765,7 +765,7 @@ Partial Public Class Repository
     ''' Last caption in this group. Like the rest, it notifies only when the stored text actually
     ''' changes, and it starts out as Nothing.
     ''' </summary>
-    Public Property TT_SEARCHRESULTSCLEARED As String
+    Public Property TT_SEARCHRESULTSCLEARED As String Implements IRepository.TT_SEARCHRESULTSCLEARED
         Get
             Return _TT_SEARCHRESULTSCLEARED
         End Get

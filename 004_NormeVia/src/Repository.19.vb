@@ -6,7 +6,7 @@ Partial Public Class Repository
     ''' property and the NameOf argument must all name the same caption. The setter does no parsing
     ''' or validation, so any text, including Nothing, is stored exactly as given.
     ''' </summary>
-    Public Property TT_STATUS As String
+    Public Property TT_STATUS As String Implements IRepository.TT_STATUS
         Get
             Return _TT_STATUS
         End Get
@@ -29,7 +29,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_STATUS))
         End Set
     End Property
-    Public Property TT_STOPTIMER As String
+    Public Property TT_STOPTIMER As String Implements IRepository.TT_STOPTIMER
         Get
             Return _TT_STOPTIMER
         End Get
@@ -39,7 +39,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_STOPTIMER))
         End Set
     End Property
-    Public Property TT_STOPTIMERCANNOTRESTART As String
+    Public Property TT_STOPTIMERCANNOTRESTART As String Implements IRepository.TT_STOPTIMERCANNOTRESTART
         Get
             Return _TT_STOPTIMERCANNOTRESTART
         End Get
@@ -49,7 +49,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_STOPTIMERCANNOTRESTART))
         End Set
     End Property
-    Public Property TT_STOPTIMERCONFIRMATION As String
+    Public Property TT_STOPTIMERCONFIRMATION As String Implements IRepository.TT_STOPTIMERCONFIRMATION
         Get
             Return _TT_STOPTIMERCONFIRMATION
         End Get
@@ -59,7 +59,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_STOPTIMERCONFIRMATION))
         End Set
     End Property
-    Public Property TT_STOPTIMERS As String
+    Public Property TT_STOPTIMERS As String Implements IRepository.TT_STOPTIMERS
         Get
             Return _TT_STOPTIMERS
         End Get
@@ -69,7 +69,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_STOPTIMERS))
         End Set
     End Property
-    Public Property TT_STREET As String
+    Public Property TT_STREET As String Implements IRepository.TT_STREET
         Get
             Return _TT_STREET
         End Get
@@ -79,7 +79,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_STREET))
         End Set
     End Property
-    Public Property TT_STREETNUMBER As String
+    Public Property TT_STREETNUMBER As String Implements IRepository.TT_STREETNUMBER
         Get
             Return _TT_STREETNUMBER
         End Get
@@ -89,7 +89,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_STREETNUMBER))
         End Set
     End Property
-    Public Property TT_SUBHEADER As String
+    Public Property TT_SUBHEADER As String Implements IRepository.TT_SUBHEADER
         Get
             Return _TT_SUBHEADER
         End Get
@@ -99,7 +99,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_SUBHEADER))
         End Set
     End Property
-    Public Property TT_SUBJECT As String
+    Public Property TT_SUBJECT As String Implements IRepository.TT_SUBJECT
         Get
             Return _TT_SUBJECT
         End Get
@@ -109,7 +109,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_SUBJECT))
         End Set
     End Property
-    Public Property TT_SUBMIT As String
+    Public Property TT_SUBMIT As String Implements IRepository.TT_SUBMIT
         Get
             Return _TT_SUBMIT
         End Get
@@ -119,7 +119,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_SUBMIT))
         End Set
     End Property
-    Public Property TT_SUBMITANDSETTLE As String
+    Public Property TT_SUBMITANDSETTLE As String Implements IRepository.TT_SUBMITANDSETTLE
         Get
             Return _TT_SUBMITANDSETTLE
         End Get
@@ -129,7 +129,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_SUBMITANDSETTLE))
         End Set
     End Property
-    Public Property TT_SUBMITONLY As String
+    Public Property TT_SUBMITONLY As String Implements IRepository.TT_SUBMITONLY
         Get
             Return _TT_SUBMITONLY
         End Get
@@ -139,7 +139,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_SUBMITONLY))
         End Set
     End Property
-    Public Property TT_SUBMITORDERERROR As String
+    Public Property TT_SUBMITORDERERROR As String Implements IRepository.TT_SUBMITORDERERROR
         Get
             Return _TT_SUBMITORDERERROR
         End Get
@@ -149,7 +149,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_SUBMITORDERERROR))
         End Set
     End Property
-    Public Property TT_SUBMITSERIALNUMBERREQUEST As String
+    Public Property TT_SUBMITSERIALNUMBERREQUEST As String Implements IRepository.TT_SUBMITSERIALNUMBERREQUEST
         Get
             Return _TT_SUBMITSERIALNUMBERREQUEST
         End Get
@@ -159,7 +159,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_SUBMITSERIALNUMBERREQUEST))
         End Set
     End Property
-    Public Property TT_SUBSIDYAMOUNT As String
+    Public Property TT_SUBSIDYAMOUNT As String Implements IRepository.TT_SUBSIDYAMOUNT
         Get
             Return _TT_SUBSIDYAMOUNT
         End Get
@@ -169,7 +169,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_SUBSIDYAMOUNT))
         End Set
     End Property
-    Public Property TT_SUBTOTAL As String
+    Public Property TT_SUBTOTAL As String Implements IRepository.TT_SUBTOTAL
         Get
             Return _TT_SUBTOTAL
         End Get
@@ -179,7 +179,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_SUBTOTAL))
         End Set
     End Property
-    Public Property TT_SUMMARY As String
+    Public Property TT_SUMMARY As String Implements IRepository.TT_SUMMARY
         Get
             Return _TT_SUMMARY
         End Get
@@ -189,7 +189,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_SUMMARY))
         End Set
     End Property
-    Public Property TT_SURCHARGE As String
+    Public Property TT_SURCHARGE As String Implements IRepository.TT_SURCHARGE
         Get
             Return _TT_SURCHARGE
         End Get
@@ -199,7 +199,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_SURCHARGE))
         End Set
     End Property
-    Public Property TT_SURCHARGEDETAILS As String
+    Public Property TT_SURCHARGEDETAILS As String Implements IRepository.TT_SURCHARGEDETAILS
         Get
             Return _TT_SURCHARGEDETAILS
         End Get
@@ -209,7 +209,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_SURCHARGEDETAILS))
         End Set
     End Property
-    Public Property TT_SURCHARGES As String
+    Public Property TT_SURCHARGES As String Implements IRepository.TT_SURCHARGES
         Get
             Return _TT_SURCHARGES
         End Get
@@ -224,7 +224,7 @@ Partial Public Class Repository
     ''' one neither changes nor notifies the other, so a screen bound to one will not pick up text
     ''' loaded into the other.
     ''' </summary>
-    Public Property TT_SWIPE_CARD As String
+    Public Property TT_SWIPE_CARD As String Implements IRepository.TT_SWIPE_CARD
         Get
             Return _TT_SWIPE_CARD
         End Get
@@ -238,7 +238,7 @@ Partial Public Class Repository
     ''' This is the counterpart of TT_SWIPE_CARD above. The two differ only by the underscore, so a
     ''' binding or loader that mixes up the spelling reads or writes the other caption.
     ''' </summary>
-    Public Property TT_SWIPECARD As String
+    Public Property TT_SWIPECARD As String Implements IRepository.TT_SWIPECARD
         Get
             Return _TT_SWIPECARD
         End Get
@@ -248,7 +248,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_SWIPECARD))
         End Set
     End Property
-    Public Property TT_SWIPECARDSTARTTRANSACTION As String
+    Public Property TT_SWIPECARDSTARTTRANSACTION As String Implements IRepository.TT_SWIPECARDSTARTTRANSACTION
         Get
             Return _TT_SWIPECARDSTARTTRANSACTION
         End Get
@@ -258,7 +258,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_SWIPECARDSTARTTRANSACTION))
         End Set
     End Property
-    Public Property TT_SWIPED As String
+    Public Property TT_SWIPED As String Implements IRepository.TT_SWIPED
         Get
             Return _TT_SWIPED
         End Get
@@ -268,7 +268,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_SWIPED))
         End Set
     End Property
-    Public Property TT_SWIPETHECARD As String
+    Public Property TT_SWIPETHECARD As String Implements IRepository.TT_SWIPETHECARD
         Get
             Return _TT_SWIPETHECARD
         End Get
@@ -278,7 +278,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_SWIPETHECARD))
         End Set
     End Property
-    Public Property TT_SWIPETHECARDORENTERTHECARDNUMBER As String
+    Public Property TT_SWIPETHECARDORENTERTHECARDNUMBER As String Implements IRepository.TT_SWIPETHECARDORENTERTHECARDNUMBER
         Get
             Return _TT_SWIPETHECARDORENTERTHECARDNUMBER
         End Get
@@ -288,7 +288,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_SWIPETHECARDORENTERTHECARDNUMBER))
         End Set
     End Property
-    Public Property TT_SWIPETHELOYALTYCARDORENTERTHENUMBER As String
+    Public Property TT_SWIPETHELOYALTYCARDORENTERTHENUMBER As String Implements IRepository.TT_SWIPETHELOYALTYCARDORENTERTHENUMBER
         Get
             Return _TT_SWIPETHELOYALTYCARDORENTERTHENUMBER
         End Get
@@ -298,7 +298,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_SWIPETHELOYALTYCARDORENTERTHENUMBER))
         End Set
     End Property
-    Public Property TT_SYSTEM As String
+    Public Property TT_SYSTEM As String Implements IRepository.TT_SYSTEM
         Get
             Return _TT_SYSTEM
         End Get
@@ -308,7 +308,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_SYSTEM))
         End Set
     End Property
-    Public Property TT_TAB As String
+    Public Property TT_TAB As String Implements IRepository.TT_TAB
         Get
             Return _TT_TAB
         End Get
@@ -318,7 +318,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_TAB))
         End Set
     End Property
-    Public Property TT_TABLE As String
+    Public Property TT_TABLE As String Implements IRepository.TT_TABLE
         Get
             Return _TT_TABLE
         End Get
@@ -328,7 +328,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_TABLE))
         End Set
     End Property
-    Public Property TT_TABLENAME As String
+    Public Property TT_TABLENAME As String Implements IRepository.TT_TABLENAME
         Get
             Return _TT_TABLENAME
         End Get
@@ -338,7 +338,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_TABLENAME))
         End Set
     End Property
-    Public Property TT_TABLENOTINUSEMESSAGE As String
+    Public Property TT_TABLENOTINUSEMESSAGE As String Implements IRepository.TT_TABLENOTINUSEMESSAGE
         Get
             Return _TT_TABLENOTINUSEMESSAGE
         End Get
@@ -348,7 +348,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_TABLENOTINUSEMESSAGE))
         End Set
     End Property
-    Public Property TT_TABLES As String
+    Public Property TT_TABLES As String Implements IRepository.TT_TABLES
         Get
             Return _TT_TABLES
         End Get
@@ -358,7 +358,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_TABLES))
         End Set
     End Property
-    Public Property TT_TABLESETTINGS As String
+    Public Property TT_TABLESETTINGS As String Implements IRepository.TT_TABLESETTINGS
         Get
             Return _TT_TABLESETTINGS
         End Get
@@ -368,7 +368,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_TABLESETTINGS))
         End Set
     End Property
-    Public Property TT_TABLESTATUS As String
+    Public Property TT_TABLESTATUS As String Implements IRepository.TT_TABLESTATUS
         Get
             Return _TT_TABLESTATUS
         End Get
@@ -378,7 +378,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_TABLESTATUS))
         End Set
     End Property
-    Public Property TT_TABLETID As String
+    Public Property TT_TABLETID As String Implements IRepository.TT_TABLETID
         Get
             Return _TT_TABLETID
         End Get
@@ -388,7 +388,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_TABLETID))
         End Set
     End Property
-    Public Property TT_TABLETSETTINGS As String
+    Public Property TT_TABLETSETTINGS As String Implements IRepository.TT_TABLETSETTINGS
         Get
             Return _TT_TABLETSETTINGS
         End Get
@@ -398,7 +398,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_TABLETSETTINGS))
         End Set
     End Property
-    Public Property TT_TABS As String
+    Public Property TT_TABS As String Implements IRepository.TT_TABS
         Get
             Return _TT_TABS
         End Get
@@ -408,7 +408,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_TABS))
         End Set
     End Property
-    Public Property TT_TAX As String
+    Public Property TT_TAX As String Implements IRepository.TT_TAX
         Get
             Return _TT_TAX
         End Get
@@ -418,7 +418,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_TAX))
         End Set
     End Property
-    Public Property TT_TAXABLE As String
+    Public Property TT_TAXABLE As String Implements IRepository.TT_TAXABLE
         Get
             Return _TT_TAXABLE
         End Get
@@ -428,7 +428,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_TAXABLE))
         End Set
     End Property
-    Public Property TT_TAXEXEMPT As String
+    Public Property TT_TAXEXEMPT As String Implements IRepository.TT_TAXEXEMPT
         Get
             Return _TT_TAXEXEMPT
         End Get
@@ -438,7 +438,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_TAXEXEMPT))
         End Set
     End Property
-    Public Property TT_TAXRATE As String
+    Public Property TT_TAXRATE As String Implements IRepository.TT_TAXRATE
         Get
             Return _TT_TAXRATE
         End Get
@@ -448,7 +448,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_TAXRATE))
         End Set
     End Property
-    Public Property TT_TAXSTATUS As String
+    Public Property TT_TAXSTATUS As String Implements IRepository.TT_TAXSTATUS
         Get
             Return _TT_TAXSTATUS
         End Get
@@ -458,7 +458,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_TAXSTATUS))
         End Set
     End Property
-    Public Property TT_THEME As String
+    Public Property TT_THEME As String Implements IRepository.TT_THEME
         Get
             Return _TT_THEME
         End Get
@@ -473,7 +473,7 @@ Partial Public Class Repository
     ''' casing, and anything that looks the caption up by name must match that spelling letter for
     ''' letter.
     ''' </summary>
-    Public Property TT_TheOrderCanBeSettledByRunningEndShiftOnTheManagerScreen As String
+    Public Property TT_TheOrderCanBeSettledByRunningEndShiftOnTheManagerScreen As String Implements IRepository.TT_TheOrderCanBeSettledByRunningEndShiftOnTheManagerScreen
         Get
             Return _TT_TheOrderCanBeSettledByRunningEndShiftOnTheManagerScreen
         End Get
@@ -483,7 +483,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_TheOrderCanBeSettledByRunningEndShiftOnTheManagerScreen))
         End Set
     End Property
-    Public Property TT_THEORIGINALORDERISVOIDEDANDANEWORDERISSAVEDFOREACHGUEST As String
+    Public Property TT_THEORIGINALORDERISVOIDEDANDANEWORDERISSAVEDFOREACHGUEST As String Implements IRepository.TT_THEORIGINALORDERISVOIDEDANDANEWORDERISSAVEDFOREACHGUEST
         Get
             Return _TT_THEORIGINALORDERISVOIDEDANDANEWORDERISSAVEDFOREACHGUEST
         End Get
@@ -493,7 +493,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_THEORIGINALORDERISVOIDEDANDANEWORDERISSAVEDFOREACHGUEST))
         End Set
     End Property
-    Public Property TT_THISSETTINGCANBEACCESSEDINMANAGERSYSTEM As String
+    Public Property TT_THISSETTINGCANBEACCESSEDINMANAGERSYSTEM As String Implements IRepository.TT_THISSETTINGCANBEACCESSEDINMANAGERSYSTEM
         Get
             Return _TT_THISSETTINGCANBEACCESSEDINMANAGERSYSTEM
         End Get
@@ -503,7 +503,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_THISSETTINGCANBEACCESSEDINMANAGERSYSTEM))
         End Set
     End Property
-    Public Property TT_THISSETTINGCANBEACCESSEDINORDERENTRYINFO As String
+    Public Property TT_THISSETTINGCANBEACCESSEDINORDERENTRYINFO As String Implements IRepository.TT_THISSETTINGCANBEACCESSEDINORDERENTRYINFO
         Get
             Return _TT_THISSETTINGCANBEACCESSEDINORDERENTRYINFO
         End Get
@@ -518,7 +518,7 @@ Partial Public Class Repository
     ''' notification carries the name "TT_Time" exactly as written, so lookups by name must use this
     ''' casing.
     ''' </summary>
-    Public Property TT_Time As String
+    Public Property TT_Time As String Implements IRepository.TT_Time
         Get
             Return _TT_Time
         End Get
@@ -528,7 +528,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_Time))
         End Set
     End Property
-    Public Property TT_TIMEARRIVED As String
+    Public Property TT_TIMEARRIVED As String Implements IRepository.TT_TIMEARRIVED
         Get
             Return _TT_TIMEARRIVED
         End Get
@@ -538,7 +538,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_TIMEARRIVED))
         End Set
     End Property
-    Public Property TT_TIMECARD As String
+    Public Property TT_TIMECARD As String Implements IRepository.TT_TIMECARD
         Get
             Return _TT_TIMECARD
         End Get
@@ -548,7 +548,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_TIMECARD))
         End Set
     End Property
-    Public Property TT_TIMECLOCK As String
+    Public Property TT_TIMECLOCK As String Implements IRepository.TT_TIMECLOCK
         Get
             Return _TT_TIMECLOCK
         End Get
@@ -558,7 +558,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_TIMECLOCK))
         End Set
     End Property
-    Public Property TT_TIMESHEETACTIVITY As String
+    Public Property TT_TIMESHEETACTIVITY As String Implements IRepository.TT_TIMESHEETACTIVITY
         Get
             Return _TT_TIMESHEETACTIVITY
         End Get
@@ -568,7 +568,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_TIMESHEETACTIVITY))
         End Set
     End Property
-    Public Property TT_TIMESTARTED As String
+    Public Property TT_TIMESTARTED As String Implements IRepository.TT_TIMESTARTED
         Get
             Return _TT_TIMESTARTED
         End Get
@@ -578,7 +578,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_TIMESTARTED))
         End Set
     End Property
-    Public Property TT_TIPABLESALES As String
+    Public Property TT_TIPABLESALES As String Implements IRepository.TT_TIPABLESALES
         Get
             Return _TT_TIPABLESALES
         End Get
@@ -588,7 +588,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_TIPABLESALES))
         End Set
     End Property
-    Public Property TT_TIPABLESALESSUMMARY As String
+    Public Property TT_TIPABLESALESSUMMARY As String Implements IRepository.TT_TIPABLESALESSUMMARY
         Get
             Return _TT_TIPABLESALESSUMMARY
         End Get
@@ -598,7 +598,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_TIPABLESALESSUMMARY))
         End Set
     End Property
-    Public Property TT_TIPSEXCLUDEDMESSAGE As String
+    Public Property TT_TIPSEXCLUDEDMESSAGE As String Implements IRepository.TT_TIPSEXCLUDEDMESSAGE
         Get
             Return _TT_TIPSEXCLUDEDMESSAGE
         End Get
@@ -608,7 +608,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_TIPSEXCLUDEDMESSAGE))
         End Set
     End Property
-    Public Property TT_TIPSPERCENTAGE As String
+    Public Property TT_TIPSPERCENTAGE As String Implements IRepository.TT_TIPSPERCENTAGE
         Get
             Return _TT_TIPSPERCENTAGE
         End Get
@@ -622,7 +622,7 @@ Partial Public Class Repository
     ''' Although this caption sits among colour-sounding names, it is typed as String like every
     ''' other caption. The setter stores the text unchanged and does nothing to interpret it.
     ''' </summary>
-    Public Property TT_TITLEBARFOREGROUND As String
+    Public Property TT_TITLEBARFOREGROUND As String Implements IRepository.TT_TITLEBARFOREGROUND
         Get
             Return _TT_TITLEBARFOREGROUND
         End Get
@@ -632,7 +632,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_TITLEBARFOREGROUND))
         End Set
     End Property
-    Public Property TT_TO As String
+    Public Property TT_TO As String Implements IRepository.TT_TO
         Get
             Return _TT_TO
         End Get
@@ -642,7 +642,7 @@ Partial Public Class Repository
             RaisePropertyChanged(NameOf(TT_TO))
         End Set
     End Property
-    Public Property TT_TOTAL As String
+    Public Property TT_TOTAL As String Implements IRepository.TT_TOTAL
         Get
             Return _TT_TOTAL
         End Get

@@ -13,7 +13,7 @@ Partial Public Class Repository
 
 
 #Region "Edit Mode"
-    Public Property ShowMenuItemEditorCommand As ICommand
+    Public Property ShowMenuItemEditorCommand As ICommand Implements IRepository.ShowMenuItemEditorCommand
         Get
             Return _ShowMenuItemEditorCommand
         End Get
@@ -26,7 +26,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property HideEditorCommand As ICommand
+    Public Property HideEditorCommand As ICommand Implements IRepository.HideEditorCommand
         Get
             Return _HideEditorCommand
         End Get
@@ -37,7 +37,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property RegularMenuItemEditorVisible As Boolean
+    Public Property RegularMenuItemEditorVisible As Boolean Implements IRepository.RegularMenuItemEditorVisible
         Get
             Return _RegularMenuItemEditorVisible
         End Get
@@ -50,7 +50,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property IsEditMode As Boolean
+    Public Property IsEditMode As Boolean Implements IRepository.IsEditMode
         Get
             Return _IsEditMode
         End Get
@@ -126,7 +126,7 @@ Partial Public Class Repository
     ''' maximumValue, the loop never runs and an empty list is returned rather than Nothing. Nothing
     ''' comes back only after an exception has been logged.
     ''' </summary>
-    Public Function NumericRangeValueList(minimumValue As Integer, maximumValue As Integer) As List(Of DescriptionIntegerValuePair)
+    Public Function NumericRangeValueList(minimumValue As Integer, maximumValue As Integer) As List(Of DescriptionIntegerValuePair) Implements IRepository.NumericRangeValueList
 
         Try
             Dim valueList = New List(Of DescriptionIntegerValuePair)
@@ -149,7 +149,7 @@ Partial Public Class Repository
     ''' returned list are not kept. No change notification exists for this property because the
     ''' content never varies.
     ''' </summary>
-    Public ReadOnly Property ButtonPositionValueList As List(Of DescriptionIntegerValuePair)
+    Public ReadOnly Property ButtonPositionValueList As List(Of DescriptionIntegerValuePair) Implements IRepository.ButtonPositionValueList
         Get
             Return GetButtonPositionValueList()
         End Get
@@ -163,7 +163,7 @@ Partial Public Class Repository
     ''' This property is read-only and raises no change notification. Its value comes only from
     ''' assignments to _HttpClient inside the class.
     ''' </summary>
-    Public ReadOnly Property HttpClient As HttpClientAPI.Repository
+    Public ReadOnly Property HttpClient As HttpClientAPI.Repository Implements IRepository.HttpClient
         Get
             Return _HttpClient
         End Get
@@ -175,7 +175,7 @@ Partial Public Class Repository
     ''' Equality here is the ClientLibrary type's own Equals. Unless it overrides Equals, assigning
     ''' any other instance counts as a change and notifies.
     ''' </summary>
-    Public Property CloudServiceClient As CloudClient.ClientLibrary
+    Public Property CloudServiceClient As CloudClient.ClientLibrary Implements IRepository.CloudServiceClient
         Get
             Return _CloudServiceClient
         End Get
@@ -186,7 +186,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property CloudServiceSettings As CloudServiceSettingsInfo
+    Public Property CloudServiceSettings As CloudServiceSettingsInfo Implements IRepository.CloudServiceSettings
         Get
             Return _CloudServiceSettings
         End Get
@@ -201,7 +201,7 @@ Partial Public Class Repository
 
 #Region "Observable Properties"
 
-    Public Property CurrentUser As User
+    Public Property CurrentUser As User Implements IRepository.CurrentUser
         Get
             Return _CurrentUser
         End Get
@@ -216,7 +216,7 @@ Partial Public Class Repository
     End Property
 
 
-    Public Property CurrentPermission As Permission
+    Public Property CurrentPermission As Permission Implements IRepository.CurrentPermission
         Get
             Return _CurrentPermission
         End Get
@@ -227,7 +227,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property StoreMessages As List(Of StoreMessage)
+    Public Property StoreMessages As List(Of StoreMessage) Implements IRepository.StoreMessages
         Get
             Return _StoreMessages
         End Get
@@ -238,7 +238,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property AgeVerificationMethods As List(Of AgeVerificationMethod)
+    Public Property AgeVerificationMethods As List(Of AgeVerificationMethod) Implements IRepository.AgeVerificationMethods
         Get
             Return _AgeVerificationMethods
         End Get
@@ -249,7 +249,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TableStatusDefinitions As List(Of TableStatusDefinition)
+    Public Property TableStatusDefinitions As List(Of TableStatusDefinition) Implements IRepository.TableStatusDefinitions
         Get
             Return _TableStatusDefinitions
         End Get
@@ -260,7 +260,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property RewardsServiceSettings As RewardsServiceSettings
+    Public Property RewardsServiceSettings As RewardsServiceSettings Implements IRepository.RewardsServiceSettings
         Get
             Return _RewardsServiceSettings
         End Get
@@ -271,7 +271,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property DeliveryMapSettings As DeliveryMapSettings
+    Public Property DeliveryMapSettings As DeliveryMapSettings Implements IRepository.DeliveryMapSettings
         Get
             Return _DeliveryMapSettings
         End Get
@@ -285,7 +285,7 @@ Partial Public Class Repository
     ''' <summary>
     ''' Entries are Integer?, so individual items may be Nothing, and readers must allow for that.
     ''' </summary>
-    Public Property LanguagesInUse As List(Of Integer?)
+    Public Property LanguagesInUse As List(Of Integer?) Implements IRepository.LanguagesInUse
         Get
             Return _LanguagesInUse
         End Get
@@ -296,7 +296,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property RefundReasons As List(Of RefundReason)
+    Public Property RefundReasons As List(Of RefundReason) Implements IRepository.RefundReasons
         Get
             Return _RefundReasons
         End Get
@@ -307,7 +307,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property NoSaleReasons As List(Of NoSaleReason)
+    Public Property NoSaleReasons As List(Of NoSaleReason) Implements IRepository.NoSaleReasons
         Get
             Return _NoSaleReasons
         End Get
@@ -318,7 +318,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property MiniReportHeaderText As MiniReportHeaderText
+    Public Property MiniReportHeaderText As MiniReportHeaderText Implements IRepository.MiniReportHeaderText
         Get
             Return _MiniReportHeaderText
         End Get
@@ -329,7 +329,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property CustomerAccounts As List(Of CustomerAccount)
+    Public Property CustomerAccounts As List(Of CustomerAccount) Implements IRepository.CustomerAccounts
         Get
             Return _CustomerAccounts
         End Get
@@ -340,7 +340,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TransactionTypes As List(Of TransactionType)
+    Public Property TransactionTypes As List(Of TransactionType) Implements IRepository.TransactionTypes
         Get
             Return _TransactionTypes
         End Get
@@ -351,7 +351,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property ForeignCurrencies As List(Of ForeignCurrency)
+    Public Property ForeignCurrencies As List(Of ForeignCurrency) Implements IRepository.ForeignCurrencies
         Get
             Return _ForeignCurrencies
         End Get
@@ -362,7 +362,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property PermissionMapListAll As List(Of PermissionMapping)
+    Public Property PermissionMapListAll As List(Of PermissionMapping) Implements IRepository.PermissionMapListAll
         Get
             Return _PermissionMapListAll
         End Get
@@ -373,7 +373,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property PermissionsListAll As List(Of Permission)
+    Public Property PermissionsListAll As List(Of Permission) Implements IRepository.PermissionsListAll
         Get
             Return _PermissionsListAll
         End Get
@@ -384,7 +384,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property OrderTypes As List(Of OrderType)
+    Public Property OrderTypes As List(Of OrderType) Implements IRepository.OrderTypes
         Get
             Return _OrderTypes
         End Get
@@ -395,7 +395,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property Users As List(Of User)
+    Public Property Users As List(Of User) Implements IRepository.Users
         Get
             Return _Users
         End Get
@@ -406,7 +406,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property LanguageList As List(Of Language)
+    Public Property LanguageList As List(Of Language) Implements IRepository.LanguageList
         Get
             Return _LanguageList
         End Get
@@ -417,7 +417,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property CustomerTypesList As List(Of CustomerType)
+    Public Property CustomerTypesList As List(Of CustomerType) Implements IRepository.CustomerTypesList
         Get
             Return _CustomerTypesList
         End Get
@@ -428,7 +428,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property DeliveryZones As List(Of DeliveryZone)
+    Public Property DeliveryZones As List(Of DeliveryZone) Implements IRepository.DeliveryZones
         Get
             Return _DeliveryZones
         End Get
@@ -439,7 +439,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property Discounts As List(Of Discount)
+    Public Property Discounts As List(Of Discount) Implements IRepository.Discounts
         Get
             Return _Discounts
         End Get
@@ -450,7 +450,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property DiscountAssignments As List(Of DiscountAssignment)
+    Public Property DiscountAssignments As List(Of DiscountAssignment) Implements IRepository.DiscountAssignments
         Get
             Return _DiscountAssignments
         End Get
@@ -461,7 +461,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property Taxes As List(Of Tax)
+    Public Property Taxes As List(Of Tax) Implements IRepository.Taxes
         Get
             Return _Taxes
         End Get
@@ -472,7 +472,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property RemovedItemReasons As List(Of RemovedItemReason)
+    Public Property RemovedItemReasons As List(Of RemovedItemReason) Implements IRepository.RemovedItemReasons
         Get
             Return _RemovedItemReasons
         End Get
@@ -483,7 +483,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property SeatingCharts As ObservableCollection(Of SeatingChart)
+    Public Property SeatingCharts As ObservableCollection(Of SeatingChart) Implements IRepository.SeatingCharts
         Get
             Return _SeatingCharts
         End Get
@@ -494,7 +494,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property SeatingChartDetails As List(Of SeatingChartDetail)
+    Public Property SeatingChartDetails As List(Of SeatingChartDetail) Implements IRepository.SeatingChartDetails
         Get
             Return _SeatingChartDetails
         End Get
@@ -505,7 +505,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property EventPricing As List(Of EventPricing)
+    Public Property EventPricing As List(Of EventPricing) Implements IRepository.EventPricing
         Get
             Return _EventPricing
         End Get
@@ -516,7 +516,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property Translations As List(Of TranslationsReference)
+    Public Property Translations As List(Of TranslationsReference) Implements IRepository.Translations
         Get
             Return _Translations
         End Get
@@ -527,7 +527,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property KeyboardMapList As List(Of KeyboardMap)
+    Public Property KeyboardMapList As List(Of KeyboardMap) Implements IRepository.KeyboardMapList
         Get
             Return _KeyboardMapList
         End Get
@@ -538,7 +538,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property ReceiptPrinterSettings As ReceiptPrinterSettings
+    Public Property ReceiptPrinterSettings As ReceiptPrinterSettings Implements IRepository.ReceiptPrinterSettings
         Get
             Return _ReceiptPrinterSettings
         End Get
@@ -549,7 +549,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property PrepPrinterSettings As PrepPrinterSettings
+    Public Property PrepPrinterSettings As PrepPrinterSettings Implements IRepository.PrepPrinterSettings
         Get
             Return _PrepPrinterSettings
         End Get
@@ -560,7 +560,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property LabelPrinterSettings As LabelPrinterSettings
+    Public Property LabelPrinterSettings As LabelPrinterSettings Implements IRepository.LabelPrinterSettings
         Get
             Return _LabelPrinterSettings
         End Get
@@ -571,7 +571,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property LabelPrinterDeviceSettings As List(Of LabelPrinterDeviceSetting)
+    Public Property LabelPrinterDeviceSettings As List(Of LabelPrinterDeviceSetting) Implements IRepository.LabelPrinterDeviceSettings
         Get
             Return _LabelPrinterDeviceSettings
         End Get
@@ -582,7 +582,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property CreditCardSignatureSlipSettings As CreditCardSignatureSlipSettings
+    Public Property CreditCardSignatureSlipSettings As CreditCardSignatureSlipSettings Implements IRepository.CreditCardSignatureSlipSettings
         Get
             Return _CreditCardSignatureSlipSettings
         End Get
@@ -593,7 +593,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property UiTransactionButtons As List(Of uiTransactionButton)
+    Public Property UiTransactionButtons As List(Of uiTransactionButton) Implements IRepository.UiTransactionButtons
         Get
             Return _UiTransactionButtons
         End Get
@@ -604,7 +604,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property PhoneFormatSettings As PhoneFormatSettings
+    Public Property PhoneFormatSettings As PhoneFormatSettings Implements IRepository.PhoneFormatSettings
         Get
             Return _PhoneFormatSettings
         End Get
@@ -615,7 +615,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property InventoryItemAssignments As List(Of InventoryItemAssignment)
+    Public Property InventoryItemAssignments As List(Of InventoryItemAssignment) Implements IRepository.InventoryItemAssignments
         Get
             Return _InventoryItemAssignments
         End Get
@@ -626,7 +626,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property AppTheme As AppTheme
+    Public Property AppTheme As AppTheme Implements IRepository.AppTheme
         Get
             Return _AppTheme
         End Get
@@ -637,7 +637,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TitleBar As TitleBar
+    Public Property TitleBar As TitleBar Implements IRepository.TitleBar
         Get
             Return _TitleBar
         End Get
@@ -648,7 +648,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property VoidReasons As List(Of VoidReason)
+    Public Property VoidReasons As List(Of VoidReason) Implements IRepository.VoidReasons
         Get
             Return _VoidReasons
         End Get
@@ -659,7 +659,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property MerchantId As String
+    Public Property MerchantId As String Implements IRepository.MerchantId
         Get
             Return _MerchantId
         End Get
@@ -673,7 +673,7 @@ Partial Public Class Repository
     End Property
 
 
-    Public Property StoreId As String
+    Public Property StoreId As String Implements IRepository.StoreId
         Get
             Return _StoreId
         End Get
@@ -685,7 +685,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property WordFilters As List(Of WordFilter)
+    Public Property WordFilters As List(Of WordFilter) Implements IRepository.WordFilters
         Get
             Return _WordFilters
         End Get
@@ -696,7 +696,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property OrderEventDefinitions As List(Of OrderEventDefinition)
+    Public Property OrderEventDefinitions As List(Of OrderEventDefinition) Implements IRepository.OrderEventDefinitions
         Get
             Return _OrderEventDefinitions
         End Get
@@ -707,7 +707,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property StreetsList As List(Of String)
+    Public Property StreetsList As List(Of String) Implements IRepository.StreetsList
         Get
             Return _StreetsList
         End Get
@@ -718,7 +718,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property CitiesList As List(Of String)
+    Public Property CitiesList As List(Of String) Implements IRepository.CitiesList
         Get
             Return _CitiesList
         End Get
@@ -729,7 +729,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property BusinessDayStartTime As Date
+    Public Property BusinessDayStartTime As Date Implements IRepository.BusinessDayStartTime
         Get
             Return _BusinessDayStartTime
         End Get
@@ -742,7 +742,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property PriceRules As List(Of PriceRule)
+    Public Property PriceRules As List(Of PriceRule) Implements IRepository.PriceRules
         Get
             Return _PriceRules
         End Get
@@ -753,7 +753,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TableStatusEnabled As Boolean
+    Public Property TableStatusEnabled As Boolean Implements IRepository.TableStatusEnabled
         Get
             Return _TableStatusEnabled
         End Get
@@ -764,7 +764,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property ShowSubmitConfirmation As Boolean
+    Public Property ShowSubmitConfirmation As Boolean Implements IRepository.ShowSubmitConfirmation
         Get
             Return _ShowSubmitConfirmation
         End Get

@@ -16,7 +16,7 @@ Partial Public Class Repository
     ''' bound to the property refresh only when the notification runs, so a setter that stores
     ''' without notifying leaves the screen showing the old text.
     ''' </summary>
-    Public Property TT_TOTALAMOUNT As String
+    Public Property TT_TOTALAMOUNT As String Implements IRepository.TT_TOTALAMOUNT
         Get
             Return _TT_TOTALAMOUNT
         End Get
@@ -37,7 +37,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_TOTALINCLUDINGGRATUITY As String
+    Public Property TT_TOTALINCLUDINGGRATUITY As String Implements IRepository.TT_TOTALINCLUDINGGRATUITY
         Get
             Return _TT_TOTALINCLUDINGGRATUITY
         End Get
@@ -50,7 +50,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_TOTALSALES As String
+    Public Property TT_TOTALSALES As String Implements IRepository.TT_TOTALSALES
         Get
             Return _TT_TOTALSALES
         End Get
@@ -61,7 +61,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_TOTALSPENT As String
+    Public Property TT_TOTALSPENT As String Implements IRepository.TT_TOTALSPENT
         Get
             Return _TT_TOTALSPENT
         End Get
@@ -72,7 +72,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_TRACKDATA As String
+    Public Property TT_TRACKDATA As String Implements IRepository.TT_TRACKDATA
         Get
             Return _TT_TRACKDATA
         End Get
@@ -85,7 +85,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_TRANSACTION As String
+    Public Property TT_TRANSACTION As String Implements IRepository.TT_TRANSACTION
         Get
             Return _TT_TRANSACTION
         End Get
@@ -96,7 +96,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_TRANSACTION_ERROR As String
+    Public Property TT_TRANSACTION_ERROR As String Implements IRepository.TT_TRANSACTION_ERROR
         Get
             Return _TT_TRANSACTION_ERROR
         End Get
@@ -109,7 +109,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_TRANSACTION_SUCCESSFUL As String
+    Public Property TT_TRANSACTION_SUCCESSFUL As String Implements IRepository.TT_TRANSACTION_SUCCESSFUL
         Get
             Return _TT_TRANSACTION_SUCCESSFUL
         End Get
@@ -120,7 +120,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_TRANSACTIONAMOUNT As String
+    Public Property TT_TRANSACTIONAMOUNT As String Implements IRepository.TT_TRANSACTIONAMOUNT
         Get
             Return _TT_TRANSACTIONAMOUNT
         End Get
@@ -131,7 +131,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_TRANSACTIONBUTTONS As String
+    Public Property TT_TRANSACTIONBUTTONS As String Implements IRepository.TT_TRANSACTIONBUTTONS
         Get
             Return _TT_TRANSACTIONBUTTONS
         End Get
@@ -142,7 +142,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_TRANSACTIONBUTTONSBACKGROUND As String
+    Public Property TT_TRANSACTIONBUTTONSBACKGROUND As String Implements IRepository.TT_TRANSACTIONBUTTONSBACKGROUND
         Get
             Return _TT_TRANSACTIONBUTTONSBACKGROUND
         End Get
@@ -155,7 +155,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_TRANSACTIONCOMPLETE As String
+    Public Property TT_TRANSACTIONCOMPLETE As String Implements IRepository.TT_TRANSACTIONCOMPLETE
         Get
             Return _TT_TRANSACTIONCOMPLETE
         End Get
@@ -166,7 +166,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_TRANSACTIONDETAILS As String
+    Public Property TT_TRANSACTIONDETAILS As String Implements IRepository.TT_TRANSACTIONDETAILS
         Get
             Return _TT_TRANSACTIONDETAILS
         End Get
@@ -177,7 +177,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_TRANSACTIONHISTORY As String
+    Public Property TT_TRANSACTIONHISTORY As String Implements IRepository.TT_TRANSACTIONHISTORY
         Get
             Return _TT_TRANSACTIONHISTORY
         End Get
@@ -188,7 +188,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_TransactionId As String
+    Public Property TT_TransactionId As String Implements IRepository.TT_TransactionId
         Get
             Return _TT_TransactionId
         End Get
@@ -203,7 +203,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_TRANSACTIONINPROGRESS As String
+    Public Property TT_TRANSACTIONINPROGRESS As String Implements IRepository.TT_TRANSACTIONINPROGRESS
         Get
             Return _TT_TRANSACTIONINPROGRESS
         End Get
@@ -214,7 +214,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_TRANSACTIONLOG As String
+    Public Property TT_TRANSACTIONLOG As String Implements IRepository.TT_TRANSACTIONLOG
         Get
             Return _TT_TRANSACTIONLOG
         End Get
@@ -225,7 +225,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_TRANSACTIONLOGTHISPOSONLY As String
+    Public Property TT_TRANSACTIONLOGTHISPOSONLY As String Implements IRepository.TT_TRANSACTIONLOGTHISPOSONLY
         Get
             Return _TT_TRANSACTIONLOGTHISPOSONLY
         End Get
@@ -238,7 +238,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_TRANSACTIONRESULTS As String
+    Public Property TT_TRANSACTIONRESULTS As String Implements IRepository.TT_TRANSACTIONRESULTS
         Get
             Return _TT_TRANSACTIONRESULTS
         End Get
@@ -249,7 +249,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_TRANSACTIONS As String
+    Public Property TT_TRANSACTIONS As String Implements IRepository.TT_TRANSACTIONS
         Get
             Return _TT_TRANSACTIONS
         End Get
@@ -260,7 +260,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_TRANSACTIONS_PROCESSED_USING As String
+    Public Property TT_TRANSACTIONS_PROCESSED_USING As String Implements IRepository.TT_TRANSACTIONS_PROCESSED_USING
         Get
             Return _TT_TRANSACTIONS_PROCESSED_USING
         End Get
@@ -271,7 +271,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_TRANSACTIONSAVED As String
+    Public Property TT_TRANSACTIONSAVED As String Implements IRepository.TT_TRANSACTIONSAVED
         Get
             Return _TT_TRANSACTIONSAVED
         End Get
@@ -282,7 +282,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_TRANSACTIONSCOUNT As String
+    Public Property TT_TRANSACTIONSCOUNT As String Implements IRepository.TT_TRANSACTIONSCOUNT
         Get
             Return _TT_TRANSACTIONSCOUNT
         End Get
@@ -295,7 +295,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_TRANSACTIONSUCCESSFUL As String
+    Public Property TT_TRANSACTIONSUCCESSFUL As String Implements IRepository.TT_TRANSACTIONSUCCESSFUL
         Get
             Return _TT_TRANSACTIONSUCCESSFUL
         End Get
@@ -306,7 +306,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_TRANSACTIONTYPE As String
+    Public Property TT_TRANSACTIONTYPE As String Implements IRepository.TT_TRANSACTIONTYPE
         Get
             Return _TT_TRANSACTIONTYPE
         End Get
@@ -317,7 +317,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_TRANSFER As String
+    Public Property TT_TRANSFER As String Implements IRepository.TT_TRANSFER
         Get
             Return _TT_TRANSFER
         End Get
@@ -328,7 +328,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_TRANSFERDRIVER As String
+    Public Property TT_TRANSFERDRIVER As String Implements IRepository.TT_TRANSFERDRIVER
         Get
             Return _TT_TRANSFERDRIVER
         End Get
@@ -339,7 +339,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_TRANSFERSERVER As String
+    Public Property TT_TRANSFERSERVER As String Implements IRepository.TT_TRANSFERSERVER
         Get
             Return _TT_TRANSFERSERVER
         End Get
@@ -350,7 +350,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_TRYAGAIN As String
+    Public Property TT_TRYAGAIN As String Implements IRepository.TT_TRYAGAIN
         Get
             Return _TT_TRYAGAIN
         End Get
@@ -363,7 +363,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_TURNOFFAUTOMATICSTARTUP As String
+    Public Property TT_TURNOFFAUTOMATICSTARTUP As String Implements IRepository.TT_TURNOFFAUTOMATICSTARTUP
         Get
             Return _TT_TURNOFFAUTOMATICSTARTUP
         End Get
@@ -374,7 +374,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_TURNOFFPRACTICEMODE As String
+    Public Property TT_TURNOFFPRACTICEMODE As String Implements IRepository.TT_TURNOFFPRACTICEMODE
         Get
             Return _TT_TURNOFFPRACTICEMODE
         End Get
@@ -385,7 +385,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_TURNONAUTOMATICSTARTUP As String
+    Public Property TT_TURNONAUTOMATICSTARTUP As String Implements IRepository.TT_TURNONAUTOMATICSTARTUP
         Get
             Return _TT_TURNONAUTOMATICSTARTUP
         End Get
@@ -396,7 +396,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_TURNONPRACTICEMODE As String
+    Public Property TT_TURNONPRACTICEMODE As String Implements IRepository.TT_TURNONPRACTICEMODE
         Get
             Return _TT_TURNONPRACTICEMODE
         End Get
@@ -409,7 +409,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_TYPE As String
+    Public Property TT_TYPE As String Implements IRepository.TT_TYPE
         Get
             Return _TT_TYPE
         End Get
@@ -420,7 +420,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_UNBLOCK As String
+    Public Property TT_UNBLOCK As String Implements IRepository.TT_UNBLOCK
         Get
             Return _TT_UNBLOCK
         End Get
@@ -431,7 +431,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_UNDOCHANGES As String
+    Public Property TT_UNDOCHANGES As String Implements IRepository.TT_UNDOCHANGES
         Get
             Return _TT_UNDOCHANGES
         End Get
@@ -442,7 +442,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_UNDOCHECKIN As String
+    Public Property TT_UNDOCHECKIN As String Implements IRepository.TT_UNDOCHECKIN
         Get
             Return _TT_UNDOCHECKIN
         End Get
@@ -455,7 +455,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_UNDOCOMPITEM As String
+    Public Property TT_UNDOCOMPITEM As String Implements IRepository.TT_UNDOCOMPITEM
         Get
             Return _TT_UNDOCOMPITEM
         End Get
@@ -466,7 +466,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_UNDOREFUND As String
+    Public Property TT_UNDOREFUND As String Implements IRepository.TT_UNDOREFUND
         Get
             Return _TT_UNDOREFUND
         End Get
@@ -477,7 +477,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_UNDOREMOVEITEM As String
+    Public Property TT_UNDOREMOVEITEM As String Implements IRepository.TT_UNDOREMOVEITEM
         Get
             Return _TT_UNDOREMOVEITEM
         End Get
@@ -488,7 +488,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_UNDOSPLIT As String
+    Public Property TT_UNDOSPLIT As String Implements IRepository.TT_UNDOSPLIT
         Get
             Return _TT_UNDOSPLIT
         End Get
@@ -499,7 +499,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_UNREAD As String
+    Public Property TT_UNREAD As String Implements IRepository.TT_UNREAD
         Get
             Return _TT_UNREAD
         End Get
@@ -510,7 +510,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_UPDATE As String
+    Public Property TT_UPDATE As String Implements IRepository.TT_UPDATE
         Get
             Return _TT_UPDATE
         End Get
@@ -523,7 +523,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_UPDATEORDER As String
+    Public Property TT_UPDATEORDER As String Implements IRepository.TT_UPDATEORDER
         Get
             Return _TT_UPDATEORDER
         End Get
@@ -534,7 +534,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_UPDATERESERVATION As String
+    Public Property TT_UPDATERESERVATION As String Implements IRepository.TT_UPDATERESERVATION
         Get
             Return _TT_UPDATERESERVATION
         End Get
@@ -545,7 +545,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_UPDATEROOM As String
+    Public Property TT_UPDATEROOM As String Implements IRepository.TT_UPDATEROOM
         Get
             Return _TT_UPDATEROOM
         End Get
@@ -556,7 +556,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_UPDATESTATUS As String
+    Public Property TT_UPDATESTATUS As String Implements IRepository.TT_UPDATESTATUS
         Get
             Return _TT_UPDATESTATUS
         End Get
@@ -567,7 +567,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_UPDATEWEBSITE As String
+    Public Property TT_UPDATEWEBSITE As String Implements IRepository.TT_UPDATEWEBSITE
         Get
             Return _TT_UPDATEWEBSITE
         End Get
@@ -578,7 +578,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_UPTO As String
+    Public Property TT_UPTO As String Implements IRepository.TT_UPTO
         Get
             Return _TT_UPTO
         End Get
@@ -589,7 +589,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_USEALTERNATEADDRESS As String
+    Public Property TT_USEALTERNATEADDRESS As String Implements IRepository.TT_USEALTERNATEADDRESS
         Get
             Return _TT_USEALTERNATEADDRESS
         End Get
@@ -600,7 +600,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_USEPRIMARYADDRESS As String
+    Public Property TT_USEPRIMARYADDRESS As String Implements IRepository.TT_USEPRIMARYADDRESS
         Get
             Return _TT_USEPRIMARYADDRESS
         End Get
@@ -611,7 +611,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_USER As String
+    Public Property TT_USER As String Implements IRepository.TT_USER
         Get
             Return _TT_USER
         End Get
@@ -622,7 +622,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_UserId As String
+    Public Property TT_UserId As String Implements IRepository.TT_UserId
         Get
             Return _TT_UserId
         End Get
@@ -636,7 +636,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_USERNAME As String
+    Public Property TT_USERNAME As String Implements IRepository.TT_USERNAME
         Get
             Return _TT_USERNAME
         End Get
@@ -647,7 +647,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_VERIFYANDSAVECARDINFO As String
+    Public Property TT_VERIFYANDSAVECARDINFO As String Implements IRepository.TT_VERIFYANDSAVECARDINFO
         Get
             Return _TT_VERIFYANDSAVECARDINFO
         End Get
@@ -658,7 +658,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_VERIFYTHATTHEDATASERVICEISONLINEANDTRYAGAIN As String
+    Public Property TT_VERIFYTHATTHEDATASERVICEISONLINEANDTRYAGAIN As String Implements IRepository.TT_VERIFYTHATTHEDATASERVICEISONLINEANDTRYAGAIN
         Get
             Return _TT_VERIFYTHATTHEDATASERVICEISONLINEANDTRYAGAIN
         End Get
@@ -674,7 +674,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_VERYCOLD As String
+    Public Property TT_VERYCOLD As String Implements IRepository.TT_VERYCOLD
         Get
             Return _TT_VERYCOLD
         End Get
@@ -685,7 +685,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_VERYHOT As String
+    Public Property TT_VERYHOT As String Implements IRepository.TT_VERYHOT
         Get
             Return _TT_VERYHOT
         End Get
@@ -696,7 +696,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_VIEWORDER As String
+    Public Property TT_VIEWORDER As String Implements IRepository.TT_VIEWORDER
         Get
             Return _TT_VIEWORDER
         End Get
@@ -707,7 +707,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_VIEWORDERS As String
+    Public Property TT_VIEWORDERS As String Implements IRepository.TT_VIEWORDERS
         Get
             Return _TT_VIEWORDERS
         End Get
@@ -718,7 +718,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_VOICEAUTH As String
+    Public Property TT_VOICEAUTH As String Implements IRepository.TT_VOICEAUTH
         Get
             Return _TT_VOICEAUTH
         End Get

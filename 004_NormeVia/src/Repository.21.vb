@@ -16,7 +16,7 @@ Partial Public Class Repository
     ''' Every caption property below follows the same rule. The setter returns early when the new
     ''' value matches the old one, so bound screens get a change notice only for a real change.
     ''' </summary>
-    Public Property TT_VOID As String
+    Public Property TT_VOID As String Implements IRepository.TT_VOID
         Get
             Return _TT_VOID
         End Get
@@ -37,7 +37,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_VOIDASALEVERIFYACCESSIFWISHRUNSALEAGAIN As String
+    Public Property TT_VOIDASALEVERIFYACCESSIFWISHRUNSALEAGAIN As String Implements IRepository.TT_VOIDASALEVERIFYACCESSIFWISHRUNSALEAGAIN
         Get
             Return _TT_VOIDASALEVERIFYACCESSIFWISHRUNSALEAGAIN
         End Get
@@ -50,7 +50,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_VOIDDEPOSITCONFIRMATION As String
+    Public Property TT_VOIDDEPOSITCONFIRMATION As String Implements IRepository.TT_VOIDDEPOSITCONFIRMATION
         Get
             Return _TT_VOIDDEPOSITCONFIRMATION
         End Get
@@ -63,7 +63,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_VOIDINGDEPOSITINCREASECASHANDLIABILITY As String
+    Public Property TT_VOIDINGDEPOSITINCREASECASHANDLIABILITY As String Implements IRepository.TT_VOIDINGDEPOSITINCREASECASHANDLIABILITY
         Get
             Return _TT_VOIDINGDEPOSITINCREASECASHANDLIABILITY
         End Get
@@ -76,7 +76,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_VOIDORDER As String
+    Public Property TT_VOIDORDER As String Implements IRepository.TT_VOIDORDER
         Get
             Return _TT_VOIDORDER
         End Get
@@ -89,7 +89,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_VOIDS As String
+    Public Property TT_VOIDS As String Implements IRepository.TT_VOIDS
         Get
             Return _TT_VOIDS
         End Get
@@ -102,7 +102,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_VOIDSCOUNT As String
+    Public Property TT_VOIDSCOUNT As String Implements IRepository.TT_VOIDSCOUNT
         Get
             Return _TT_VOIDSCOUNT
         End Get
@@ -115,7 +115,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_VOIDSTOTAL As String
+    Public Property TT_VOIDSTOTAL As String Implements IRepository.TT_VOIDSTOTAL
         Get
             Return _TT_VOIDSTOTAL
         End Get
@@ -128,7 +128,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_VOIDTRANSACTION As String
+    Public Property TT_VOIDTRANSACTION As String Implements IRepository.TT_VOIDTRANSACTION
         Get
             Return _TT_VOIDTRANSACTION
         End Get
@@ -141,7 +141,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_VOIDTRANSACTIONCONFIRMATION As String
+    Public Property TT_VOIDTRANSACTIONCONFIRMATION As String Implements IRepository.TT_VOIDTRANSACTIONCONFIRMATION
         Get
             Return _TT_VOIDTRANSACTIONCONFIRMATION
         End Get
@@ -154,7 +154,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_WAITINGFORDEVICE As String
+    Public Property TT_WAITINGFORDEVICE As String Implements IRepository.TT_WAITINGFORDEVICE
         Get
             Return _TT_WAITINGFORDEVICE
         End Get
@@ -167,7 +167,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_WAITINGFORSERVICE As String
+    Public Property TT_WAITINGFORSERVICE As String Implements IRepository.TT_WAITINGFORSERVICE
         Get
             Return _TT_WAITINGFORSERVICE
         End Get
@@ -180,7 +180,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_WAITINGLIST As String
+    Public Property TT_WAITINGLIST As String Implements IRepository.TT_WAITINGLIST
         Get
             Return _TT_WAITINGLIST
         End Get
@@ -193,7 +193,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_WAITTIME As String
+    Public Property TT_WAITTIME As String Implements IRepository.TT_WAITTIME
         Get
             Return _TT_WAITTIME
         End Get
@@ -206,7 +206,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_WALKEDOUT As String
+    Public Property TT_WALKEDOUT As String Implements IRepository.TT_WALKEDOUT
         Get
             Return _TT_WALKEDOUT
         End Get
@@ -219,7 +219,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_WARNING As String
+    Public Property TT_WARNING As String Implements IRepository.TT_WARNING
         Get
             Return _TT_WARNING
         End Get
@@ -232,7 +232,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_WARNINGTHISBARTABISPREAUTHORIZED As String
+    Public Property TT_WARNINGTHISBARTABISPREAUTHORIZED As String Implements IRepository.TT_WARNINGTHISBARTABISPREAUTHORIZED
         Get
             Return _TT_WARNINGTHISBARTABISPREAUTHORIZED
         End Get
@@ -245,7 +245,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_WEATHERIMAGEDESCRIPTION1 As String
+    Public Property TT_WEATHERIMAGEDESCRIPTION1 As String Implements IRepository.TT_WEATHERIMAGEDESCRIPTION1
         Get
             Return _TT_WEATHERIMAGEDESCRIPTION1
         End Get
@@ -258,7 +258,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_WEATHERIMAGEDESCRIPTION2 As String
+    Public Property TT_WEATHERIMAGEDESCRIPTION2 As String Implements IRepository.TT_WEATHERIMAGEDESCRIPTION2
         Get
             Return _TT_WEATHERIMAGEDESCRIPTION2
         End Get
@@ -271,7 +271,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_WEATHERIMAGEDESCRIPTION3 As String
+    Public Property TT_WEATHERIMAGEDESCRIPTION3 As String Implements IRepository.TT_WEATHERIMAGEDESCRIPTION3
         Get
             Return _TT_WEATHERIMAGEDESCRIPTION3
         End Get
@@ -284,7 +284,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_WEATHERIMAGEDESCRIPTION4 As String
+    Public Property TT_WEATHERIMAGEDESCRIPTION4 As String Implements IRepository.TT_WEATHERIMAGEDESCRIPTION4
         Get
             Return _TT_WEATHERIMAGEDESCRIPTION4
         End Get
@@ -297,7 +297,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_WEATHERIMAGEDESCRIPTION5 As String
+    Public Property TT_WEATHERIMAGEDESCRIPTION5 As String Implements IRepository.TT_WEATHERIMAGEDESCRIPTION5
         Get
             Return _TT_WEATHERIMAGEDESCRIPTION5
         End Get
@@ -310,7 +310,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_WEATHERIMAGEDESCRIPTION6 As String
+    Public Property TT_WEATHERIMAGEDESCRIPTION6 As String Implements IRepository.TT_WEATHERIMAGEDESCRIPTION6
         Get
             Return _TT_WEATHERIMAGEDESCRIPTION6
         End Get
@@ -323,7 +323,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_WEB As String
+    Public Property TT_WEB As String Implements IRepository.TT_WEB
         Get
             Return _TT_WEB
         End Get
@@ -336,7 +336,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_WEBORDER As String
+    Public Property TT_WEBORDER As String Implements IRepository.TT_WEBORDER
         Get
             Return _TT_WEBORDER
         End Get
@@ -349,7 +349,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_WEBORDERSTATUS As String
+    Public Property TT_WEBORDERSTATUS As String Implements IRepository.TT_WEBORDERSTATUS
         Get
             Return _TT_WEBORDERSTATUS
         End Get
@@ -362,7 +362,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_WEBORDERUPDATE As String
+    Public Property TT_WEBORDERUPDATE As String Implements IRepository.TT_WEBORDERUPDATE
         Get
             Return _TT_WEBORDERUPDATE
         End Get
@@ -375,7 +375,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_WEBORDERUPDATEANDSENDSMS As String
+    Public Property TT_WEBORDERUPDATEANDSENDSMS As String Implements IRepository.TT_WEBORDERUPDATEANDSENDSMS
         Get
             Return _TT_WEBORDERUPDATEANDSENDSMS
         End Get
@@ -388,7 +388,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_WEBSTATUS As String
+    Public Property TT_WEBSTATUS As String Implements IRepository.TT_WEBSTATUS
         Get
             Return _TT_WEBSTATUS
         End Get
@@ -401,7 +401,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_WELCOME As String
+    Public Property TT_WELCOME As String Implements IRepository.TT_WELCOME
         Get
             Return _TT_WELCOME
         End Get
@@ -414,7 +414,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_WINDOWSNAME As String
+    Public Property TT_WINDOWSNAME As String Implements IRepository.TT_WINDOWSNAME
         Get
             Return _TT_WINDOWSNAME
         End Get
@@ -427,7 +427,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_WINDOWSSTARTUP As String
+    Public Property TT_WINDOWSSTARTUP As String Implements IRepository.TT_WINDOWSSTARTUP
         Get
             Return _TT_WINDOWSSTARTUP
         End Get
@@ -440,7 +440,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_YES As String
+    Public Property TT_YES As String Implements IRepository.TT_YES
         Get
             Return _TT_YES
         End Get
@@ -453,7 +453,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_YOUARENOWCLOCKEDOUT As String
+    Public Property TT_YOUARENOWCLOCKEDOUT As String Implements IRepository.TT_YOUARENOWCLOCKEDOUT
         Get
             Return _TT_YOUARENOWCLOCKEDOUT
         End Get
@@ -466,7 +466,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_YOURRESERVATION As String
+    Public Property TT_YOURRESERVATION As String Implements IRepository.TT_YOURRESERVATION
         Get
             Return _TT_YOURRESERVATION
         End Get
@@ -479,7 +479,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_YOURTABLE As String
+    Public Property TT_YOURTABLE As String Implements IRepository.TT_YOURTABLE
         Get
             Return _TT_YOURTABLE
         End Get
@@ -492,7 +492,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_YOURTABLEISREADY As String
+    Public Property TT_YOURTABLEISREADY As String Implements IRepository.TT_YOURTABLEISREADY
         Get
             Return _TT_YOURTABLEISREADY
         End Get
@@ -505,7 +505,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_ZEROAUTH As String
+    Public Property TT_ZEROAUTH As String Implements IRepository.TT_ZEROAUTH
         Get
             Return _TT_ZEROAUTH
         End Get
@@ -518,7 +518,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_ACCEPTORDER As String
+    Public Property TT_ACCEPTORDER As String Implements IRepository.TT_ACCEPTORDER
         Get
             Return _TT_ACCEPTORDER
         End Get
@@ -531,7 +531,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_REJECTORDER As String
+    Public Property TT_REJECTORDER As String Implements IRepository.TT_REJECTORDER
         Get
             Return _TT_REJECTORDER
         End Get
@@ -544,7 +544,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_MARKORDERREADY As String
+    Public Property TT_MARKORDERREADY As String Implements IRepository.TT_MARKORDERREADY
         Get
             Return _TT_MARKORDERREADY
         End Get
@@ -561,7 +561,7 @@ Partial Public Class Repository
     ''' Unlike the captions, this compares with plain integer equality. Setting the same id again
     ''' raises nothing.
     ''' </summary>
-    Public Property CurrentLanguageId As Integer
+    Public Property CurrentLanguageId As Integer Implements IRepository.CurrentLanguageId
         Get
             Return _CurrentLanguageId
         End Get
@@ -588,6 +588,33 @@ Partial Public Class Repository
         ' The event is raised on whichever thread ran the setter. Handlers that touch the UI have
         ' to cope with that. When no handler is attached, RaiseEvent does nothing.
         RaiseEvent INotifyPropertyChanged_PropertyChanged(Me, eventArgs)
+    End Sub
+
+    ''' <summary>
+    ''' The other names the setters raise their notices by; each hands on to OnPropertyChanged.
+    ''' </summary>
+    Protected Sub OnPropertyChanged(propertyName As String)
+        OnPropertyChanged(New PropertyChangedEventArgs(propertyName))
+    End Sub
+
+    Private Sub NotifyPropertyChanged(eventArgs As PropertyChangedEventArgs)
+        OnPropertyChanged(eventArgs)
+    End Sub
+
+    Private Sub SendPropertyChanged(eventArgs As PropertyChangedEventArgs)
+        OnPropertyChanged(eventArgs)
+    End Sub
+
+    Private Sub RaisePropertyChanged(eventArgs As PropertyChangedEventArgs)
+        OnPropertyChanged(eventArgs)
+    End Sub
+
+    Private Sub RaisePropertyChanged(propertyName As String)
+        OnPropertyChanged(propertyName)
+    End Sub
+
+    Private Sub OnTranslatedTextChanged(eventArgs As PropertyChangedEventArgs)
+        OnPropertyChanged(eventArgs)
     End Sub
 
     ''' <summary>

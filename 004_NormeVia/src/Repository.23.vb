@@ -16,7 +16,7 @@ Partial Public Class Repository
     ''' <summary>
     ''' Any exception yields 0, so callers can't tell a failure from a call that returned 0.
     ''' </summary>
-    Public Async Function SqlExecute(sql As String) As Task(Of Integer)
+    Public Async Function SqlExecute(sql As String) As Task(Of Integer) Implements IRepository.SqlExecute
         Try
             Return Await HttpClient.SQLExecute(sql)
         Catch ex As Exception
@@ -28,7 +28,7 @@ Partial Public Class Repository
     ''' <summary>
     ''' On exception this returns 0, the same as a setting whose value is 0.
     ''' </summary>
-    Public Async Function GetNumericSetting(settingKey As String) As Task(Of Double)
+    Public Async Function GetNumericSetting(settingKey As String) As Task(Of Double) Implements IRepository.GetNumericSetting
         Try
             Return Await HttpClient.NumericSetting(settingKey, 0)
         Catch ex As Exception

@@ -56,7 +56,7 @@ Partial Public Class Repository
 #End Region
 
 #Region "Misc Welsanex"
-    Public Async Function GetUsers() As Task
+    Public Async Function GetUsers() As Task Implements IRepository.GetUsers
         Try
             ' Users is replaced before the loop, so an error partway through leaves a list where
             ' only the earlier users have display names filled in.

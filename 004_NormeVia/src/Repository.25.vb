@@ -11,7 +11,7 @@ Partial Public Class Repository
             ' Get full translation dictionary
             LanguagesInUse = New List(Of Integer?)(Users.Select(Function(x) x.LanguageId).Distinct.ToList)
             ' also make sure default language is in dictionary  
-            If Not LanguagesInUse.Contains(_translations.GetDefaultLanguageID) Then LanguagesInUse.Add(_translations.GetDefaultLanguageID)
+            If Not LanguagesInUse.Contains(PosExtensions._translations.GetDefaultLanguageID) Then LanguagesInUse.Add(PosExtensions._translations.GetDefaultLanguageID)
             Dim str As String = ""
             For Each id In LanguagesInUse
                 ' Builds a comma list with a trailing comma, e.g. languages 1 and 3 give "1,3,".
@@ -24,7 +24,7 @@ Partial Public Class Repository
             Translations = New List(Of TranslationsReference)(Await HttpClient.GetTranslations(str))
 #Enable Warning BC42105 ' Function doesn't return a value on all code paths
 #Enable Warning BC42105 ' Function doesn't return a value on all code paths
-            Dim defaultLanguageId = _translations.GetDefaultLanguageID()
+            Dim defaultLanguageId = PosExtensions._translations.GetDefaultLanguageID()
             ' Runs only after Translations holds the new list.
             Dim l As Task = UpdateTranslations(defaultLanguageId, True)
             Await l
@@ -33,10 +33,41 @@ Partial Public Class Repository
         End Try
     End Function
 
+    ''' <summary>
+    ''' Sets every TT_ text to the given language: the translation whose English text, written
+    ''' without spaces or signs, names the property; its English text where the language has none;
+    ''' the name itself where no row has it. Unless forced, the language in use is not set again.
+    ''' </summary>
+    Public Async Function UpdateTranslations(userLanguageId As Integer, forceUpdate As Boolean) As Task Implements IRepository.UpdateTranslations
+        Try
+            If Not forceUpdate AndAlso userLanguageId = CurrentLanguageId Then Return
+            Dim keyOf = Function(text As String) New String(If(text, String.Empty).ToUpper.Where(Function(c) Char.IsLetterOrDigit(c)).ToArray)
+            Dim texts As New Dictionary(Of String, String)
+            Dim all = If(Translations, New List(Of TranslationsReference))
+            For Each tran In all.Where(Function(x) x.Transations IsNot Nothing).SelectMany(Function(x) x.Transations)
+                texts("TT_" & keyOf(tran.EnglishText)) = tran.EnglishText
+            Next
+            Dim reference = all.FirstOrDefault(Function(x) x.LanguageID = userLanguageId)
+            If reference IsNot Nothing AndAlso reference.Transations IsNot Nothing Then
+                For Each tran In reference.Transations.Where(Function(x) Not String.IsNullOrWhiteSpace(x.ForeignText))
+                    texts("TT_" & keyOf(tran.EnglishText)) = tran.ForeignText
+                Next
+            End If
+            For Each prop In GetType(IRepository).GetProperties.Where(Function(x) x.Name.StartsWith("TT_") AndAlso x.PropertyType Is GetType(String) AndAlso x.CanWrite)
+                Dim text As String = Nothing
+                prop.SetValue(Me, If(texts.TryGetValue(prop.Name, text), text, prop.Name.Substring(3)))
+            Next
+            CurrentLanguageId = userLanguageId
+            CommunityToolkit.Mvvm.Messaging.IMessengerExtensions.Send(CommunityToolkit.Mvvm.Messaging.WeakReferenceMessenger.Default, New TranslationsRaisePropertyChangedMessage)
+        Catch ex As Exception
+            ErrorLog.WriteErrorLog(ex)
+        End Try
+    End Function
+
 #End Region
 #Region "Public Partial - Lists"
 
-    Public Async Function GetPermissionsList() As Task
+    Public Async Function GetPermissionsList() As Task Implements IRepository.GetPermissionsList
         Try
             PermissionsListAll = New List(Of Permission)(Await HttpClient.GetPermissionsList())
         Catch ex As Exception
@@ -44,7 +75,7 @@ Partial Public Class Repository
         End Try
     End Function
 
-    Public Async Function GetPermissionsMap() As Task
+    Public Async Function GetPermissionsMap() As Task Implements IRepository.GetPermissionsMap
         Try
             Dim data = Await HttpClient.GetPermissionsMap()
             PermissionMapListAll = New List(Of PermissionMapping)(data.ToList)

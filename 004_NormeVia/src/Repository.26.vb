@@ -50,7 +50,7 @@ Partial Public Class Repository
 
     End Function
 
-    Public Async Function GetDeliveryZones() As Task
+    Public Async Function GetDeliveryZones() As Task Implements IRepository.GetDeliveryZones
 
         Try
             Dim Results As IEnumerable(Of DeliveryZone) = Await HttpClient.GetDeliveryZones

@@ -84,7 +84,7 @@ Partial Public Class Repository : Implements INotifyPropertyChanged, IRepository
 
 #End Region
 
-    Async Function GetSeatingCharts() As Task
+    Async Function GetSeatingCharts() As Task Implements IRepository.GetSeatingCharts
 
         Try
 

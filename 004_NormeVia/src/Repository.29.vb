@@ -51,14 +51,14 @@ Partial Public Class Repository
             End If
             ' 99 is the parameter default and stands for the default language.
             If userLanguageId = 99 Then
-                userLanguageId = _translations.GetDefaultLanguageID()
+                userLanguageId = PosExtensions._translations.GetDefaultLanguageID()
             End If
             If Translations Is Nothing Then
                 Return englishText
             End If
             ' If the language has no translation set, FirstOrDefault gives Nothing and the
             ' next Where throws; the Catch then returns the English text.
-            Dim translated = Translations.Where(Function(tr) tr.LanguageID = userLanguageId).Select(Function(tr) tr.Transations).FirstOrDefault.Where(Function(tran) tran.OriginalText = englishText).Select(Function(ai) ai.ForeignText).FirstOrDefault
+            Dim translated = Translations.Where(Function(tr) tr.LanguageID = userLanguageId).Select(Function(tr) tr.Transations).FirstOrDefault.Where(Function(tran) tran.EnglishText = englishText).Select(Function(ai) ai.ForeignText).FirstOrDefault
             ' A blank or whitespace-only translation counts as missing, so English is shown
             ' instead of an empty label.
             If translated IsNot Nothing AndAlso Len(Trim(translated)) > 0 Then
@@ -87,14 +87,14 @@ Partial Public Class Repository
             Return Nothing
         End Try
     End Function
-    Public Async Function GetCustomerAccounts() As Task
+    Public Async Function GetCustomerAccounts() As Task Implements IRepository.GetCustomerAccounts
         Try
             ' These labels are sent in the default language, or in English where no
             ' translation exists.
-            Dim CurrentDocumentType = Await GetLocalTranslation("SALE", _translations.GetDefaultLanguageID)
-            Dim PaymentDocumentType = Await GetLocalTranslation("PAYMENT", _translations.GetDefaultLanguageID)
-            Dim OrderDocumentType = Await GetLocalTranslation("ORDER", _translations.GetDefaultLanguageID)
-            Dim StatusAvailable = Await GetLocalTranslation("AVAILABLE", _translations.GetDefaultLanguageID)
+            Dim CurrentDocumentType = Await GetLocalTranslation("SALE", PosExtensions._translations.GetDefaultLanguageID)
+            Dim PaymentDocumentType = Await GetLocalTranslation("PAYMENT", PosExtensions._translations.GetDefaultLanguageID)
+            Dim OrderDocumentType = Await GetLocalTranslation("ORDER", PosExtensions._translations.GetDefaultLanguageID)
+            Dim StatusAvailable = Await GetLocalTranslation("AVAILABLE", PosExtensions._translations.GetDefaultLanguageID)
             Dim l = Await HttpClient.GetCustomerAccountsList(CurrentDocumentType, PaymentDocumentType, OrderDocumentType, StatusAvailable, False)
             CustomerAccounts = New List(Of CustomerAccount)(l)
         Catch ex As Exception

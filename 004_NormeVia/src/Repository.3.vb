@@ -11,7 +11,7 @@ Partial Public Class Repository
 
 #Region "Managers/API/Http"
 
-    Public Property DebugLogEnabled As Boolean
+    Public Property DebugLogEnabled As Boolean Implements IRepository.DebugLogEnabled
         Get
             Return _DebugLogEnabled
         End Get
@@ -26,7 +26,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property BusinessName As String
+    Public Property BusinessName As String Implements IRepository.BusinessName
         Get
             Return _BusinessName
         End Get
@@ -42,7 +42,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property SevenShiftsSettings As PosExtensions.SevenShifts.SevenShiftsSettingsInfo
+    Public Property SevenShiftsSettings As PosExtensions.SevenShifts.SevenShiftsSettingsInfo Implements IRepository.SevenShiftsSettings
         Get
             Return _SevenShiftsSettings
         End Get
@@ -73,7 +73,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property UberEatsSettings As PosExtensions.UberEats.Models.UberEatsSettingsInfo
+    Public Property UberEatsSettings As PosExtensions.UberEats.Models.UberEatsSettingsInfo Implements IRepository.UberEatsSettings
         Get
             Return _UberEatsSettings
         End Get
@@ -90,7 +90,7 @@ Partial Public Class Repository
 
 #Region "Workpads/PropHolders for Stuff!"
 
-    Public Property PermissionOverrideValue As Boolean
+    Public Property PermissionOverrideValue As Boolean Implements IRepository.PermissionOverrideValue
         Get
             Return _PermissionOverrideValue
         End Get
@@ -122,7 +122,7 @@ Partial Public Class Repository
     ''' Returns True when no exception occurs. False follows only an exception, which is logged
     ''' first.
     ''' </summary>
-    Public Function PrintReport(report As String) As Boolean
+    Public Function PrintReport(report As String) As Boolean Implements IRepository.PrintReport
         Try
             Return True
         Catch ex As Exception
@@ -198,7 +198,7 @@ Partial Public Class Repository
 
 #Region "Translations"
 
-    Public Property TT_CARDALREADYACTIVATEDUSEADDVALUE As String
+    Public Property TT_CARDALREADYACTIVATEDUSEADDVALUE As String Implements IRepository.TT_CARDALREADYACTIVATEDUSEADDVALUE
         Get
             Return _TT_CARDALREADYACTIVATEDUSEADDVALUE
         End Get
@@ -213,7 +213,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_PERMISSIONOVERRIDES As String
+    Public Property TT_PERMISSIONOVERRIDES As String Implements IRepository.TT_PERMISSIONOVERRIDES
         Get
             Return _TT_PERMISSIONOVERRIDES
         End Get
@@ -226,7 +226,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_PERMISSIONDENIED As String
+    Public Property TT_PERMISSIONDENIED As String Implements IRepository.TT_PERMISSIONDENIED
         Get
             Return _TT_PERMISSIONDENIED
         End Get
@@ -239,7 +239,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_ENTERYOURLOGINCREDENTIALSTOALLOWTHEUSERTOPERFORMTHISACTIONONETIME As String
+    Public Property TT_ENTERYOURLOGINCREDENTIALSTOALLOWTHEUSERTOPERFORMTHISACTIONONETIME As String Implements IRepository.TT_ENTERYOURLOGINCREDENTIALSTOALLOWTHEUSERTOPERFORMTHISACTIONONETIME
         Get
             Return _TT_ENTERYOURLOGINCREDENTIALSTOALLOWTHEUSERTOPERFORMTHISACTIONONETIME
         End Get
@@ -252,7 +252,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_THELOGGEDINUSERDOESNOTHAVEPERMISSIONTOPERFORMTHISACTION As String
+    Public Property TT_THELOGGEDINUSERDOESNOTHAVEPERMISSIONTOPERFORMTHISACTION As String Implements IRepository.TT_THELOGGEDINUSERDOESNOTHAVEPERMISSIONTOPERFORMTHISACTION
         Get
             Return _TT_THELOGGEDINUSERDOESNOTHAVEPERMISSIONTOPERFORMTHISACTION
         End Get
@@ -265,7 +265,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_OVERRIDEREQUIRED As String
+    Public Property TT_OVERRIDEREQUIRED As String Implements IRepository.TT_OVERRIDEREQUIRED
         Get
             Return _TT_OVERRIDEREQUIRED
         End Get
@@ -278,7 +278,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_INSTOCK As String
+    Public Property TT_INSTOCK As String Implements IRepository.TT_INSTOCK
         Get
             Return _TT_INSTOCK
         End Get
@@ -291,7 +291,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_NOTVALIDON As String
+    Public Property TT_NOTVALIDON As String Implements IRepository.TT_NOTVALIDON
         Get
             Return _TT_NOTVALIDON
         End Get
@@ -304,7 +304,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_ADJUSTORDERPRICE As String
+    Public Property TT_ADJUSTORDERPRICE As String Implements IRepository.TT_ADJUSTORDERPRICE
         Get
             Return _TT_ADJUSTORDERPRICE
         End Get
@@ -317,7 +317,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_UPDATEORDERREADYTIME As String
+    Public Property TT_UPDATEORDERREADYTIME As String Implements IRepository.TT_UPDATEORDERREADYTIME
         Get
             Return _TT_UPDATEORDERREADYTIME
         End Get
@@ -330,7 +330,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_DELIVERYPARTNERFEEDBACK As String
+    Public Property TT_DELIVERYPARTNERFEEDBACK As String Implements IRepository.TT_DELIVERYPARTNERFEEDBACK
         Get
             Return _TT_DELIVERYPARTNERFEEDBACK
         End Get
@@ -343,7 +343,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_READYNOW As String
+    Public Property TT_READYNOW As String Implements IRepository.TT_READYNOW
         Get
             Return _TT_READYNOW
         End Get
@@ -356,7 +356,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_SELECTTHEREASONTOCANCELTHEORDER As String
+    Public Property TT_SELECTTHEREASONTOCANCELTHEORDER As String Implements IRepository.TT_SELECTTHEREASONTOCANCELTHEORDER
         Get
             Return _TT_SELECTTHEREASONTOCANCELTHEORDER
         End Get
@@ -369,7 +369,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_SELECTTHEREASONTOREJECTTHEORDER As String
+    Public Property TT_SELECTTHEREASONTOREJECTTHEORDER As String Implements IRepository.TT_SELECTTHEREASONTOREJECTTHEORDER
         Get
             Return _TT_SELECTTHEREASONTOREJECTTHEORDER
         End Get
@@ -382,7 +382,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_MARKTHEORDERREADY As String
+    Public Property TT_MARKTHEORDERREADY As String Implements IRepository.TT_MARKTHEORDERREADY
         Get
             Return _TT_MARKTHEORDERREADY
         End Get
@@ -395,7 +395,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_MARKTHEORDERREADYFORPICKUP As String
+    Public Property TT_MARKTHEORDERREADYFORPICKUP As String Implements IRepository.TT_MARKTHEORDERREADYFORPICKUP
         Get
             Return _TT_MARKTHEORDERREADYFORPICKUP
         End Get
@@ -408,7 +408,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_SELECTTHEORDERREADYTIME As String
+    Public Property TT_SELECTTHEORDERREADYTIME As String Implements IRepository.TT_SELECTTHEORDERREADYTIME
         Get
             Return _TT_SELECTTHEORDERREADYTIME
         End Get
@@ -421,7 +421,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_FULFILLMENTISSUES As String
+    Public Property TT_FULFILLMENTISSUES As String Implements IRepository.TT_FULFILLMENTISSUES
         Get
             Return _TT_FULFILLMENTISSUES
         End Get
@@ -434,7 +434,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_MANAGEORDER As String
+    Public Property TT_MANAGEORDER As String Implements IRepository.TT_MANAGEORDER
         Get
             Return _TT_MANAGEORDER
         End Get
@@ -447,7 +447,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_STARTBREAK As String
+    Public Property TT_STARTBREAK As String Implements IRepository.TT_STARTBREAK
         Get
             Return _TT_STARTBREAK
         End Get
@@ -460,7 +460,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_ENDBREAK As String
+    Public Property TT_ENDBREAK As String Implements IRepository.TT_ENDBREAK
         Get
             Return _TT_ENDBREAK
         End Get
@@ -473,7 +473,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_DELIVERYAPPMOBILEDEVICECODE As String
+    Public Property TT_DELIVERYAPPMOBILEDEVICECODE As String Implements IRepository.TT_DELIVERYAPPMOBILEDEVICECODE
         Get
             Return _TT_DELIVERYAPPMOBILEDEVICECODE
         End Get
@@ -486,7 +486,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_NODELIVERYAPPMOBILEDEVICEASSIGNEDTO As String
+    Public Property TT_NODELIVERYAPPMOBILEDEVICEASSIGNEDTO As String Implements IRepository.TT_NODELIVERYAPPMOBILEDEVICEASSIGNEDTO
         Get
             Return _TT_NODELIVERYAPPMOBILEDEVICEASSIGNEDTO
         End Get
@@ -499,7 +499,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_VERIFICATIONCODE As String
+    Public Property TT_VERIFICATIONCODE As String Implements IRepository.TT_VERIFICATIONCODE
         Get
             Return _TT_VERIFICATIONCODE
         End Get
@@ -512,7 +512,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_SELECTTHEDRIVERANDENTERTHEVERIFICATIONCODE As String
+    Public Property TT_SELECTTHEDRIVERANDENTERTHEVERIFICATIONCODE As String Implements IRepository.TT_SELECTTHEDRIVERANDENTERTHEVERIFICATIONCODE
         Get
             Return _TT_SELECTTHEDRIVERANDENTERTHEVERIFICATIONCODE
         End Get
@@ -525,7 +525,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_NEWDEVICEREGISTRATION As String
+    Public Property TT_NEWDEVICEREGISTRATION As String Implements IRepository.TT_NEWDEVICEREGISTRATION
         Get
             Return _TT_NEWDEVICEREGISTRATION
         End Get
@@ -538,7 +538,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_ACCOUNT As String
+    Public Property TT_ACCOUNT As String Implements IRepository.TT_ACCOUNT
         Get
             Return _TT_ACCOUNT
         End Get

@@ -20,7 +20,7 @@ Partial Public Class Repository
 #End Region
 
 #Region "Lookup_Lists"
-    Public Async Function UnsentDeliveriesList() As Task(Of List(Of OpenDelivery))
+    Public Async Function UnsentDeliveriesList() As Task(Of List(Of OpenDelivery)) Implements IRepository.UnsentDeliveriesList
         Try
             Dim vatTax = Await Me.GetBooleanSetting("VatTax")
 

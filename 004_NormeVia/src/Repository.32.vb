@@ -113,7 +113,7 @@ Partial Public Class Repository
                                              transactionId As Integer,
                                              creditCardSignatureSlipSettings As CreditCardSignatureSlipSettings,
                                              receiptPrinterSettings As ReceiptPrinterSettings,
-                                             signatureSlipType As eSignatureSlipType) As Task
+                                             signatureSlipType As eSignatureSlipType) As Task Implements IRepository.PrintSignatureSlip
         Try
             Dim isTablet = True
             Dim strings = Await HttpClient.PrintCreditCardSignatureSlip(orderId, reprint, transactionId,

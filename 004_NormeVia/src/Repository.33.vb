@@ -23,7 +23,7 @@ Partial Public Class Repository
         Return Await InitialSetupRequired()
     End Function
 
-    Public Async Function InitialSetup() As Task(Of Boolean) Implements IRepository.InitialSetup
+    Public Async Function InitialSetup() As Task(Of Boolean)
         Return Await InitialSetup(True)
     End Function
 
@@ -43,7 +43,7 @@ Partial Public Class Repository
         Await UpdateTranslations(translationsMsg.LanguageId, False)
     End Sub
 
-    Public ReadOnly Property RegularMenuCategoriesValueList As List(Of DescriptionIntegerValuePair)
+    Public ReadOnly Property RegularMenuCategoriesValueList As List(Of DescriptionIntegerValuePair) Implements IRepository.RegularMenuCategoriesValueList
         Get
             ' Task.Run moves the fetch onto the thread pool so its awaits do not resume on the
             ' caller's context that .Result is blocking. The getter still blocks its caller,
@@ -54,7 +54,7 @@ Partial Public Class Repository
         End Get
     End Property
 
-    Public ReadOnly Property BarMenuCategoriesValueList As List(Of DescriptionIntegerValuePair)
+    Public ReadOnly Property BarMenuCategoriesValueList As List(Of DescriptionIntegerValuePair) Implements IRepository.BarMenuCategoriesValueList
         Get
             Return Task.Run(Async Function() As Task(Of List(Of DescriptionIntegerValuePair))
                                 Return Await GetBarMenuCategoriesValueList()
@@ -62,7 +62,7 @@ Partial Public Class Repository
         End Get
     End Property
 
-    Public ReadOnly Property TaxRatesValueList As List(Of DescriptionIntegerValuePair)
+    Public ReadOnly Property TaxRatesValueList As List(Of DescriptionIntegerValuePair) Implements IRepository.TaxRatesValueList
         Get
             Return Task.Run(Async Function() As Task(Of List(Of DescriptionIntegerValuePair))
                                 Return Await GetTaxRatesValueList()

@@ -20,7 +20,7 @@ Partial Public Class Repository
     ''' when adding a caption. Without the compare, a binding gets redundant refreshes. Without the
     ''' notify, it never sees the new text.
     ''' </summary>
-    Public Property TT_CAPTURE As String
+    Public Property TT_CAPTURE As String Implements IRepository.TT_CAPTURE
         Get
             Return _TT_CAPTURE
         End Get
@@ -47,7 +47,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CARD As String
+    Public Property TT_CARD As String Implements IRepository.TT_CARD
         Get
             Return _TT_CARD
         End Get
@@ -63,7 +63,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CARDDEACTIVATED As String
+    Public Property TT_CARDDEACTIVATED As String Implements IRepository.TT_CARDDEACTIVATED
         Get
             Return _TT_CARDDEACTIVATED
         End Get
@@ -76,7 +76,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CARDEXPIRED As String
+    Public Property TT_CARDEXPIRED As String Implements IRepository.TT_CARDEXPIRED
         Get
             Return _TT_CARDEXPIRED
         End Get
@@ -89,7 +89,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CARDHOLDER As String
+    Public Property TT_CARDHOLDER As String Implements IRepository.TT_CARDHOLDER
         Get
             Return _TT_CARDHOLDER
         End Get
@@ -102,7 +102,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CARDID As String
+    Public Property TT_CARDID As String Implements IRepository.TT_CARDID
         Get
             Return _TT_CARDID
         End Get
@@ -115,7 +115,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CARDISSUER As String
+    Public Property TT_CARDISSUER As String Implements IRepository.TT_CARDISSUER
         Get
             Return _TT_CARDISSUER
         End Get
@@ -128,7 +128,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CARDNOTFOUND As String
+    Public Property TT_CARDNOTFOUND As String Implements IRepository.TT_CARDNOTFOUND
         Get
             Return _TT_CARDNOTFOUND
         End Get
@@ -141,7 +141,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CARDOUTOFFUNDS As String
+    Public Property TT_CARDOUTOFFUNDS As String Implements IRepository.TT_CARDOUTOFFUNDS
         Get
             Return _TT_CARDOUTOFFUNDS
         End Get
@@ -154,7 +154,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CARDSTATUS As String
+    Public Property TT_CARDSTATUS As String Implements IRepository.TT_CARDSTATUS
         Get
             Return _TT_CARDSTATUS
         End Get
@@ -167,7 +167,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CARDSWIPE As String
+    Public Property TT_CARDSWIPE As String Implements IRepository.TT_CARDSWIPE
         Get
             Return _TT_CARDSWIPE
         End Get
@@ -180,7 +180,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CARDTRACK As String
+    Public Property TT_CARDTRACK As String Implements IRepository.TT_CARDTRACK
         Get
             Return _TT_CARDTRACK
         End Get
@@ -193,7 +193,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CARDTYPE As String
+    Public Property TT_CARDTYPE As String Implements IRepository.TT_CARDTYPE
         Get
             Return _TT_CARDTYPE
         End Get
@@ -206,7 +206,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CASH As String
+    Public Property TT_CASH As String Implements IRepository.TT_CASH
         Get
             Return _TT_CASH
         End Get
@@ -219,7 +219,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CASHBACK As String
+    Public Property TT_CASHBACK As String Implements IRepository.TT_CASHBACK
         Get
             Return _TT_CASHBACK
         End Get
@@ -232,7 +232,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CASHBANK As String
+    Public Property TT_CASHBANK As String Implements IRepository.TT_CASHBANK
         Get
             Return _TT_CASHBANK
         End Get
@@ -245,7 +245,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CASHDISCOUNT As String
+    Public Property TT_CASHDISCOUNT As String Implements IRepository.TT_CASHDISCOUNT
         Get
             Return _TT_CASHDISCOUNT
         End Get
@@ -258,7 +258,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CASHDRAWER As String
+    Public Property TT_CASHDRAWER As String Implements IRepository.TT_CASHDRAWER
         Get
             Return _TT_CASHDRAWER
         End Get
@@ -271,7 +271,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CASHDRAWERCOUNT As String
+    Public Property TT_CASHDRAWERCOUNT As String Implements IRepository.TT_CASHDRAWERCOUNT
         Get
             Return _TT_CASHDRAWERCOUNT
         End Get
@@ -288,7 +288,7 @@ Partial Public Class Repository
     ''' This name keeps its mixed case. The binding name, the backing field and the PropertyNames
     ''' entry all spell it this way, so renaming any one of them means renaming all three together.
     ''' </summary>
-    Public Property TT_CashDrawerId As String
+    Public Property TT_CashDrawerId As String Implements IRepository.TT_CashDrawerId
         Get
             Return _TT_CashDrawerId
         End Get
@@ -301,7 +301,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CASHDRAWEROPEN As String
+    Public Property TT_CASHDRAWEROPEN As String Implements IRepository.TT_CASHDRAWEROPEN
         Get
             Return _TT_CASHDRAWEROPEN
         End Get
@@ -318,7 +318,7 @@ Partial Public Class Repository
     ''' TT_CASHDRAWER and TT_CASHDRAWERS are distinct properties. A binding on one is never
     ''' refreshed by assigning the other.
     ''' </summary>
-    Public Property TT_CASHDRAWERS As String
+    Public Property TT_CASHDRAWERS As String Implements IRepository.TT_CASHDRAWERS
         Get
             Return _TT_CASHDRAWERS
         End Get
@@ -331,7 +331,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CASHDRAWERSETTINGS As String
+    Public Property TT_CASHDRAWERSETTINGS As String Implements IRepository.TT_CASHDRAWERSETTINGS
         Get
             Return _TT_CASHDRAWERSETTINGS
         End Get
@@ -344,7 +344,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CASHDROPDELETECONFIRMATION As String
+    Public Property TT_CASHDROPDELETECONFIRMATION As String Implements IRepository.TT_CASHDROPDELETECONFIRMATION
         Get
             Return _TT_CASHDROPDELETECONFIRMATION
         End Get
@@ -361,7 +361,7 @@ Partial Public Class Repository
     ''' This name is mixed case like TT_CashDrawerId. The property, the field and the PropertyNames
     ''' entry must keep the same spelling.
     ''' </summary>
-    Public Property TT_CashDropId As String
+    Public Property TT_CashDropId As String Implements IRepository.TT_CashDropId
         Get
             Return _TT_CashDropId
         End Get
@@ -378,7 +378,7 @@ Partial Public Class Repository
     ''' TT_CASHDROPS and TT_CashDropId notify under different names. Setting either one leaves the
     ''' other's bindings untouched.
     ''' </summary>
-    Public Property TT_CASHDROPS As String
+    Public Property TT_CASHDROPS As String Implements IRepository.TT_CASHDROPS
         Get
             Return _TT_CASHDROPS
         End Get
@@ -391,7 +391,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CASHGRATUITIESDECLARATION As String
+    Public Property TT_CASHGRATUITIESDECLARATION As String Implements IRepository.TT_CASHGRATUITIESDECLARATION
         Get
             Return _TT_CASHGRATUITIESDECLARATION
         End Get
@@ -404,7 +404,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CASHIER As String
+    Public Property TT_CASHIER As String Implements IRepository.TT_CASHIER
         Get
             Return _TT_CASHIER
         End Get
@@ -417,7 +417,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CASHINDRAWER As String
+    Public Property TT_CASHINDRAWER As String Implements IRepository.TT_CASHINDRAWER
         Get
             Return _TT_CASHINDRAWER
         End Get
@@ -430,7 +430,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CASHPAIDOUT As String
+    Public Property TT_CASHPAIDOUT As String Implements IRepository.TT_CASHPAIDOUT
         Get
             Return _TT_CASHPAIDOUT
         End Get
@@ -443,7 +443,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CASHPAYOUT As String
+    Public Property TT_CASHPAYOUT As String Implements IRepository.TT_CASHPAYOUT
         Get
             Return _TT_CASHPAYOUT
         End Get
@@ -456,7 +456,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CHANGE As String
+    Public Property TT_CHANGE As String Implements IRepository.TT_CHANGE
         Get
             Return _TT_CHANGE
         End Get
@@ -474,7 +474,7 @@ Partial Public Class Repository
     ''' derived from another. Assigning TT_CHANGE does not touch TT_CHANGECUSTOMER or any other
     ''' caption in the group.
     ''' </summary>
-    Public Property TT_CHANGECUSTOMER As String
+    Public Property TT_CHANGECUSTOMER As String Implements IRepository.TT_CHANGECUSTOMER
         Get
             Return _TT_CHANGECUSTOMER
         End Get
@@ -487,7 +487,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CHANGEDRIVER As String
+    Public Property TT_CHANGEDRIVER As String Implements IRepository.TT_CHANGEDRIVER
         Get
             Return _TT_CHANGEDRIVER
         End Get
@@ -500,7 +500,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CHANGEDUE As String
+    Public Property TT_CHANGEDUE As String Implements IRepository.TT_CHANGEDUE
         Get
             Return _TT_CHANGEDUE
         End Get
@@ -518,7 +518,7 @@ Partial Public Class Repository
     ''' one raises only its own name, so a screen that shows all three refreshes all three only when
     ''' each is assigned.
     ''' </summary>
-    Public Property TT_CHANGEDUEFOREIGN As String
+    Public Property TT_CHANGEDUEFOREIGN As String Implements IRepository.TT_CHANGEDUEFOREIGN
         Get
             Return _TT_CHANGEDUEFOREIGN
         End Get
@@ -531,7 +531,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CHANGEDUEINCLUDES As String
+    Public Property TT_CHANGEDUEINCLUDES As String Implements IRepository.TT_CHANGEDUEINCLUDES
         Get
             Return _TT_CHANGEDUEINCLUDES
         End Get
@@ -544,7 +544,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CHANGEITEMNAME As String
+    Public Property TT_CHANGEITEMNAME As String Implements IRepository.TT_CHANGEITEMNAME
         Get
             Return _TT_CHANGEITEMNAME
         End Get
@@ -557,7 +557,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CHANGELOYALTYCARD As String
+    Public Property TT_CHANGELOYALTYCARD As String Implements IRepository.TT_CHANGELOYALTYCARD
         Get
             Return _TT_CHANGELOYALTYCARD
         End Get
@@ -570,7 +570,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CHANGENAME As String
+    Public Property TT_CHANGENAME As String Implements IRepository.TT_CHANGENAME
         Get
             Return _TT_CHANGENAME
         End Get
@@ -583,7 +583,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CHANGEPAYMENTMETHOD As String
+    Public Property TT_CHANGEPAYMENTMETHOD As String Implements IRepository.TT_CHANGEPAYMENTMETHOD
         Get
             Return _TT_CHANGEPAYMENTMETHOD
         End Get
@@ -596,7 +596,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CHANGEQUANTITYORGUEST As String
+    Public Property TT_CHANGEQUANTITYORGUEST As String Implements IRepository.TT_CHANGEQUANTITYORGUEST
         Get
             Return _TT_CHANGEQUANTITYORGUEST
         End Get
@@ -609,7 +609,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CHANGEREWARDSCARD As String
+    Public Property TT_CHANGEREWARDSCARD As String Implements IRepository.TT_CHANGEREWARDSCARD
         Get
             Return _TT_CHANGEREWARDSCARD
         End Get
@@ -622,7 +622,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CHANGESTARTTIME As String
+    Public Property TT_CHANGESTARTTIME As String Implements IRepository.TT_CHANGESTARTTIME
         Get
             Return _TT_CHANGESTARTTIME
         End Get
@@ -635,7 +635,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CHANGETABLE As String
+    Public Property TT_CHANGETABLE As String Implements IRepository.TT_CHANGETABLE
         Get
             Return _TT_CHANGETABLE
         End Get
@@ -648,7 +648,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CHANGETHECUSTOMERNAME As String
+    Public Property TT_CHANGETHECUSTOMERNAME As String Implements IRepository.TT_CHANGETHECUSTOMERNAME
         Get
             Return _TT_CHANGETHECUSTOMERNAME
         End Get
@@ -661,7 +661,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CHANGEWEIGHT As String
+    Public Property TT_CHANGEWEIGHT As String Implements IRepository.TT_CHANGEWEIGHT
         Get
             Return _TT_CHANGEWEIGHT
         End Get
@@ -674,7 +674,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CHARGE As String
+    Public Property TT_CHARGE As String Implements IRepository.TT_CHARGE
         Get
             Return _TT_CHARGE
         End Get
@@ -691,7 +691,7 @@ Partial Public Class Repository
     ''' TT_CHARGE and TT_CHARGEAMOUNT are stored separately, so both must be assigned for both
     ''' captions to show new text.
     ''' </summary>
-    Public Property TT_CHARGEAMOUNT As String
+    Public Property TT_CHARGEAMOUNT As String Implements IRepository.TT_CHARGEAMOUNT
         Get
             Return _TT_CHARGEAMOUNT
         End Get
@@ -708,7 +708,7 @@ Partial Public Class Repository
     ''' TT_CheckedIn and TT_CHECKIN differ in more than case, and each has its own field and its own
     ''' notification. Setting one never refreshes a binding on the other.
     ''' </summary>
-    Public Property TT_CheckedIn As String
+    Public Property TT_CheckedIn As String Implements IRepository.TT_CheckedIn
         Get
             Return _TT_CheckedIn
         End Get
@@ -721,7 +721,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CHECKID As String
+    Public Property TT_CHECKID As String Implements IRepository.TT_CHECKID
         Get
             Return _TT_CHECKID
         End Get
@@ -734,7 +734,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CHECKIN As String
+    Public Property TT_CHECKIN As String Implements IRepository.TT_CHECKIN
         Get
             Return _TT_CHECKIN
         End Get
@@ -751,7 +751,7 @@ Partial Public Class Repository
     ''' TT_CHECKIN, TT_CHECKINALL and TT_CHECKINDELIVERY raise only their own names. Updating the
     ''' base caption does not refresh the other two.
     ''' </summary>
-    Public Property TT_CHECKINALL As String
+    Public Property TT_CHECKINALL As String Implements IRepository.TT_CHECKINALL
         Get
             Return _TT_CHECKINALL
         End Get
@@ -764,7 +764,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CHECKINDELIVERY As String
+    Public Property TT_CHECKINDELIVERY As String Implements IRepository.TT_CHECKINDELIVERY
         Get
             Return _TT_CHECKINDELIVERY
         End Get
@@ -777,7 +777,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CHECKS As String
+    Public Property TT_CHECKS As String Implements IRepository.TT_CHECKS
         Get
             Return _TT_CHECKS
         End Get
@@ -790,7 +790,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CHILD As String
+    Public Property TT_CHILD As String Implements IRepository.TT_CHILD
         Get
             Return _TT_CHILD
         End Get
@@ -807,7 +807,7 @@ Partial Public Class Repository
     ''' TT_CHILD and TT_CHILDREN are separate captions with separate notifications. Changing the
     ''' singular form does not refresh a binding on the plural form, or the other way round.
     ''' </summary>
-    Public Property TT_CHILDREN As String
+    Public Property TT_CHILDREN As String Implements IRepository.TT_CHILDREN
         Get
             Return _TT_CHILDREN
         End Get
@@ -820,7 +820,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CITY As String
+    Public Property TT_CITY As String Implements IRepository.TT_CITY
         Get
             Return _TT_CITY
         End Get
@@ -833,7 +833,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CLEAR As String
+    Public Property TT_CLEAR As String Implements IRepository.TT_CLEAR
         Get
             Return _TT_CLEAR
         End Get
@@ -850,7 +850,7 @@ Partial Public Class Repository
     ''' TT_CLEAR, TT_CLEARALL and TT_CLEARALLMENUITEMCOUNTERS each raise only their own name. A
     ''' shared prefix in the names creates no link between them.
     ''' </summary>
-    Public Property TT_CLEARALL As String
+    Public Property TT_CLEARALL As String Implements IRepository.TT_CLEARALL
         Get
             Return _TT_CLEARALL
         End Get
@@ -863,7 +863,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CLEARALLMENUITEMCOUNTERS As String
+    Public Property TT_CLEARALLMENUITEMCOUNTERS As String Implements IRepository.TT_CLEARALLMENUITEMCOUNTERS
         Get
             Return _TT_CLEARALLMENUITEMCOUNTERS
         End Get
@@ -876,7 +876,7 @@ Partial Public Class Repository
         End Set
     End Property
 
-    Public Property TT_CLICKADDTOADDANEWADDRESS As String
+    Public Property TT_CLICKADDTOADDANEWADDRESS As String Implements IRepository.TT_CLICKADDTOADDANEWADDRESS
         Get
             Return _TT_CLICKADDTOADDANEWADDRESS
         End Get
@@ -894,7 +894,7 @@ Partial Public Class Repository
     ''' identically. If the constant were misspelled while the field matched, the field would change
     ''' but the screen would not refresh.
     ''' </summary>
-    Public Property TT_CLICKDELETETODELETETHESELECTEDADDRESS As String
+    Public Property TT_CLICKDELETETODELETETHESELECTEDADDRESS As String Implements IRepository.TT_CLICKDELETETODELETETHESELECTEDADDRESS
         Get
             Return _TT_CLICKDELETETODELETETHESELECTEDADDRESS
         End Get

@@ -10,7 +10,7 @@ Partial Public Class Repository
     ''' turn. A new text needs its own field, its own property and its own entry among the names
     ''' raised, all spelled alike.
     ''' </summary>
-    Public Property TT_CLICKSAVEIFTHISISANEWLOYALTYCARD As String
+    Public Property TT_CLICKSAVEIFTHISISANEWLOYALTYCARD As String Implements IRepository.TT_CLICKSAVEIFTHISISANEWLOYALTYCARD
         Get
             Return _TT_CLICKSAVEIFTHISISANEWLOYALTYCARD
         End Get
@@ -33,7 +33,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_CLICKSAVEIFTHISISANEWLOYALTYCARD)
         End Set
     End Property
-    Public Property TT_CLICKSUBMITTOCONTINUEORCANCELTORETURN As String
+    Public Property TT_CLICKSUBMITTOCONTINUEORCANCELTORETURN As String Implements IRepository.TT_CLICKSUBMITTOCONTINUEORCANCELTORETURN
         Get
             Return _TT_CLICKSUBMITTOCONTINUEORCANCELTORETURN
         End Get
@@ -43,7 +43,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_CLICKSUBMITTOCONTINUEORCANCELTORETURN)
         End Set
     End Property
-    Public Property TT_CLICKTOSAVE As String
+    Public Property TT_CLICKTOSAVE As String Implements IRepository.TT_CLICKTOSAVE
         Get
             Return _TT_CLICKTOSAVE
         End Get
@@ -53,7 +53,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_CLICKTOSAVE)
         End Set
     End Property
-    Public Property TT_CLOCKEDINAT As String
+    Public Property TT_CLOCKEDINAT As String Implements IRepository.TT_CLOCKEDINAT
         Get
             Return _TT_CLOCKEDINAT
         End Get
@@ -63,7 +63,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_CLOCKEDINAT)
         End Set
     End Property
-    Public Property TT_CLOCKEDINSINCE As String
+    Public Property TT_CLOCKEDINSINCE As String Implements IRepository.TT_CLOCKEDINSINCE
         Get
             Return _TT_CLOCKEDINSINCE
         End Get
@@ -73,7 +73,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_CLOCKEDINSINCE)
         End Set
     End Property
-    Public Property TT_CLOCKEDOUTAT As String
+    Public Property TT_CLOCKEDOUTAT As String Implements IRepository.TT_CLOCKEDOUTAT
         Get
             Return _TT_CLOCKEDOUTAT
         End Get
@@ -87,7 +87,7 @@ Partial Public Class Repository
     ''' TT_CLOCKIN and TT_CLOCKOUT are separate texts with separate names. Updating one leaves
     ''' screens bound to the other showing their old wording.
     ''' </summary>
-    Public Property TT_CLOCKIN As String
+    Public Property TT_CLOCKIN As String Implements IRepository.TT_CLOCKIN
         Get
             Return _TT_CLOCKIN
         End Get
@@ -97,7 +97,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_CLOCKIN)
         End Set
     End Property
-    Public Property TT_CLOCKOUT As String
+    Public Property TT_CLOCKOUT As String Implements IRepository.TT_CLOCKOUT
         Get
             Return _TT_CLOCKOUT
         End Get
@@ -107,7 +107,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_CLOCKOUT)
         End Set
     End Property
-    Public Property TT_CLOCKOUTATENDOFSHIFT As String
+    Public Property TT_CLOCKOUTATENDOFSHIFT As String Implements IRepository.TT_CLOCKOUTATENDOFSHIFT
         Get
             Return _TT_CLOCKOUTATENDOFSHIFT
         End Get
@@ -117,7 +117,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_CLOCKOUTATENDOFSHIFT)
         End Set
     End Property
-    Public Property TT_CLOSE As String
+    Public Property TT_CLOSE As String Implements IRepository.TT_CLOSE
         Get
             Return _TT_CLOSE
         End Get
@@ -127,7 +127,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_CLOSE)
         End Set
     End Property
-    Public Property TT_CLOSEZENRAREX As String
+    Public Property TT_CLOSEZENRAREX As String Implements IRepository.TT_CLOSEZENRAREX
         Get
             Return _TT_CLOSEZENRAREX
         End Get
@@ -137,7 +137,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_CLOSEZENRAREX)
         End Set
     End Property
-    Public Property TT_CLOSETAB As String
+    Public Property TT_CLOSETAB As String Implements IRepository.TT_CLOSETAB
         Get
             Return _TT_CLOSETAB
         End Get
@@ -147,7 +147,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_CLOSETAB)
         End Set
     End Property
-    Public Property TT_CLOUDSERVICECONNECTIONERROR As String
+    Public Property TT_CLOUDSERVICECONNECTIONERROR As String Implements IRepository.TT_CLOUDSERVICECONNECTIONERROR
         Get
             Return _TT_CLOUDSERVICECONNECTIONERROR
         End Get
@@ -160,7 +160,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_CLOUDSERVICECONNECTIONERROR)
         End Set
     End Property
-    Public Property TT_COIN As String
+    Public Property TT_COIN As String Implements IRepository.TT_COIN
         Get
             Return _TT_COIN
         End Get
@@ -170,7 +170,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_COIN)
         End Set
     End Property
-    Public Property TT_COLD As String
+    Public Property TT_COLD As String Implements IRepository.TT_COLD
         Get
             Return _TT_COLD
         End Get
@@ -180,7 +180,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_COLD)
         End Set
     End Property
-    Public Property TT_COMBINE As String
+    Public Property TT_COMBINE As String Implements IRepository.TT_COMBINE
         Get
             Return _TT_COMBINE
         End Get
@@ -194,7 +194,7 @@ Partial Public Class Repository
     ''' TT_COMP, TT_COMPITEM and TT_COMPORDER each notify only under their own name. Giving two of
     ''' them the same text still raises two separate events, one per property.
     ''' </summary>
-    Public Property TT_COMP As String
+    Public Property TT_COMP As String Implements IRepository.TT_COMP
         Get
             Return _TT_COMP
         End Get
@@ -204,7 +204,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_COMP)
         End Set
     End Property
-    Public Property TT_COMPITEM As String
+    Public Property TT_COMPITEM As String Implements IRepository.TT_COMPITEM
         Get
             Return _TT_COMPITEM
         End Get
@@ -214,7 +214,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_COMPITEM)
         End Set
     End Property
-    Public Property TT_COMPORDER As String
+    Public Property TT_COMPORDER As String Implements IRepository.TT_COMPORDER
         Get
             Return _TT_COMPORDER
         End Get
@@ -224,7 +224,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_COMPORDER)
         End Set
     End Property
-    Public Property TT_COMPORDERCONFIRMATIONMESSAGE As String
+    Public Property TT_COMPORDERCONFIRMATIONMESSAGE As String Implements IRepository.TT_COMPORDERCONFIRMATIONMESSAGE
         Get
             Return _TT_COMPORDERCONFIRMATIONMESSAGE
         End Get
@@ -234,7 +234,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_COMPORDERCONFIRMATIONMESSAGE)
         End Set
     End Property
-    Public Property TT_COMPOSE As String
+    Public Property TT_COMPOSE As String Implements IRepository.TT_COMPOSE
         Get
             Return _TT_COMPOSE
         End Get
@@ -244,7 +244,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_COMPOSE)
         End Set
     End Property
-    Public Property TT_COMPSBYITEMTYPE As String
+    Public Property TT_COMPSBYITEMTYPE As String Implements IRepository.TT_COMPSBYITEMTYPE
         Get
             Return _TT_COMPSBYITEMTYPE
         End Get
@@ -258,7 +258,7 @@ Partial Public Class Repository
     ''' TT_CONFIRM, TT_CONFIRMATION and TT_CONFIRMED are independent. Equal strings in two of them
     ''' do not link them; each setter compares only against its own field.
     ''' </summary>
-    Public Property TT_CONFIRM As String
+    Public Property TT_CONFIRM As String Implements IRepository.TT_CONFIRM
         Get
             Return _TT_CONFIRM
         End Get
@@ -268,7 +268,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_CONFIRM)
         End Set
     End Property
-    Public Property TT_CONFIRMATION As String
+    Public Property TT_CONFIRMATION As String Implements IRepository.TT_CONFIRMATION
         Get
             Return _TT_CONFIRMATION
         End Get
@@ -278,7 +278,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_CONFIRMATION)
         End Set
     End Property
-    Public Property TT_CONFIRMED As String
+    Public Property TT_CONFIRMED As String Implements IRepository.TT_CONFIRMED
         Get
             Return _TT_CONFIRMED
         End Get
@@ -288,7 +288,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_CONFIRMED)
         End Set
     End Property
-    Public Property TT_CONFIRMMESSAGEDELETE As String
+    Public Property TT_CONFIRMMESSAGEDELETE As String Implements IRepository.TT_CONFIRMMESSAGEDELETE
         Get
             Return _TT_CONFIRMMESSAGEDELETE
         End Get
@@ -301,7 +301,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_CONFIRMMESSAGEDELETE)
         End Set
     End Property
-    Public Property TT_CONFIRMTRANSACTIONDETAILSTOPROCEED As String
+    Public Property TT_CONFIRMTRANSACTIONDETAILSTOPROCEED As String Implements IRepository.TT_CONFIRMTRANSACTIONDETAILSTOPROCEED
         Get
             Return _TT_CONFIRMTRANSACTIONDETAILSTOPROCEED
         End Get
@@ -315,7 +315,7 @@ Partial Public Class Repository
     ''' TT_CONTINUE and TT_CONTINUEBUTTON hold separate texts. Copying one into the other refreshes
     ''' only the screens bound to the property that was assigned.
     ''' </summary>
-    Public Property TT_CONTINUE As String
+    Public Property TT_CONTINUE As String Implements IRepository.TT_CONTINUE
         Get
             Return _TT_CONTINUE
         End Get
@@ -325,7 +325,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_CONTINUE)
         End Set
     End Property
-    Public Property TT_CONTINUEBUTTON As String
+    Public Property TT_CONTINUEBUTTON As String Implements IRepository.TT_CONTINUEBUTTON
         Get
             Return _TT_CONTINUEBUTTON
         End Get
@@ -339,7 +339,7 @@ Partial Public Class Repository
     ''' This name uses mixed case, unlike its neighbours. The name raised in the setter has to keep
     ''' exactly the same casing as the property for bound screens to refresh.
     ''' </summary>
-    Public Property TT_ConvertedToRegularOrder As String
+    Public Property TT_ConvertedToRegularOrder As String Implements IRepository.TT_ConvertedToRegularOrder
         Get
             Return _TT_ConvertedToRegularOrder
         End Get
@@ -349,7 +349,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_ConvertedToRegularOrder)
         End Set
     End Property
-    Public Property TT_COUNT As String
+    Public Property TT_COUNT As String Implements IRepository.TT_COUNT
         Get
             Return _TT_COUNT
         End Get
@@ -359,7 +359,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_COUNT)
         End Set
     End Property
-    Public Property TT_COUNTDRAWER As String
+    Public Property TT_COUNTDRAWER As String Implements IRepository.TT_COUNTDRAWER
         Get
             Return _TT_COUNTDRAWER
         End Get
@@ -369,7 +369,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_COUNTDRAWER)
         End Set
     End Property
-    Public Property TT_CREDIT As String
+    Public Property TT_CREDIT As String Implements IRepository.TT_CREDIT
         Get
             Return _TT_CREDIT
         End Get
@@ -379,7 +379,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_CREDIT)
         End Set
     End Property
-    Public Property TT_CREDITCARDFEES As String
+    Public Property TT_CREDITCARDFEES As String Implements IRepository.TT_CREDITCARDFEES
         Get
             Return _TT_CREDITCARDFEES
         End Get
@@ -389,7 +389,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_CREDITCARDFEES)
         End Set
     End Property
-    Public Property TT_CREDITCARDS As String
+    Public Property TT_CREDITCARDS As String Implements IRepository.TT_CREDITCARDS
         Get
             Return _TT_CREDITCARDS
         End Get
@@ -399,7 +399,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_CREDITCARDS)
         End Set
     End Property
-    Public Property TT_CREDITCARDTIPSREPORT As String
+    Public Property TT_CREDITCARDTIPSREPORT As String Implements IRepository.TT_CREDITCARDTIPSREPORT
         Get
             Return _TT_CREDITCARDTIPSREPORT
         End Get
@@ -409,7 +409,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_CREDITCARDTIPSREPORT)
         End Set
     End Property
-    Public Property TT_CREDITCARDTOTALS As String
+    Public Property TT_CREDITCARDTOTALS As String Implements IRepository.TT_CREDITCARDTOTALS
         Get
             Return _TT_CREDITCARDTOTALS
         End Get
@@ -419,7 +419,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_CREDITCARDTOTALS)
         End Set
     End Property
-    Public Property TT_CREDITCARDTRANSACTIONS As String
+    Public Property TT_CREDITCARDTRANSACTIONS As String Implements IRepository.TT_CREDITCARDTRANSACTIONS
         Get
             Return _TT_CREDITCARDTRANSACTIONS
         End Get
@@ -434,7 +434,7 @@ Partial Public Class Repository
     ''' non-empty string are unequal under the ordinal check. Bound screens are then told to redraw
     ''' with Nothing.
     ''' </summary>
-    Public Property TT_CURRENCY As String
+    Public Property TT_CURRENCY As String Implements IRepository.TT_CURRENCY
         Get
             Return _TT_CURRENCY
         End Get
@@ -444,7 +444,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_CURRENCY)
         End Set
     End Property
-    Public Property TT_CURRENTBUSINESSDAYTRANSACTIONS As String
+    Public Property TT_CURRENTBUSINESSDAYTRANSACTIONS As String Implements IRepository.TT_CURRENTBUSINESSDAYTRANSACTIONS
         Get
             Return _TT_CURRENTBUSINESSDAYTRANSACTIONS
         End Get
@@ -454,7 +454,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_CURRENTBUSINESSDAYTRANSACTIONS)
         End Set
     End Property
-    Public Property TT_CURRENTDAYALLPOSSTATIONS As String
+    Public Property TT_CURRENTDAYALLPOSSTATIONS As String Implements IRepository.TT_CURRENTDAYALLPOSSTATIONS
         Get
             Return _TT_CURRENTDAYALLPOSSTATIONS
         End Get
@@ -464,7 +464,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_CURRENTDAYALLPOSSTATIONS)
         End Set
     End Property
-    Public Property TT_CURRENTDEPOSITS As String
+    Public Property TT_CURRENTDEPOSITS As String Implements IRepository.TT_CURRENTDEPOSITS
         Get
             Return _TT_CURRENTDEPOSITS
         End Get
@@ -474,7 +474,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_CURRENTDEPOSITS)
         End Set
     End Property
-    Public Property TT_CURRENTDISCOUNT As String
+    Public Property TT_CURRENTDISCOUNT As String Implements IRepository.TT_CURRENTDISCOUNT
         Get
             Return _TT_CURRENTDISCOUNT
         End Get
@@ -484,7 +484,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_CURRENTDISCOUNT)
         End Set
     End Property
-    Public Property TT_CURRENTLIABILTIES As String
+    Public Property TT_CURRENTLIABILTIES As String Implements IRepository.TT_CURRENTLIABILTIES
         Get
             Return _TT_CURRENTLIABILTIES
         End Get
@@ -494,7 +494,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_CURRENTLIABILTIES)
         End Set
     End Property
-    Public Property TT_CURRENTLINEITEMDISCOUNTFOR As String
+    Public Property TT_CURRENTLINEITEMDISCOUNTFOR As String Implements IRepository.TT_CURRENTLINEITEMDISCOUNTFOR
         Get
             Return _TT_CURRENTLINEITEMDISCOUNTFOR
         End Get
@@ -504,7 +504,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_CURRENTLINEITEMDISCOUNTFOR)
         End Set
     End Property
-    Public Property TT_CURRENTLOCATION As String
+    Public Property TT_CURRENTLOCATION As String Implements IRepository.TT_CURRENTLOCATION
         Get
             Return _TT_CURRENTLOCATION
         End Get
@@ -514,7 +514,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_CURRENTLOCATION)
         End Set
     End Property
-    Public Property TT_CURRENTORDERDISCOUNTS As String
+    Public Property TT_CURRENTORDERDISCOUNTS As String Implements IRepository.TT_CURRENTORDERDISCOUNTS
         Get
             Return _TT_CURRENTORDERDISCOUNTS
         End Get
@@ -524,7 +524,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_CURRENTORDERDISCOUNTS)
         End Set
     End Property
-    Public Property TT_CURRENTPRICE As String
+    Public Property TT_CURRENTPRICE As String Implements IRepository.TT_CURRENTPRICE
         Get
             Return _TT_CURRENTPRICE
         End Get
@@ -534,7 +534,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_CURRENTPRICE)
         End Set
     End Property
-    Public Property TT_CURRENTQUANTITY As String
+    Public Property TT_CURRENTQUANTITY As String Implements IRepository.TT_CURRENTQUANTITY
         Get
             Return _TT_CURRENTQUANTITY
         End Get
@@ -544,7 +544,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_CURRENTQUANTITY)
         End Set
     End Property
-    Public Property TT_CURRENTSELECTION As String
+    Public Property TT_CURRENTSELECTION As String Implements IRepository.TT_CURRENTSELECTION
         Get
             Return _TT_CURRENTSELECTION
         End Get
@@ -554,7 +554,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_CURRENTSELECTION)
         End Set
     End Property
-    Public Property TT_CURRENTSTATUS As String
+    Public Property TT_CURRENTSTATUS As String Implements IRepository.TT_CURRENTSTATUS
         Get
             Return _TT_CURRENTSTATUS
         End Get
@@ -564,7 +564,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_CURRENTSTATUS)
         End Set
     End Property
-    Public Property TT_CUSTOMER As String
+    Public Property TT_CUSTOMER As String Implements IRepository.TT_CUSTOMER
         Get
             Return _TT_CUSTOMER
         End Get
@@ -574,7 +574,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_CUSTOMER)
         End Set
     End Property
-    Public Property TT_CUSTOMERACCOUNT As String
+    Public Property TT_CUSTOMERACCOUNT As String Implements IRepository.TT_CUSTOMERACCOUNT
         Get
             Return _TT_CUSTOMERACCOUNT
         End Get
@@ -584,7 +584,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_CUSTOMERACCOUNT)
         End Set
     End Property
-    Public Property TT_CUSTOMERACCOUNTBARCODE As String
+    Public Property TT_CUSTOMERACCOUNTBARCODE As String Implements IRepository.TT_CUSTOMERACCOUNTBARCODE
         Get
             Return _TT_CUSTOMERACCOUNTBARCODE
         End Get
@@ -598,7 +598,7 @@ Partial Public Class Repository
     ''' This text and TT_CUSTOMERACCOUNTBARCODE are stored and raised apart. Changing one does not
     ''' redraw a label bound to the other.
     ''' </summary>
-    Public Property TT_CUSTOMERACCOUNTBARCODEDESCRIPTION As String
+    Public Property TT_CUSTOMERACCOUNTBARCODEDESCRIPTION As String Implements IRepository.TT_CUSTOMERACCOUNTBARCODEDESCRIPTION
         Get
             Return _TT_CUSTOMERACCOUNTBARCODEDESCRIPTION
         End Get
@@ -608,7 +608,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_CUSTOMERACCOUNTBARCODEDESCRIPTION)
         End Set
     End Property
-    Public Property TT_CUSTOMERACCOUNTPAYMENT As String
+    Public Property TT_CUSTOMERACCOUNTPAYMENT As String Implements IRepository.TT_CUSTOMERACCOUNTPAYMENT
         Get
             Return _TT_CUSTOMERACCOUNTPAYMENT
         End Get
@@ -618,7 +618,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_CUSTOMERACCOUNTPAYMENT)
         End Set
     End Property
-    Public Property TT_CUSTOMERACCOUNTSTATUS As String
+    Public Property TT_CUSTOMERACCOUNTSTATUS As String Implements IRepository.TT_CUSTOMERACCOUNTSTATUS
         Get
             Return _TT_CUSTOMERACCOUNTSTATUS
         End Get
@@ -628,7 +628,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_CUSTOMERACCOUNTSTATUS)
         End Set
     End Property
-    Public Property TT_CUSTOMERACCOUNTSUMMARY As String
+    Public Property TT_CUSTOMERACCOUNTSUMMARY As String Implements IRepository.TT_CUSTOMERACCOUNTSUMMARY
         Get
             Return _TT_CUSTOMERACCOUNTSUMMARY
         End Get
@@ -638,7 +638,7 @@ Partial Public Class Repository
             OnPropertyChanged(DalneTra.RepositoryPropertyNames.TT_CUSTOMERACCOUNTSUMMARY)
         End Set
     End Property
-    Public Property TT_CUSTOMERACCOUNTTRANSACTION As String
+    Public Property TT_CUSTOMERACCOUNTTRANSACTION As String Implements IRepository.TT_CUSTOMERACCOUNTTRANSACTION
         Get
             Return _TT_CUSTOMERACCOUNTTRANSACTION
         End Get

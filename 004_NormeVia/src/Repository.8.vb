@@ -14,7 +14,7 @@ Partial Public Class Repository
     ''' carry the same name. When adding or copying a block, change all three together, or the
     ''' notice would go out for a different text than the one that changed.
     ''' </summary>
-    Public Property TT_CUSTOMERBLOCKED As String
+    Public Property TT_CUSTOMERBLOCKED As String Implements IRepository.TT_CUSTOMERBLOCKED
         Get
             ' Reading never raises a notice or changes state, so a binding may read the text
             ' as often as it needs.
@@ -37,7 +37,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_CUSTOMERIMAGE As String
+    Public Property TT_CUSTOMERIMAGE As String Implements IRepository.TT_CUSTOMERIMAGE
         Get
             Return _TT_CUSTOMERIMAGE
         End Get
@@ -51,7 +51,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_CUSTOMERINFORMATION As String
+    Public Property TT_CUSTOMERINFORMATION As String Implements IRepository.TT_CUSTOMERINFORMATION
         Get
             Return _TT_CUSTOMERINFORMATION
         End Get
@@ -65,7 +65,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_CUSTOMERLOOKUP As String
+    Public Property TT_CUSTOMERLOOKUP As String Implements IRepository.TT_CUSTOMERLOOKUP
         Get
             Return _TT_CUSTOMERLOOKUP
         End Get
@@ -80,7 +80,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_CUSTOMERNAME As String
+    Public Property TT_CUSTOMERNAME As String Implements IRepository.TT_CUSTOMERNAME
         Get
             Return _TT_CUSTOMERNAME
         End Get
@@ -94,7 +94,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_CUSTOMERNOTES As String
+    Public Property TT_CUSTOMERNOTES As String Implements IRepository.TT_CUSTOMERNOTES
         Get
             Return _TT_CUSTOMERNOTES
         End Get
@@ -106,7 +106,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_CUSTOMERRECEIPT As String
+    Public Property TT_CUSTOMERRECEIPT As String Implements IRepository.TT_CUSTOMERRECEIPT
         Get
             Return _TT_CUSTOMERRECEIPT
         End Get
@@ -120,7 +120,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_CUSTOMERSINCE As String
+    Public Property TT_CUSTOMERSINCE As String Implements IRepository.TT_CUSTOMERSINCE
         Get
             Return _TT_CUSTOMERSINCE
         End Get
@@ -135,7 +135,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_CUSTOMERTYPE As String
+    Public Property TT_CUSTOMERTYPE As String Implements IRepository.TT_CUSTOMERTYPE
         Get
             Return _TT_CUSTOMERTYPE
         End Get
@@ -149,7 +149,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_CUSTOMPAYMENT As String
+    Public Property TT_CUSTOMPAYMENT As String Implements IRepository.TT_CUSTOMPAYMENT
         Get
             Return _TT_CUSTOMPAYMENT
         End Get
@@ -161,7 +161,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DARKBACKGROUND As String
+    Public Property TT_DARKBACKGROUND As String Implements IRepository.TT_DARKBACKGROUND
         Get
             Return _TT_DARKBACKGROUND
         End Get
@@ -173,7 +173,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DATABASE As String
+    Public Property TT_DATABASE As String Implements IRepository.TT_DATABASE
         Get
             Return _TT_DATABASE
         End Get
@@ -188,7 +188,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DATABASEUPDATEINPROGRESS As String
+    Public Property TT_DATABASEUPDATEINPROGRESS As String Implements IRepository.TT_DATABASEUPDATEINPROGRESS
         Get
             Return _TT_DATABASEUPDATEINPROGRESS
         End Get
@@ -200,7 +200,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DATE As String
+    Public Property TT_DATE As String Implements IRepository.TT_DATE
         Get
             Return _TT_DATE
         End Get
@@ -214,7 +214,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DATEBLOCKED As String
+    Public Property TT_DATEBLOCKED As String Implements IRepository.TT_DATEBLOCKED
         Get
             Return _TT_DATEBLOCKED
         End Get
@@ -226,7 +226,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DATEISSUED As String
+    Public Property TT_DATEISSUED As String Implements IRepository.TT_DATEISSUED
         Get
             Return _TT_DATEISSUED
         End Get
@@ -238,7 +238,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DATESOLD As String
+    Public Property TT_DATESOLD As String Implements IRepository.TT_DATESOLD
         Get
             Return _TT_DATESOLD
         End Get
@@ -250,7 +250,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DAYS As String
+    Public Property TT_DAYS As String Implements IRepository.TT_DAYS
         Get
             Return _TT_DAYS
         End Get
@@ -262,7 +262,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DEACTIVATE As String
+    Public Property TT_DEACTIVATE As String Implements IRepository.TT_DEACTIVATE
         Get
             Return _TT_DEACTIVATE
         End Get
@@ -274,7 +274,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DEBITSALE As String
+    Public Property TT_DEBITSALE As String Implements IRepository.TT_DEBITSALE
         Get
             Return _TT_DEBITSALE
         End Get
@@ -286,7 +286,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DEDUCT As String
+    Public Property TT_DEDUCT As String Implements IRepository.TT_DEDUCT
         Get
             Return _TT_DEDUCT
         End Get
@@ -298,7 +298,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DEDUCTED As String
+    Public Property TT_DEDUCTED As String Implements IRepository.TT_DEDUCTED
         Get
             Return _TT_DEDUCTED
         End Get
@@ -310,7 +310,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DEFAULTATTHISSTATION As String
+    Public Property TT_DEFAULTATTHISSTATION As String Implements IRepository.TT_DEFAULTATTHISSTATION
         Get
             Return _TT_DEFAULTATTHISSTATION
         End Get
@@ -322,7 +322,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DEFAULTNUMBEROFGUESTS As String
+    Public Property TT_DEFAULTNUMBEROFGUESTS As String Implements IRepository.TT_DEFAULTNUMBEROFGUESTS
         Get
             Return _TT_DEFAULTNUMBEROFGUESTS
         End Get
@@ -334,7 +334,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DELAY As String
+    Public Property TT_DELAY As String Implements IRepository.TT_DELAY
         Get
             Return _TT_DELAY
         End Get
@@ -346,7 +346,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DELAYORDER As String
+    Public Property TT_DELAYORDER As String Implements IRepository.TT_DELAYORDER
         Get
             Return _TT_DELAYORDER
         End Get
@@ -358,7 +358,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DELETE As String
+    Public Property TT_DELETE As String Implements IRepository.TT_DELETE
         Get
             Return _TT_DELETE
         End Get
@@ -370,7 +370,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DELETECURRENTASSIGNMENT As String
+    Public Property TT_DELETECURRENTASSIGNMENT As String Implements IRepository.TT_DELETECURRENTASSIGNMENT
         Get
             Return _TT_DELETECURRENTASSIGNMENT
         End Get
@@ -382,7 +382,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DELETEWHENENDOFDAYISRUN As String
+    Public Property TT_DELETEWHENENDOFDAYISRUN As String Implements IRepository.TT_DELETEWHENENDOFDAYISRUN
         Get
             Return _TT_DELETEWHENENDOFDAYISRUN
         End Get
@@ -394,7 +394,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DELIVERIES As String
+    Public Property TT_DELIVERIES As String Implements IRepository.TT_DELIVERIES
         Get
             Return _TT_DELIVERIES
         End Get
@@ -406,7 +406,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DELIVERIESOUT As String
+    Public Property TT_DELIVERIESOUT As String Implements IRepository.TT_DELIVERIESOUT
         Get
             Return _TT_DELIVERIESOUT
         End Get
@@ -418,7 +418,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DELIVERY As String
+    Public Property TT_DELIVERY As String Implements IRepository.TT_DELIVERY
         Get
             Return _TT_DELIVERY
         End Get
@@ -430,7 +430,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DELIVERYCHARGE As String
+    Public Property TT_DELIVERYCHARGE As String Implements IRepository.TT_DELIVERYCHARGE
         Get
             Return _TT_DELIVERYCHARGE
         End Get
@@ -442,7 +442,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DELIVERYCHARGEDETAILS As String
+    Public Property TT_DELIVERYCHARGEDETAILS As String Implements IRepository.TT_DELIVERYCHARGEDETAILS
         Get
             Return _TT_DELIVERYCHARGEDETAILS
         End Get
@@ -454,7 +454,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DELIVERYCHARGES As String
+    Public Property TT_DELIVERYCHARGES As String Implements IRepository.TT_DELIVERYCHARGES
         Get
             Return _TT_DELIVERYCHARGES
         End Get
@@ -466,7 +466,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DELIVERYCOMPLETE As String
+    Public Property TT_DELIVERYCOMPLETE As String Implements IRepository.TT_DELIVERYCOMPLETE
         Get
             Return _TT_DELIVERYCOMPLETE
         End Get
@@ -478,7 +478,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DELIVERYOUT As String
+    Public Property TT_DELIVERYOUT As String Implements IRepository.TT_DELIVERYOUT
         Get
             Return _TT_DELIVERYOUT
         End Get
@@ -490,7 +490,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DELIVERYSENTOUT As String
+    Public Property TT_DELIVERYSENTOUT As String Implements IRepository.TT_DELIVERYSENTOUT
         Get
             Return _TT_DELIVERYSENTOUT
         End Get
@@ -502,7 +502,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DELIVERYTRANSFERRED As String
+    Public Property TT_DELIVERYTRANSFERRED As String Implements IRepository.TT_DELIVERYTRANSFERRED
         Get
             Return _TT_DELIVERYTRANSFERRED
         End Get
@@ -514,7 +514,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DEPOSIT As String
+    Public Property TT_DEPOSIT As String Implements IRepository.TT_DEPOSIT
         Get
             Return _TT_DEPOSIT
         End Get
@@ -526,7 +526,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DEPOSITTYPE As String
+    Public Property TT_DEPOSITTYPE As String Implements IRepository.TT_DEPOSITTYPE
         Get
             Return _TT_DEPOSITTYPE
         End Get
@@ -538,7 +538,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DESIGNER As String
+    Public Property TT_DESIGNER As String Implements IRepository.TT_DESIGNER
         Get
             Return _TT_DESIGNER
         End Get
@@ -550,7 +550,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DETAILS As String
+    Public Property TT_DETAILS As String Implements IRepository.TT_DETAILS
         Get
             Return _TT_DETAILS
         End Get
@@ -562,7 +562,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DEVICE As String
+    Public Property TT_DEVICE As String Implements IRepository.TT_DEVICE
         Get
             Return _TT_DEVICE
         End Get
@@ -574,7 +574,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DEVICEHISTORY As String
+    Public Property TT_DEVICEHISTORY As String Implements IRepository.TT_DEVICEHISTORY
         Get
             Return _TT_DEVICEHISTORY
         End Get
@@ -586,7 +586,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DISABLECARD As String
+    Public Property TT_DISABLECARD As String Implements IRepository.TT_DISABLECARD
         Get
             Return _TT_DISABLECARD
         End Get
@@ -598,7 +598,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DISABLED As String
+    Public Property TT_DISABLED As String Implements IRepository.TT_DISABLED
         Get
             Return _TT_DISABLED
         End Get
@@ -610,7 +610,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DISCARDCHANGESANDEXIT As String
+    Public Property TT_DISCARDCHANGESANDEXIT As String Implements IRepository.TT_DISCARDCHANGESANDEXIT
         Get
             Return _TT_DISCARDCHANGESANDEXIT
         End Get
@@ -622,7 +622,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DISCARDCHANGESANDRELOADORDER As String
+    Public Property TT_DISCARDCHANGESANDRELOADORDER As String Implements IRepository.TT_DISCARDCHANGESANDRELOADORDER
         Get
             Return _TT_DISCARDCHANGESANDRELOADORDER
         End Get
@@ -634,7 +634,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DISCARDCHANGESANDRETURNTOMAINSCREEN As String
+    Public Property TT_DISCARDCHANGESANDRETURNTOMAINSCREEN As String Implements IRepository.TT_DISCARDCHANGESANDRETURNTOMAINSCREEN
         Get
             Return _TT_DISCARDCHANGESANDRETURNTOMAINSCREEN
         End Get
@@ -646,7 +646,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DISCARDCHANGESANDSTARTNEWORDER As String
+    Public Property TT_DISCARDCHANGESANDSTARTNEWORDER As String Implements IRepository.TT_DISCARDCHANGESANDSTARTNEWORDER
         Get
             Return _TT_DISCARDCHANGESANDSTARTNEWORDER
         End Get
@@ -658,7 +658,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DISCOUNT As String
+    Public Property TT_DISCOUNT As String Implements IRepository.TT_DISCOUNT
         Get
             Return _TT_DISCOUNT
         End Get
@@ -670,7 +670,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DISCOUNTS As String
+    Public Property TT_DISCOUNTS As String Implements IRepository.TT_DISCOUNTS
         Get
             Return _TT_DISCOUNTS
         End Get
@@ -682,7 +682,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DISCOUNTSARERECALCULATEDFOREACHCUSTOMER As String
+    Public Property TT_DISCOUNTSARERECALCULATEDFOREACHCUSTOMER As String Implements IRepository.TT_DISCOUNTSARERECALCULATEDFOREACHCUSTOMER
         Get
             Return _TT_DISCOUNTSARERECALCULATEDFOREACHCUSTOMER
         End Get
@@ -694,7 +694,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DISTANCE As String
+    Public Property TT_DISTANCE As String Implements IRepository.TT_DISTANCE
         Get
             Return _TT_DISTANCE
         End Get
@@ -706,7 +706,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DONOTPRINT As String
+    Public Property TT_DONOTPRINT As String Implements IRepository.TT_DONOTPRINT
         Get
             Return _TT_DONOTPRINT
         End Get
@@ -718,7 +718,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DONOTRETURNTOINVENTORY As String
+    Public Property TT_DONOTRETURNTOINVENTORY As String Implements IRepository.TT_DONOTRETURNTOINVENTORY
         Get
             Return _TT_DONOTRETURNTOINVENTORY
         End Get
@@ -730,7 +730,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DOWNLOADINGACTIVEDEVICEINFORMATION As String
+    Public Property TT_DOWNLOADINGACTIVEDEVICEINFORMATION As String Implements IRepository.TT_DOWNLOADINGACTIVEDEVICEINFORMATION
         Get
             Return _TT_DOWNLOADINGACTIVEDEVICEINFORMATION
         End Get
@@ -742,7 +742,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DOYOUWANTTOSHUTDOWNTHEAPP As String
+    Public Property TT_DOYOUWANTTOSHUTDOWNTHEAPP As String Implements IRepository.TT_DOYOUWANTTOSHUTDOWNTHEAPP
         Get
             Return _TT_DOYOUWANTTOSHUTDOWNTHEAPP
         End Get
@@ -754,7 +754,7 @@ Partial Public Class Repository
 
         End Set
     End Property
-    Public Property TT_DRAWER As String
+    Public Property TT_DRAWER As String Implements IRepository.TT_DRAWER
         Get
             Return _TT_DRAWER
         End Get

@@ -52,7 +52,7 @@ Partial Public Class Repository
 
     'This function gets a customer details and the customer sales history from the back end
     Async Function GetCustomer(customerDetailsId As Integer,
-                               includeSalesData As Boolean) As Task(Of Customer)
+                               includeSalesData As Boolean) As Task(Of Customer) Implements IRepository.GetCustomer
         Try
             Dim priceInclusiveOfVat = Await GetBooleanSetting("VatTax")
             Dim saleLocalText = Await GetLocalTranslation("Sale", 99)

@@ -5,7 +5,7 @@ Imports CommunityToolkit.Mvvm.Messaging
 Imports System.Threading.Thread
 Partial Public Class Repository
     Implements INotifyPropertyChanged, IRepository
-    Public Async Function InitialSetup(Optional skipRequired As Boolean = False) As Task(Of Boolean)
+    Public Async Function InitialSetup(Optional skipRequired As Boolean = False) As Task(Of Boolean) Implements IRepository.InitialSetup
         Try
             ' Passed to every await from GetAppTheme on; False lets their continuations resume off
             ' the captured context, so later property sets and the message send may run on a

@@ -13,7 +13,7 @@ Partial Public Class Repository
     ''' Reports a break start to 7shifts, tells the user the outcome and logs the exchange if
     ''' logging is on. Errors go to the error log and never reach the caller.
     ''' </summary>
-    Public Async Function SevenShiftsStartBreak(timeSheet As TimeSheet) As Task
+    Public Async Function SevenShiftsStartBreak(timeSheet As TimeSheet) As Task Implements IRepository.SevenShiftsStartBreak
         Try
             ' Both the integration and time punches must be on. Otherwise nothing is sent, shown
             ' or logged.
@@ -64,7 +64,7 @@ Partial Public Class Repository
     ''' <summary>
     ''' Same flow as SevenShiftsStartBreak, for the end of a break. Keep the two in step.
     ''' </summary>
-    Public Async Function SevenShiftsEndBreak(timeSheet As TimeSheet) As Task
+    Public Async Function SevenShiftsEndBreak(timeSheet As TimeSheet) As Task Implements IRepository.SevenShiftsEndBreak
         Try
             If SevenShiftsSettings.SevenShiftsEnabled = False OrElse SevenShiftsSettings.SevenShiftsTimePunchEnabled = False Then
                 Return

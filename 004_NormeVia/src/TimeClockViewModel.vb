@@ -505,9 +505,9 @@ Partial Public Class TimeClockViewModel : Inherits BaseViewModel
             ' constructor. The messenger holds this recipient weakly, so the registration alone
             ' does not keep the view model alive. Registering the same recipient twice for this
             ' message type throws, so this must run once per instance. Because the handler is an
-            ' Async Sub, the sender is not made to wait for SetupTimeClockData to finish.
+            ' Async Sub, the sender is not made to wait for InitialSetup to finish.
             WeakReferenceMessenger.Default.Register(Of ViewModelInitialSetupMessage)(Me, Async Sub(r, x)
-                                                                                            Await SetupTimeClockData()
+                                                                                            Await InitialSetup()
                                                                                         End Sub)
 
             ' Bindings track this instance. Changes made in place are reported by the collection's
@@ -516,15 +516,15 @@ Partial Public Class TimeClockViewModel : Inherits BaseViewModel
             ' RelayCommand does not wait on the Async Sub, so Execute returns at the first Await.
             ' A second tap can start another run before the first one ends.
             PermissionSelectedCommand = New RelayCommand(Of Object)(Async Sub(x)
-                                                                        Await OnPermissionSelected(x)
+                                                                        Await PermissionButtonClicked(CInt(x))
                                                                     End Sub)
 
             MainButtonClickedCommand = New RelayCommand(Of String)(Async Sub(x)
-                                                                       Await OnMainButtonClicked(x)
+                                                                       Await MainButtonClicked(x)
                                                                    End Sub)
 
             CashGratuityDeclarationNumberPadButtonCommand = New RelayCommand(Of String)(Async Sub(x)
-                                                                                            Await OnCashGratuityDeclarationNumberPadButtonClicked(x)
+                                                                                            Await CashGratuityDeclarationNumberPadButtonClicked(CInt(x))
                                                                                         End Sub)
 
             ' CurrentStatusVisible is set after HideAllScreens, so that call cannot clear it. The

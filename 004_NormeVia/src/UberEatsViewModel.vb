@@ -93,12 +93,12 @@ Inherits ViewModels.Base.BaseViewModel
     ''' GetOrders replaces this collection as a whole rather than editing it. Because the check
     ''' below compares references, every replacement notifies the view.
     ''' </summary>
-    Private _Orders As ObservableCollection(Of Datum)
-    Public Property Orders As ObservableCollection(Of Datum)
+    Private _Orders As ObservableCollection(Of UberEatsOrdersListInfo.Datum)
+    Public Property Orders As ObservableCollection(Of UberEatsOrdersListInfo.Datum)
         Get
             Return _Orders
         End Get
-        Set(ByVal value As ObservableCollection(Of Datum))
+        Set(ByVal value As ObservableCollection(Of UberEatsOrdersListInfo.Datum))
             If Object.Equals(_Orders, value) Then Exit Property
             _Orders = value
             OnPropertyChanged()
@@ -202,12 +202,12 @@ Inherits ViewModels.Base.BaseViewModel
     ''' The show commands set this by looking up an id in the current Orders. It is Nothing when the
     ''' id is not in the latest fetch, and every later action dereferences it.
     ''' </summary>
-    Private _SelectedOrder As Datum
-    Public Property SelectedOrder As Datum
+    Private _SelectedOrder As UberEatsOrdersListInfo.Datum
+    Public Property SelectedOrder As UberEatsOrdersListInfo.Datum
         Get
             Return _SelectedOrder
         End Get
-        Set(ByVal value As Datum)
+        Set(ByVal value As UberEatsOrdersListInfo.Datum)
             If Object.Equals(_SelectedOrder, value) Then Exit Property
             _SelectedOrder = value
             OnPropertyChanged()

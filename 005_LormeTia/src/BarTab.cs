@@ -82,7 +82,7 @@ namespace LormeTia {
         
         [ObservableProperty]
         [property: NotMapped]
-        private eBarTabTypeID barTabTypeID;
+        private Enums.eBarTabTypeID barTabTypeID;
         
         [ObservableProperty]
         [property: NotMapped]

@@ -1,3 +1,4 @@
+using System;
 using System.Collections.ObjectModel;
 using System.ComponentModel;
 using System.Runtime.Serialization;
@@ -158,7 +159,7 @@ public class ButtonSettingsInfo : INotifyPropertyChanged
 			catch (Exception e)
 			{
 				// A failure is logged, and the change event below is still raised.
-				SettingsHelpers.ErrorLog.WriteErrorLog(error: e, filePath: @"C:\Users\PosUser\Desktop\Amigo9\.Net Projects\IxdeRia\Unmapped\ButtonSettingsInfo.cs", lineNumber: 69);
+				SettingsHelpers.ErrorLog.WriteErrorLog(exc: e, sourceFilePath: @"C:\Users\PosUser\Desktop\Amigo9\.Net Projects\IxdeRia\Unmapped\ButtonSettingsInfo.cs", sourceLineNumber: 69);
 			}
 
 			OnPropertyChanged("dnImageType");

@@ -41,7 +41,7 @@ public class CallerIDLogInfo : INotifyPropertyChanged
 					 _callerIDDateTime = value;
 					// eArgs holds the event args; the notified name must match this property or
 					// bound views will not refresh.
-					OnPropertyChanged(eArgs.CallerIDDateTime);
+					OnPropertyChanged(PropertyChangedEventArgsCache.CallerIDDateTime);
 				}
 			}
 		}
@@ -56,7 +56,7 @@ public class CallerIDLogInfo : INotifyPropertyChanged
 			{
 				if (_callerIDLine != value) {
 					 _callerIDLine = value;
-					OnPropertyChanged(eArgs.CallerIDLine);
+					OnPropertyChanged(PropertyChangedEventArgsCache.CallerIDLine);
 				}
 			}
 		}
@@ -71,7 +71,7 @@ public class CallerIDLogInfo : INotifyPropertyChanged
 			{
 				if (_callerIDLogID != value) {
 					 _callerIDLogID = value;
-					OnPropertyChanged(eArgs.CallerIDLogID);
+					OnPropertyChanged(PropertyChangedEventArgsCache.CallerIDLogID);
 				}
 			}
 		}
@@ -86,7 +86,7 @@ public class CallerIDLogInfo : INotifyPropertyChanged
 			{
 				if (!string.Equals(_callerIdName, value, StringComparison.Ordinal)) {
 					 _callerIdName = value;
-					OnPropertyChanged(eArgs.CallerIdName);
+					OnPropertyChanged(PropertyChangedEventArgsCache.CallerIdName);
 				}
 			}
 		}
@@ -101,7 +101,7 @@ public class CallerIDLogInfo : INotifyPropertyChanged
 			{
 				if (!string.Equals(_callerIdPhone, value, StringComparison.Ordinal)) {
 					 _callerIdPhone = value;
-					OnPropertyChanged(eArgs.CallerIdPhone);
+					OnPropertyChanged(PropertyChangedEventArgsCache.CallerIdPhone);
 				}
 			}
 		}
@@ -116,7 +116,7 @@ public class CallerIDLogInfo : INotifyPropertyChanged
 			{
 				if (!string.Equals(_callerIDString, value, StringComparison.Ordinal)) {
 					 _callerIDString = value;
-					OnPropertyChanged(eArgs.CallerIDString);
+					OnPropertyChanged(PropertyChangedEventArgsCache.CallerIDString);
 				}
 			}
 		}
@@ -131,7 +131,7 @@ public class CallerIDLogInfo : INotifyPropertyChanged
 			{
 				if (_customerId != value) {
 					 _customerId = value;
-					OnPropertyChanged(eArgs.CustomerId);
+					OnPropertyChanged(PropertyChangedEventArgsCache.CustomerId);
 				}
 			}
 		}
@@ -150,7 +150,7 @@ public class CallerIDLogInfo : INotifyPropertyChanged
 			{
 				if (_isEnabled != value) {
 					 _isEnabled = value;
-					OnPropertyChanged(eArgs.IsEnabled);
+					OnPropertyChanged(PropertyChangedEventArgsCache.IsEnabled);
 				}
 			}
 		}
@@ -165,7 +165,7 @@ public class CallerIDLogInfo : INotifyPropertyChanged
 			{
 				if (_isSelected != value) {
 					 _isSelected = value;
-					OnPropertyChanged(eArgs.IsSelected);
+					OnPropertyChanged(PropertyChangedEventArgsCache.IsSelected);
 				}
 			}
 		}

@@ -40,7 +40,7 @@ public class CallsListInfo : INotifyPropertyChanged
 			{
 				if (_logId != value) {
 					 _logId = value;
-					OnPropertyChanged(eArgs.LogId);
+					OnPropertyChanged(PropertyChangedEventArgsCache.LogId);
 				}
 			}
 		}
@@ -55,7 +55,7 @@ public class CallsListInfo : INotifyPropertyChanged
 			{
 				if (!string.Equals(_phoneNumber, value, StringComparison.Ordinal)) {
 					 _phoneNumber = value;
-					OnPropertyChanged(eArgs.PhoneNumber);
+					OnPropertyChanged(PropertyChangedEventArgsCache.PhoneNumber);
 				}
 			}
 		}
@@ -70,7 +70,7 @@ public class CallsListInfo : INotifyPropertyChanged
 			{
 				if (_customerId != value) {
 					 _customerId = value;
-					OnPropertyChanged(eArgs.CustomerId);
+					OnPropertyChanged(PropertyChangedEventArgsCache.CustomerId);
 				}
 			}
 		}
@@ -87,7 +87,7 @@ public class CallsListInfo : INotifyPropertyChanged
 				// different Kind count as equal and raise no notification.
 				if (!System.DateTime.Equals(_dateTime, value)) {
 					 _dateTime = value;
-					OnPropertyChanged(eArgs.DateTime);
+					OnPropertyChanged(PropertyChangedEventArgsCache.DateTime);
 				}
 			}
 		}
@@ -102,7 +102,7 @@ public class CallsListInfo : INotifyPropertyChanged
 			{
 				if (!string.Equals(_customerName, value, StringComparison.Ordinal)) {
 					 _customerName = value;
-					OnPropertyChanged(eArgs.CustomerName);
+					OnPropertyChanged(PropertyChangedEventArgsCache.CustomerName);
 				}
 			}
 		}
@@ -117,7 +117,7 @@ public class CallsListInfo : INotifyPropertyChanged
 			{
 				if (!string.Equals(_address, value, StringComparison.Ordinal)) {
 					 _address = value;
-					OnPropertyChanged(eArgs.Address);
+					OnPropertyChanged(PropertyChangedEventArgsCache.Address);
 				}
 			}
 		}
@@ -132,7 +132,7 @@ public class CallsListInfo : INotifyPropertyChanged
 			{
 				if (!string.Equals(_timeDisplay, value, StringComparison.Ordinal)) {
 					 _timeDisplay = value;
-					OnPropertyChanged(eArgs.TimeDisplay);
+					OnPropertyChanged(PropertyChangedEventArgsCache.TimeDisplay);
 				}
 			}
 		}
@@ -147,7 +147,7 @@ public class CallsListInfo : INotifyPropertyChanged
 			{
 				if (_line != value) {
 					 _line = value;
-					OnPropertyChanged(eArgs.Line);
+					OnPropertyChanged(PropertyChangedEventArgsCache.Line);
 				}
 			}
 		}
@@ -162,7 +162,7 @@ public class CallsListInfo : INotifyPropertyChanged
 			{
 				if (!string.Equals(_lineDisplay, value, StringComparison.Ordinal)) {
 					 _lineDisplay = value;
-					OnPropertyChanged(eArgs.LineDisplay);
+					OnPropertyChanged(PropertyChangedEventArgsCache.LineDisplay);
 				}
 			}
 		}

@@ -10,6 +10,7 @@ namespace LormeTia
     [AddINotifyPropertyChangedInterface]
     public class CashDrawerResetInfo : INotifyPropertyChanged
     {
+        public event PropertyChangedEventHandler PropertyChanged;
         public CashDrawerResetInfo()
         {
             // Both lists are created up front so bindings and adds never meet a null collection.

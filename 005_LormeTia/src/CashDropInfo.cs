@@ -62,7 +62,7 @@ public class CashDropInfo : INotifyPropertyChanged
 			{
 				if (_allowDelete != value) {
 					 _allowDelete = value;
-					OnPropertyChanged(eArgs.AllowDelete);
+					OnPropertyChanged(PropertyChangedEventArgsCache.AllowDelete);
 				}
 			}
 		}
@@ -79,7 +79,7 @@ public class CashDropInfo : INotifyPropertyChanged
 				// compared with 0.3, still counts as a change and notifies.
 				if (_amount != value) {
 					 _amount = value;
-					OnPropertyChanged(eArgs.Amount);
+					OnPropertyChanged(PropertyChangedEventArgsCache.Amount);
 				}
 			}
 		}
@@ -94,7 +94,7 @@ public class CashDropInfo : INotifyPropertyChanged
 			{
 				if (!string.Equals(_amountText, value, StringComparison.Ordinal)) {
 					 _amountText = value;
-					OnPropertyChanged(eArgs.AmountText);
+					OnPropertyChanged(PropertyChangedEventArgsCache.AmountText);
 				}
 			}
 		}
@@ -109,7 +109,7 @@ public class CashDropInfo : INotifyPropertyChanged
 			{
 				if (_archived != value) {
 					 _archived = value;
-					OnPropertyChanged(eArgs.Archived);
+					OnPropertyChanged(PropertyChangedEventArgsCache.Archived);
 				}
 			}
 		}
@@ -124,7 +124,7 @@ public class CashDropInfo : INotifyPropertyChanged
 			{
 				if (_cashDrawerId != value) {
 					 _cashDrawerId = value;
-					OnPropertyChanged(eArgs.CashDrawerId);
+					OnPropertyChanged(PropertyChangedEventArgsCache.CashDrawerId);
 				}
 			}
 		}
@@ -139,7 +139,7 @@ public class CashDropInfo : INotifyPropertyChanged
 			{
 				if (!string.Equals(_cashDrawerIdText, value, StringComparison.Ordinal)) {
 					 _cashDrawerIdText = value;
-					OnPropertyChanged(eArgs.CashDrawerIdText);
+					OnPropertyChanged(PropertyChangedEventArgsCache.CashDrawerIdText);
 				}
 			}
 		}
@@ -154,7 +154,7 @@ public class CashDropInfo : INotifyPropertyChanged
 			{
 				if (_cashDropID != value) {
 					 _cashDropID = value;
-					OnPropertyChanged(eArgs.CashDropID);
+					OnPropertyChanged(PropertyChangedEventArgsCache.CashDropID);
 				}
 			}
 		}
@@ -169,7 +169,7 @@ public class CashDropInfo : INotifyPropertyChanged
 			{
 				if (!string.Equals(_dateText, value, StringComparison.Ordinal)) {
 					 _dateText = value;
-					OnPropertyChanged(eArgs.DateText);
+					OnPropertyChanged(PropertyChangedEventArgsCache.DateText);
 				}
 			}
 		}
@@ -184,7 +184,7 @@ public class CashDropInfo : INotifyPropertyChanged
 			{
 				if (_drawerReset != value) {
 					 _drawerReset = value;
-					OnPropertyChanged(eArgs.DrawerReset);
+					OnPropertyChanged(PropertyChangedEventArgsCache.DrawerReset);
 				}
 			}
 		}
@@ -199,7 +199,7 @@ public class CashDropInfo : INotifyPropertyChanged
 			{
 				if (_drawerResetId != value) {
 					 _drawerResetId = value;
-					OnPropertyChanged(eArgs.DrawerResetId);
+					OnPropertyChanged(PropertyChangedEventArgsCache.DrawerResetId);
 				}
 			}
 		}
@@ -214,7 +214,7 @@ public class CashDropInfo : INotifyPropertyChanged
 			{
 				if (!string.Equals(_drawerResetIdText, value, StringComparison.Ordinal)) {
 					 _drawerResetIdText = value;
-					OnPropertyChanged(eArgs.DrawerResetIdText);
+					OnPropertyChanged(PropertyChangedEventArgsCache.DrawerResetIdText);
 				}
 			}
 		}
@@ -229,7 +229,7 @@ public class CashDropInfo : INotifyPropertyChanged
 			{
 				if (!string.Equals(_logIDText, value, StringComparison.Ordinal)) {
 					 _logIDText = value;
-					OnPropertyChanged(eArgs.LogIDText);
+					OnPropertyChanged(PropertyChangedEventArgsCache.LogIDText);
 				}
 			}
 		}
@@ -244,7 +244,7 @@ public class CashDropInfo : INotifyPropertyChanged
 			{
 				if (!string.Equals(_managerText, value, StringComparison.Ordinal)) {
 					 _managerText = value;
-					OnPropertyChanged(eArgs.ManagerText);
+					OnPropertyChanged(PropertyChangedEventArgsCache.ManagerText);
 				}
 			}
 		}
@@ -259,7 +259,7 @@ public class CashDropInfo : INotifyPropertyChanged
 			{
 				if (_posStationId != value) {
 					 _posStationId = value;
-					OnPropertyChanged(eArgs.PosStationId);
+					OnPropertyChanged(PropertyChangedEventArgsCache.PosStationId);
 				}
 			}
 		}
@@ -274,7 +274,7 @@ public class CashDropInfo : INotifyPropertyChanged
 			{
 				if (!string.Equals(_posStationIdText, value, StringComparison.Ordinal)) {
 					 _posStationIdText = value;
-					OnPropertyChanged(eArgs.PosStationIdText);
+					OnPropertyChanged(PropertyChangedEventArgsCache.PosStationIdText);
 				}
 			}
 		}
@@ -289,7 +289,7 @@ public class CashDropInfo : INotifyPropertyChanged
 			{
 				if (!string.Equals(_stationDrawerText, value, StringComparison.Ordinal)) {
 					 _stationDrawerText = value;
-					OnPropertyChanged(eArgs.StationDrawerText);
+					OnPropertyChanged(PropertyChangedEventArgsCache.StationDrawerText);
 				}
 			}
 		}
@@ -306,7 +306,7 @@ public class CashDropInfo : INotifyPropertyChanged
 				// not announced.
 				if (!DateTime.Equals(_timeDateStamp, value)) {
 					 _timeDateStamp = value;
-					OnPropertyChanged(eArgs.TimeDateStamp);
+					OnPropertyChanged(PropertyChangedEventArgsCache.TimeDateStamp);
 				}
 			}
 		}
@@ -321,7 +321,7 @@ public class CashDropInfo : INotifyPropertyChanged
 			{
 				if (!string.Equals(_timeDateStampText, value, StringComparison.Ordinal)) {
 					 _timeDateStampText = value;
-					OnPropertyChanged(eArgs.TimeDateStampText);
+					OnPropertyChanged(PropertyChangedEventArgsCache.TimeDateStampText);
 				}
 			}
 		}
@@ -336,7 +336,7 @@ public class CashDropInfo : INotifyPropertyChanged
 			{
 				if (_userId != value) {
 					 _userId = value;
-					OnPropertyChanged(eArgs.UserId);
+					OnPropertyChanged(PropertyChangedEventArgsCache.UserId);
 				}
 			}
 		}
@@ -351,7 +351,7 @@ public class CashDropInfo : INotifyPropertyChanged
 			{
 				if (!string.Equals(_userNameText, value, StringComparison.Ordinal)) {
 					 _userNameText = value;
-					OnPropertyChanged(eArgs.UserNameText);
+					OnPropertyChanged(PropertyChangedEventArgsCache.UserNameText);
 				}
 			}
 		}

@@ -375,7 +375,7 @@ namespace LormeTia
             catch (Exception ex)
             {
                 // Failures are logged and not rethrown, so construction does not fail on them.
-                ex.WriteErrorLog();
+                ErrorLog.WriteErrorLog(ex);
             }
         }
         /// <summary>
@@ -425,7 +425,7 @@ namespace LormeTia
             }
             catch (Exception ex)
             {
-                ex.WriteErrorLog();
+                ErrorLog.WriteErrorLog(ex);
             }
         }
 

@@ -12,6 +12,7 @@ namespace LormeTia
     [AddINotifyPropertyChangedInterface]
     public class EndOfDayDrawerResetRequiredInfo : INotifyPropertyChanged
     {
+        public event PropertyChangedEventHandler PropertyChanged;
         public EndOfDayDrawerResetRequiredInfo()
         {
             try

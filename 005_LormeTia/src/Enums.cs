@@ -88,6 +88,9 @@ public static class Enums
         _regular = 0,
         _shortage = 1,
         _overage = 2,
+        Adjustments = _shortage,
+        Overages = _overage,
+        Purchases = _regular,
     }
 
     public enum InventoryUsageLogType : int
@@ -101,6 +104,8 @@ public static class Enums
     {
         OrderEntry = 0,
         OrdersList = 1,
+        Customers = 2,
+        Menu = 3,
     }
 
     /// <summary>
@@ -113,6 +118,13 @@ public static class Enums
         Card = 3,
         Fingerprint = 4,
         Ibutton = 5,
+        CardSwipe = Card,
+        LoginId = NumberPad,
+        Number = NumberPad,
+        PosMakeMember = 6,
+        UsernamePassword = Keyboard,
+        iButtonSN = Ibutton,
+        iDevice = Ibutton,
     }
 
     /// <summary>
@@ -145,6 +157,8 @@ public static class Enums
     public enum OnScreenNumberPadType : int
     {
         OrdersListUberEatsAdjustPrice = 0,
+        AdjustOrderAmount = 1,
+        AdjustUberEatsPrice = OrdersListUberEatsAdjustPrice,
     }
 
     /// <summary>
@@ -171,6 +185,29 @@ public static class Enums
         SettledBarTab = 16,
     }
 
+    /// <summary>
+    /// How an order is paid, as the settle screen names its payment buttons.
+    /// </summary>
+    public enum PaymentMethods : int
+    {
+        Cash = 0,
+        Credit = 1,
+        DebitCard = 2,
+        Cheque = 3,
+        GiftCard = 4,
+        GiftCertificate = 5,
+        CustomerAccount = 6,
+        ForeignCurrency = 7,
+        LoyaltyCard = 8,
+        RoomCharge = 9,
+        InRoomDining = 10,
+        MobileCashNet = 11,
+        MobilesByMosambee = 12,
+        MobilesListener = 13,
+        MobilesiPay = 14,
+        fuzio = 15,
+    }
+
     public enum PmsAction : int
     {
         Inquiry = 0,
@@ -181,6 +218,8 @@ public static class Enums
     {
         Micros4700 = 0,
         Msi = 1,
+        Mitra = 2,
+        OPI = 3,
     }
 
     public enum ReservationDateMode : int
@@ -188,12 +227,20 @@ public static class Enums
         ReservationDate = 0,
         StartDate = 1,
         EndDate = 2,
+        End = EndDate,
+        Reservation = ReservationDate,
+        ReservationEndDate = EndDate,
+        ReservationStartDate = StartDate,
+        Start = StartDate,
     }
 
     public enum ReservationType : int
     {
         Reservation = 0,
         WaitingList = 1,
+        Regular = Reservation,
+        WaitList = WaitingList,
+        Walkin = 2,
     }
 
     /// <summary>
@@ -206,6 +253,9 @@ public static class Enums
         NotFound = 1,
         Deactivated = 2,
         Expired = 3,
+        NoPoints = 4,
+        NotTied = 5,
+        Tied = 6,
     }
 
     public enum RewardsTransactionType : int
@@ -230,7 +280,16 @@ public static class Enums
         FoodServed = 5,
         ReceiptPrinted = 6,
         Dirty = 7,
-        Reserved = 8
+        Reserved = 8,
+        CheckDelivered = 9,
+        CheckLaterRequested = 10,
+        CheckPresented = ReceiptPrinted,
+        FirstCourseDelivered = 11,
+        Occupied = Seated,
+        OrdersTaken = 12,
+        ReFillsOffered = 13,
+        TableChanged = 14,
+        Vacant = Available,
     }
 
     public enum TimeInterval : int
@@ -252,6 +311,14 @@ public static class Enums
         InvalidUser = 5,
         InvalidCard = 6,
         InvalidIButton = 7,
+        Card = InvalidCard,
+        InvalidSwipeCard = InvalidCard,
+        InvalidUserId = InvalidLoginId,
+        LoginId = InvalidLoginId,
+        Password = InvalidPassword,
+        Successful = Valid,
+        Username = InvalidUserName,
+        iButton = InvalidIButton,
     }
 
     public enum eBarSpecialMethod : int
@@ -341,6 +408,7 @@ public static class Enums
     {
         eSerialPort = 0,
         eEthernet = 1,
+        Rs232 = eSerialPort,
     }
 
     public enum eDatacapIntegrationType : int
@@ -350,6 +418,7 @@ public static class Enums
         MercuryPDCX = 2,
         MercuryE2E = 3,
         MercuryEMV = 4,
+        Classic_Web_Service_Format = 5,
     }
 
     /// <summary>
@@ -369,6 +438,22 @@ public static class Enums
         _noNSFSale = 9,
         _cashOut = 10,
         _getPrepaidStripe = 11,
+        ActivateDefault = _issue,
+        Activation = _issue,
+        ActiveCard = _issue,
+        AddValue = _reload,
+        Balance1 = _balance,
+        CashOut = _cashOut,
+        DeactivateCard = 12,
+        GetStatus = 13,
+        GiftVoidActivate = _voidIssue,
+        GiftVoidReload = _voidReload,
+        Liabdata = 14,
+        ReissueLoadBalance = 15,
+        Reload = _reload,
+        ReloadVoid = _voidReload,
+        Void = _voidSale,
+        Voidtran = _voidSale,
     }
 
     /// <summary>
@@ -387,6 +472,21 @@ public static class Enums
         /// </summary>
         _deactivate = 6,
         _log = 5,
+        Activate = _activate,
+        ActivateGiftCard = _activate,
+        AddValue = _addValue,
+        CardStatus = _balance,
+        CashOut = _cashOut,
+        CheckBalance = _balance,
+        Deactivate = _deactivate,
+        DeactivateGiftCard = _deactivate,
+        GetStatus = _balance,
+        RechargeGiftCard = _addValue,
+        ReissueLoadBalance = 7,
+        ReturnGiftCard = _return,
+        ReturnItem = _return,
+        ServiceLog = _log,
+        SurrenderCard = _cashOut,
     }
 
     /// <summary>
@@ -399,6 +499,7 @@ public static class Enums
         GiftCardOnly = 1,
         LoyaltyCardOnly = 2,
         Both = 3,
+        Pending = 4,
     }
 
     public enum eGratuityTypeID : int
@@ -423,7 +524,11 @@ public static class Enums
         CompItem = 4,
         ComboDiscountItem = 5,
         TimeBasedActive = 6,
-        TimeBasedStopped = 7
+        TimeBasedStopped = 7,
+        Deleted = RemoveItem,
+        NotHeld = 8,
+        OnHold = HoldItem,
+        Voided = 9,
     }
 
     /// <summary>
@@ -452,7 +557,59 @@ public static class Enums
         RegularModifierLevel = 19,
         BarModifierLevel = 20,
         RegularModifierGroup = 21,
-        MenuCategory = 22
+        MenuCategory = 22,
+        Bar = BarItem,
+        BarItemModifiers = BarModifier,
+        BarMenuItem = BarItem,
+        BarMenuItems = BarItem,
+        BarMenuModifier = BarModifier,
+        BarModItem = BarModifier,
+        BarModifierLevels = BarModifierLevel,
+        BarOptional = BarModifier,
+        BarPrepack = 23,
+        Bar_Menu_Item = BarItem,
+        Bottle = BottleDeposit,
+        BulkComboItem = 24,
+        BulkItem = 25,
+        CarryOutCharge = TakeOutCharge,
+        Category = MenuCategory,
+        ContainerPrice = 26,
+        Coupon = 27,
+        CustAcct = CustomerAccountPayment,
+        DD = 28,
+        Drink = BarItem,
+        ITEM = 29,
+        ItemSales = 30,
+        ItemSalesModifierGroups = RegularModifierGroup,
+        ItemSalesModifierLevels = RegularModifierLevel,
+        ItemSalesModifiers = RegularModifier,
+        MenuCategories = MenuCategory,
+        MenuItem = RegularItem,
+        Menu_Item = RegularItem,
+        Misc = MiscItem,
+        Misc_Modifier = 31,
+        Modifier = RegularModifier,
+        ModifierGroup = RegularModifierGroup,
+        ModifierLevel = RegularModifierLevel,
+        OrderItem = 32,
+        PizzaMenuItem = PizzaItem,
+        PizzaSize = PizzaStyle,
+        PizzaTopping = PizzaIngredient,
+        PrepItem = PizzaPrepItem,
+        PrepType = 33,
+        Prepack = 34,
+        RP = 35,
+        RegularItemMenuItem = RegularItem,
+        RegularItems = RegularItem,
+        RegularMenuItem = RegularItem,
+        Regular = RegularItem,
+        RegularMenuModifier = RegularModifier,
+        RestaurantMenuItem = RegularItem,
+        RestaurantModifier = RegularModifier,
+        RetailScannedItem = RetailItem,
+        Takeout = TakeOutCharge,
+        Tip = 36,
+        Void = 37,
     }
 
     public enum eLineItemDiscountType : int
@@ -531,6 +688,18 @@ public static class Enums
         _string = 3,
         _time = 4,
         _registry = 5,
+        Boolean = _boolean,
+        BooleanVal = _boolean,
+        DateTime = _date,
+        DateType = _date,
+        DateVal = _date,
+        NumericType = _numeric,
+        NumericVal = _numeric,
+        RegistryVal = _registry,
+        StringType = _string,
+        StringVal = _string,
+        StringValue = _string,
+        TimeVal = _time,
     }
 
     public enum eLogFileType : int
@@ -546,6 +715,8 @@ public static class Enums
         none = 0,
         amount = 1,
         points = 2,
+        PointsRedeemed = points,
+        SVS = 3,
     }
 
     public enum eLoyaltyCardService : int
@@ -585,7 +756,21 @@ public static class Enums
         SalesByServer = 23,
         SalesByRevenueCenter = 24,
         TimeSheet = 25,
-        TransactionDetails = 26
+        TransactionDetails = 26,
+        BarSalesReport = 27,
+        CreditCardDetailReport = CreditCardTransactions,
+        CreditCardGratuitiesReport = CreditCardGratuities,
+        ItemSalesReport = ItemSalesByType,
+        NonCashGratuitiesDetailReport = NonCashGratuitiesDetail,
+        NonCashGratuitiesReport = NonCashGratuities,
+        PLUList = PLUListByName,
+        PLUListWithPrice = 28,
+        PermissionOverridesLog = PermissionOverrides,
+        PreAuthReport = OpenPreAuth,
+        RefundsReport = Refunds,
+        RunInventory = 29,
+        TimeSheetReport = TimeSheet,
+        VoidsReport = OrderVoids,
     }
 
     /// <summary>
@@ -635,6 +820,58 @@ public static class Enums
         newDeviceVerificationCode = 38,
         smsRecipient = 39,
         smsMessage = 40,
+        AddGuestName = orderItemGuestName,
+        AddMiscItembutton = miscItem,
+        AddTipToPayment = 41,
+        AddUnnamedTab = 42,
+        AgeVerificationDescription = ageVerification,
+        Alpha = 43,
+        AlphaNumeric = 44,
+        BarTab = 45,
+        BarTabName = setBarTabName,
+        ChangeItemNote = orderItemNotes,
+        CreditManualAuthCode = manualCreditAuthCode,
+        CustomerAccountsFilter = settleScreenCustomerAccountFilter,
+        DeliveriesVerificationCode = newDeviceVerificationCode,
+        Email = 46,
+        EmailAddress = 47,
+        EndOfDayNotes = endOfDayNote,
+        FirstName = reservationsFirstName,
+        GuestName = orderItemGuestName,
+        LastName = reservationsLastName,
+        Memo = 48,
+        Notes = addNote,
+        Numeric = 49,
+        OSKB_PASSWORD = loginPassword,
+        OSKB_USERNAME = loginUsername,
+        Occasion = reservationsOccasion,
+        OnlineOrderAdjustPriceReason = 50,
+        OnlineOrderStoreRejectedReason = 51,
+        OrderItemNote = orderItemNotes,
+        OrderQSName = 52,
+        Password = loginPassword,
+        PayoutNotes = payoutNote,
+        PhoneNumber = 53,
+        PreferredSection = reservationsPreferredSection,
+        ReservationEmail = reservationsEmail,
+        ReservationName = 54,
+        ReservationNotes = reservationsNotes,
+        ReservationPartySize = 55,
+        ReservationPhone = 56,
+        ReservationTable = 57,
+        RewardsCardLookup = rewardsCardLookupOrderEntryScreen,
+        RewardsEmailLookup = rewardsEmailLookupOrderEntryScreen,
+        RewardsPhoneLookup = rewardsPhoneLookupOrderEntryScreen,
+        SmsToNumber = smsRecipient,
+        TextAllCapsUseKeyboardKeyboard = 58,
+        TextInput = 59,
+        Ticket = 60,
+        UberEatsAdjustPriceReason = orderListUberEatsAdjustPriceReason,
+        UberEatsDenyOrderReason = orderListUberEatsDenyOrderReason,
+        VoidGiftCardTransaction = giftCardTransactionVoidReason,
+        XamarinNotesMixed = 61,
+        eMessageSubject = employeeMessageSubject,
+        eMessageText = smsMessage,
     }
 
     public enum ePhoneNumberType : int
@@ -649,6 +886,17 @@ public static class Enums
         Epson = 1,
         Star = 2,
         Windows = 3,
+        Bicolor = 4,
+        Epson_Generic = Epson,
+        Epson_Legacy = 5,
+        HtmlToSqlEpson = 6,
+        HtmlToSqlPcMiniPrinter = 7,
+        ModeChar = 8,
+        ModePage = 9,
+        PRINTER_MODE_EPSON_FROG = 10,
+        PRINTER_MODE_EPSON_MT = 11,
+        PRINTER_MODE_POSBOX = 12,
+        Pstar = Star,
     }
 
     /// <summary>
@@ -660,6 +908,10 @@ public static class Enums
         SearchByPLU = 2,
         SearchBySKU = 3,
         ShowFavorites = 4,
+        ByName = SearchByName,
+        BySKU = SearchBySKU,
+        byPLU = SearchByPLU,
+        favorites = ShowFavorites,
     }
 
     public enum eSMSPhoneRulesMethod : int
@@ -672,6 +924,68 @@ public static class Enums
     {
         pos = 0,
         backoffice = 1,
+        All = 2,
+        Button = 3,
+        CollectMoney = 4,
+        Common = 5,
+        Common_Text = 6,
+        CompsScreen = 7,
+        EndOfDay = 8,
+        EndOfDayScreen = 9,
+        EndOfDayUtility = 10,
+        EndShift = 11,
+        General = 12,
+        GeneralInventoryScreen = 13,
+        GeneralOrderViewS = 14,
+        Generic = 15,
+        GenericWords = 16,
+        GlobalForAllScreens = 17,
+        GlobalTran = 18,
+        InventoryModule = 19,
+        LangOnly = 20,
+        Main = 21,
+        MainNav = 22,
+        Manager = 23,
+        Micros3700 = 24,
+        MiniReports = 25,
+        MiniReportsControl = 26,
+        MiniReportsForm = 27,
+        MiniReportsManagerScreen = 28,
+        MiniReportsScreen = 29,
+        MiscText = 30,
+        Miscellaneous = 31,
+        MultipleScreens = 32,
+        NO_SCREEN = 33,
+        NoScreen = 34,
+        None = 35,
+        Order = 36,
+        OrderEntry = 37,
+        Orders = 38,
+        PermissionOverridesLogrpt = 39,
+        PointOfSale = 40,
+        Popups = 41,
+        PosForm = 42,
+        Printing = 43,
+        PublicWords = 44,
+        REPORTS = 45,
+        Report = 46,
+        ReportEnglish = 47,
+        Reporting = 48,
+        ReportsScreen = 49,
+        ReportsV2 = 50,
+        RoomCharge = 51,
+        RptHeaders = 52,
+        Screen75 = 53,
+        ScreenGeneric = 54,
+        SharedText = 55,
+        SubReports = 56,
+        Tickets = 57,
+        diGeneral = 58,
+        globalTrans = 59,
+        mainWindow = 60,
+        mcPOSScreen = 61,
+        mini = 62,
+        shrink = 63,
     }
 
     public enum eSettleScreenChequeMode : int
@@ -679,6 +993,11 @@ public static class Enums
         _number = 0,
         _gratuity = 1,
         _amount = 2,
+        ChequeAmount = _amount,
+        ChequeGratuity = _gratuity,
+        ChequeNumber = _number,
+        ChequeTotal = 3,
+        GratuityAmount = _gratuity,
     }
 
     public enum eSettleScreenCustomPaymentMode : int
@@ -686,12 +1005,23 @@ public static class Enums
         CurrencyField = 0,
         TextField = 1,
         TotalField = 2,
+        Currency = CurrencyField,
+        CustomPaymentCurrencyField = CurrencyField,
+        CustomPaymentTextField = TextField,
+        CustomPaymentTotalField = TotalField,
+        Numeric = 3,
+        Text = TextField,
+        Total = TotalField,
     }
 
     public enum eSettleScreenCustomerAccountTransactionMode : int
     {
         _amount = 0,
         _gratuity = 1,
+        Amount = _amount,
+        Gratuity = _gratuity,
+        SelectTotalOrAmount = 2,
+        SetGratuity = _gratuity,
     }
 
     public enum eSettleScreenManualCreditMode : int
@@ -699,6 +1029,9 @@ public static class Enums
         _authcode = 0,
         _gratuity = 1,
         _total = 2,
+        AuthCode = _authcode,
+        Gratuity = _gratuity,
+        Total = _total,
     }
 
     public enum eSignatureSlipType : int
@@ -706,6 +1039,14 @@ public static class Enums
         CustomerCopy = 0,
         MerchantCopy = 1,
         BothCopies = 2,
+        ByEntry = 3,
+        ByOrderId = 4,
+        ByShift = 5,
+        Sale = 6,
+        Void = 7,
+        cBothSlips = BothCopies,
+        cCustomerSlip = CustomerCopy,
+        cMerchantSlip = MerchantCopy,
     }
 
     /// <summary>
@@ -757,7 +1098,10 @@ public static class Enums
         TransferDriver = 19,
         NoSale = 20,
         NoSaleAttempt = 21,
-        VoidTransaction = 22
+        VoidTransaction = 22,
+        AcctTransaction = HouseAccountTransaction,
+        Login = UserLogin,
+        PaymentReceived = HouseAccountPayment,
     }
 
     public enum enumDatacapPadType : int

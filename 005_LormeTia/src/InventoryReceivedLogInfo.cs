@@ -41,7 +41,7 @@ namespace LormeTia
             {
                 // Logs the failure and lets construction finish, which can leave InventoryReceived
                 // null.
-                e.WriteErrorLog();
+                ErrorLog.WriteErrorLog(e);
             }
         }
     }

@@ -17,6 +17,7 @@ namespace LormeTia
     [AddINotifyPropertyChangedInterface]
     public class LoyaltyCard : INotifyPropertyChanged
     {
+        public event PropertyChangedEventHandler PropertyChanged;
         public LoyaltyCard()
         {
             try

@@ -11,6 +11,7 @@ namespace LormeTia
     [AddINotifyPropertyChangedInterface]
     public class LoyaltyCardRedeemedInfo : INotifyPropertyChanged
     {
+        public event PropertyChangedEventHandler PropertyChanged;
         public double AmountRedeemed { get; set; }
         public string AmountRedeemedText { get; set; }
         public DateTime DateTime { get; set; }

@@ -14,6 +14,7 @@ namespace LormeTia
     [AddINotifyPropertyChangedInterface]
     public class ReportDefinitionInfo : INotifyPropertyChanged
     {
+        public event PropertyChangedEventHandler PropertyChanged;
         public ReportDefinitionInfo()
         {
             try

@@ -10,6 +10,7 @@ namespace LormeTia
     [AddINotifyPropertyChangedInterface]
     public class ReportDetailsInfo : INotifyPropertyChanged
     {
+        public event PropertyChangedEventHandler PropertyChanged;
         public string ButtonText { get; set; }
         public string EnglishText { get; set; }
     }

@@ -12,6 +12,7 @@ namespace LormeTia
     /// </summary>
     public class SMSMethod : INotifyPropertyChanged
     {
+        public event PropertyChangedEventHandler PropertyChanged;
         public String SMSMethodDescription { get; set; }
         public Int32 SMSMethodID { get; set; }
     }

@@ -11,6 +11,7 @@ namespace LormeTia
     /// </summary>
     public class SMTPInfo : INotifyPropertyChanged
     {
+        public event PropertyChangedEventHandler PropertyChanged;
         public Boolean EnableSSL { get; set; }
         public String Password { get; set; }
         /// <summary>

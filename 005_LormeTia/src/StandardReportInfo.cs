@@ -9,6 +9,7 @@ namespace LormeTia
     /// </summary>
     public class StandardReportInfo : INotifyPropertyChanged
     {
+        public event PropertyChangedEventHandler PropertyChanged;
         public String Sql { get; set; }
         public String SubReportSql { get; set; }
         public Boolean StartDateEnabled { get; set;}

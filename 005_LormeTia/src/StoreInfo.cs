@@ -11,6 +11,7 @@ namespace LormeTia
     /// </summary>
     public class StoreInfo : INotifyPropertyChanged
     {
+        public event PropertyChangedEventHandler PropertyChanged;
         /// <summary>
         /// Id is the primary key; StoreId is a separate text code.
         /// </summary>

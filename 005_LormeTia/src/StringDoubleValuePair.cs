@@ -9,6 +9,7 @@ namespace LormeTia
     /// </summary>
     public class StringDoubleValuePair : INotifyPropertyChanged
     {
+        public event PropertyChangedEventHandler PropertyChanged;
         public String StringValue { get; set; }
         public Double DoubleValue { get; set; }
     }

@@ -9,6 +9,7 @@ namespace LormeTia
     /// </summary>
     public class SummaryDates : INotifyPropertyChanged
     {
+        public event PropertyChangedEventHandler PropertyChanged;
         public DateTime StartDate { get; set; }
         public DateTime EndDate { get; set; }
         public String strStartDateLocal { get; set; }

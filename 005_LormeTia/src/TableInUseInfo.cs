@@ -10,6 +10,7 @@ namespace LormeTia
     /// </summary>
     public class TableInUseInfo : INotifyPropertyChanged
     {
+        public event PropertyChangedEventHandler PropertyChanged;
         public Double OrderTotal { get; set; }
         public Int32 SeatingChartDetailsId { get; set; }
         /// <summary>

@@ -8,6 +8,7 @@ namespace LormeTia
     /// </summary>
     public class TextTranslation : INotifyPropertyChanged 
     {
+        public event PropertyChangedEventHandler PropertyChanged;
         public String EnglishText { get; set; }
         public String ForeignText { get; set; }
     }

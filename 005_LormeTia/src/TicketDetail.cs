@@ -9,7 +9,7 @@ using System.ComponentModel.DataAnnotations;
 using System.ComponentModel.DataAnnotations.Schema;
 using System.Linq;
 using System.Runtime.Serialization;
-using LormeTia.Enums;
+using static LormeTia.Enums;
 using Xamarin.Forms;
 
 namespace LormeTia;

@@ -1,4 +1,4 @@
-using LormeTia.StandardMessages;
+using static LormeTia.StandardMessages;
 using LanviVel.Services;
 using NormeVia.ViewModels.OrderEntry;
 using CommunityToolkit.Mvvm.DependencyInjection;

@@ -1,9 +1,6 @@
-using TordaRa.Server_Side_Data_Access;
 using LormeTia;
-using LormeTia.Enums;
 using NormeVia;
 using NormeVia.ViewModels.Base;
-using PosExtensions;
 using System;
 using System.Collections.Generic;
 using System.Linq;

@@ -4,9 +4,7 @@ using NormeVia;
 using LormeTia;
 using ZXing;
 using ZXing.Net.Mobile.Forms;
-using IPA_DLL;
 using Syncfusion.XForms.Border;
-using Syncfusion.XForms.ListView;
 
 namespace LanviVel.Views
 {

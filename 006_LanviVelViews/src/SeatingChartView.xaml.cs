@@ -2,12 +2,10 @@ using System;
 using System.Linq;
 using System.Threading.Tasks;
 using LormeTia;
-using LormeTia.Enums;
 using LanviVel.SeatingChart;
 using NormeVia;
 using NormeVia.ViewModels.Base;
 using Microsoft.AppCenter.Crashes;
-using PosExtensions;
 using Syncfusion.XForms.Buttons;
 using Xamarin.Forms;
 using Xamarin.Forms.Shapes;
@@ -162,4 +160,11 @@ public partial class SeatingChartView : ContentPage
             return new SeatingChartXamarinViewModel();
         }
     }
-}
+
+        /// <summary>
+        /// Hard cast: throws if BindingContext is another type, and returns null before it is set.
+        /// </summary>
+        private SeatingChartXamarinViewModel _viewModel => (SeatingChartXamarinViewModel)BindingContext;
+
+    
+    }

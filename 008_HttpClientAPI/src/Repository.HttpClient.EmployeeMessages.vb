@@ -68,6 +68,32 @@ Partial Public Class Repository
         End Try
     End Function
 
+    ''' <summary>
+    ''' Counts the user's unread messages. A failure reads as 0, the same as no unread messages.
+    ''' </summary>
+    Public Async Function UnreadMessagesCount(ByVal userId As Integer) As Task(Of Integer)
+        Try
+
+            Dim queryString As String = "userId=" & userId
+
+            Dim response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "employeemessages/" & GetAsyncMethodName() & "?" & queryString)
+
+            response.EnsureSuccessStatusCode()
+
+            Using stream As IO.Stream = Await response.Content.ReadAsStreamAsync
+                Using sr As New IO.StreamReader(stream)
+                    Using reader As JsonReader = New JsonTextReader(sr)
+                        Return serializer.Deserialize(Of Integer)(reader)
+                    End Using
+                End Using
+            End Using
+
+        Catch ex As Exception
+            Call WriteErrorLog(ex, "UnreadMessagesCount")
+            Return 0
+        End Try
+    End Function
+
 #Disable Warning IDE1006 ' Naming Styles
 End Class
 #Enable Warning IDE1006 ' Naming Styles

@@ -10,7 +10,7 @@ Partial Public Class Repository
 
 #Region "RemovedItemReason"
 
-    Public Async Function InsertRemovedItemReasonAndReturnID(removedItemReason As RemovedItemReason) As Task(Of Integer) Implements IRepository.InsertRemovedItemReasonAndReturnID
+    Public Async Function InsertRemovedItemReasonAndReturnID(removedItemReason As RemovedItemReason) As Task(Of Integer)
         Try
 
             Dim jsonToSend = JsonConvert.SerializeObject(removedItemReason)
@@ -42,7 +42,7 @@ Partial Public Class Repository
         End Try
     End Function
 
-    Public Async Function UpdateRemovedItemReason(removedItemReason As RemovedItemReason) As Task(Of Boolean) Implements IRepository.UpdateRemovedItemReason
+    Public Async Function UpdateRemovedItemReason(removedItemReason As RemovedItemReason) As Task(Of Boolean)
         Try
 
             Dim jsonToSend = JsonConvert.SerializeObject(removedItemReason)
@@ -72,7 +72,7 @@ Partial Public Class Repository
 #Region "VoidReasons"
 
 
-    Public Async Function InsertVoidReasonAndReturnID(voidReason As VoidReason) As Task(Of Integer) Implements IRepository.InsertVoidReasonAndReturnID
+    Public Async Function InsertVoidReasonAndReturnID(voidReason As VoidReason) As Task(Of Integer)
         Try
 
             Dim jsonToSend = JsonConvert.SerializeObject(voidReason)
@@ -99,7 +99,7 @@ Partial Public Class Repository
 
 #Region "Combos"
 
-    Public Async Function GetComboDefinitions() As Task(Of IEnumerable(Of Combo)) Implements IRepository.GetComboDefinitions
+    Public Async Function GetComboDefinitions() As Task(Of IEnumerable(Of Combo))
 
         Try
 
@@ -123,7 +123,7 @@ Partial Public Class Repository
         End Try
     End Function
 
-    Public Async Function InsertComboDefinitionAndReturnID(combo As Combo) As Task(Of Integer) Implements IRepository.InsertComboDefinitionAndReturnID
+    Public Async Function InsertComboDefinitionAndReturnID(combo As Combo) As Task(Of Integer)
         Try
 
             Dim jsonToSend = JsonConvert.SerializeObject(combo)

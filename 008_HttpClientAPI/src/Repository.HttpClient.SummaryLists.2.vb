@@ -12,8 +12,7 @@ Partial Public Class Repository
     ''' any failure, after logging it, so callers must check for Nothing.
     ''' </summary>
     Public Async Function CreditCardTransactionsSummaryList(isCurrentBusinessDay As Boolean, summaryDates As SummaryDates,
-                                                            filters As String, rowCount As Integer) As Task(Of CreditCardTransactionsSummaryData) _
-                                                                Implements IRepository.CreditCardTransactionsSummaryList
+                                                            filters As String, rowCount As Integer) As Task(Of CreditCardTransactionsSummaryData)
         Try
             ' VatTax is not set here, so the DTO sends its default value, unlike the deliveries
             ' and bar tab requests.
@@ -49,8 +48,7 @@ Partial Public Class Repository
     ''' Same request and failure handling as the card list, but VatTax is included in the request.
     ''' </summary>
     Public Async Function DeliveriesSummaryList(IsCurrentBusinessDay As Boolean, SummaryDates As SummaryDates, Filters As String,
-                                                RowCount As Integer, VatTax As Boolean) As Task(Of DeliveriesSummaryData) _
-                                                    Implements IRepository.DeliveriesSummaryList
+                                                RowCount As Integer, VatTax As Boolean) As Task(Of DeliveriesSummaryData)
         Try
             Dim json = Newtonsoft.Json.JsonConvert.SerializeObject(New SummaryListDTO With {.IsCurrentBusinessDay = IsCurrentBusinessDay,
                                                                                              .SummaryDates = SummaryDates,
@@ -79,8 +77,7 @@ Partial Public Class Repository
     ''' On failure this returns a default settings object instead of Nothing, so slip printing
     ''' always receives an instance.
     ''' </summary>
-    Public Async Function GetCreditCardSignatureSlipSettings() As Task(Of CreditCardSignatureSlipSettings) _
-        Implements IRepository.GetCreditCardSignatureSlipSettings
+    Public Async Function GetCreditCardSignatureSlipSettings() As Task(Of CreditCardSignatureSlipSettings)
         Try
             ' Unlike the summary lists, this route is fixed text and does not follow the method
             ' name.
@@ -103,8 +100,7 @@ Partial Public Class Repository
     ''' Same request shape and handling as the deliveries list. Returns Nothing on failure.
     ''' </summary>
     Public Async Function BarTabsSummaryList(IsCurrentBusinessDay As Boolean, SummaryDates As SummaryDates, Filters As String,
-                                             RowCount As Integer, VatTax As Boolean) As Task(Of BarTabsSummaryData) _
-                                                    Implements IRepository.BarTabsSummaryList
+                                             RowCount As Integer, VatTax As Boolean) As Task(Of BarTabsSummaryData)
         Try
             Dim json = Newtonsoft.Json.JsonConvert.SerializeObject(New SummaryListDTO With {.IsCurrentBusinessDay = IsCurrentBusinessDay,
                                                                                              .SummaryDates = SummaryDates,

@@ -35,6 +35,30 @@ Partial Public Class Repository
 
     End Function
 
+    ''' <summary>
+    ''' True when the user has an open shift on the time clock. A failure reads as not clocked in.
+    ''' </summary>
+    Public Async Function UserIsClockedIn(userId As Integer) As Task(Of Boolean)
+        Try
+
+            Dim paramString As String = "userId=" & userId
+
+            Dim response = Await HttpClient.GetAsync(BaseAddress & "timeclock/" & GetAsyncMethodName & "?" & paramString)
+            response.EnsureSuccessStatusCode()
+
+            Using stream = Await response.Content.ReadAsStreamAsync(),
+            streamReader = New StreamReader(stream),
+            jsonTextReader = New JsonTextReader(streamReader)
+                Return serializer.Deserialize(Of Boolean)(jsonTextReader)
+            End Using
+
+        Catch ex As Exception
+            ErrorLog.WriteErrorLog(ex, NameOf(UserIsClockedIn))
+            Return False
+        End Try
+
+    End Function
+
 
     Public Async Function UpdateTimeSheetLaborCost(timeSheetId As Integer, overtimeHours1 As Double, overtimeHoursRate1 As Double, overtimeHours2 As Double, overtimeHoursRate2 As Double) As Task(Of Boolean)
         Try

@@ -119,4 +119,52 @@ Partial Public Class Repository
 
     End Function
 
+    ''' <summary>
+    ''' Counts the user's open orders (not void, archived or settled). A failure reads as 0.
+    ''' </summary>
+    Public Async Function UserOpenOrdersCount(userId As Integer) As Task(Of Integer)
+
+        Try
+
+            Dim queryString As String = "userId=" & userId
+
+            Using stream As IO.Stream = Await (Await HttpClient.GetAsync(BaseAddress & "users/" & NameOf(UserOpenOrdersCount) & "?" & queryString)).EnsureSuccessStatusCode.Content.ReadAsStreamAsync,
+                  reader As New IO.StreamReader(stream),
+                  jsonReader As New JsonTextReader(reader)
+
+                Return serializer.Deserialize(Of Integer)(jsonReader)
+
+            End Using
+
+        Catch ex As Exception
+            SettingsHelpers.ErrorLog.WriteErrorLog(ex, NameOf(UserOpenOrdersCount))
+            Return 0
+        End Try
+
+    End Function
+
+    ''' <summary>
+    ''' Counts the user's settled orders that are not void or archived. A failure reads as 0.
+    ''' </summary>
+    Public Async Function UserSettledOrdersCount(userId As Integer) As Task(Of Integer)
+
+        Try
+
+            Dim queryString As String = "userId=" & userId
+
+            Using stream As IO.Stream = Await (Await HttpClient.GetAsync(BaseAddress & "users/" & NameOf(UserSettledOrdersCount) & "?" & queryString)).EnsureSuccessStatusCode.Content.ReadAsStreamAsync,
+                  reader As New IO.StreamReader(stream),
+                  jsonReader As New JsonTextReader(reader)
+
+                Return serializer.Deserialize(Of Integer)(jsonReader)
+
+            End Using
+
+        Catch ex As Exception
+            SettingsHelpers.ErrorLog.WriteErrorLog(ex, NameOf(UserSettledOrdersCount))
+            Return 0
+        End Try
+
+    End Function
+
 End Class

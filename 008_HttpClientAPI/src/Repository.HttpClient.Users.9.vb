@@ -13,7 +13,7 @@ Partial Public Class Repository
         Try
             Dim queryString As String = "userId=" & userId
             ' The URL is logged before sending, so it is recorded even when the request fails.
-            Log($"{BaseAddress}users/{GetAsyncMethodName("GetDeleteEmployeeInfo")}?{queryString}")
+            ErrorLog.WriteDebugLog($"{BaseAddress}users/{GetAsyncMethodName("GetDeleteEmployeeInfo")}?{queryString}")
             Using response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "users/" & GetAsyncMethodName("GetDeleteEmployeeInfo") & "?" & queryString)
                 ' A non-success status throws here, so server errors take the same logged,
                 ' default-result path as network failures.
@@ -90,7 +90,7 @@ Partial Public Class Repository
         Try
             Dim queryString = "startDate=" & startDate
             queryString = queryString & "&endDate=" & endDate
-            Log($"{BaseAddress}users/{GetAsyncMethodName("GetPermissionsOverrideLog")}?{queryString}")
+            ErrorLog.WriteDebugLog($"{BaseAddress}users/{GetAsyncMethodName("GetPermissionsOverrideLog")}?{queryString}")
             Using response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "users/" & GetAsyncMethodName("GetPermissionsOverrideLog") & "?" & queryString)
                 response.EnsureSuccessStatusCode()
                 Using stream As Stream = Await response.Content.ReadAsStreamAsync()

@@ -133,7 +133,7 @@ Public Class CallCenterPrepTicketPrint
                                             ' The ½ swap is done before encryption, so the stored
                                             ' text holds ChrW(171) in its place.
                                             .ItemName = .ItemName.Replace("½", ChrW(171))
-                                            .ItemName = EncryptString128Bit(.ItemName, Dec("386.2F7.30D.323.391.39C.2F7.386.2F7.2EC"))
+                                            .ItemName = mRijndaelEncryptUTF8.EncryptString128Bit(.ItemName, Dec("386.2F7.30D.323.391.39C.2F7.386.2F7.2EC"))
                                             ' The weight suffix is added after encryption, so it
                                             ' stays in plain text ahead of the encrypted name.
                                             If itemsToPrint.PriceByWeight Then
@@ -157,7 +157,7 @@ Public Class CallCenterPrepTicketPrint
                                                         ' never runs on Nothing.
                                                         .ItemName = If(mdts.PrepText IsNot Nothing, mdts.PrepText, If(mdts.ItemName IsNot Nothing, mdts.ItemName, "Modifier Name Error"))
                                                         .ItemName = .ItemName.Replace("½", ChrW(171))
-                                                        .ItemName = EncryptString128Bit(.ItemName, Dec("386.2F7.30D.323.391.39C.2F7.386.2F7.2EC"))
+                                                        .ItemName = mRijndaelEncryptUTF8.EncryptString128Bit(.ItemName, Dec("386.2F7.30D.323.391.39C.2F7.386.2F7.2EC"))
                                                         .ItemPrice = mdts.PriceTotal
                                                     End With
                                                     itm.Modifiers.Add(mods)

@@ -11,6 +11,12 @@ Public Module CreditCardHelpers
     Public Enum tCCProcessingMethod
         ccManual = 0
         ''' <summary>
+        ''' No card processor: the same as ccManual.
+        ''' </summary>
+        ccNone = ccManual
+        ccInternalAll = 1 + 1
+        ccNetCard = 2 + 1
+        ''' <summary>
         ''' ccMethod also maps a stored 4 to ccDatacap.
         ''' </summary>
         ccDatacap = 4 + 1

@@ -18,7 +18,7 @@ Public Class CreditCardsLog
                 ' zero-padded, so 9:05:03 contributes "953".
                 If len > 100000 Then
                     'save off large log
-                    FileSystem.RenameFile(logFileName, logFileName & "." & Year(Now()) & Month(Now()) & Day(Now()) & Hour(Now()) & Minute(Now()) & Second(Now()) & ".bak.log")
+                    FileIO.FileSystem.RenameFile(logFileName, logFileName & "." & Year(Now()) & Month(Now()) & Day(Now()) & Hour(Now()) & Minute(Now()) & Second(Now()) & ".bak.log")
                 End If
             End If
             ' The same path is returned after a rename, so the next write starts a new file.

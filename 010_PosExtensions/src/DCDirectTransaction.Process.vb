@@ -76,7 +76,7 @@ Partial Public Class DCDirectTransaction
         sqlInsert = "Insert Into creditcardSequenceNumber (Sequence,SequenceDate) Values  (0,GetDate())"
         sqlSelect = "Select Top 1 Sequence,SequenceDate From creditcardSequenceNumber Order By Sequence Desc"
         Try
-            cn = ConnectionString.SqlConnect
+            cn = New SqlClient.SqlConnection(ConnectionString.ConnString(False))
             Using cn
                 Await cn.OpenAsync()
                 cmd = New SqlClient.SqlCommand(sqlSelect, cn)

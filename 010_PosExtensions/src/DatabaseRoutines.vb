@@ -119,7 +119,7 @@ Public Module DatabaseRoutines
             Dim bWindowsSecurity As Boolean = (RegistryHelpers.RegRead("Database", "SqlServerSecurity") = "0")
             Dim sSqlServerName As String = RegistryHelpers.RegRead("Database", "SqlServerName")
             Dim sSqlServerUser As String = RegistryHelpers.RegRead("Database", "SqlServerUser")
-            Dim sSqlServerPassword As String = ConnectionString.Decrypt(RegistryHelpers.RegRead("Database", "SqlServerPassword"), "SqlServerPassword")
+            Dim sSqlServerPassword As String = StringEncryptionHelpers.Decrypt(RegistryHelpers.RegRead("Database", "SqlServerPassword"), "SqlServerPassword")
             Dim sSqlVersion As String = RegistryHelpers.RegRead("Database", "SqlVersion")
 
             If bWindowsSecurity = True Then
@@ -158,7 +158,7 @@ Public Module DatabaseRoutines
             Dim bWindowsSecurity As Boolean = (RegistryHelpers.RegRead(registrySubKey, "SqlServerSecurity") = "0")
             Dim sSqlServerName As String = RegistryHelpers.RegRead(registrySubKey, "SqlServerName")
             Dim sSqlServerUser As String = RegistryHelpers.RegRead(registrySubKey, "SqlServerUser")
-            Dim sSqlServerPassword As String = ConnectionString.Decrypt(RegistryHelpers.RegRead(registrySubKey, "SqlServerPassword"), "SqlServerPassword")
+            Dim sSqlServerPassword As String = StringEncryptionHelpers.Decrypt(RegistryHelpers.RegRead(registrySubKey, "SqlServerPassword"), "SqlServerPassword")
 
             If bWindowsSecurity = True Then
                 SQLServerConnectionStringNoProviderNoDatabase = "server=" & sSqlServerName & ";Integrated Security=SSPI;Persist Security Info=False"

@@ -97,4 +97,24 @@ Public Class DatacapHelpers
         End Try
     End Function
 
+    ''' <summary>
+    ''' The print lines of a Datacap response, which may stand on one line of XML: the text of each
+    ''' &lt;LineN&gt; element in order, a leading "." removed as in ParsePrintDataDCDirect, each
+    ''' followed by vbCr. A null response or no lines give "".
+    ''' </summary>
+    Public Shared Function ParsePrintData(response As String) As String
+        Try
+            Dim slip = ""
+            For Each lineMatch As System.Text.RegularExpressions.Match In System.Text.RegularExpressions.Regex.Matches(If(response, ""), "<Line(\d+)>(.*?)</Line\1>", System.Text.RegularExpressions.RegexOptions.Singleline)
+                Dim line As String = lineMatch.Groups(2).Value.Trim
+                If line.StartsWith(".") Then line = line.Substring(1)
+                slip = slip & line & vbCr
+            Next
+            Return slip
+        Catch ex As Exception
+            ErrorLog.WriteErrorLog(ex)
+            Return ""
+        End Try
+    End Function
+
 End Class

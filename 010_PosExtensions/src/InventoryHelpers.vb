@@ -3,7 +3,8 @@ Imports System.Data.Entity
 Imports System.Threading.Tasks
 Imports SettingsHelpers
 
-Public Class InventoryHelpers
+Namespace InventoryModule
+Partial Public Class InventoryHelpers
 
     Public Shared Async Function InventoryRecipeItemCount(itemTypeId As Integer, itemId As Integer) As Task(Of Integer)
         Try
@@ -35,3 +36,4 @@ Public Class InventoryHelpers
 #End Region
 
 End Class
+End Namespace

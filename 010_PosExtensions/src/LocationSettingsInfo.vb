@@ -39,7 +39,7 @@ Public Class LocationSettingsInfo
             TranslatedDescription = String.Empty
             Category = String.Empty
             TranslatedCategory = String.Empty
-            SettingType = LormeTia.Enums.eLocationSettingDataType.StringValue
+            SettingType = LormeTia.Enums.eLocationSettingDataType._string
             BooleanValue = False
             ' Date and time values both start at the current date and time.
             DateValue = Now

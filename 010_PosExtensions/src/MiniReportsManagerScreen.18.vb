@@ -22,7 +22,7 @@ Partial Public Class MiniReportsManagerScreen
             ' Non-Standard card methods read tips from CreditCardTransactions.Gratuity. Standard
             ' reads Transactions.GratuityAmount limited to types 2, 3 and 18. Both queries count
             ' only rows that are not archived or void, on tickets that are not archived or void.
-            If CreditCardHelpers.ccMethod <> CCMethodEnum.Standard Then
+            If CreditCardHelpers.ccMethod <> tCCProcessingMethod.ccNone Then
                 i_Sql = "SELECT Tickets.UserId FROM Tickets INNER JOIN CreditCardTransactions ON Tickets.TicketId = CreditCardTransactions.TicketId WHERE "
                 i_Sql = i_Sql & "(((CreditCardTransactions.Gratuity)>0) And ((Tickets.Archived)=0) And ((Tickets.Void)=0) And ((CreditCardTransactions.Archived)=0) "
                 i_Sql = i_Sql & "And ((CreditCardTransactions.Void)=0)) GROUP BY Tickets.UserId;"
@@ -44,7 +44,7 @@ Partial Public Class MiniReportsManagerScreen
             HdrDR = Await CGCmd.ExecuteReaderAsync
             If HdrDR.HasRows Then
                 While Await HdrDR.ReadAsync
-                    If CreditCardHelpers.ccMethod <> CCMethodEnum.Standard Then
+                    If CreditCardHelpers.ccMethod <> tCCProcessingMethod.ccNone Then
                         i_Sql = "SELECT CreditCardTransactions.TroutD, CreditCardTransactions.TransactionId, Sum(CreditCardTransactions.Gratuity) AS SumOfGratuity, Tickets.TicketId "
                         i_Sql = i_Sql & "FROM Tickets INNER JOIN CreditCardTransactions ON Tickets.TicketId = CreditCardTransactions.TicketId "
                         ' Unlike the header query, this one filters on type 1 or 4 and not on
@@ -70,7 +70,7 @@ Partial Public Class MiniReportsManagerScreen
                             ' Rows summing to zero or less get no line and add nothing to the
                             ' total.
                             If CCGrat.Item("SumOfGratuity") > 0 Then
-                                If CreditCardHelpers.ccMethod <> CCMethodEnum.Standard Then
+                                If CreditCardHelpers.ccMethod <> tCCProcessingMethod.ccNone Then
                                     ReportText = ReportText & MiniReportFormat.ExpandLineRpt(" " & " " & Await _translations.TranStr(eScreenID.MiniReports, "ORDER") & " #" & CCGrat.Item("TicketId") & "    " & Await _translations.TranStr(eScreenID.MiniReports, "TID") & " #" & CCGrat.Item("TransactionId"), FormatCurrency(CCGrat.Item("SumOfGratuity"))) & ControlChars.NewLine
                                 Else
                                     ReportText = ReportText & MiniReportFormat.ExpandLineRpt(" " & " " & Await _translations.TranStr(eScreenID.MiniReports, "ORDER") & " #" & CCGrat.Item("TicketId") & "    " & Await _translations.TranStr(eScreenID.MiniReports, "TID") & " #" & CCGrat.Item("TransactionId"), FormatCurrency(CCGrat.Item("SumOfGratuity"))) & ControlChars.NewLine

@@ -25,7 +25,7 @@ Partial Public Class OrderEntry
             strSql &= "'" & DatabaseRoutines.CleanSql(AgeVerificationMethod.AgeVerificationMethod1).ToString & "', "
             strSql &= AgeVerificationMethod.ButtonPosition.ToString & ", "
             ' Abs keeps the stored flag non-negative, so -1 is written as 1.
-            strSql &= Math.Abs(AgeVerificationMethod.ShowKeyboard) & ", "
+            strSql &= Math.Abs(CInt(AgeVerificationMethod.ShowKeyboard)) & ", "
             strSql &= "'" & DatabaseRoutines.CleanSql(AgeVerificationMethod.KeyboardPrompt).ToString & "'"
             strSql &= ")"
 
@@ -80,7 +80,7 @@ Partial Public Class OrderEntry
 
             strSql &= "Set ButtonPosition = " & AgeVerificationMethod.ButtonPosition.ToString & ", "
             strSql &= "AgeVerificationMethod='" & DatabaseRoutines.CleanSql(AgeVerificationMethod.AgeVerificationMethod1).ToString & "', "
-            strSql &= "ShowKeyboard=" & Math.Abs(AgeVerificationMethod.ShowKeyboard) & ", "
+            strSql &= "ShowKeyboard=" & Math.Abs(CInt(AgeVerificationMethod.ShowKeyboard)) & ", "
             strSql &= "KeyboardPrompt='" & DatabaseRoutines.CleanSql(AgeVerificationMethod.KeyboardPrompt).ToString & "' "
             ' Every editable column is overwritten from the passed object.
             strSql &= "Where AgeVerificationMethodId = " & AgeVerificationMethod.AgeVerificationMethodId.ToString

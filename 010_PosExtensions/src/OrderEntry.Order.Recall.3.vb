@@ -39,9 +39,9 @@ Partial Public Class OrderEntry
                             ' 1.
                             .PreAuthOverrideWarningRowHeight = If(.PreAuthTransactionId > 0, 0.5, 0)
                             .OverrideButtonCaptionRowHeight = If(.PreAuthTransactionId > 0, 0.5, 1)
-                            ' The tab type comes only from the pre-auth id: zero means WalkIn,
-                            ' anything else means Phone.
-                            .BarTabTypeID = If(.PreAuthTransactionId = 0, eBarTabTypeID.WalkIn, eBarTabTypeID.Phone)
+                            ' The tab type comes only from the pre-auth id: zero means NameOnly,
+                            ' anything else means PreAuth.
+                            .BarTabTypeID = If(.PreAuthTransactionId = 0, eBarTabTypeID.NameOnly, eBarTabTypeID.PreAuth)
                             ' A null stamp becomes the current time, so it cannot show when the
                             ' tab was saved.
                             .TimeDateStamp = IsDateNullOrEmpty(dr("TimeDateStamp"), Now)
@@ -62,7 +62,7 @@ Partial Public Class OrderEntry
                         .PreAuthTransactionId = 0
                         .PreAuthOverrideWarningRowHeight = 0
                         .OverrideButtonCaptionRowHeight = 1
-                        .BarTabTypeID = eBarTabTypeID.WalkIn
+                        .BarTabTypeID = eBarTabTypeID.NameOnly
                         .TimeDateStamp = Now()
                         .TicketId = 0
                         .Amount = 0.00

@@ -10,7 +10,7 @@ Partial Public Class OrderEntry
       Using db As New AppDBContext()
         Dim tickets = If(includeVoidedItems,
                             Await db.TicketDetails.Where(Function(x) x.TicketId.Value = orderId).ToListAsync(),
-                            Await db.TicketDetails.Where(Function(x) x.TicketId.Value = orderId AndAlso x.ItemStatusID.Value <> eItemStatus.Voided).ToListAsync())
+                            Await db.TicketDetails.Where(Function(x) x.TicketId.Value = orderId AndAlso x.ItemStatusID.Value <> eItemStatusID.RemoveItem).ToListAsync())
         For Each orderDetail In tickets
           'MOVED TO THE ORDER-DETAIL METHOD
           OrderEntry.LoadOrderDetailMissingData(orderDetail, itemNameLength, appThemeDark)

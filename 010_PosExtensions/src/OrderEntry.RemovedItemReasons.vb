@@ -14,7 +14,7 @@ Partial Public Class OrderEntry
                 sSql &= .ButtonPosition.ToString & ", "
                 sSql &= "'" & DatabaseRoutines.CleanSql(.RemovedItemReason1) & "', "
                 ' VB converts True to -1, so Math.Abs stores 1 for disabled and 0 otherwise.
-                sSql &= Math.Abs(.Disabled).ToString
+                sSql &= Math.Abs(CInt(.Disabled)).ToString
             End With
             sSql &= ")"
             Await mAdo.SqlExecuteAsync(sSql)
@@ -102,7 +102,7 @@ Partial Public Class OrderEntry
         Try
             Dim sSql As String = "Update RemovedItemReasons Set ButtonPosition = " & RemovedItemReason.ButtonPosition.ToString & ", "
             sSql &= "RemovedItemReason='" & DatabaseRoutines.CleanSql(RemovedItemReason.RemovedItemReason1) & "', "
-            sSql &= "Disabled=" & Math.Abs(RemovedItemReason.Disabled).ToString & " "
+            sSql &= "Disabled=" & Math.Abs(CInt(RemovedItemReason.Disabled)).ToString & " "
             sSql &= "Where RemovedItemReasonId = " & RemovedItemReason.RemovedItemReasonId
             Await mAdo.SqlExecuteAsync(sSql)
             ' True only means no exception was raised, not that a row had this id.

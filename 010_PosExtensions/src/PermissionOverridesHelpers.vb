@@ -19,7 +19,7 @@ Public Class PermissionOverridesHelpers
     End Function
 
     Public Shared Async Function GetPermissionsOverrideLog(startDate As DateTime, endDate As DateTime) As Task(Of IEnumerable(Of PermissionOverridesLogInfo))
-        Call ErrorLog.WriteErrorLog("GetPermissionsOverrideLog called")
+        Call ErrorLog.WriteDebugLog("GetPermissionsOverrideLog called")
         Try
 
             Using context As New AppDBContext

@@ -3,7 +3,7 @@ Imports System.Data.Entity
 Imports SettingsHelpers
 
 Public Class ReceiptTemplateHelpers
-    Public Shared Async Function GetReceiptTemplates() As Task(Of IEnumerable(Of ReceiptTemplate))
+    Public Shared Async Function GetReceiptTemplates() As Task(Of IEnumerable(Of LormeTia.ReceiptTemplate))
         Try
             Using db As New AppDBContext
                 Dim list = Await db.ReceiptTemplates.OrderBy(Function(x) x.Name).ToListAsync
@@ -15,7 +15,7 @@ Public Class ReceiptTemplateHelpers
             Return Nothing
         End Try
     End Function
-    Public Shared Async Function UpdateReceiptTemplate(template As ReceiptTemplate) As Task(Of Integer)
+    Public Shared Async Function UpdateReceiptTemplate(template As LormeTia.ReceiptTemplate) As Task(Of Integer)
         Try
             ' Nothing converts to 0 in an Integer function, so a null template and a failed save
             ' both return 0.
@@ -46,7 +46,7 @@ Public Class ReceiptTemplateHelpers
             Return Nothing
         End Try
     End Function
-    Public Shared Async Function DeleteReceiptTemplate(template As ReceiptTemplate) As Task(Of Boolean)
+    Public Shared Async Function DeleteReceiptTemplate(template As LormeTia.ReceiptTemplate) As Task(Of Boolean)
         Try
             Using db As New AppDBContext
                 Dim existing = Await (db.ReceiptTemplates.FirstOrDefaultAsync(Function(x) x.Id = template.Id))
@@ -63,7 +63,7 @@ Public Class ReceiptTemplateHelpers
             Return False
         End Try
     End Function
-    Public Shared Async Function SetDefaultReceiptTemplate(template As ReceiptTemplate) As Task(Of Boolean)
+    Public Shared Async Function SetDefaultReceiptTemplate(template As LormeTia.ReceiptTemplate) As Task(Of Boolean)
         Try
             Using db As New AppDBContext
                 db.ReceiptTemplates.Remove(template)
@@ -94,7 +94,7 @@ Public Class ReceiptTemplateHelpers
             Return "receipt template error"
         End Try
     End Function
-    Public Shared Async Function GetReceiptTemplate(id As Integer) As Task(Of ReceiptTemplate)
+    Public Shared Async Function GetReceiptTemplate(id As Integer) As Task(Of LormeTia.ReceiptTemplate)
         Try
             Using db As New AppDBContext
                 Return Await db.ReceiptTemplates.FirstOrDefaultAsync(Function(x) x.Id = id)

@@ -42,9 +42,9 @@ Partial Public Class StandardReports
                 report.AisleName = IsStringNullOrEmpty(rdr("AisleName"), "")
                 report.InventoryUnitAbbreviation = IsStringNullOrEmpty(rdr("InventoryUnitAbbreviation"), "")
 
-                ' Matches on IntValue = InventoryId. If an id appears more than once in the
+                ' Matches on IntegerValue = InventoryId. If an id appears more than once in the
                 ' remaining quantities, only the first entry is used.
-                Dim ii = remainingCases.Where(Function(w) w.IntValue = report.InventoryId).FirstOrDefault()
+                Dim ii = remainingCases.Where(Function(w) w.IntegerValue = report.InventoryId).FirstOrDefault()
                 ' This overwrites the CurrentQuantityActual read from the query. An item with no
                 ' entry in the remaining quantities gets 0, whatever the query returned.
                 report.CurrentQuantityActual = If(ii Is Nothing, 0, ii.DoubleValue)

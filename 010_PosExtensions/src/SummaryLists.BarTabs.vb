@@ -59,7 +59,7 @@ Partial Public Class SummaryLists
           .BarTabId = DbHelpers.IsIntNullOrEmpty(sqlDr("BarTabId"))
           .CustomerName = DbHelpers.IsStringNullOrEmpty(sqlDr("CustomerName"), "-")
           .PreAuthTransactionId = DbHelpers.IsIntNullOrEmpty(sqlDr("PreAuthTransactionId"))
-          .BarTabTypeID = If(.PreAuthTransactionId = 0, eBarTabTypeID.ActiveBarTab, eBarTabTypeID.CreditCardBarTab)
+          .BarTabTypeID = If(.PreAuthTransactionId = 0, eBarTabTypeID.NameOnly, eBarTabTypeID.PreAuth)
           .TimeDateStamp = DbHelpers.IsDateNullOrEmpty(sqlDr("TimeDateStamp"), Now)
           .TicketId = DbHelpers.IsIntNullOrEmpty(sqlDr("tTicketNumber"))
           .Amount = DbHelpers.IsDoubleNullOrEmpty(sqlDr("Amount"))

@@ -49,7 +49,7 @@ Partial Public Class _customerInfo
                 & "ZoneDescription='" & CleanSql(.ZoneDescription) & "', " _
                 & "ZoneCharge = " & Str(.ZoneCharge) & ", " _
                 & "TaxRateId = " & .TaxRateId & ", " _
-                & "Disable=" & Math.Abs(.Disable) & ", " _
+                & "Disable=" & Math.Abs(CInt(.Disable)) & ", " _
                 & "FreeLimit = " & Str(.FreeLimit) & " " _
                 & "Where DeliveryZoneId = " & .DeliveryZoneId
             End With

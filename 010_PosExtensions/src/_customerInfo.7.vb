@@ -6,7 +6,6 @@ Imports PosExtensions.Common
 Imports System.Text.Json
 Imports System.Threading.Tasks.Task
 Imports System.Data.SqlClient
-Imports Microsoft.VisualBasic
 
 Partial Public Class _customerInfo
 

@@ -17,7 +17,7 @@ Public Class _eventPricing
 
                     ' Formats the magnitude and adds the sign itself, so -5 becomes "-" plus the
                     ' formatted 5, and +5 gets a "+".
-                    Dim _amountText As String = FormatCurrency(Math.Abs(row.AddAmount))
+                    Dim _amountText As String = FormatCurrency(Math.Abs(CDbl(row.AddAmount)))
 
                     If row.AddAmount < 0 Then
                         _amountText = "-" & _amountText

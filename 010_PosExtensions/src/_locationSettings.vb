@@ -37,7 +37,7 @@ Public Class _locationSettings
                     setting.SettingID = so(0)
                     setting.Name = so(1)
                     setting.Description = so(4)
-                    setting.SettingType = eLocationSettingDataType.Boolean
+                    setting.SettingType = eLocationSettingDataType._boolean
                     setting.CategoryID = so(2)
                     setting.BooleanValue = so(3)
                     setting.HelpID = so(5)
@@ -58,7 +58,7 @@ Public Class _locationSettings
                     setting.SettingID = so(0)
                     setting.Name = so(1)
                     setting.Description = so(4)
-                    setting.SettingType = eLocationSettingDataType.StringType
+                    setting.SettingType = eLocationSettingDataType._string
                     setting.CategoryID = so(3)
                     setting.StringValue = so(2)
                     setting.HelpID = so(5)
@@ -79,7 +79,7 @@ Public Class _locationSettings
                     setting.SettingID = so(0)
                     setting.Name = so(1)
                     setting.Description = so(4)
-                    setting.SettingType = eLocationSettingDataType.NumericType
+                    setting.SettingType = eLocationSettingDataType._numeric
                     setting.CategoryID = so(2)
                     setting.NumericValue = so(3)
                     setting.HelpID = so(5)
@@ -106,9 +106,9 @@ Public Class _locationSettings
                             setting.SettingID = so(0)
                             setting.Name = so(1)
                             setting.Description = so(3)
-                            ' Time settings are tagged DateTime, while the date file uses
-                            ' DateType.
-                            setting.SettingType = eLocationSettingDataType.DateTime
+                            ' Time settings are tagged _time, while the date file uses
+                            ' _date.
+                            setting.SettingType = eLocationSettingDataType._time
                             setting.CategoryID = so(4)
                             setting.TimeValue = CDate(so(2))
                             setting.HelpID = so(5)
@@ -133,7 +133,7 @@ Public Class _locationSettings
                         setting.SettingID = so(0)
                         setting.Name = so(1)
                         setting.Description = so(3)
-                        setting.SettingType = eLocationSettingDataType.DateType
+                        setting.SettingType = eLocationSettingDataType._date
                         setting.CategoryID = so(4)
                         setting.DateValue = CDate(so(2))
                         setting.HelpID = so(5)
@@ -167,7 +167,7 @@ Public Class _locationSettings
             ' 0, "-" or the current time.
             Dim ValueString As Object = ""
             Select Case dataType
-                Case eLocationSettingDataType.Boolean
+                Case eLocationSettingDataType._boolean
                     ValueString = False
                     Sql = "Select LocationSettingsTypes.SettingTypeDesc, LocationSettingsBoolean.*, LocationSettingsBoolean.LocationSettingsTypeId "
                     Sql &= "FROM LocationSettingsTypes INNER JOIN LocationSettingsBoolean On LocationSettingsTypes.LocationSettingsTypeId = "
@@ -175,19 +175,19 @@ Public Class _locationSettings
                     ' The grid sorts by key first, while the editor readers below sort by type
                     ' id first.
                     Sql &= "ORDER BY LocationSettingsBoolean.SettingKey, LocationSettingsBoolean.LocationSettingsTypeId; "
-                Case eLocationSettingDataType.NumericType
+                Case eLocationSettingDataType._numeric
                     ValueString = 0
                     Sql = "SELECT LocationSettingsTypes.SettingTypeDesc, LocationSettingsNumeric.*, LocationSettingsNumeric.LocationSettingsTypeId "
                     Sql &= "FROM LocationSettingsTypes INNER JOIN LocationSettingsNumeric ON LocationSettingsTypes.LocationSettingsTypeId = "
                     Sql &= "LocationSettingsNumeric.LocationSettingsTypeId Where (((LocationSettingsTypes.ParentCategoryId) = " & parentCategoryId & ")) "
                     Sql &= "ORDER BY LocationSettingsNumeric.SettingKey, LocationSettingsNumeric.LocationSettingsTypeId; "
-                Case eLocationSettingDataType.StringType
+                Case eLocationSettingDataType._string
                     ValueString = "-"
                     Sql = "SELECT LocationSettingsTypes.SettingTypeDesc, LocationSettingsStrings.*, LocationSettingsStrings.LocationSettingsTypeId "
                     Sql &= "FROM LocationSettingsTypes INNER JOIN LocationSettingsStrings ON LocationSettingsTypes.LocationSettingsTypeId = "
                     Sql &= "LocationSettingsStrings.LocationSettingsTypeId Where (((LocationSettingsTypes.ParentCategoryId) = " & parentCategoryId & ")) "
                     Sql &= "ORDER BY LocationSettingsStrings.SettingKey, LocationSettingsStrings.LocationSettingsTypeId; "
-                Case eLocationSettingDataType.DateTime
+                Case eLocationSettingDataType._time
                     ValueString = Now
                     Sql = "Select LocationSettingsTypes.SettingTypeDesc, LocationSettingsTime.*, LocationSettingsTime.LocationSettingsTypeId "
                     Sql &= "FROM LocationSettingsTypes INNER JOIN LocationSettingsTime On LocationSettingsTypes.LocationSettingsTypeId = "
@@ -278,8 +278,8 @@ Public Class _locationSettings
     Public Shared Async Function TimeSetting(settingKey As String) As Task(Of String)
         Try
             Using ctx As New AppDBContext
-                Dim xSetting = Await (From x In ctx.TimeSettings Where x.SettingKey = settingKey Select x.SettingValue).DefaultIfEmpty(Now).FirstOrDefaultAsync
-                Return CStr(xSetting)
+                Dim xSetting = Await (From x In ctx.TimeSettings Where x.SettingKey = settingKey Select x.SettingValue).DefaultIfEmpty(Now.TimeOfDay).FirstOrDefaultAsync
+                Return xSetting.ToString
             End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)

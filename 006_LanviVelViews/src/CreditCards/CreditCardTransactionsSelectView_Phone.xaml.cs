@@ -1,5 +1,4 @@
 using NormeVia.ViewModels.CreditCards;
-using LanviVel.BindingConversion;
 using NormeVia.ViewModels;
 using Xamarin.CommunityToolkit.Extensions;
 using Xamarin.Forms;

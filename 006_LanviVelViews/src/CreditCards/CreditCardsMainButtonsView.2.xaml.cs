@@ -5,9 +5,10 @@ using Xamarin.Forms.Xaml;
 
 namespace LanviVel.Views.CreditCards
 {
-    [XamlCompilation(XamlCompilationOptions.Compile)]
     public partial class CreditCardsMainButtonsView : ContentView
     {
+        private CreditCardsMainButtonsView creditCardsMainButtonsView;
+
         private void InitializeComponent()
         {
             creditCardsMainButtonsView = this;

@@ -2,10 +2,8 @@
 using Xamarin.Forms;
 using Xamarin.Forms.Xaml;
 using FontAwesome;
-using LormeTia.Models;
 using Xamarin.Essentials;
 using SettingsHelpers;
-using NormeVia.Utils;
 using NormeVia.ViewModels.CreditCards;
 
 namespace LanviVel.Views.CreditCards;

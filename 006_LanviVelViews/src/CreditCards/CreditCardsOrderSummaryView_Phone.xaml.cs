@@ -3,6 +3,7 @@ using Syncfusion.Licensing;
 using Xamarin.CommunityToolkit.Effects;
 using Xamarin.Forms;
 using Xamarin.Forms.Xaml;
+using Microsoft.Extensions.DependencyInjection;
 
 namespace LanviVel.Views.CreditCards
 {

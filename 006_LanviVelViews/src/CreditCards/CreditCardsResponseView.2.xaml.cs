@@ -1,10 +1,7 @@
 using Xamarin.Forms.Xaml;
 using Xamarin.Forms;
 using NormeVia.ViewModels.CreditCards;
-using LormeTia.Entities.Universal;
-using LanviVel.CommonClass;
 using Xamarin.CommunityToolkit.Extensions;
-using static LanviVel.CommonClass.Enumeration;
 using Syncfusion.SfNumericTextBox.XForms;
 using NormeVia.ViewModels;
 

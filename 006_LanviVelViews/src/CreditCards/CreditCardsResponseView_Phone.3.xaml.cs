@@ -1,5 +1,4 @@
 using System.Collections.Generic;
-using NormeVia.Enums;
 using NormeVia.ViewModels.CreditCards;
 
 using Xamarin.Forms;

@@ -3,6 +3,7 @@ using Xamarin.Forms;
 using Xamarin.Forms.Xaml;
 using LormeTia;
 using NormeVia.ViewModels.CreditCards;
+using CommunityToolkit.Mvvm.DependencyInjection;
 
 namespace LanviVel.Views.CreditCards
 {
@@ -120,5 +121,16 @@ namespace LanviVel.Views.CreditCards
         #region -- Properties --
 
         #endregion
+
+        /// <summary>
+        /// The view takes the CreditCardsViewModel from the shared Ioc container, so it binds to
+        /// the same state as the page whenever that service is registered as a singleton.
+        /// </summary>
+        public CreditCardsTransactionConfirmationView()
+        {
+            InitializeComponent();
+            BindingContext = Ioc.Default.GetRequiredService<CreditCardsViewModel>();
+        }
+    
     }
 }

@@ -1,8 +1,6 @@
 using NormeVia.ViewModels.CustomerInfo;
 using Xamarin.Forms;
 using Xamarin.Forms.Xaml;
-using LanviVel.CommonClasses;
-using LanviVel.Style;
 
 namespace LanviVel.Views.CustomerInfo
 {

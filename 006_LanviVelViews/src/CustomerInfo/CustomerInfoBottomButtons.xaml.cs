@@ -1,4 +1,3 @@
-using LanviVel.ViewModels.Resources;
 using Syncfusion.XForms.ComboBox;
 
 using Xamarin.Forms;

@@ -1,6 +1,8 @@
 using Syncfusion.XForms.ComboBox;
 using Xamarin.Forms;
 using Xamarin.Forms.Xaml;
+using NormeVia.ViewModels.CustomerInfo;
+using Xamarin.CommunityToolkit.UI.Views;
 
 namespace LanviVel.Views.CustomerInfo
 {
@@ -16,5 +18,7 @@ namespace LanviVel.Views.CustomerInfo
             // runs.
             InitializeComponent();
         }
+
+
     }
 }

@@ -1,6 +1,4 @@
 using LormeTia;
-using LanviVel.BaseViews;
-using NormeVia.StyleHelpers;
 using NormeVia.ViewModels.CustomerInfo;
 using Syncfusion.SfAutoComplete.XForms;
 using Syncfusion.XForms.Border;

@@ -1,10 +1,4 @@
-using LanviVel.Controls.CustomerInfoControl;
-using LanviVel.Models;
-using LanviVel.Resources;
 using LanviVel.Services;
-using LanviVel.Views.Shared;
-using NormeVia.Constants;
-using NormeVia.Enums;
 using NormeVia.ViewModels.CustomerInfo;
 using NormeVia.ViewModels.Shared;
 using Syncfusion.SfAutoComplete.XForms;

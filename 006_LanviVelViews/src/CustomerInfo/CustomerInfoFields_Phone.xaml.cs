@@ -1,4 +1,3 @@
-using LanviVel.Views.Base;
 using NormeVia.ViewModels.CustomerInfo;
 using Xamarin.Forms;
 using Xamarin.Forms.Xaml;

@@ -1,5 +1,4 @@
 using NormeVia.ViewModels.Inventory;
-using Syncfusion.SfPopupLayout.XForms;
 using Xamarin.CommunityToolkit.Extensions;
 using Xamarin.Forms;
 using Xamarin.Forms.Xaml;

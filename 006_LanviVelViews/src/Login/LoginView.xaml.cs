@@ -4,6 +4,12 @@ using Microsoft.AppCenter.Crashes;
 using System;
 using Xamarin.Forms;
 using Xamarin.Forms.Xaml;
+using LanviVel.ViewModels;
+using LanviVel.Views;
+using System.Timers;
+using NormeVia.ViewModels;
+using LormeTia;
+using NormeVia.ViewModels.Base;
 
 namespace LanviVel.Views.Login
 {
@@ -18,6 +24,13 @@ namespace LanviVel.Views.Login
                 // GetRequiredService throws if no LoginViewModel is registered; the catch then
                 // reports it and the view is left without a binding context.
                 this.BindingContext = Ioc.Default.GetRequiredService<LoginViewModel>();
+                // Static subscription kept for this view; each new LoginView adds another handler, and
+                // nothing shown unsubscribes.
+                MessagingCenter.Subscribe<LoginViewModel>(this, Message.SyncDataSuccessfully, async (sender) =>
+                {
+                    // Fades to full opacity, so the status image stays invisible until sync succeeds.
+                    await this.imageStatus.FadeTo(1);
+                });
             }
             catch (Exception ex)
             {

@@ -1,10 +1,13 @@
-using Welsanex.Generic;
 using LanviVel.Utilities;
 using LanviVel.Views.Login;
 using NormeVia;
 using Microsoft.AppCenter.Crashes;
 using Xamarin.Forms;
 using Xamarin.Forms.Xaml;
+using CommunityToolkit.Mvvm.ComponentModel;
+using Microsoft.Extensions.DependencyInjection;
+using NormeViaStandard;
+using LanviVel.Services;
 
 namespace LanviVel.Views.Main
 {

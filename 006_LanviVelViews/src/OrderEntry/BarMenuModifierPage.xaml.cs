@@ -1,12 +1,9 @@
-using LanviVel.Extensions;
-using LanviVel.Helpers;
 using LormeTia;
 using NormeVia.ViewModels.OrderEntry;
 using Syncfusion.XForms.Buttons;
 using System;
 using Xamarin.Essentials;
 using Xamarin.Forms;
-using Xamarin.Forms.Markup;
 using Xamarin.Forms.Xaml;
 
 namespace LanviVel.Views.OrderEntry

@@ -1,4 +1,3 @@
-using LanviVel.Models.General;
 using LanviVel.Services;
 using NormeVia.ViewModels.OrderEntry;
 using CommunityToolkit.Mvvm.Messaging;

@@ -1,5 +1,3 @@
-using LanviVel.Extensions;
-using LanviVel.Helpers;
 using LormeTia;
 using NormeVia.ViewModels.OrderEntry;
 using Syncfusion.XForms.Border;
@@ -7,7 +5,6 @@ using Syncfusion.XForms.Buttons;
 using System;
 using Xamarin.Essentials;
 using Xamarin.Forms;
-using Xamarin.Forms.Markup;
 using Xamarin.Forms.Xaml;
 
 namespace LanviVel.Views.OrderEntry

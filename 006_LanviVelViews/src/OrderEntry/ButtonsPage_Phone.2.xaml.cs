@@ -1,4 +1,3 @@
-using LanviVel.Properties;
 using Xamarin.CommunityToolkit.Extensions;
 using Xamarin.Forms;
 using Xamarin.Forms.Xaml;

@@ -1,7 +1,6 @@
 using System.Linq;
 using LormeTia;
 using NormeVia.ViewModels.OrderEntry;
-using PosExtensionsStandard.PosExtensions;
 using Xamarin.Forms.Xaml;
 
 namespace LanviVel.Views.OrderEntry;

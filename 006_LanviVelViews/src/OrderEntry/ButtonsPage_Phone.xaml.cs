@@ -1,12 +1,9 @@
 using LanviVel.ViewModels;
 using CommunityToolkit.Mvvm.DependencyInjection;
 using Microsoft.AppCenter.Crashes;
-using Xamarin.CommunityToolkit.Behaviors;
 
 using System;
 using NormeVia.ViewModels.OrderEntry;
-using NormeVia.Enums;
-using LormeTia.Enums;
 using Xamarin.Forms;
 using Xamarin.Forms.Xaml;
 using NormeVia.ViewModels;

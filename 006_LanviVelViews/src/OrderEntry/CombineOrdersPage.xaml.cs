@@ -2,7 +2,6 @@ using Microsoft.AppCenter.Crashes;
 using CommunityToolkit.Mvvm.DependencyInjection;
 using NormeVia.ViewModels.OrderEntry;
 using System;
-using Syncfusion.SfListView.XForms;
 using Xamarin.Forms;
 using Xamarin.Forms.Xaml;
 

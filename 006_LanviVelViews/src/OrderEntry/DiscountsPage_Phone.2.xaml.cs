@@ -1,5 +1,4 @@
 using LormeTia;
-using LanviVel.Classes;
 using NormeVia.ViewModels.OrderEntry;
 using FontAwesome;
 using Syncfusion.SfAutoComplete.XForms;

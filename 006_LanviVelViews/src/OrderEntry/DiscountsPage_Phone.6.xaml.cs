@@ -1,12 +1,8 @@
 using LormeTia;
-using LanviVel.Controls.Misc;
 using LanviVel.Utilities;
-using LanviVel.ViewModels.OrderEntry;
 using NormeVia;
 using CommunityToolkit.Mvvm.Messaging;
-using HttpClientAPI.Data.Services.Synchronization;
 using Microsoft.Extensions.DependencyInjection;
-using Syncfusion.Buttons.XForms;
 using System;
 using Xamarin.Forms;
 using Xamarin.Forms.Xaml;

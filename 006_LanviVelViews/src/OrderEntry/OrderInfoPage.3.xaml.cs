@@ -1,20 +1,13 @@
 using System;
 using System.Linq;
 using LormeTia;
-using LormeTia.OrderEntry;
-using ZenraRexInterfaces;
-using ZenraRexInterfaces.OrderEntry;
-using LanviVel.Services.OrderEntry;
 using NormeVia.ViewModels.OrderEntry;
-using PosExtensions;
 using Syncfusion.XForms.Buttons;
 using Syncfusion.XForms.ComboBox;
-using Syncfusion.XForms.Popup;
 using Xamarin.CommunityToolkit.Extensions;
 using Xamarin.Forms;
 using Xamarin.Forms.Xaml;
 using LanviVel.Services;
-using ZenraRexFramework;
 
 namespace LanviVel.Views.OrderEntry
 {

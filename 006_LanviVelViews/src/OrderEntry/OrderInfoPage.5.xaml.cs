@@ -1,6 +1,5 @@
 using System;
 using LormeTia;
-using LanviVel.Helpers;
 using NormeVia.ViewModels.OrderEntry;
 using Syncfusion.XForms.Border;
 using Syncfusion.XForms.Buttons;
@@ -9,13 +8,9 @@ using Xamarin.Forms;
 using Xamarin.Forms.Internals;
 using Xamarin.Forms.Xaml;
 // ReSharper disable once CheckNamespace
-using LormeTia.Constants;
-using LanviVel.Resources;
 using NormeVia.ViewModels.Common;
 using NormeVia.ViewModels.Common.ServiceArea;
 using Microsoft.AppCenter.Crashes;
-using PosExtensions.Exceptions;
-using PosExtensions.Interfaces;
 
 namespace LanviVel.Views.OrderEntry
 {

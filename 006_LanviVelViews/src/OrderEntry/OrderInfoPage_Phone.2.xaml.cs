@@ -1,9 +1,7 @@
 using Syncfusion.SfNumericTextBox.XForms;
 using Xamarin.Forms;
-using LanviVel.Services.Handlers;
 using NormeVia.ViewModels.OrderEntry;
 using Xamarin.CommunityToolkit.Extensions;
-using LanviVel.Views.Windows.OrderInfo_Windows;
 using NormeVia.ViewModels.Base;
 
 namespace LanviVel.Views.OrderEntry

@@ -5,7 +5,6 @@ using NormeVia.ViewModels.OrderEntry;
 using LormeTia;
 using Syncfusion.SfNumericUpDown.XForms;
 using Microsoft.AppCenter.Crashes;
-using LanviVel.Controls;
 
 namespace LanviVel.Views.OrderEntry
 {

@@ -1,11 +1,9 @@
 using Microsoft.Extensions.DependencyInjection;
-using Syncfusion.SfListView.XForms;
 using Xamarin.Forms;
 using Xamarin.Forms.Xaml;
 
 using LormeTia;
 using NormeVia.ViewModels;
-using LanviVel.ViewModels.Platform;
 using NormeVia;
 
 namespace LanviVel.Views.OrdersList

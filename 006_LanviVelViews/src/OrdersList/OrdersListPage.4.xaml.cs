@@ -1,5 +1,4 @@
 using LormeTia;
-using LanviVel.Helpers;
 using LanviVel.ViewModels;
 using NormeVia;
 using Xamarin.Forms;

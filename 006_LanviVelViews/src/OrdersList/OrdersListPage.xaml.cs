@@ -1,9 +1,7 @@
 using NormeVia;
 using CommunityToolkit.Mvvm.DependencyInjection;
 using Microsoft.AppCenter.Crashes;
-using Syncfusion.Data;
 using Syncfusion.DataSource;
-using Syncfusion.DataSource.Extensions;
 using System;
 using Xamarin.Essentials;
 using Xamarin.Forms;

@@ -1,7 +1,5 @@
-using LanviVel.StateContainers;
 using NormeVia;
 using NormeViaStandard;
-using PosExtensions;
 using Xamarin.Forms;
 using Xamarin.Forms.Xaml;
 

@@ -1,4 +1,3 @@
-using ZenraRexClassesShared;
 using LanviVel.Services;
 using LanviVel.ViewModels;
 using LanviVel.Views.OrdersList;
@@ -9,6 +8,12 @@ using CommunityToolkit.Mvvm.DependencyInjection;
 using NormeVia;
 using LormeTia;
 using Microsoft.AppCenter.Crashes;
+using System.Collections.Concurrent;
+using System.Timers;
+using CommunityToolkit.Mvvm.Input;
+using Microsoft.Extensions.DependencyInjection;
+using Xamarin.Essentials;
+using Timer = System.Timers.Timer;
 
 namespace LanviVel.Views.OrdersList;
 [XamlCompilation(XamlCompilationOptions.Compile)]
@@ -49,4 +54,8 @@ public partial class OrdersListPage_Phone : ContentPage
             Crashes.TrackError(ex);
         }
     }
-}
+
+        #region Public Constructors
+        #endregion
+    
+    }

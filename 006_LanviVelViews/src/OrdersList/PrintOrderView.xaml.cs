@@ -1,5 +1,3 @@
-using LanviVel.Helpers;
-using LanviVel.Models.PageModels.OrderList;
 using LanviVel.ViewModels;
 
 using NormeVia;

@@ -1,14 +1,12 @@
 using System;
-using LanviVel.ViewModels.General;
 using NormeVia;
-using NormeVia.Views;
 using CommunityToolkit.Mvvm.DependencyInjection;
 using CommunityToolkit.Mvvm.Messaging;
 using Microsoft.AppCenter.Crashes;
 using Microsoft.Extensions.DependencyInjection;
 using Xamarin.Forms;
 using Xamarin.Forms.Xaml;
-using LormeTia.StandardMessages;
+using static LormeTia.StandardMessages;
 
 namespace LanviVel.Views.TimeClock
 {

@@ -10,23 +10,23 @@ Public Class LocationSettingsUpdate
         For Each setting As LocationSettingsInfo In _locationSettings.ListAllSettings.OrderBy(Function(x) x.Name)
 
             Select Case setting.SettingType
-                Case eLocationSettingDataType.BooleanVal
+                Case eLocationSettingDataType._boolean
                     ' CInt(True) is -1 in VB, and Math.Abs turns it into "1"; False gives "0".
                     Dim val As String = Math.Abs(CInt(setting.BooleanValue))
 
-                Case eLocationSettingDataType.DateVal
+                Case eLocationSettingDataType._date
                     Dim val As String = setting.DateValue
 
-                Case eLocationSettingDataType.NumericVal
+                Case eLocationSettingDataType._numeric
                     Dim val As String = setting.NumericValue
 
-                Case eLocationSettingDataType.RegistryVal
+                Case eLocationSettingDataType._registry
                     Dim val As String = setting.RegistryValue
 
-                Case eLocationSettingDataType.StringVal
+                Case eLocationSettingDataType._string
                     Dim val As String = setting.StringValue
 
-                Case eLocationSettingDataType.TimeVal
+                Case eLocationSettingDataType._time
                     Dim val As String = setting.TimeValue
 
                 Case Else
@@ -46,19 +46,19 @@ Public Class LocationSettingsUpdate
 
         Try
             Select Case locationSettingType
-                Case eLocationSettingDataType.BooleanVal
+                Case eLocationSettingDataType._boolean
                     Return "LocationSettingsBoolean"
 
-                Case eLocationSettingDataType.DateVal
+                Case eLocationSettingDataType._date
                     Return "LocationSettingsDate"
 
-                Case eLocationSettingDataType.NumericVal
+                Case eLocationSettingDataType._numeric
                     Return "LocationSettingsNumeric"
 
-                Case eLocationSettingDataType.StringVal
+                Case eLocationSettingDataType._string
                     Return "LocationSettingsStrings"
 
-                Case eLocationSettingDataType.TimeVal
+                Case eLocationSettingDataType._time
                     Return "LocationSettingsTime"
                 ' Any type not listed, RegistryVal included, is looked up in and inserted into the
                 ' Boolean table.

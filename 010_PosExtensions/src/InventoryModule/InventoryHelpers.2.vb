@@ -51,7 +51,7 @@ Partial Public Class InventoryHelpers
                                 Dim inventoryItemId As Integer = IsIntNullOrEmpty(dr("InventoryItemId"), 0)
                                 ' A NULL sum becomes 0.
                                 Dim sumQtyReceived As Double = IsDoubleNullOrEmpty(dr("SumQtyRemaining"), 0)
-                                inventories.Add(New IntegerDoubleValuePair() With {.IntValue = inventoryItemId, .DoubleValue = sumQtyReceived})
+                                inventories.Add(New IntegerDoubleValuePair() With {.IntegerValue = inventoryItemId, .DoubleValue = sumQtyReceived})
                             End While
                         End If
                     End Using

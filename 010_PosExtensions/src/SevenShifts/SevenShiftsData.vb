@@ -29,7 +29,7 @@ Namespace SevenShifts
                 sevenShiftsSettingsInfo.SevenShiftsLoggingEnabled = Await GetBool("SevenShiftsLoggingEnabled", False)
                 ' The grace period is read as a Double and CInt rounds half to even, so 2.5
                 ' becomes 2 and 3.5 becomes 4.
-                sevenShiftsSettingsInfo.SevenShiftsScheduleGracePeriod = CInt(Await GetNumeric(Of Double)("SevenShiftsScheduleGracePeriod", 0))
+                sevenShiftsSettingsInfo.SevenShiftsScheduleGracePeriod = CInt(Await GetNumeric("SevenShiftsScheduleGracePeriod", 0))
 
                 Return sevenShiftsSettingsInfo
 

@@ -30,7 +30,7 @@ Public Class ImageResize
 
             ' The source stream must stay open until drawing finishes, because the decoded image
             ' can keep reading from it.
-            Using sourceImage = Image.FromStream(source)
+            Using sourceImage = System.Drawing.Image.FromStream(source)
 
                 ' Width and height share one factor, which keeps the aspect ratio. Example:
                 ' 800x600 at 0.25 becomes 200x150. CInt rounds to the nearest integer, with halves

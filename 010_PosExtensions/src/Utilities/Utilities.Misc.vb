@@ -687,7 +687,7 @@ Namespace Utilities
 
                 ' Under credit card processing, an open bar tab with a pre-auth and no post-auth
                 ' keeps the order unsettled.
-                If CreditCardHelpers.CCProcessingMethod = ePaymentMethod.CreditCard Then
+                If CreditCardHelpers.CCProcessingMethod = CreditCardHelpers.CCTransMethod.PreAuthCapture Then
                     If order.BarTabId > 0 Then
                         hasPostAuths = Await OrderEntry.BarTabPostAuthExists(order.BarTabId)
                         hasPreAuths = Await OrderEntry.BarTabPreAuthExists(order.BarTabId)
@@ -752,7 +752,7 @@ Namespace Utilities
 
                 If CDbl(total.ToString("#0.00")) - CDbl(payments.ToString("#0.00")) <= 0.01 Then statusCode = 1 Else statusCode = 0
 
-                If CreditCardHelpers.CCProcessingMethod = ePaymentMethod.CreditCard AndAlso order.BarTabId > 0 Then
+                If CreditCardHelpers.CCProcessingMethod = CreditCardHelpers.CCTransMethod.PreAuthCapture AndAlso order.BarTabId > 0 Then
                     hasPostAuths = Await OrderEntry.BarTabPostAuthExists(order.BarTabId)
                     hasPreAuths = Await OrderEntry.BarTabPreAuthExists(order.BarTabId)
                     hasPreAuthsOK = hasPreAuths And Not hasPostAuths

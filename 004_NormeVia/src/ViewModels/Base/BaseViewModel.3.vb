@@ -253,7 +253,7 @@ Partial Public MustInherit Class BaseViewModel
             OnPropertyChanged(NameOf(TT_CLOCKOUT))
             OnPropertyChanged(NameOf(TT_CLOCKOUTATENDOFSHIFT))
             OnPropertyChanged(NameOf(TT_CLOSE))
-            OnPropertyChanged(NameOf(TT_CLOSEAMIGOPOS))
+            OnPropertyChanged(NameOf(TT_CLOSEZENRAREX))
             OnPropertyChanged(NameOf(TT_CLOSETAB))
             OnPropertyChanged(NameOf(TT_CLOUDSERVICECONNECTIONERROR))
             OnPropertyChanged(NameOf(TT_COIN))

@@ -11,7 +11,6 @@ Namespace ViewModels.Base
         ''' A plain field, so changing it directly raises no PropertyChanged. CapsLockClicked is the
         ''' path that also calls SetKeyboardButtons.
         ''' </summary>
-        Public IsCapsLock As Boolean
 
         Private _CapsLockForeground As String
 
@@ -199,35 +198,6 @@ Namespace ViewModels.Base
             End Set
         End Property
 
-        Private _Button_E_Text As String
-        Private _Button_R_Text As String
-        Private _Button_T_Text As String
-        Private _Button_Y_Text As String
-        Private _Button_U_Text As String
-        Private _Button_I_Text As String
-        Private _Button_O_Text As String
-        Private _Button_P_Text As String
-        Private _Button_A_Text As String
-        Private _Button_S_Text As String
-        Private _Button_D_Text As String
-        Private _Button_F_Text As String
-        Private _Button_G_Text As String
-        Private _Button_H_Text As String
-        Private _Button_J_Text As String
-        Private _Button_K_Text As String
-        Private _Button_L_Text As String
-        Private _Button_Z_Text As String
-        Private _Button_X_Text As String
-        Private _Button_C_Text As String
-        Private _Button_V_Text As String
-        Private _Button_B_Text As String
-        Private _Button_N_Text As String
-        Private _Button_M_Text As String
-        Private _Button_UD1_Text As String
-        Private _Button_UD2_Text As String
-        Private _Button_UD3_Text As String
-        Private _Button_UD4_Text As String
-        Private _Button_UD5_Text As String
 
         Public _cloudServiceCardInfo As CloudClient.Card
 
@@ -330,13 +300,8 @@ Namespace ViewModels.Base
             End Try
         End Function
 
-        Private _LoyaltyCardMethod As LormeTia.Enums.eLoyaltyCardMethod
 
-        Private _SynchronousSubmitEnabled As Boolean
-        Private _SmsEnabled As Boolean
-        Private _AutoSettleFractionalBalance As Boolean
 
-        Private _AutoSettleOrdersWithNoTransactions As Boolean
 
         Public Sub PoleDisplayOutput(topLine As String, bottomLine As String, defaultText As Boolean)
 
@@ -537,7 +502,7 @@ Namespace ViewModels.Base
                 WeakReferenceMessenger.Default.Register(Of LormeTia.StandardMessages.AppThemeUpdatedBaseViewModelMessage)(Me, Sub() cmp())
 
                 Me.XamarinButtonCommand = New RelayCommand(Of String)(Async Sub(x)
-
+                                                                          Await XamarinButtonClicked(x)
                                                                       End Sub)
 
                 Me.CapsLockCommand = New RelayCommand(Of Object)(Sub() CapsLockClicked())
@@ -554,6 +519,31 @@ Namespace ViewModels.Base
             End Try
         End Sub
 
+
+        ''' <summary>
+        ''' Runs when the Repository has loaded the store data (BaseViewModelSetupMessage): reads the
+        ''' location settings, labels the keyboard and announces the read-only store data again.
+        ''' </summary>
+        Private Async Sub cmn()
+            Try
+                Await GetLocationSettings()
+                SetKeyboardMap()
+                CallPropertyChangedOnReadOnly()
+            Catch ex As Exception
+                SettingsHelpers.ErrorLog.WriteErrorLog(ex)
+            End Try
+        End Sub
+
+        ''' <summary>
+        ''' Runs when the theme changed (AppThemeUpdatedBaseViewModelMessage), so bound colours follow.
+        ''' </summary>
+        Private Sub cmp()
+            Try
+                Me.OnPropertyChanged(NameOf(AppTheme))
+            Catch ex As Exception
+                SettingsHelpers.ErrorLog.WriteErrorLog(ex)
+            End Try
+        End Sub
 
         ''' <summary>
         ''' Both properties read the repository's current user state, so both are raised to keep
@@ -609,31 +599,14 @@ Namespace ViewModels.Base
             End Try
         End Sub
 
-        Private _ButtonCornerRadius As Double
-        Private _LoyaltyCardAmountBonus As Double
 
-        Private _VatTax As Boolean
 
-        Private _AppVersion As String
 
-        Private _ServerPermissionId As Integer
-        Private _DriverPermissionId As Integer
 
-        Private _CurrentDateTime As String
-        Private _NumberPadInputLimit As Integer
-        Private _ActiveElementName As String
 
-        Private _CurrencySymbol As String
-        Private _CurrencyDecimalSeparator As String
-        Private _CurrencyGroupSeparator As String
 
-        Private _MenuItemCountersEnabled As Boolean
 
-        Private _RewardsEnabled As Boolean
 
-        Private _XamarinSettleCreditButtonVisible As Boolean
-        Private _XamarinIsPhone As Boolean
-        Private _DatacapSwipeVisible As Boolean
 
 
     End Class

@@ -293,7 +293,7 @@ Namespace ViewModels.CustomerInfo
                 WeakReferenceMessenger.Default.Register(Of ViewModelInitialSetupMessage)(
                     Me,
                     Async Sub(r, x)
-                        LoadBaseResourcesIntoList(x.resourceList)
+                        Await InitialSetup()
 
                     End Sub)
 
@@ -308,13 +308,13 @@ Namespace ViewModels.CustomerInfo
                 WeakReferenceMessenger.Default.Register(Of StandardMessages.CallerIdBoxCallReceivedMessage)(
                 Me,
                 Async Sub(r, x)
-                    CallerIdBoxCallReceived(x.CallerID)
+                    Await CallReceived(x)
                 End Sub)
 
                 WeakReferenceMessenger.Default.Register(Of StandardMessages.CallerIdModemCallReceivedMessage)(
                 Me,
                 Async Sub(r, x)
-                    CallerIdModemCallReceived(x.CallerID)
+                    Await CallerIdModemCallReceived(x)
                 End Sub)
 
                 PhoneErrorVisible = False
@@ -336,11 +336,11 @@ Namespace ViewModels.CustomerInfo
                 CustomerInfoButtonClickCommand = New RelayCommand(Of String)(AddressOf CustomerInfoKeyboardButtonClicked)
                 PhoneNumberButtonCommand = New RelayCommand(Of Object)(AddressOf PhoneNumberButtonClicked)
                 MainButtonCommand = New RelayCommand(Of String)(Async Sub(x)
-                                                                    CustomerInfoMainButtonClicked(x)
+                                                                    Await MainButtonClicked(x)
 
                                                                 End Sub)
                 CallerIdSelectedCommand = New RelayCommand(Of Object)(Async Sub(x)
-                                                                          CallerIdSelected(CType(x, CallerIDLogInfo))
+                                                                          Await CallerIdButtonClicked(CType(x, CallerIDLogInfo).CallerIdPhone)
 
                                                                       End Sub)
                 CustomerAccountPaymentNumberPadButtonCommand = New RelayCommand(Of Object)(Async Sub(x)
@@ -349,7 +349,7 @@ Namespace ViewModels.CustomerInfo
                                                                                            End Sub)
                 CustomerResultsButtonCommand = New RelayCommand(Of Object)(AddressOf CustomerResultsButtonClicked)
                 CustomerResultsEditButtonCommand = New RelayCommand(Of Object)(Async Sub(x)
-                                                                                   CustomerResultsEditListClicked(x)
+                                                                                   Await LoadCustomer(CInt(x), True)
 
                                                                                End Sub)
                 PhoneNumberTypeButtonCommand = New RelayCommand(Of Object)(AddressOf PhoneNumberTypeButtonClicked)

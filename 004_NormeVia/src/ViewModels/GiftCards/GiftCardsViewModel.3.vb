@@ -10,7 +10,6 @@ Namespace ViewModels.GiftCards
 Partial Public Class GiftCardsViewModel
     Inherits BaseViewModel
 
-    Public Property GiftCardServerLog As ObservableCollection(Of GiftCardServerLog)
 
     ''' <summary>
     ''' Builds the processor request for one gift card operation. Void codes require

@@ -89,6 +89,33 @@ Namespace ViewModels.Inventory
 
         End Function
 
+        ''' <summary>
+        ''' Records the quantity lost (shrinkage) with its reason: an adjust log entry, the usage of
+        ''' that quantity at the average cost, and an audit log line for each; then closes the editor
+        ''' and reloads the shrinkage list. Reset to zero takes all that remains.
+        ''' </summary>
+        Private Async Function Save() As Task
+            Try
+                If SelectedItem Is Nothing Then Return
+                Dim quantity As Double = If(SelectedItem.ResetToZero, SelectedItem.QuantityRemaining, SelectedItem.PhysicalCountUnit)
+                If quantity <= 0 Then Return
+                Dim averageCost As Double = If(SelectedItem.QuantityRemaining > 0, SelectedItem.QuantityRemainingValue / SelectedItem.QuantityRemaining, 0)
+                Dim reason = InventoryAdjustReasons?.FirstOrDefault(Function(x) x.InventoryAdjustReasonId = SelectedItem.InventoryAdjustReasonId)
+                Dim reasonText As String = If(reason Is Nothing OrElse SelectedItem.InventoryAdjustReasonId = 0, "SHRINKAGE", reason.InventoryAdjustReason1)
+                Dim entry As New InventoryAdjustLogInfo With {.InventoryItemId = SelectedItem.InventoryId, .Quantity = -quantity, .Cost = quantity * averageCost,
+                                                              .InventoryAdjustReasonId = SelectedItem.InventoryAdjustReasonId, .UserId = CurrentUser.UserId, .TimeStamp = Date.Now}
+                Await HttpClient.SaveInventoryAdjustLogInfo(entry)
+                Await HttpClient.SaveInventoryAuditLogInfo(PosExtensions.InventoryModule.InventoryHelpers.FormatAuditLogInfo(SelectedItem.InventoryId, -quantity, "InventoryAdjustLog", "AndroidApp", "SaveInventoryShrinkage", CurrentUser.UserId, reasonText))
+                Await HttpClient.AddInventoryUsageEntry(0, SelectedItem.InventoryId, quantity, quantity * averageCost, CurrentUser.UserId)
+                Await HttpClient.SaveInventoryAuditLogInfo(PosExtensions.InventoryModule.InventoryHelpers.FormatAuditLogInfo(SelectedItem.InventoryId, quantity, "InventoryUsage", "AndroidApp", "SaveInventoryShrinkage", CurrentUser.UserId, reasonText))
+                CommunityToolkit.Mvvm.Messaging.IMessengerExtensions.Send(CommunityToolkit.Mvvm.Messaging.WeakReferenceMessenger.Default, New LormeTia.StandardMessages.XamarinPopAsyncMessage)
+                Await CommunityToolkit.Mvvm.DependencyInjection.Ioc.Default.GetRequiredService(Of InventoryShrinkagePageViewModel).InitialSetup()
+            Catch ex As Exception
+                ErrorLog.WriteErrorLog(ex)
+            End Try
+        End Function
+
+
         Public Sub New()
             Try
 

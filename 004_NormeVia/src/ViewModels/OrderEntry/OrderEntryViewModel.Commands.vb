@@ -110,7 +110,7 @@ Partial Public Class OrderEntryViewModel
             ' This is the Xamarin.Forms Command(Of T), not the toolkit RelayCommand. The bound
             ' CommandParameter must be the SfPopupLayout itself.
             SubmitConfirmationCommand = New Command(Of Syncfusion.XForms.PopupLayout.SfPopupLayout)(Sub(PopupContent)
-                                                                                                        SubmitConfirmationYesClicked(PopupContent)
+                                                                                                        DisplayAlert(PopupContent)
                                                                                                     End Sub)
 
             ' The toolkit RelayCommand(Of T) throws when the parameter is neither Nothing nor an
@@ -121,7 +121,7 @@ Partial Public Class OrderEntryViewModel
             ' the work still running, so a second tap can start the handler again before the first
             ' finishes.
             ChangeGuestNameCommand = New RelayCommand(Of Object)(Async Sub(x)
-                                                                     Await ChangeGuestNameButtonClicked(x)
+                                                                     ChangeGuestName(x)
                                                                  End Sub)
 
             ' These cancels only clear the visibility flag. Any digits or scan state already
@@ -132,7 +132,7 @@ Partial Public Class OrderEntryViewModel
             CombineSplitCancelCommand = New RelayCommand(Sub() CancelButtonClicked())
 
             ManualCreditTransactionProcessCommand = New RelayCommand(Of Object)(Async Sub(x)
-                                                                                    Await ManualCreditTransactionProcess(x)
+                                                                                    ManualCreditTransaction(x)
                                                                                 End Sub)
 
             ManualCreditCardTypeCommand = New RelayCommand(Of Object)(Sub(x)
@@ -140,13 +140,13 @@ Partial Public Class OrderEntryViewModel
                                                                       End Sub)
 
             UpdateCustomerNameCommand = New RelayCommand(Of Object)(Async Sub(x)
-                                                                        Await UpdateCustomerNameButtonClicked(x)
+                                                                        UpdateCustomerNamePrompt(CurrentOrderInfo.CustomerName)
                                                                     End Sub)
 
             ' The enabled state is read from ChangeQuantityModifiersEnabled only when the button
             ' asks. Raise NotifyCanExecuteChanged on this command whenever that flag changes.
             ShowModifiersCommand = New RelayCommand(Async Sub()
-                                                        Await ShowModifiersButtonClicked()
+                                                        ShowSelectedItemModifiers()
                                                     End Sub, Function() As Boolean
                                                                   Return ChangeQuantityModifiersEnabled
                                                               End Function)
@@ -161,7 +161,7 @@ Partial Public Class OrderEntryViewModel
             ' or Nothing, because RelayCommand(Of String) rejects other types before the lambda
             ' runs.
             SplitByGuestConfirmCommand = New RelayCommand(Of String)(Sub()
-                                                                         SplitByGuestConfirmButtonClicked()
+                                                                         SplitByGuest()
                                                                      End Sub)
 
             ' AddressOf binds the handler directly, so its parameter type must match the command's
@@ -183,11 +183,11 @@ Partial Public Class OrderEntryViewModel
             ModifierGroupSelectedCommand = New RelayCommand(Of Object)(AddressOf ModifierGroupSelected)
 
             RefundReasonCommand = New RelayCommand(Of Object)(Async Sub(x)
-                                                                  Await RefundReasonButtonClicked(x)
+                                                                  Await RefundReasonClicked(CInt(x))
                                                               End Sub)
 
             SearchResultSelectedCommand = New RelayCommand(Of Object)(Async Sub(x)
-                                                                          Await SearchResultSelected(x)
+                                                                          Await SearchResultSelected(CInt(x))
                                                                       End Sub)
 
             ' Tablet settings commands forward the raw bound value. Each handler decides how to
@@ -205,7 +205,7 @@ Partial Public Class OrderEntryViewModel
                                                                          End Sub)
 
             ChangeOrderTypeCommand = New RelayCommand(Of Object)(Async Sub(x)
-                                                                     Await ChangeOrderTypeClicked(x)
+                                                                     ItemChangeOrderTypeRequest(x)
                                                                  End Sub)
 
             BarRecipeSelectedCommand = New RelayCommand(Of Object)(AddressOf BarRecipeSelected)
@@ -221,7 +221,7 @@ Partial Public Class OrderEntryViewModel
                                                                         End Sub)
 
             CombineOrderButtonCommand = New RelayCommand(Of Object)(Async Sub(x)
-                                                                        Await CombineOrderButtonClicked(x)
+                                                                        Await CombineOrderButtonClicked(CInt(x))
                                                                     End Sub)
 
             ' This one takes a String, while the number pad variant below takes Object. Bindings
@@ -237,7 +237,7 @@ Partial Public Class OrderEntryViewModel
             BarPrepCommand = New RelayCommand(Of Object)(AddressOf AddBarPrep)
 
             BarModifiersCommand = New RelayCommand(Of Object)(Async Sub(x)
-                                                                  Await BarModifiersButtonClicked(x)
+                                                                  BarModifierButtonClicked(x)
                                                               End Sub)
 
             TransferServerCommand = New RelayCommand(Of Object)(AddressOf TransferServerButtonClicked)
@@ -255,7 +255,7 @@ Partial Public Class OrderEntryViewModel
                                                                 End Sub)
 
             DiscountNumberPadButtonCommand = New RelayCommand(Of String)(Async Sub(x)
-                                                                             Await DiscountNumberPadClicked(x)
+                                                                             Await DiscountNumberPadButtonClicked(x)
                                                                          End Sub)
 
             PriceChangeNumberPadButtonCommand = New RelayCommand(Of String)(Async Sub(x)
@@ -267,7 +267,7 @@ Partial Public Class OrderEntryViewModel
                                                                           End Sub)
 
             RemovedItemReasonCommand = New RelayCommand(Of Object)(Async Sub(x)
-                                                                       Await RemovedItemReasonClicked(x)
+                                                                       Await RemovedItemReasonClicked(CInt(x))
                                                                    End Sub)
 
             ' The quantity value arrives as a String from the button. Parsing and range handling
@@ -281,19 +281,19 @@ Partial Public Class OrderEntryViewModel
                                                                   End Sub)
 
             RegularMenuItemsCommand = New RelayCommand(Of Object)(Async Sub(x)
-                                                                      Await RegularItemClicked(x)
+                                                                      AddRegularMenuItem(x)
                                                                   End Sub)
 
             BarMenuItemsCommand = New RelayCommand(Of Object)(Async Sub(x)
-                                                                  Await BarItemClicked(x)
+                                                                  AddBarMenuItem(x)
                                                               End Sub)
 
             MenuCategoriesCommand = New RelayCommand(Of Object)(Async Sub(x)
-                                                                    Await MenuButtonClicked(x)
+                                                                    MenuCategorySelected(x)
                                                                 End Sub)
 
             ModifierButtonCommandNew = New RelayCommand(Of Object)(Async Sub(x)
-                                                                       Await ModifierButtonClicked(x)
+                                                                       AddRegularMenuModifier(x)
                                                                    End Sub)
 
             SetTabletIdCommand = New RelayCommand(Of Object)(Sub(x)
@@ -301,7 +301,7 @@ Partial Public Class OrderEntryViewModel
                                                              End Sub)
 
             LineItemDiscountCommand = New RelayCommand(Of Object)(Async Sub(x)
-                                                                      Await LineItemDiscountClicked(x)
+                                                                      Await LineItemDiscountClicked(CStr(x))
                                                                   End Sub)
 
             ' There is one command per ordered pair of distinct checks 1 through 5, giving 5 × 4 =

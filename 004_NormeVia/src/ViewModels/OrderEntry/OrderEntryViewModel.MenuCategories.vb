@@ -311,18 +311,7 @@ Partial Public Class OrderEntryViewModel
 #End Region 'Methods
 
 #Region "Properties"
-	Public Property MenuCategories As List(Of MenuCategory)
-	Public Property MenuCategoriesVisible As System.Collections.Concurrent.ConcurrentQueue(Of MenuCategory)
-	Public Property MiscPrepPrinters As List(Of PrepPrinter)
-	Public Property ModifierHeadersGridRows As Integer
-	Public Property ModifierHeadersGridColumns As Integer
-	Public Property ModifierGroupHeaders As ObservableCollection(Of OptionalGroup)
-	Public Property SelectedModifierGroup As OptionalGroup
-	Public Property SelectedModifierLevels As ObservableCollection(Of OptionalLevel)
-	Public Property SelectedModifiers As ObservableCollection(Of _Optional)
-	Public Property SelectedOrderItem As TicketDetail
 
-	Public Property RequiredModifierMessageVisible As Boolean
 
 #End Region 'Properties
 

@@ -106,6 +106,28 @@ Partial Public Class OrderEntryViewModel
     End Sub
 
     ''' <summary>
+    ''' Moves the item with the given OrderItemGuid, with its modifiers, from one split check to
+    ''' another (all items of a split check are guest 1), then works out the order totals again.
+    ''' </summary>
+    Private Sub SplitByItemMove(orderItemGuid As String, fromList As System.Collections.ObjectModel.ObservableCollection(Of GuestCheck), toList As System.Collections.ObjectModel.ObservableCollection(Of GuestCheck))
+        Try
+            For Each gc In fromList
+                Dim item = gc.OrderItems.FirstOrDefault(Function(x) x.OrderItemGuid = orderItemGuid)
+                If item Is Nothing Then Continue For
+                gc.OrderItems.Remove(item)
+                If toList.Count = 0 Then toList.Add(New GuestCheck With {.GuestID = 1})
+                toList(0).OrderItems.Add(item)
+                Exit For
+            Next
+            SetSeparatorVisibility(fromList)
+            SetSeparatorVisibility(toList)
+            GetTotals(CurrentOrderInfo, GuestCheckList)
+        Catch ex As Exception
+            ErrorLog.WriteErrorLog(ex)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' There is one handler for each ordered pair of checks 1 to 5, twenty in all, and none moves
     ''' an item onto its own check. Check one is GuestCheckList. Each handler moves the item with
     ''' the given OrderItemGuid from the first check to the second.

@@ -29,6 +29,24 @@ Namespace ViewModels.OrderEntry
 #Region "Totals"
 
         ''' <summary>
+        ''' Works out the order's discounts, subtotal, taxes and total from its guest checks: the
+        ''' pre-tax discounts go onto the lines first, the order discounts are then taken on the
+        ''' new subtotal, and the total is worked out again with them.
+        ''' </summary>
+        Private Sub GetTotals(order As Ticket, guestCheckList As System.Collections.ObjectModel.ObservableCollection(Of GuestCheck))
+            Try
+                If order Is Nothing OrElse guestCheckList Is Nothing Then Return
+                CalculateDiscountsPreTax()
+                GetTotalFix(order, guestCheckList)
+                CalculateDiscounts(order)
+                GetTotalFix(order, guestCheckList)
+                OnPropertyChanged(NameOf(CurrentOrderInfo))
+            Catch ex As Exception
+                ErrorLog.WriteErrorLog(ex, NameOf(GetTotals))
+            End Try
+        End Sub
+
+        ''' <summary>
         ''' Returns part 1, 2 or 3 of the first matching tax rate, with an unset value read as 0.
         ''' Gives 0 for an unknown rate, for any other part number, or on error.
         ''' </summary>
@@ -133,20 +151,20 @@ Namespace ViewModels.OrderEntry
                 Task.Run(Function() InitialSetupXamarin()).Wait()
                 ' The messenger holds this view model weakly, so these registrations do not keep
                 ' it alive. An exception above skips every registration below.
-                WeakReferenceMessenger.Default.Register(Of UpdateTabletSettleButtonVisibilityMessage)(Me, Sub(s, e) UpdateTabletOrderSettleButtonVisibility(e.TableGuestCount <= 1))
-                WeakReferenceMessenger.Default.Register(Of ViewModelInitialSetupMessage)(Me, AddressOf DoInitialSetup)
-                WeakReferenceMessenger.Default.Register(Of ShowSplitMethods)(Me, Sub(s, e) ShowSplitPayAllBtn())
-                WeakReferenceMessenger.Default.Register(Of ShowCombineOrder)(Me, Sub(s, e) ShowCombineBtn())
+                WeakReferenceMessenger.Default.Register(Of UpdateTabletSettleButtonVisibilityMessage)(Me, Sub(s, e) TabletSettleButtonVisible = e.IsVisible)
+                WeakReferenceMessenger.Default.Register(Of ViewModelInitialSetupMessage)(Me, AddressOf TakeControl)
+                WeakReferenceMessenger.Default.Register(Of ShowSplitMethods)(Me, Sub(s, e) ShowSplitMethods(e.OrderId))
+                WeakReferenceMessenger.Default.Register(Of ShowCombineOrder)(Me, Sub(s, e) ShowCombineOrder(e.orderId))
                 WeakReferenceMessenger.Default.Register(Of OrderEntrySearchMessage)(Me, Sub(r, m) SearchQueryEntered(m.SearchQuery))
-                WeakReferenceMessenger.Default.Register(Of TimeBasedClockUpdateTimeMessage)(Me, Sub() UpdateStartOrderEveryRed())
-                WeakReferenceMessenger.Default.Register(Of RewardsCardLookupMessage)(Me, Sub(r, m) LookUpRewardsCard(m))
+                WeakReferenceMessenger.Default.Register(Of TimeBasedClockUpdateTimeMessage)(Me, Sub() TimeBasedClockUpdateTime())
+                WeakReferenceMessenger.Default.Register(Of RewardsCardLookupMessage)(Me, Sub(r, m) LookupRewardsCard(r, m))
                 WeakReferenceMessenger.Default.Register(Of RewardsCardStatusResult)(Me, Sub(r, m) ProcessRewardsCardStatus(m))
                 WeakReferenceMessenger.Default.Register(Of UpdateSeatingChartId)(Me, Sub(r, m) UpdateSeatingChartID(m.SeatingChartId))
-                WeakReferenceMessenger.Default.Register(Of LoadEditorMessage)(Me, Sub(r, m) RebindOrderEntryVisuals(m))
+                WeakReferenceMessenger.Default.Register(Of LoadEditorMessage)(Me, Sub(r, m) LoadEditor(m))
                 WeakReferenceMessenger.Default.Register(Of UpdateGuestNameMessage)(Me, Sub(r, m) UpdateGuestName(m))
 
-                WeakReferenceMessenger.Default.Register(Of GetMenuItemCountersMessage)(Me, Sub(r, m) GetMenuItemCounters(m))
-                WeakReferenceMessenger.Default.Register(Of StartOrder)(Me, Sub(r, m) StartClick(m.ServiceOffset))
+                WeakReferenceMessenger.Default.Register(Of GetMenuItemCountersMessage)(Me, Sub(r, m) GetMenuItemCounters())
+                WeakReferenceMessenger.Default.Register(Of StartOrder)(Me, Sub(r, m) StartOrder(m.StartOrderArgs))
                 InitialSetupXamarin()
             Catch ex As Exception
                 ErrorLog.WriteErrorLog(ex)

@@ -5,7 +5,6 @@ Imports System.Collections.ObjectModel
 Imports PosExtensions
 Imports PosExtensions.Utilities
 Imports Microsoft.VisualBasic
-Imports Microsoft.VisualBasic
 Imports System.Drawing
 Imports System.Globalization
 Imports Newtonsoft.Json
@@ -101,69 +100,6 @@ Partial Public Class SettleScreenViewModel
 
 
 #Region "Properties"
-    Public Property CloudServiceErrorVisible As Boolean
-    Public Property WaitingForDeviceVisible As Boolean
-    Public Property GIFTePayTryAgainVisible As Boolean
-    Public Property NETePayGiftCardMethodVisible As Boolean
-    Public Property OverrideDuplicateVisible As Boolean
-    Public Property ResponseVisible As Boolean
-    Public Property PleaseWaitVisible As Boolean
-    Public Property CustomerAccountTransactionTotalErrorVisible As Boolean
-    Public Property CustomerAccountTransactionVisible As Boolean
-    Public Property CustomerAccountsVisible As Boolean
-    Public Property CustomerAccountTransactionAmountErrorVisible As Boolean
-    Public Property ChequeAmountErrorVisible As Boolean
-    Public Property ResponseVoidRowHeight As Xamarin.Forms.GridLength
-    Public Property CreditManualGratuityText As String
-    Public Property CustomerAccountsListFiltered As List(Of CustomerAccount)
-    Public Property MainButtonCommand As ICommand
-    Public Property CustomerAccountTransactionNumberPadButtonCommand As ICommand
-    Public Property CustomerAccountDetailsCommand As ICommand
-    Public Property CustomerAccountSelectedCommand As ICommand
-    Public Property ForeignCurrencySelectedCommand As ICommand
-    Public Property TransactionVoidCancelCommand As ICommand
-    Public Property TransactionVoidConfirmCommand As ICommand
-    Public Property TransactionVoidCommand As ICommand
-    Public Property TransactionCompleteCommand As ICommand
-    Public Property ChequeNumberPadButtonCommand As ICommand
-    Public Property CustomPaymentNumberPadCommand As ICommand
-    Public Property CreditManualNumberPadButtonCommand As ICommand
-    Public Property IDEntryNumberPadCommand As ICommand
-    Public Property ChangePaymentMethodCommand As ICommand
-    Public Property AmountTenderedNumberPadButtonCommand As ICommand
-    Public Property PaymentMethodSelectedCommand As ICommand
-    Public Property LoyaltyCardInfo As LoyaltyCard
-    Public Property ResponseIconData As String
-    Public Property TransactionResultHeaderText As String
-    Public Property ResponseFieldText1 As String
-    Public Property ResponseFieldValue7 As String
-    Public Property ResultsBackgroundColor As String
-    Public Property ResultsForegroundColor As String
-    Public Property CustomerAccountTransactionAmountBackground As String
-    Public Property CustomerAccountTransactionGratuityBackground As String
-    Public Property AmountTenderedText As String
-    Public Property ChequeNumberText As String
-    Public Property ChequeGratuityText As String
-    Public Property ChequeTotalText As String
-    Public Property CreditManualAuthCodeText As String
-    Public Property CreditManualTotalText As String
-    Public Property IDEnteredText As String
-    Public Property Preset1Value As Double
-    Public Property Preset1Text As String
-    Public Property Preset2Value As Double
-    Public Property Preset2Text As String
-    Public Property Preset3Value As Double
-    Public Property Preset3Text As String
-    Public Property Preset4Value As Double
-    Public Property Preset4Text As String
-    Public Property Preset5Value As Double
-    Public Property Preset5Text As String
-    Public Property Preset6Value As Double
-    Public Property Preset6Text As String
-    Public Property NextCurrencyAmountText As String
-    Public Property SelectedTransactionType As TransactionType
-    Public Property AmountEnteredValue As Double
-    Public Property CurrentOrder As Ticket
 
 #End Region
 

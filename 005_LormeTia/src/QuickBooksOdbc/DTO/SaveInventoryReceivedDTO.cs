@@ -1,5 +1,4 @@
 using LormeTia.QuickBooksOdbc;
-using LormeTia.QuickBooksOdbc.QBXML;
 
 namespace LormeTia.QuickBooksOdbc.DTO
 {

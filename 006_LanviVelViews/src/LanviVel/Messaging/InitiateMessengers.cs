@@ -1,4 +1,4 @@
-using LormeTia.StandardMessages;
+using static LormeTia.StandardMessages;
 using LanviVel.ViewModels;
 using NormeVia;
 using NormeVia.ViewModels.Inventory;

@@ -1,7 +1,7 @@
 using System;
 using System.Threading.Tasks;
 using LormeTia;
-using LormeTia.StandardMessages;
+using static LormeTia.StandardMessages;
 using LanviVel.Messaging;
 using LanviVel.Services;
 using LanviVel.Utilities;

@@ -1,4 +1,4 @@
-using LormeTia.StandardMessages;
+using static LormeTia.StandardMessages;
 using System;
 using Xamarin.CommunityToolkit.UI.Views.Options;
 using Xamarin.Forms;

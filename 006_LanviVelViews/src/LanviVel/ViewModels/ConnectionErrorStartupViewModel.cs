@@ -151,8 +151,8 @@ namespace LanviVel.ViewModels
 				{
 						try
 						{
-								ComputerName = SettingsHelpers.Ip();
-								NetworkPort = SettingsHelpers.Port();
+								ComputerName = Utilities.SettingsHelpers.Ip();
+								NetworkPort = Utilities.SettingsHelpers.Port();
 						}
 						catch (Exception err)
 						{
@@ -177,8 +177,8 @@ namespace LanviVel.ViewModels
 						{
 								// Trim fails with an exception if either field is null; the catch
 								// then logs it and nothing is saved.
-								SettingsHelpers.SaveSetting("DataServiceIp", ComputerName.Trim());
-								SettingsHelpers.SaveSetting("DataServicePort", NetworkPort.Trim());
+								Utilities.SettingsHelpers.SaveSetting("DataServiceIp", ComputerName.Trim());
+								Utilities.SettingsHelpers.SaveSetting("DataServicePort", NetworkPort.Trim());
 						}
 						catch (Exception err)
 						{
@@ -259,7 +259,7 @@ namespace LanviVel.ViewModels
 						{
 								// The heartbeat endpoint is appended to the saved base address, so
 								// that address must end with a separator.
-								HttpResponseMessage response = await httpClient.GetAsync(SettingsHelpers.BaseAddress() + "utilities/heartbeat");
+								HttpResponseMessage response = await httpClient.GetAsync(Utilities.SettingsHelpers.BaseAddress() + "utilities/heartbeat");
 								// This blocks on the body read; a body that is not a JSON boolean
 								// throws and is handled as a failed connection.
 								string errorResponse = response.Content.ReadAsStringAsync().Result;

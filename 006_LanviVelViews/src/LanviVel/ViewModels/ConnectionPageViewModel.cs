@@ -148,8 +148,8 @@ namespace LanviVel.ViewModels
 				{
 						try
 						{
-								IPAddress = SettingsHelpers.Ip();
-								Port = SettingsHelpers.Port();
+								IPAddress = Utilities.SettingsHelpers.Ip();
+								Port = Utilities.SettingsHelpers.Port();
 						}
 						catch (Exception err)
 						{
@@ -184,8 +184,8 @@ namespace LanviVel.ViewModels
 
 								// Both values are validated before either is written, so an
 								// invalid entry never overwrites the stored pair.
-								SettingsHelpers.SaveSetting("DataServiceIp", IPAddress.Trim());
-								SettingsHelpers.SaveSetting("DataServicePort", Port.Trim());
+								Utilities.SettingsHelpers.SaveSetting("DataServiceIp", IPAddress.Trim());
+								Utilities.SettingsHelpers.SaveSetting("DataServicePort", Port.Trim());
 
 								return true;
 						}
@@ -208,7 +208,7 @@ namespace LanviVel.ViewModels
 								{
 										// The helper reads the values just saved, which is why
 										// saving must succeed first.
-										if (await ConnectivityHelpers.ServiceCheck() == ConnectivityHelpers.ConnectionResult.Success)
+										if (await ConnectivityHelpers.ServiceCheck() == ConnectivityHelpers.ServiceCheckResult.ok)
 										{
 												ShowNotification("Connection successful. Please wait...loading app data", Color.DarkGreen);
 												// The success message stays on screen for two

@@ -1,5 +1,5 @@
 using LormeTia;
-using LormeTia.StandardMessages;
+using static LormeTia.StandardMessages;
 using CommunityToolkit.Mvvm.ComponentModel;
 using CommunityToolkit.Mvvm.Input;
 using CommunityToolkit.Mvvm.Messaging;

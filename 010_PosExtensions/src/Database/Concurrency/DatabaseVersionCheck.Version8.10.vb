@@ -51,10 +51,10 @@ Partial Public Class DatabaseVersionCheck
                 ' A null Amount on a matching discount throws here, so the step is logged and
                 ' nothing below is saved.
                 For Each d In db.Discounts.Where(Function(x) x.MenuItemAssignment And x.Calculation = 0).ToList
-                    discountAmountList.Add(New IntegerDoubleValuePair With {.IntValue = d.DiscountId, .DoubleValue = d.Amount.Value})
+                    discountAmountList.Add(New IntegerDoubleValuePair With {.IntegerValue = d.DiscountId, .DoubleValue = d.Amount.Value})
                 Next
                 For Each p In discountAmountList.ToList
-                    Dim discountId = p.IntValue
+                    Dim discountId = p.IntegerValue
                     Dim discountAssignments = db.DiscountAssignments.
                         Where(Function(x) x.DiscountId = discountId).ToList
                     ' With no assignments, the loop below does nothing, so no division by zero

@@ -21,7 +21,7 @@ Partial Public Class ManagerCashDrawers
 
         Try
 
-            TransactionTypesList(False, False, False)
+            _settleScreenClasses.TransactionTypesList(False, False, False)
 
             Dim totalVoids As Double = 0
             Dim reportData As String = String.Empty

@@ -18,7 +18,7 @@ Namespace Manager.EndOfDay
                 Dim retVal As String
                 ' The header line ends with a bare carriage return, not a carriage return and line
                 ' feed.
-                retVal = MiniReportHeader(HeaderText, Await PosExtensions.Utilities._translations.TranStr(eScreenID.EndofDay, "END OF DAY REPORT"), "") + vbCr
+                retVal = MiniReportHeader(HeaderText, Await PosExtensions._translations.TranStr(eScreenID.EndofDay, "END OF DAY REPORT"), "") + vbCr
                 HeaderText = Nothing
 
                 ' Call center terminals always get the sales-by-store section first, whatever the

@@ -1,0 +1,8 @@
+Namespace Global.DalneTra
+    ''' <summary>
+    ''' Another name of DalneTra.KnownPropertyChangedArgs, the one holder of the change notices.
+    ''' </summary>
+    Public NotInheritable Class PropertyChangedArgs
+        Inherits Global.DalneTra.KnownPropertyChangedArgs
+    End Class
+End Namespace

@@ -1,0 +1,33 @@
+using System;
+using System.ComponentModel;
+using System.ComponentModel.DataAnnotations;
+using System.ComponentModel.DataAnnotations.Schema;
+
+namespace LormeTia
+{
+    [Table("BarMenuSpecials")]
+    public class BarMenuSpecial : INotifyPropertyChanged
+    {
+        [Key]
+        public int SpecialPriceId { get; set; }
+        public double? Amount { get; set; }
+        public bool? ApplyDiscountOptionals { get; set; }
+        public int? BarCategoryId { get; set; }
+        public int? BarItemId { get; set; }
+        public int? DayOfWeek { get; set; }
+        public bool? Disable { get; set; }
+        public DateTime? EndTime { get; set; }
+        public int? PriceMethod { get; set; }
+        public bool? ShowOnList { get; set; }
+        public string SpecialName { get; set; }
+        public int? SpecialType { get; set; }
+        public int SpecialTypeNumeric { get; set; }
+        public DateTime? StartTime { get; set; }
+        [NotMapped]
+        public TimeSpan TimeSpanOff { get; set; }
+        [NotMapped]
+        public TimeSpan TimeSpanOn { get; set; }
+
+        public event PropertyChangedEventHandler PropertyChanged;
+    }
+}

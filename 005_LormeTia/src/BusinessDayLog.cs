@@ -1,0 +1,18 @@
+using System;
+using System.ComponentModel;
+using System.ComponentModel.DataAnnotations;
+using System.ComponentModel.DataAnnotations.Schema;
+
+namespace LormeTia
+{
+    [Table("BusinessDayLog")]
+    public class BusinessDayLog : INotifyPropertyChanged
+    {
+        [Key]
+        public int LogId { get; set; }
+        public string TextReport { get; set; }
+        public int? UserId { get; set; }
+
+        public event PropertyChangedEventHandler PropertyChanged;
+    }
+}

@@ -1,0 +1,29 @@
+using System;
+using System.ComponentModel;
+using System.ComponentModel.DataAnnotations;
+using System.ComponentModel.DataAnnotations.Schema;
+
+namespace LormeTia
+{
+    [Table("DiscountAssignments")]
+    public class DiscountAssignment : INotifyPropertyChanged
+    {
+        [Key]
+        public int DiscountAssignmentId { get; set; }
+        public double? Amount { get; set; }
+        public double? FixedAmount { get; set; }
+        public int? DiscountId { get; set; }
+        public bool? IncludeModifiers { get; set; }
+        public int? ItemId { get; set; }
+        public int? ItemType { get; set; }
+        public bool? Mandatory { get; set; }
+        public int? MenuType { get; set; }
+        public int? Qty { get; set; }
+        [NotMapped]
+        public string StoreId { get; set; }
+        [NotMapped]
+        public string MenuItemGuid { get; set; }
+
+        public event PropertyChangedEventHandler PropertyChanged;
+    }
+}

@@ -1,0 +1,16 @@
+using System;
+using System.ComponentModel;
+using System.ComponentModel.DataAnnotations;
+using System.ComponentModel.DataAnnotations.Schema;
+
+namespace LormeTia
+{
+    [Table("DriverDeposits")]
+    public class DriverDeposit : INotifyPropertyChanged
+    {
+        [Key]
+        public int DriverDepositId { get; set; }
+
+        public event PropertyChangedEventHandler PropertyChanged;
+    }
+}

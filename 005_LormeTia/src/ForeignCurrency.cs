@@ -1,0 +1,22 @@
+using System;
+using System.ComponentModel;
+using System.ComponentModel.DataAnnotations;
+using System.ComponentModel.DataAnnotations.Schema;
+
+namespace LormeTia
+{
+    [Table("ForeignCurrency")]
+    public class ForeignCurrency : INotifyPropertyChanged
+    {
+        [Key]
+        public int ForeignCurrencyId { get; set; }
+        public double? ExchangeRate { get; set; }
+        public string Abbreviation { get; set; }
+        [NotMapped]
+        public string BalanceDueButtonText { get; set; }
+        public string CurrencyName { get; set; }
+        public string Symbol { get; set; }
+
+        public event PropertyChangedEventHandler PropertyChanged;
+    }
+}

@@ -1,0 +1,20 @@
+using System;
+using System.ComponentModel;
+using System.ComponentModel.DataAnnotations;
+using System.ComponentModel.DataAnnotations.Schema;
+
+namespace LormeTia
+{
+    [Table("InventoryUsage")]
+    public class InventoryUsage : INotifyPropertyChanged
+    {
+        [Key]
+        public int InventoryUsageId { get; set; }
+        public int? InventoryItemId { get; set; }
+        public int? TicketDetailsId { get; set; }
+        public double? QtyUsed { get; set; }
+        public double? Cost { get; set; }
+
+        public event PropertyChangedEventHandler PropertyChanged;
+    }
+}

@@ -1,0 +1,24 @@
+using System;
+using System.ComponentModel;
+using System.ComponentModel.DataAnnotations;
+using System.ComponentModel.DataAnnotations.Schema;
+
+namespace LormeTia
+{
+    [Table("Languages")]
+    public class Language : INotifyPropertyChanged
+    {
+        [Key]
+        public int ID { get; set; }
+        public int? LanguageId { get; set; }
+        public string MSLanguageCode { get; set; }
+        public int? CharacterSetId { get; set; }
+        [NotMapped]
+        public bool IsDefault { get; set; }
+        public bool? IsRightToLeft { get; set; }
+        public string LanguageName { get; set; }
+        public int? PrintCodePage { get; set; }
+
+        public event PropertyChangedEventHandler PropertyChanged;
+    }
+}

@@ -1,0 +1,16 @@
+using System;
+using System.ComponentModel;
+using System.ComponentModel.DataAnnotations;
+using System.ComponentModel.DataAnnotations.Schema;
+
+namespace LormeTia
+{
+    [Table("LoyaltyCardPointsLog")]
+    public class LoyaltyCardPointsLog : INotifyPropertyChanged
+    {
+        [Key]
+        public int LoyaltyCardPointsLogId { get; set; }
+
+        public event PropertyChangedEventHandler PropertyChanged;
+    }
+}

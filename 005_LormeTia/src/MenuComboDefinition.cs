@@ -1,0 +1,16 @@
+using System;
+using System.ComponentModel;
+using System.ComponentModel.DataAnnotations;
+using System.ComponentModel.DataAnnotations.Schema;
+
+namespace LormeTia
+{
+    [Table("MenuComboDefinitions")]
+    public class MenuComboDefinition : INotifyPropertyChanged
+    {
+        [Key]
+        public int MenuComboDefinitionId { get; set; }
+
+        public event PropertyChangedEventHandler PropertyChanged;
+    }
+}

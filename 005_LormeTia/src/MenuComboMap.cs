@@ -1,0 +1,16 @@
+using System;
+using System.ComponentModel;
+using System.ComponentModel.DataAnnotations;
+using System.ComponentModel.DataAnnotations.Schema;
+
+namespace LormeTia
+{
+    [Table("MenuComboMap")]
+    public class MenuComboMap : INotifyPropertyChanged
+    {
+        [Key]
+        public int MenuComboMapId { get; set; }
+
+        public event PropertyChangedEventHandler PropertyChanged;
+    }
+}

@@ -1,0 +1,16 @@
+using System;
+using System.ComponentModel;
+using System.ComponentModel.DataAnnotations;
+using System.ComponentModel.DataAnnotations.Schema;
+
+namespace LormeTia
+{
+    [Table("Messages")]
+    public class Message : INotifyPropertyChanged
+    {
+        [Key]
+        public int MessageId { get; set; }
+
+        public event PropertyChangedEventHandler PropertyChanged;
+    }
+}

@@ -1,0 +1,16 @@
+using System;
+using System.ComponentModel;
+using System.ComponentModel.DataAnnotations;
+using System.ComponentModel.DataAnnotations.Schema;
+
+namespace LormeTia
+{
+    [Table("PMSTransactions")]
+    public class PMSTransaction : INotifyPropertyChanged
+    {
+        [Key]
+        public int PMSTransactionId { get; set; }
+
+        public event PropertyChangedEventHandler PropertyChanged;
+    }
+}

@@ -1,0 +1,19 @@
+using System;
+using System.ComponentModel;
+using System.ComponentModel.DataAnnotations;
+using System.ComponentModel.DataAnnotations.Schema;
+
+namespace LormeTia
+{
+    [Table("TimeSheetBreaks")]
+    public class TimeSheetBreak : INotifyPropertyChanged
+    {
+        [Key]
+        public int BreakId { get; set; }
+        public DateTime? BreakEnd { get; set; }
+        public DateTime? BreakStart { get; set; }
+        public int? TimeSheetId { get; set; }
+
+        public event PropertyChangedEventHandler PropertyChanged;
+    }
+}

@@ -1,0 +1,8 @@
+using System;
+
+namespace LormeTia.Unmapped
+{
+    public class SerialPortSettings
+    {
+    }
+}

@@ -1,0 +1,8 @@
+namespace LormeTia;
+
+/// <summary>
+/// Function of a Verifone Point request; no caller names a member yet.
+/// </summary>
+public enum VerifonePointFunctionType : int
+{
+}

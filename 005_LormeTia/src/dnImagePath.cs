@@ -1,0 +1,17 @@
+using System;
+using System.ComponentModel;
+using System.ComponentModel.DataAnnotations;
+using System.ComponentModel.DataAnnotations.Schema;
+
+namespace LormeTia
+{
+    [Table("DnImagePaths")]
+    public class dnImagePath : INotifyPropertyChanged
+    {
+        [Key]
+        public int dnImagePathId { get; set; }
+        public string ImagePathData { get; set; }
+
+        public event PropertyChangedEventHandler PropertyChanged;
+    }
+}

@@ -1,0 +1,12 @@
+namespace LormeTia;
+
+/// <summary>
+/// What a MessengerOrderEntryScreen message tells the order entry screen.
+/// </summary>
+public enum eMessengerOrderEntryScreen : int
+{
+    BarMenuSelected,
+    CategoryItemsChanged,
+    ModifierViewModelIsVisibleChanged,
+    RegularMenuSelected,
+}

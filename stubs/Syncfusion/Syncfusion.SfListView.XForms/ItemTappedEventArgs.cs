@@ -1,0 +1,32 @@
+// Stand-in for Syncfusion.ListView.XForms.ItemTappedEventArgs and ItemSelectionChangedEventArgs
+// (Syncfusion.SfListView.XForms, not served here).
+using System;
+using System.Collections.Generic;
+
+namespace Syncfusion.ListView.XForms
+{
+    public class ItemTappedEventArgs : EventArgs
+    {
+        public ItemTappedEventArgs(object itemData, int position)
+        {
+            ItemData = itemData;
+            Position = position;
+        }
+
+        public object ItemData { get; }
+        public int Position { get; }
+        public bool Handled { get; set; }
+    }
+
+    public class ItemSelectionChangedEventArgs : EventArgs
+    {
+        public ItemSelectionChangedEventArgs(IList<object> addedItems, IList<object> removedItems)
+        {
+            AddedItems = addedItems;
+            RemovedItems = removedItems;
+        }
+
+        public IList<object> AddedItems { get; }
+        public IList<object> RemovedItems { get; }
+    }
+}

@@ -1,0 +1,32 @@
+// Stand-in for Syncfusion.ListView.XForms.LayoutBase, LinearLayout and GridLayout
+// (Syncfusion.SfListView.XForms, not served here): how SfListView lays its item views out.
+using System;
+using Xamarin.Forms;
+
+namespace Syncfusion.ListView.XForms
+{
+    public abstract class LayoutBase : BindableObject
+    {
+        internal event EventHandler LayoutChanged;
+
+        protected void OnLayoutChanged() => LayoutChanged?.Invoke(this, EventArgs.Empty);
+
+        /// <summary>Brings the row at the index into view; every row is shown here already.</summary>
+        public void ScrollToRowIndex(int rowIndex, bool disableAnimation)
+        {
+        }
+    }
+
+    public class LinearLayout : LayoutBase
+    {
+    }
+
+    public class GridLayout : LayoutBase
+    {
+        public static readonly BindableProperty SpanCountProperty =
+            BindableProperty.Create(nameof(SpanCount), typeof(int), typeof(GridLayout), 2,
+                propertyChanged: (b, o, n) => ((GridLayout)b).OnLayoutChanged());
+
+        public int SpanCount { get => (int)GetValue(SpanCountProperty); set => SetValue(SpanCountProperty, value); }
+    }
+}

@@ -1,0 +1,78 @@
+Imports LormeTia
+Imports Newtonsoft.Json.Linq
+
+''' <summary>
+''' One client call of each shape against a local stand-in of the data service: what the client
+''' sends (verb, route, query, body) and what it makes of the reply.
+''' </summary>
+Public Class RepositoryTests
+    Implements IDisposable
+
+    Private ReadOnly _service As New LocalDataService
+    Private ReadOnly _client As HttpClientAPI.Repository
+
+    Public Sub New()
+        _client = New HttpClientAPI.Repository(_service.BaseAddress)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        _service.Dispose()
+    End Sub
+
+    <Fact>
+    Public Async Function GetWithAQuerySendsTheRouteAndReadsTheNumber() As Task
+        _service.Reply(200, "3")
+
+        Dim drawer = Await _client.UserCashDrawerAssignment(42)
+
+        Dim request = _service.Requests.Single()
+        Assert.Equal("GET", request.Method)
+        Assert.Equal("/api/users/UserCashDrawerAssignment?userId=42", request.PathAndQuery)
+        Assert.Equal(3, drawer)
+    End Function
+
+    <Fact>
+    Public Async Function PostSendsTheObjectAsJsonAndReadsTheAnswer() As Task
+        _service.Reply(200, "true")
+        Dim message As New EmployeeMessage With {.SenderID = 2, .RecipientID = 7,
+            .MessageSubject = "Shift", .MessageText = "Can you cover Friday?"}
+
+        Dim sent = Await _client.SendMessage(message)
+
+        Dim request = _service.Requests.Single()
+        Assert.Equal("POST", request.Method)
+        Assert.Equal("/api/employeemessages/SendMessage", request.PathAndQuery)
+        Assert.StartsWith("application/json", request.ContentType)
+        Dim body = JObject.Parse(request.Body)
+        Assert.Equal(2, CInt(body("SenderID")))
+        Assert.Equal(7, CInt(body("RecipientID")))
+        Assert.Equal("Can you cover Friday?", CStr(body("MessageText")))
+        Assert.True(sent)
+    End Function
+
+    <Fact>
+    Public Async Function TypedListIsReadFromTheJsonArray() As Task
+        _service.Reply(200, "[{""MessageID"":11,""MessageSubject"":""Menu"",""SenderID"":2,""MessageRead"":false}," &
+                            "{""MessageID"":12,""MessageSubject"":""Hours"",""SenderID"":3,""MessageRead"":false}]")
+
+        Dim messages = (Await _client.EmployeeMessagesList(7, True)).ToList()
+
+        Assert.Equal("/api/employeemessages/EmployeeMessagesList?userId=7&unreadOnly=True", _service.Requests.Single().PathAndQuery)
+        Assert.Equal(2, messages.Count)
+        Assert.Equal(11, messages(0).MessageID)
+        Assert.Equal("Hours", messages(1).MessageSubject)
+        Assert.Equal(3, messages(1).SenderID)
+    End Function
+
+    <Fact>
+    Public Async Function AFailedCallReturnsTheMethodsFallback() As Task
+        _service.Reply(500, "")
+
+        Dim currencies = Await _client.ForeignCurrencyList(False)
+
+        Assert.Equal("/api/settle/foreigncurrencylist?isBackOffice=False", _service.Requests.Single().PathAndQuery)
+        Assert.NotNull(currencies)
+        Assert.Empty(currencies)
+    End Function
+
+End Class
