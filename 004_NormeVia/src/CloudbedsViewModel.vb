@@ -866,7 +866,7 @@ Partial Public Class CloudbedsViewModel
             ' one 43.20 line when exclusive, or a 40.00 line plus a 3.20 tax line when inclusive.
             ' ItemTaxes is attached in both cases. OrderTypeId must have a value, or the charge
             ' ends in the catch and nothing is posted.
-            customItem.Items.Add(New Item With {
+            customItem.Items.Add(New Cloudbeds.Item With {
                 .AppItemId = AppItemIdFromOrderTypeId(CurrentOrder.OrderTypeId.Value),
                 .ItemQuantity = 1,
                 .ItemPrice = If(taxExclusive, subtotal + taxTotal, subtotal),
@@ -875,7 +875,7 @@ Partial Public Class CloudbedsViewModel
                 .ItemTaxes = itemTaxes
             })
             If taxTotal > 0 AndAlso Not taxExclusive Then
-                customItem.Items.Add(New Item With {
+                customItem.Items.Add(New Cloudbeds.Item With {
                     .AppItemId = taxAppItemId,
                     .ItemQuantity = 1,
                     .ItemPrice = taxTotal,
@@ -884,7 +884,7 @@ Partial Public Class CloudbedsViewModel
                 })
             End If
             If customerGratuity > 0 Then
-                customItem.Items.Add(New Item With {
+                customItem.Items.Add(New Cloudbeds.Item With {
                     .AppItemId = customerGratuityAppItemId,
                     .ItemQuantity = 1,
                     .ItemPrice = customerGratuity,
@@ -893,7 +893,7 @@ Partial Public Class CloudbedsViewModel
                 })
             End If
             If mandatoryGratuity > 0 Then
-                customItem.Items.Add(New Item With {
+                customItem.Items.Add(New Cloudbeds.Item With {
                     .AppItemId = mandatoryGratuityAppItemId,
                     .ItemQuantity = 1,
                     .ItemPrice = mandatoryGratuity,
@@ -902,7 +902,7 @@ Partial Public Class CloudbedsViewModel
                 })
             End If
             If surcharge > 0 Then
-                customItem.Items.Add(New Item With {
+                customItem.Items.Add(New Cloudbeds.Item With {
                     .AppItemId = surchargeAppItemId,
                     .ItemQuantity = 1,
                     .ItemPrice = surcharge,
@@ -911,7 +911,7 @@ Partial Public Class CloudbedsViewModel
                 })
             End If
             If deliveryCharge > 0 Then
-                customItem.Items.Add(New Item With {
+                customItem.Items.Add(New Cloudbeds.Item With {
                     .AppItemId = deliveryChargeAppItemId,
                     .ItemQuantity = 1,
                     .ItemPrice = deliveryCharge,
@@ -922,7 +922,7 @@ Partial Public Class CloudbedsViewModel
             ' The order holds the discount as an amount to subtract, and it is posted negated: a
             ' 5.00 discount becomes a -5.00 line.
             If discount <> 0 Then
-                customItem.Items.Add(New Item With {
+                customItem.Items.Add(New Cloudbeds.Item With {
                     .AppItemId = discountAppItemId,
                     .ItemQuantity = 1,
                     .ItemPrice = discount * -1,

@@ -61,7 +61,7 @@ Partial Public Class Repository
             ' Users is replaced before the loop, so an error partway through leaves a list where
             ' only the earlier users have display names filled in.
             Users = New List(Of User)(Await HttpClient.GetUsers())
-            For Each currentUser In Users
+            For Each currentUser As User In Users
                 currentUser.FullNameFirstLast = currentUser.FirstName & " " & currentUser.LastName
                 currentUser.FullNameLastFirst = currentUser.LastName & " " & currentUser.FirstName
                 ' For "Ann" and "Lee" this gives "Ann L".

@@ -83,7 +83,7 @@ Partial Public Class Repository
             For Each pmap In PermissionMapListAll
                 ' PermissionsListAll must be loaded first. A mapping whose PermissionId matches no
                 ' permission gets the name "job type".
-                pmap.PermissionName = PermissionsListAll.Where(Function(x) x.Id = pmap.PermissionId).Select(Function(x) x.Permission1).DefaultIfEmpty("job type").FirstOrDefault
+                pmap.PermissionName = PermissionsListAll.Where(Function(x) x.PermissionId = pmap.PermissionId).Select(Function(x) x.Permission1).DefaultIfEmpty("job type").FirstOrDefault
                 ' Missing flags and pay values become False or 0, so later code reads no empty
                 ' values.
                 If Not pmap.DefaultPermission.HasValue Then pmap.DefaultPermission = False

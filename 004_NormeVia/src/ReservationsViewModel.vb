@@ -623,7 +623,8 @@ Partial Public Class ReservationsViewModel
             Else
                 ' Waits for the table name before continuing, so the list and table texts below
                 ' are always filled in the same pass.
-                Dim t = Task.Run(Function() Dataservice.HttpClient.GetSeatingChartNameFromId(reservation.SeatingChartId))
+                Dim seatingChartId As Integer = reservation.SeatingChartId
+                Dim t = Task.Run(Function() Dataservice.HttpClient.GetSeatingChartNameFromId(seatingChartId))
                 Dim d = t.Result
                 reservation.SeatingChartText = d
                 reservation.SeatingChartListText = TT_TABLE & " " & d

@@ -106,51 +106,51 @@ Partial Public Class TransactionButtonsViewModel
             TransactionButtons = New ObservableCollection(Of uiTransactionButton)
 
             For Each Button In Dataservice.UiTransactionButtons
-                If Button.ButtonId = Dataservice.TransactionTypes.Deliveries Then
+                If Button.ButtonId = PosExtensions.ButtonId.Deliveries Then
                     TransactionButtons.Add(Button)
                 End If
 
-                If Button.ButtonId = Dataservice.TransactionTypes.CustomerAccount AndAlso CurrentUser.CurrentPermission IsNot Nothing AndAlso
+                If Button.ButtonId = PosExtensions.ButtonId.CustomerAccount AndAlso CurrentUser.CurrentPermission IsNot Nothing AndAlso
                 (CurrentUser.CurrentPermission.AllowHouseAccounts OrElse Not (CurrentUser.CurrentPermission.AllowOverride = False OrElse StartupParameters.IsAndroidDevice() OrElse CurrentUser.CurrentPermission.AllowOverride Is Nothing)) Then
                     TransactionButtons.Add(Button)
                 End If
 
-                If Button.ButtonId = Dataservice.TransactionTypes.GiftCard AndAlso CurrentUser.CurrentPermission IsNot Nothing AndAlso
+                If Button.ButtonId = PosExtensions.ButtonId.GiftCard AndAlso CurrentUser.CurrentPermission IsNot Nothing AndAlso
                 (CurrentUser.CurrentPermission.AllowGiftCards OrElse Not (CurrentUser.CurrentPermission.AllowOverride = False OrElse StartupParameters.IsAndroidDevice() OrElse CurrentUser.CurrentPermission.AllowOverride Is Nothing)) Then
                     TransactionButtons.Add(Button)
                 End If
 
-                If Button.ButtonId = Dataservice.TransactionTypes.NoSale AndAlso CurrentUser.CurrentPermission IsNot Nothing AndAlso
+                If Button.ButtonId = PosExtensions.ButtonId.NoSale AndAlso CurrentUser.CurrentPermission IsNot Nothing AndAlso
                 (CurrentUser.CurrentPermission.AllowNoSale OrElse Not (CurrentUser.CurrentPermission.AllowOverride = False OrElse StartupParameters.IsAndroidDevice() OrElse CurrentUser.CurrentPermission.AllowOverride Is Nothing)) Then
                     TransactionButtons.Add(Button)
                 End If
 
-                If Button.ButtonId = Dataservice.TransactionTypes.Payout AndAlso CurrentUser.CurrentPermission IsNot Nothing AndAlso
+                If Button.ButtonId = PosExtensions.ButtonId.Payout AndAlso CurrentUser.CurrentPermission IsNot Nothing AndAlso
                 (CurrentUser.CurrentPermission.AllowPayouts OrElse Not (CurrentUser.CurrentPermission.AllowOverride = False OrElse StartupParameters.IsAndroidDevice() OrElse CurrentUser.CurrentPermission.AllowOverride Is Nothing)) Then
                     TransactionButtons.Add(Button)
                 End If
 
-                If Button.ButtonId = Dataservice.TransactionTypes.Refund AndAlso CurrentUser.CurrentPermission IsNot Nothing AndAlso
+                If Button.ButtonId = PosExtensions.ButtonId.Refund AndAlso CurrentUser.CurrentPermission IsNot Nothing AndAlso
                  (CurrentUser.CurrentPermission.AllowRefund OrElse Not (CurrentUser.CurrentPermission.AllowOverride = False OrElse StartupParameters.IsAndroidDevice() OrElse CurrentUser.CurrentPermission.AllowOverride Is Nothing)) Then
                     TransactionButtons.Add(Button)
                 End If
 
-                If Button.ButtonId = Dataservice.TransactionTypes.CreditCard AndAlso CurrentUser.CurrentPermission IsNot Nothing AndAlso
+                If Button.ButtonId = PosExtensions.ButtonId.CreditCard AndAlso CurrentUser.CurrentPermission IsNot Nothing AndAlso
                 (CurrentUser.CurrentPermission.AllowCreditCardAdjust OrElse Not (CurrentUser.CurrentPermission.AllowOverride = False OrElse StartupParameters.IsAndroidDevice() OrElse CurrentUser.CurrentPermission.AllowOverride Is Nothing)) Then
                     TransactionButtons.Add(Button)
                 End If
 
-                If Button.ButtonId = Dataservice.TransactionTypes.ManageTables AndAlso CurrentUser.CurrentPermission IsNot Nothing AndAlso
+                If Button.ButtonId = PosExtensions.ButtonId.ManageTables AndAlso CurrentUser.CurrentPermission IsNot Nothing AndAlso
                 (CurrentUser.CurrentPermission.AllowTableManagement OrElse Not (CurrentUser.CurrentPermission.AllowOverride = False OrElse StartupParameters.IsAndroidDevice() OrElse CurrentUser.CurrentPermission.AllowOverride Is Nothing)) Then
                     TransactionButtons.Add(Button)
                 End If
 
-                If Button.ButtonId = Dataservice.TransactionTypes.CallCenterMessages AndAlso CurrentUser.CurrentPermission IsNot Nothing AndAlso
+                If Button.ButtonId = PosExtensions.ButtonId.CallCenterMessages AndAlso CurrentUser.CurrentPermission IsNot Nothing AndAlso
                 (CurrentUser.CurrentPermission.AllowCallCenterMessages OrElse Not (CurrentUser.CurrentPermission.AllowOverride = False OrElse StartupParameters.IsAndroidDevice() OrElse CurrentUser.CurrentPermission.AllowOverride Is Nothing)) Then
                     TransactionButtons.Add(Button)
                 End If
 
-                If Button.ButtonId = Dataservice.TransactionTypes.UberEats Then
+                If Button.ButtonId = PosExtensions.ButtonId.UberEats Then
                     Button.IsUberEatsButton = True
                     TransactionButtons.Add(Button)
                 End If
@@ -158,25 +158,25 @@ Partial Public Class TransactionButtonsViewModel
 
             For Each button In TransactionButtons
                 Select Case button.ButtonId
-                    Case Dataservice.TransactionTypes.Deliveries
+                    Case PosExtensions.ButtonId.Deliveries
                         button.ButtonCaption = TT_DELIVERIES
-                    Case Dataservice.TransactionTypes.CustomerAccount
+                    Case PosExtensions.ButtonId.CustomerAccount
                         button.ButtonCaption = TT_CUSTOMERACCOUNT
-                    Case Dataservice.TransactionTypes.GiftCard
+                    Case PosExtensions.ButtonId.GiftCard
                         button.ButtonCaption = TT_GIFTCARD
-                    Case Dataservice.TransactionTypes.NoSale
+                    Case PosExtensions.ButtonId.NoSale
                         button.ButtonCaption = TT_NOSALE
-                    Case Dataservice.TransactionTypes.Payout
+                    Case PosExtensions.ButtonId.Payout
                         button.ButtonCaption = TT_PAYOUT
-                    Case Dataservice.TransactionTypes.CreditCard
+                    Case PosExtensions.ButtonId.CreditCard
                         button.ButtonCaption = TT_CREDITCARDS
-                    Case Dataservice.TransactionTypes.Refund
+                    Case PosExtensions.ButtonId.Refund
                         button.ButtonCaption = TT_REFUND
-                    Case Dataservice.TransactionTypes.ManageTables
+                    Case PosExtensions.ButtonId.ManageTables
                         button.ButtonCaption = TT_MANAGETABLES
-                    Case Dataservice.TransactionTypes.CallCenterMessages
+                    Case PosExtensions.ButtonId.CallCenterMessages
                         button.ButtonCaption = TT_CALLCENTERMESSAGES
-                    Case Dataservice.TransactionTypes.UberEats
+                    Case PosExtensions.ButtonId.UberEats
                         button.ButtonCaption = "UBER EATS"
                 End Select
             Next
@@ -189,39 +189,39 @@ Partial Public Class TransactionButtonsViewModel
         Try
             Dataservice.PermissionOverrideValue = True
             Select Case id
-                Case Dataservice.TransactionTypes.CustomerAccount
+                Case PosExtensions.ButtonId.CustomerAccount
                     If CurrentUser.CurrentPermission.AllowHouseAccounts = False Then
                         ShowPermissionOverride("AllowHouseAccounts")
                     End If
-                Case Dataservice.TransactionTypes.GiftCard
+                Case PosExtensions.ButtonId.GiftCard
                     If CurrentUser.CurrentPermission.AllowGiftCards = False Then
                         ShowPermissionOverride("AllowGiftCards")
                     End If
-                Case Dataservice.TransactionTypes.NoSale
+                Case PosExtensions.ButtonId.NoSale
                     If CurrentUser.CurrentPermission.AllowNoSale = False Then
                         ShowPermissionOverride("AllowNoSale")
                     End If
-                Case Dataservice.TransactionTypes.Payout
+                Case PosExtensions.ButtonId.Payout
                     If CurrentUser.CurrentPermission.AllowPayouts = False Then
                         ShowPermissionOverride("AllowPayouts")
                     End If
-                Case Dataservice.TransactionTypes.Refund
+                Case PosExtensions.ButtonId.Refund
                     If CurrentUser.CurrentPermission.AllowRefund = False Then
                         ShowPermissionOverride("AllowRefund")
                     End If
-                Case Dataservice.TransactionTypes.CreditCard
+                Case PosExtensions.ButtonId.CreditCard
                     If CurrentUser.CurrentPermission.AllowCreditCardAdjust = False Then
                         ShowPermissionOverride("AllowCreditCardAdjust")
                     End If
-                Case Dataservice.TransactionTypes.ManageTables
+                Case PosExtensions.ButtonId.ManageTables
                     If CurrentUser.CurrentPermission.AllowTableManagement = False Then
                         ShowPermissionOverride("AllowTableManagement")
                     End If
-                Case Dataservice.TransactionTypes.CallCenterMessages
+                Case PosExtensions.ButtonId.CallCenterMessages
                     If CurrentUser.CurrentPermission.AllowCallCenterMessages = False Then
                         ShowPermissionOverride("AllowCallCenterMessages")
                     End If
-                Case Dataservice.TransactionTypes.UberEats
+                Case PosExtensions.ButtonId.UberEats
                     If CurrentUser.CurrentPermission.AllowUberEats = False Then
                         ShowPermissionOverride("AllowUberEats")
                     End If
@@ -252,12 +252,12 @@ Partial Public Class TransactionButtonsViewModel
                 If StartupParameters.IsAndroidDevice() = False AndAlso CurrentUser.CurrentPermission.AllowOverride IsNot Nothing AndAlso Not VerifyPermissionOverride(id) Then Exit Function
             End If
 
-            If id <> Dataservice.TransactionTypes.Deliveries Then
+            If id <> PosExtensions.ButtonId.Deliveries Then
                 MainWindowRef().HideCenterScreens()
             End If
 
             Select Case id
-                Case Dataservice.TransactionTypes.Deliveries
+                Case PosExtensions.ButtonId.Deliveries
                     If Not MainWindowRef().DeliveriesVisible Then
                         WeakReferenceMessenger.Default.Send(New LazyLoadWindowMessage With {.LazyLoadWindowType = LazyLoadWindowType.Deliveries})
 
@@ -271,14 +271,14 @@ Partial Public Class TransactionButtonsViewModel
                         MainWindowRef().DeliveriesVisible = False
                     End If
 
-                Case Dataservice.TransactionTypes.CustomerAccount
+                Case PosExtensions.ButtonId.CustomerAccount
                     CustomerInfoRef().ResetFields()
 
-                    CustomerInfoRef().SetOrderTypeId(Dataservice.TransactionTypes.Deliveries, True)
+                    CustomerInfoRef().SetOrderTypeId(PosExtensions.ButtonId.Deliveries, True)
 
                     MainWindowRef().CustomerInfoVisible = True
 
-                Case Dataservice.TransactionTypes.GiftCard
+                Case PosExtensions.ButtonId.GiftCard
                     If Not MainWindowRef().GiftCardsVisible Then
                         WeakReferenceMessenger.Default.Send(New LazyLoadWindowMessage With {.LazyLoadWindowType = LazyLoadWindowType.OrderDetail})
 
@@ -289,30 +289,30 @@ Partial Public Class TransactionButtonsViewModel
                         MainWindowRef().GiftCardsVisible = False
                     End If
 
-                Case Dataservice.TransactionTypes.NoSale
+                Case PosExtensions.ButtonId.NoSale
                     MainWindowRef().NoSaleVisible = True
 
-                Case Dataservice.TransactionTypes.Payout
+                Case PosExtensions.ButtonId.Payout
                     PayoutRef().StartOver(Me.CurrentUser.UserId, Me.CurrentUser.CashDrawerAssignment)
 
                     MainWindowRef().PayoutVisible = True
 
-                Case Dataservice.TransactionTypes.CreditCard
+                Case PosExtensions.ButtonId.CreditCard
                     If ccMethod() = tCCProcessingMethod.NCHWelsanexDevice Or ccMethod() = tCCProcessingMethod.NCHWelsanexXT Or ccMethod() = tCCProcessingMethod.NCHApp Then
                         MainWindowRef().CreditCardsVisible = True
                     End If
 
-                Case Dataservice.TransactionTypes.ManageTables
+                Case PosExtensions.ButtonId.ManageTables
                     WeakReferenceMessenger.Default.Send(New LazyLoadWindowMessage With {.LazyLoadWindowType = LazyLoadWindowType.SeatingChart})
 
                     Await SeatingChartRef().SetPermissionAndLoadRoom(1, False, SeatingChartCallingFunction.ManageTables)
 
                     MainWindowRef().SeatingChartVisible = True
 
-                Case Dataservice.TransactionTypes.CallCenterMessages
+                Case PosExtensions.ButtonId.CallCenterMessages
                     OrdersListRef().CallCenterMessagesVisible = True
 
-                Case Dataservice.TransactionTypes.UberEats
+                Case PosExtensions.ButtonId.UberEats
                     WeakReferenceMessenger.Default.Send(New LazyLoadWindowMessage With {.LazyLoadWindowType = LazyLoadWindowType.UberEats})
 
                     UberEatsRef().StartOver()

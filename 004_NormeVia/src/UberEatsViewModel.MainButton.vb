@@ -104,7 +104,7 @@ Inherits ViewModels.Base.BaseViewModel
 
             For Each item As OutOfStockInfo In OutOfStockList.Where(Function(x) x.IsOutOfStock)
 
-                Dim mealItem As Item = SelectedOrder.carts(0).items.Where(Function(x) x.cart_item_id = item.CartItemId).FirstOrDefault
+                Dim mealItem As UberEatsOrdersListInfo.Item = SelectedOrder.carts(0).items.Where(Function(x) x.cart_item_id = item.CartItemId).FirstOrDefault
 
                 Dim issue As New UberEatsFulfillmentIssuesRequest.Fulfillment_Issues
 

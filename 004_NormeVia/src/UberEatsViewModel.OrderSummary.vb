@@ -26,7 +26,7 @@ Inherits ViewModels.Base.BaseViewModel
     ''' 40 is the line width passed to CenterLineRpt. On any exception the literal "error" is
     ''' returned and used as the summary.
     ''' </summary>
-    Private Function OrderSummary(ByVal order As Datum) As String
+    Private Function OrderSummary(ByVal order As UberEatsOrdersListInfo.Datum) As String
 
         Try
 
@@ -92,13 +92,13 @@ Inherits ViewModels.Base.BaseViewModel
     ''' Lists every customer. The phone and membership lines appear only for customers with contact
     ''' details. has_membership_pass belongs to the order, so it repeats for each such customer.
     ''' </summary>
-    Private Function FormatCustomer(ByVal order As Datum) As String
+    Private Function FormatCustomer(ByVal order As UberEatsOrdersListInfo.Datum) As String
 
         Try
 
             Dim value As String = ""
 
-            For Each customer As Customer In order.customers
+            For Each customer As UberEatsOrdersListInfo.Customer In order.customers
 
                 value &= customer.name.display_name & NewLine
                 value &= "Past Order Count: " & customer.order_history.past_order_count & NewLine
@@ -129,9 +129,9 @@ Inherits ViewModels.Base.BaseViewModel
 
                 Dim value As String = ""
 
-                Dim items As List(Of Item) = cart.items
+                Dim items As List(Of UberEatsOrdersListInfo.Item) = cart.items
 
-                For Each item As Item In items
+                For Each item As UberEatsOrdersListInfo.Item In items
 
                     ' Example layout: "2  Burger" for the item, then "   Extra cheese" for each
                     ' selected modifier, indented three spaces beneath it.

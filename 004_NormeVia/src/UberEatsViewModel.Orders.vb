@@ -122,7 +122,7 @@ Inherits ViewModels.Base.BaseViewModel
 
                 WeakReferenceMessenger.Default.Send(New NotificationMessageInfo With {.Message = message, .MessageType = NotificationMessageType.Error, .Title = "Uber Eats Orders List Not Retrieved"})
 
-                Orders = New ObservableCollection(Of Datum)
+                Orders = New ObservableCollection(Of UberEatsOrdersListInfo.Datum)
 
             Else
 
@@ -132,11 +132,11 @@ Inherits ViewModels.Base.BaseViewModel
                 ' view to bind to.
                 If ordersListObject.data Is Nothing Then
 
-                    Orders = New ObservableCollection(Of Datum)
+                    Orders = New ObservableCollection(Of UberEatsOrdersListInfo.Datum)
 
                 Else
 
-                    For Each ordersListObjectDatum As Datum In ordersListObject.data
+                    For Each ordersListObjectDatum As UberEatsOrdersListInfo.Datum In ordersListObject.data
 
                         ' These flags drive the row buttons: Accept appears only for OFFERED and
                         ' Mark Ready only for ACCEPTED. IsScheduled must be set before
@@ -174,7 +174,7 @@ Inherits ViewModels.Base.BaseViewModel
 
                     ' A new collection replaces the old one. SelectedOrder still refers to the
                     ' object from the previous fetch until a show command looks it up again.
-                    Orders = New ObservableCollection(Of Datum)(ordersListObject.data)
+                    Orders = New ObservableCollection(Of UberEatsOrdersListInfo.Datum)(ordersListObject.data)
 
                 End If
 

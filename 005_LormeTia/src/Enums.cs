@@ -454,6 +454,11 @@ public static class Enums
         ReloadVoid = _voidReload,
         Void = _voidSale,
         Voidtran = _voidSale,
+        ACTIVATE = _issue,
+        BALANCE = _balance,
+        REFUND = _return,
+        VOID_RELOAD = _voidReload,
+        VOID_SALE = _voidSale,
     }
 
     /// <summary>
@@ -610,6 +615,7 @@ public static class Enums
         Takeout = TakeOutCharge,
         Tip = 36,
         Void = 37,
+        Discount = 38,
     }
 
     public enum eLineItemDiscountType : int
@@ -998,6 +1004,7 @@ public static class Enums
         ChequeNumber = _number,
         ChequeTotal = 3,
         GratuityAmount = _gratuity,
+        None = 4,
     }
 
     public enum eSettleScreenCustomPaymentMode : int
@@ -1022,6 +1029,7 @@ public static class Enums
         Gratuity = _gratuity,
         SelectTotalOrAmount = 2,
         SetGratuity = _gratuity,
+        None = 3,
     }
 
     public enum eSettleScreenManualCreditMode : int

@@ -32,6 +32,7 @@ namespace LormeTia
         public DateTime? FinishDateTime { get; set; }
         public int? SpecialType { get; set; }
         public DateTime? StartDateTime { get; set; }
+        public bool? ShowOnManagerScreen { get; set; }
 
         public event PropertyChangedEventHandler PropertyChanged;
     }

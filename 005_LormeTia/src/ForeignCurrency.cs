@@ -16,6 +16,11 @@ namespace LormeTia
         public string BalanceDueButtonText { get; set; }
         public string CurrencyName { get; set; }
         public string Symbol { get; set; }
+        public string Country { get; set; }
+        [NotMapped]
+        public string CurrencyDescriptionButtonText { get; set; }
+        [NotMapped]
+        public string ExchangeRateButtonText { get; set; }
 
         public event PropertyChangedEventHandler PropertyChanged;
     }

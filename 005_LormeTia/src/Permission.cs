@@ -53,6 +53,11 @@ namespace LormeTia
         public bool? OrderEntryScreenGratuityButton { get; set; }
         public bool? TimeClockOnly { get; set; }
         public int? DefaultOrderTypeId { get; set; }
+        public bool? AllowBackOffice { get; set; }
+        public bool? AllowManager { get; set; }
+        public bool? AllowMessages { get; set; }
+        [NotMapped]
+        public bool? IsAssigned { get; set; }
 
         public event PropertyChangedEventHandler PropertyChanged;
     }

@@ -14,6 +14,7 @@ namespace LormeTia
         public bool? Disable { get; set; }
         public int? ImageId { get; set; }
         public bool? IsDefault { get; set; }
+        public string BackgroundColorTop { get; set; }
 
         public event PropertyChangedEventHandler PropertyChanged;
     }

@@ -31,6 +31,8 @@ namespace LormeTia
         public string TaxName { get; set; }
         [NotMapped]
         public double TotalTax { get; set; }
+        [NotMapped]
+        public bool IsSelected { get; set; }
 
         public event PropertyChangedEventHandler PropertyChanged;
     }

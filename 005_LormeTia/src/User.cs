@@ -8,6 +8,12 @@ namespace LormeTia
     [Table("Users")]
     public class User : INotifyPropertyChanged
     {
+        public User()
+        {
+            RowGuid = Guid.NewGuid();
+            IsSynced = false;
+        }
+
         [Key]
         public int UserId { get; set; }
         public string AlternatePhone { get; set; }
@@ -49,6 +55,12 @@ namespace LormeTia
         [NotMapped]
         public TipsDeclarationInfo TipsDeclaration { get; set; }
         public string iButtonSN { get; set; }
+        public Guid RowGuid { get; set; }
+        public bool? IsSynced { get; set; }
+        [NotMapped]
+        public string StoreId { get; set; }
+        [NotMapped]
+        public string MerchantId { get; set; }
 
         public event PropertyChangedEventHandler PropertyChanged;
     }

@@ -35,5 +35,17 @@ namespace LormeTia
 			get;
 			set;
 		}
+
+		public double RetailCount
+		{
+			get;
+			set;
+		}
+
+		public string NotValidMessage
+		{
+			get;
+			set;
+		}
 	}
 }

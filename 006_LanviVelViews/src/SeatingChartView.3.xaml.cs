@@ -14,7 +14,6 @@ using LanviVel.SeatingChart;
 
 namespace LanviVel.Views
 {
-    [XamlCompilation(XamlCompilationOptions.Compile)]
 
     public partial class SeatingChartView : ContentPage
     {

@@ -6,7 +6,6 @@ using Xamarin.Forms.Xaml;
 
 namespace LanviVel.Views
 {
-    [XamlCompilation(XamlCompilationOptions.Compile)]
     public partial class SeatingChartView : ContentPage
     {
         public object LoadDataTemplate()

@@ -7,7 +7,6 @@ using Xamarin.Forms.Xaml;
 
 namespace LanviVel.Views
 {
-	[XamlCompilation(XamlCompilationOptions.Compile)]
 	public partial class SeatingChartView : ContentPage
 	{
 		private DataTemplate CreateTableStatusTemplate()

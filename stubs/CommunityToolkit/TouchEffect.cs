@@ -9,8 +9,15 @@ namespace Xamarin.CommunityToolkit.Effects
         public static readonly BindableProperty CaptureProperty =
             BindableProperty.CreateAttached("Capture", typeof(bool), typeof(TouchEffect), false);
 
+        public static readonly BindableProperty AutoCancelProperty =
+            BindableProperty.CreateAttached("AutoCancel", typeof(bool), typeof(TouchEffect), false);
+
         public static bool GetCapture(BindableObject view) => (bool)view.GetValue(CaptureProperty);
 
         public static void SetCapture(BindableObject view, bool value) => view.SetValue(CaptureProperty, value);
+
+        public static bool GetAutoCancel(BindableObject view) => (bool)view.GetValue(AutoCancelProperty);
+
+        public static void SetAutoCancel(BindableObject view, bool value) => view.SetValue(AutoCancelProperty, value);
     }
 }

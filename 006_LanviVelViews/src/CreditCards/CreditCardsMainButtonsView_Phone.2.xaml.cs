@@ -8,7 +8,6 @@ using NormeVia.ViewModels.CreditCards;
 
 namespace LanviVel.Views.CreditCards;
 
-[XamlCompilation(XamlCompilationOptions.Compile)]
 public partial class CreditCardsMainButtonsView_Phone : ContentView
 {
 }

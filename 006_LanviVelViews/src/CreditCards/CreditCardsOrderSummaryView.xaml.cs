@@ -17,6 +17,15 @@ namespace LanviVel.Views.CreditCards
         }
 
         /// <summary>
+        /// A double tap on the summary switches the debug mode through the bound DebugModeCommand;
+        /// the tap itself is only reported as a user action.
+        /// </summary>
+        private void DebugModeCommand_Clicked(object sender, EventArgs e)
+        {
+            Microsoft.AppCenter.Analytics.Analytics.TrackEvent("DebugModeDoubleTap");
+        }
+
+        /// <summary>
         /// A new tip choice drops the dollar amount typed for the previous one, so the amount
         /// charged follows the chosen tip until another amount is typed.
         /// </summary>

@@ -9,7 +9,6 @@ using NormeVia.ViewModels;
 
 namespace LanviVel.Views.CreditCards
 {
-    [XamlCompilation(XamlCompilationOptions.Compile)]
     public partial class CreditCardsResponseView : ContentView
     {
         /// <summary>

@@ -6,7 +6,6 @@ using Xamarin.Forms.Xaml;
 
 namespace LanviVel.Views.CreditCards;
 
-[XamlCompilation(XamlCompilationOptions.Compile)]
 public partial class CreditCardsResponseView_Phone : ContentView
 {
     /// <summary>

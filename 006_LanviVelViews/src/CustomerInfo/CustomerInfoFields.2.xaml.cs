@@ -10,7 +10,6 @@ using Xamarin.Forms.Xaml;
 
 namespace LanviVel.Views.CustomerInfo
 {
-    [XamlCompilation(XamlCompilationOptions.Compile)]
     public partial class CustomerInfoFieldsPage : ContentPage
     {
         private CustomerInfoFieldsPage customerInfoFieldsPage;

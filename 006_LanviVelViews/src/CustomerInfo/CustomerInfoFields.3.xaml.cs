@@ -1,3 +1,5 @@
+using LanviVel.Controls.CustomerInfoControl;
+using LanviVel.Resources;
 using LanviVel.Services;
 using NormeVia.ViewModels.CustomerInfo;
 using NormeVia.ViewModels.Shared;
@@ -9,7 +11,6 @@ using Xamarin.Forms.Xaml;
 
 namespace LanviVel.Views.CustomerInfo
 {
-    [XamlCompilation(XamlCompilationOptions.Compile)]
     public partial class CustomerInfoFieldsPage : ContentPage
     {
         // Effective Tax Rate Popup for taxexempt and taxes logic

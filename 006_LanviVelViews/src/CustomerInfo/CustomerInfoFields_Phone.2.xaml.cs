@@ -8,7 +8,6 @@ using LormeTia;
 
 namespace LanviVel.Views.CustomerInfo
 {
-    [XamlCompilation(XamlCompilationOptions.Compile)]
     public partial class CustomerInfoFieldsPage_Phone : ContentPage
     {
         private DataTemplate CreateDeliveryZoneTemplate()

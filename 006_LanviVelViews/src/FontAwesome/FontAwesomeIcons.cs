@@ -6,6 +6,8 @@ namespace FontAwesome
     /// </summary>
     public static class FontAwesomeIcons
     {
+        public const string Cog = "\uf013";
+        public const string DollarSign = "\uf155";
         public const string Receipt = "\uf543";
     }
 }

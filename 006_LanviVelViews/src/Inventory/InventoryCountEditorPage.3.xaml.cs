@@ -8,7 +8,6 @@ using Xamarin.Forms.Xaml;
 
 namespace LanviVel.Views.Inventory
 {
-    [XamlCompilation(XamlCompilationOptions.Compile)]
     public partial class InventoryCountEditorPage : ContentPage
     {
         /// <summary>

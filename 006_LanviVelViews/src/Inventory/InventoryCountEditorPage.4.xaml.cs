@@ -5,7 +5,6 @@ using Xamarin.Forms.Xaml;
 
 namespace LanviVel.Views.Inventory
 {
-    [XamlCompilation(XamlCompilationOptions.Compile)]
     public partial class InventoryCountEditorPage : ContentPage
     {
 #pragma warning disable CS8618, CS0169

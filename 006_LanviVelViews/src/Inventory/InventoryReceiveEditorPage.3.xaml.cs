@@ -7,7 +7,6 @@ using Syncfusion.SfNumericTextBox.XForms;
 
 namespace LanviVel.Views.Inventory
 {
-    [XamlCompilation(XamlCompilationOptions.Compile)]
     public partial class InventoryReceiveEditorPage : ContentPage
     {
         /// <summary>

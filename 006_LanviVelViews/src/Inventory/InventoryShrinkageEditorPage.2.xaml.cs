@@ -8,7 +8,6 @@ using NormeVia.ViewModels.Inventory;
 
 namespace LanviVel.Views.Inventory
 {
-    [XamlCompilation(XamlCompilationOptions.Compile)]
     public partial class InventoryShrinkageEditorPage : ContentPage
     {
         /// <summary>

@@ -4,7 +4,6 @@ using Xamarin.Forms.Xaml;
 
 namespace LanviVel.Views.OrderEntry
 {
-    [XamlCompilation(XamlCompilationOptions.Compile)]
     public partial class ButtonsPage_Phone : ContentPage
     {
 

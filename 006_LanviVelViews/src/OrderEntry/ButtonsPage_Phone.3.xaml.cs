@@ -5,7 +5,6 @@ using Xamarin.Forms.Xaml;
 
 namespace LanviVel.Views.OrderEntry;
 
-[XamlCompilation(XamlCompilationOptions.Compile)]
 public partial class ButtonsPage_Phone
 {
     private bool _userDrivenChange = false;

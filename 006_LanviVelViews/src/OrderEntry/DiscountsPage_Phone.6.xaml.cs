@@ -9,7 +9,6 @@ using Xamarin.Forms.Xaml;
 
 namespace LanviVel.Views.OrderEntry
 {
-    [XamlCompilation(XamlCompilationOptions.Compile)]
     public partial class DiscountsPage_Phone : ContentPage
     {
         public DiscountsPage_Phone()

@@ -4,6 +4,9 @@ using Xamarin.Forms;
 using Xamarin.Forms.Xaml;
 using CommunityToolkit.Mvvm.DependencyInjection;
 using NormeVia.ViewModels.OrderEntry;
+using LormeTia;
+using FontAwesome;
+using Syncfusion.SfAutoComplete.XForms;
 
 namespace LanviVel.Views.OrderEntry
 {
@@ -26,5 +29,7 @@ namespace LanviVel.Views.OrderEntry
                 Crashes.TrackError(e);
             }
         }
+
+
     }
 }

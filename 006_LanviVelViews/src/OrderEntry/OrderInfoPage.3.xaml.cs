@@ -11,7 +11,6 @@ using LanviVel.Services;
 
 namespace LanviVel.Views.OrderEntry
 {
-    [XamlCompilation(XamlCompilationOptions.Compile)]
     public partial class OrderInfoPage : ContentPage
     {
         public OrderInfoPage()

@@ -8,6 +8,7 @@ using Xamarin.Forms;
 using Xamarin.Forms.Internals;
 using Xamarin.Forms.Xaml;
 // ReSharper disable once CheckNamespace
+using LanviVel.Resources;
 using NormeVia.ViewModels.Common;
 using NormeVia.ViewModels.Common.ServiceArea;
 using Microsoft.AppCenter.Crashes;

@@ -3,7 +3,6 @@ using Xamarin.Forms.Xaml;
 
 namespace LanviVel.Views.OrderEntry
 {
-    [XamlCompilation(XamlCompilationOptions.Compile)]
     public partial class OrderInfoPage_Phone : ContentPage
     {
         /// <summary>

@@ -6,6 +6,10 @@ using System;
 using Xamarin.Essentials;
 using Xamarin.Forms;
 using Xamarin.Forms.Xaml;
+using LormeTia;
+using LanviVel.ViewModels;
+using Microsoft.Extensions.DependencyInjection;
+using NormeVia.ViewModels;
 
 namespace LanviVel.Views.OrdersList
 {
@@ -20,6 +24,16 @@ namespace LanviVel.Views.OrdersList
                 // The view model is resolved from the shared Ioc container, so this page binds to
                 // the same instance that GetOrders later changes rather than to a private copy.
                 BindingContext = Ioc.Default.GetRequiredService<OrdersListViewModel>();
+
+                // The cast yields null unless an OrdersListViewModel is already the binding context;
+                // the status message is then left unchanged.
+                OrdersListViewModel? context = BindingContext as OrdersListViewModel;
+
+                if (context != null) {
+                    
+                    // This runs once, at construction; later binding context changes don't reapply it.
+                    context.StatusMessageVisible = true;
+                }
             }
             catch (Exception ex)
             {
@@ -47,5 +61,8 @@ namespace LanviVel.Views.OrdersList
             }
         }
 
+        #region Init
+        #endregion
+    
     }
 }

@@ -5,7 +5,6 @@ using Xamarin.Forms.Xaml;
 
 namespace LanviVel.Views.OrdersList
 {
-    [XamlCompilation(XamlCompilationOptions.Compile)]
     public partial class OrdersListPage_Phone : ContentPage
     {
     }

@@ -4,7 +4,6 @@ using Xamarin.Forms.Xaml;
 
 namespace LanviVel.Views.OrdersList
 {
-    [XamlCompilation(XamlCompilationOptions.Compile)]
     public partial class OrdersListPage_Phone : ContentPage
     {
         #region Order Recall Item Layout

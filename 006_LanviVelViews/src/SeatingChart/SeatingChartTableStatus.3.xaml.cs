@@ -8,7 +8,6 @@ using Xamarin.Forms.Xaml;
 
 namespace LanviVel.Views.SeatingChart
 {
-    [XamlCompilation(XamlCompilationOptions.Compile)]
     public partial class SeatingChartTableStatus : ContentView
     {
         // Private members

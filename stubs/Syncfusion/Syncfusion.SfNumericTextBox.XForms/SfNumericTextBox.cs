@@ -38,6 +38,7 @@ namespace Syncfusion.SfNumericTextBox.XForms
         public Color TextColor { get => (Color)GetValue(TextColorProperty); set => SetValue(TextColorProperty, value); }
         public Color FontColor { get => TextColor; set => TextColor = value; }
         public string Watermark { get => (string)GetValue(WatermarkProperty); set => SetValue(WatermarkProperty, value); }
+        [Xamarin.Forms.TypeConverter(typeof(FontSizeConverter))]
         public double FontSize { get => _entry.FontSize; set => _entry.FontSize = value; }
         public bool AllowNull { get; set; }
         public int MaximumNumberDecimalDigits { get; set; } = 2;

@@ -579,7 +579,7 @@ Namespace ViewModels.Base
         ''' </summary>
         Public Function GetOrderTypeName(orderTypeId As Integer) As String
             Try
-                Return OrderTypes.Where(Function(x) x.Id = orderTypeId).Select(Function(x) x.OrderType1).FirstOrDefault
+                Return OrderTypes.Where(Function(x) x.OrderTypeId = orderTypeId).Select(Function(x) x.OrderType1).FirstOrDefault
             Catch ex As Exception
                 SettingsHelpers.ErrorLog.WriteErrorLog(ex)
                 Return "Order Type - "

@@ -56,7 +56,7 @@ Partial Public Class CustomerInfoViewModel
             CustomerAccountsButtonVisible = False
             ' With no CustomerAccounts button row, or a Disable value of Nothing, the button is
             ' enabled. If several rows match, only the first one counts.
-            CustomerAccountsButtonEnabled = Not Dataservice.UiTransactionButtons.Where(Function(x) x.ButtonId = TransactionButtonIdEnum.CustomerAccounts).Select(Function(x) x.Disable).DefaultIfEmpty(False).FirstOrDefault().GetValueOrDefault()
+            CustomerAccountsButtonEnabled = Not Dataservice.UiTransactionButtons.Where(Function(x) x.ButtonId = PosExtensions.ButtonId.CustomerAccount).Select(Function(x) x.Disable).DefaultIfEmpty(False).FirstOrDefault().GetValueOrDefault()
             SetTaxExemptList()
             EmailButtonVisible = True
 

@@ -183,7 +183,7 @@ Partial Public Class OrderEntryViewModel
             If lDiscount.OrderTypeId <> 0 Then
 
                 If lDiscount.OrderTypeId <> CurrentOrderInfo.OrderTypeId Then
-                    Dim lOrderType As OrderType = (From d In Dataservice.OrderTypes Where d.Id = lDiscount.OrderTypeId).FirstOrDefault
+                    Dim lOrderType As OrderType = (From d In Dataservice.OrderTypes Where d.OrderTypeId = lDiscount.OrderTypeId).FirstOrDefault
                     DiscountErrorDescription = "DISCOUNT ONLY VALID FOR " + lOrderType.OrderType1 + " ORDERS"
                     Return False
                 End If

@@ -205,9 +205,10 @@ Namespace ViewModels.OrderEntry
                 Await SubmitOrder(False, False, True, False)
                 Dim orderTicket As Ticket = Await HttpClient.LoadOrderToSettle(LastOrderIdSubmitted, VatTax)
                 Dim amount As Double = orderTicket.BalanceDue.GetValueOrDefault
-                Dim status = Await HttpClient.SaveTransaction(eTransactionType.Cash, amount, amount, 0, 0.0, orderTicket, CurrentUser.CashDrawerAssignment,
+                ' Transaction type 1 is cash.
+                Dim status = Await HttpClient.SaveTransaction(1, amount, amount, 0, 0.0, orderTicket, CurrentUser.CashDrawerAssignment,
                                                               AutoSettleFractionalBalance, AutoSettleOrdersWithNoTransactions, 0, 0.0, 0.0)
-                If status.IsSettled Then MiscUtilities.ExternalTriggerCustomerReceipt(LastOrderIdSubmitted)
+                If status.IsSettled Then PosExtensions.Utilities.MiscUtilities.ExternalTriggerCustomerReceipt(LastOrderIdSubmitted)
                 PoleDisplayOutput(TT_CASHBANK, FormatCurrency(amount), False)
                 WeakReferenceMessenger.Default.Send(New XamarinSnackBarMessage With {.Text = $"{TT_SETTLEORDER} {TT_STATUS}: OK", .TextColor = "white", .BackgroundColor = "darkgreen"})
                 WeakReferenceMessenger.Default.Send(New XamarinPopToRootMessage)

@@ -4,7 +4,6 @@ using Xamarin.Forms.Xaml;
 
 namespace LanviVel.Views.OrderEntry.GuestCheck
 {
-    [XamlCompilation(XamlCompilationOptions.Compile)]
     public partial class OrderTotalsView : ContentView
     {
     }

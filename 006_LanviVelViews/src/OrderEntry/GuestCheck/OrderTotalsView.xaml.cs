@@ -1,4 +1,5 @@
 using LanviVel.ViewModels;
+using LanviVel.ViewModels.OrderEntry.GuestCheck;
 using Xamarin.Forms;
 using Xamarin.Forms.Xaml;
 using Syncfusion.XForms.Border;

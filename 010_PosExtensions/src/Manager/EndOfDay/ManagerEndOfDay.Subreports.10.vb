@@ -106,7 +106,7 @@ Namespace Manager.EndOfDay
                             ' Lines priced at zero or below are never printed. Discounts and
                             ' coupons are indented further and show no quantity.
                             If itm.Price > 0 Then
-                                If Not (itm.ItemTypeId = eItemType.Discount) And Not (itm.ItemTypeId = eItemType.Coupon) Then
+                                If Not (itm.ItemTypeId = eItemTypeId.Discount) And Not (itm.ItemTypeId = eItemTypeId.Coupon) Then
                                     report &= MiniReportFormat.ExpandLineRpt("   " & itm.Quantity & " " & itm.ItemName,
                                             FormatCurrency(itm.PriceTotal)) &
                                             Environment.NewLine
