@@ -244,7 +244,7 @@ Partial Public Class ManagerViewModel : Inherits BaseViewModel
             ' command never sees the task, so any error after that point must be handled inside
             ' the awaited method.
             EventPriceManualCommand = _
-                New RelayCommand(Of Object)(Async Sub(x As Object) Await EventPricingSelected(CType(x, EventPricing)))
+                New RelayCommand(Of Object)(Async Sub(x As Object) Await EventPriceManualButtonClicked(CType(x, EventPricing).EventId))
 
 
             EmployeeBankingDepositVoidCommand = _
@@ -269,7 +269,7 @@ Partial Public Class ManagerViewModel : Inherits BaseViewModel
                 New RelayCommand(Of Object)(Async Sub(x As Object) Await CashDropNumberPadButtonClicked(CType(x, String)))
 
             MiniReportButtonClickedCommand = _
-                New RelayCommand(Of Object)(Async Sub(x As Object) Await MiniReportCommand(CType(x, ManagerMiniReportInfo)))
+                New RelayCommand(Of Object)(Async Sub(x As Object) Await MiniReportButtonClicked(CType(x, ManagerMiniReportInfo).ReportId))
 
             SpecialEventButtonClickedCommand = _
                 New RelayCommand(Of Object)(Sub(x As Object) SpecialEventButtonClicked(CType(x, Integer)))
@@ -281,9 +281,9 @@ Partial Public Class ManagerViewModel : Inherits BaseViewModel
                 New RelayCommand(Of Object)(Sub(x As Object) DrawerCountGiftCertificateDeleteClicked(CType(x, String)))
 
             ' RelayCommand(Of String) hands the bound parameter over as a String. A parameter of
-            ' any other type fails the cast before MainButtonSelected runs.
+            ' any other type fails the cast before MainButtonClicked runs.
             MainButtonClickedCommand = _
-                 New RelayCommand(Of String)(Async Sub(x As String) Await MainButtonSelected(x))
+                 New RelayCommand(Of String)(Async Sub(x As String) Await MainButtonClicked(x))
 
             ' This number pad passes its key as an Integer, while the other number pads pass
             ' Strings. The view's CommandParameter must convert to the matching type.
@@ -310,7 +310,7 @@ Partial Public Class ManagerViewModel : Inherits BaseViewModel
             ' The parameter is the counter object itself, not its ID, so the view must bind the
             ' item.
             DeleteMenuItemCounterCommand = _
-                New RelayCommand(Of MenuItemCounter)(Async Sub(x As MenuItemCounter) Await DeleteMenuItemCounterClicked(x))
+                New RelayCommand(Of MenuItemCounter)(Async Sub(x As MenuItemCounter) Await DeleteMenuItemCounter(x))
 
             ' The parameter is ignored. Any binding value works.
             DebugLogCommand = _

@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the AgeVerificationMethods table.
+    /// </summary>
     [Table("AgeVerificationMethods")]
     public class AgeVerificationMethod : INotifyPropertyChanged
     {

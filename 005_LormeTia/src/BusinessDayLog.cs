@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the BusinessDayLog table.
+    /// </summary>
     [Table("BusinessDayLog")]
     public class BusinessDayLog : INotifyPropertyChanged
     {

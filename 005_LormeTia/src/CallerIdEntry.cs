@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the CallerIdEntries table.
+    /// </summary>
     [Table("CallerIdEntries")]
     public class CallerIdEntry : INotifyPropertyChanged
     {

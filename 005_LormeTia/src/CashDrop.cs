@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the CashDrops table.
+    /// </summary>
     [Table("CashDrops")]
     public class CashDrop : INotifyPropertyChanged
     {

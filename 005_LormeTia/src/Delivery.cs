@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the Deliveries table.
+    /// </summary>
     [Table("Deliveries")]
     public class Delivery : INotifyPropertyChanged
     {

@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the DiscountsLog table; the NotMapped members are filled by the code that reads it.
+    /// </summary>
     [Table("DiscountsLog")]
     public class DiscountsLog : INotifyPropertyChanged
     {

@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the DrawerCounts table.
+    /// </summary>
     [Table("DrawerCounts")]
     public class DrawerCount : INotifyPropertyChanged
     {

@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the DrawerResetLog table.
+    /// </summary>
     [Table("DrawerResetLog")]
     public class DrawerResetLog : INotifyPropertyChanged
     {

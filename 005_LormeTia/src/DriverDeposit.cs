@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the DriverDeposits table.
+    /// </summary>
     [Table("DriverDeposits")]
     public class DriverDeposit : INotifyPropertyChanged
     {

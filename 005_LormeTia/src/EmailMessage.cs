@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the EmailMessages table.
+    /// </summary>
     [Table("EmailMessages")]
     public class EmailMessage : INotifyPropertyChanged
     {

@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the EmployeeActionsLog table.
+    /// </summary>
     [Table("EmployeeActionsLog")]
     public class EmployeeActionsLog : INotifyPropertyChanged
     {

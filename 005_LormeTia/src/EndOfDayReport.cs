@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the EndOfDayReports table.
+    /// </summary>
     [Table("EndOfDayReports")]
     public class EndOfDayReport : INotifyPropertyChanged
     {

@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the EndShiftLog table.
+    /// </summary>
     [Table("EndShiftLog")]
     public class EndShiftLog : INotifyPropertyChanged
     {

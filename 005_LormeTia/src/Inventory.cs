@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the Inventory table; the NotMapped members are filled by the code that reads it.
+    /// </summary>
     [Table("Inventory")]
     public class Inventory : INotifyPropertyChanged
     {

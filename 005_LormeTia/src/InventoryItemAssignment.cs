@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the InventoryItemAssignments table.
+    /// </summary>
     [Table("InventoryItemAssignments")]
     public class InventoryItemAssignment : INotifyPropertyChanged
     {

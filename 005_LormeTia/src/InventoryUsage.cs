@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the InventoryUsage table.
+    /// </summary>
     [Table("InventoryUsage")]
     public class InventoryUsage : INotifyPropertyChanged
     {

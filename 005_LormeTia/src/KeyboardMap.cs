@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the KeyboardMap table.
+    /// </summary>
     [Table("KeyboardMap")]
     public class KeyboardMap : INotifyPropertyChanged
     {

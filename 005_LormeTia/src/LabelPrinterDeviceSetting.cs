@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the LabelPrinterDeviceSettings table.
+    /// </summary>
     [Table("LabelPrinterDeviceSettings")]
     public class LabelPrinterDeviceSetting : INotifyPropertyChanged
     {

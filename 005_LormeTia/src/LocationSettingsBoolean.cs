@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the LocationSettingsBoolean table.
+    /// </summary>
     [Table("LocationSettingsBoolean")]
     public class LocationSettingsBoolean : INotifyPropertyChanged
     {

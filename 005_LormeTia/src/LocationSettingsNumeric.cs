@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the LocationSettingsNumeric table.
+    /// </summary>
     [Table("LocationSettingsNumeric")]
     public class LocationSettingsNumeric : INotifyPropertyChanged
     {

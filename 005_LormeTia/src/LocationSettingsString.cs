@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the LocationSettingsStrings table.
+    /// </summary>
     [Table("LocationSettingsStrings")]
     public class LocationSettingsString : INotifyPropertyChanged
     {

@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the LocationSettingsTime table.
+    /// </summary>
     [Table("LocationSettingsTime")]
     public class LocationSettingsTime : INotifyPropertyChanged
     {

@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the LoyaltyCardPointsLog table.
+    /// </summary>
     [Table("LoyaltyCardPointsLog")]
     public class LoyaltyCardPointsLog : INotifyPropertyChanged
     {

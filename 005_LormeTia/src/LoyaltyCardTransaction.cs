@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the LoyaltyCardTransactions table.
+    /// </summary>
     [Table("LoyaltyCardTransactions")]
     public class LoyaltyCardTransaction : INotifyPropertyChanged
     {

@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the MenuComboDefinitions table.
+    /// </summary>
     [Table("MenuComboDefinitions")]
     public class MenuComboDefinition : INotifyPropertyChanged
     {

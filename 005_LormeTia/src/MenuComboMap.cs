@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the MenuComboMap table.
+    /// </summary>
     [Table("MenuComboMap")]
     public class MenuComboMap : INotifyPropertyChanged
     {

@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the Messages table.
+    /// </summary>
     [Table("Messages")]
     public class Message : INotifyPropertyChanged
     {

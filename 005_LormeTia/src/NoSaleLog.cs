@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the NoSaleLog table.
+    /// </summary>
     [Table("NoSaleLog")]
     public class NoSaleLog : INotifyPropertyChanged
     {

@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the PMSTransactions table.
+    /// </summary>
     [Table("PMSTransactions")]
     public class PMSTransaction : INotifyPropertyChanged
     {

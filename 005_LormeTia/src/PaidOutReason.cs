@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the PaidOutReasons table.
+    /// </summary>
     [Table("PaidOutReasons")]
     public class PaidOutReason : INotifyPropertyChanged
     {

@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the PaidOutTransactions table.
+    /// </summary>
     [Table("PaidOutTransactions")]
     public class PaidOutTransaction : INotifyPropertyChanged
     {

@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the PayRates table.
+    /// </summary>
     [Table("PayRates")]
     public class PayRate : INotifyPropertyChanged
     {

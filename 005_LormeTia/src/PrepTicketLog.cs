@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the PrepTicketLog table.
+    /// </summary>
     [Table("PrepTicketLog")]
     public class PrepTicketLog : INotifyPropertyChanged
     {

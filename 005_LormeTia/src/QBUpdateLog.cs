@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the QBUpdateLog table.
+    /// </summary>
     [Table("QBUpdateLog")]
     public class QBUpdateLog : INotifyPropertyChanged
     {

@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the Refunds table.
+    /// </summary>
     [Table("Refunds")]
     public class Refund : INotifyPropertyChanged
     {

@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the RefundReasons table.
+    /// </summary>
     [Table("RefundReasons")]
     public class RefundReason : INotifyPropertyChanged
     {

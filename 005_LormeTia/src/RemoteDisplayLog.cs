@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the RemoteDisplayLog table.
+    /// </summary>
     [Table("RemoteDisplayLog")]
     public class RemoteDisplayLog : INotifyPropertyChanged
     {

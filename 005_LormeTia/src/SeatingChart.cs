@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the SeatingCharts table.
+    /// </summary>
     [Table("SeatingCharts")]
     public class SeatingChart : INotifyPropertyChanged
     {

@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the ServerDeposits table.
+    /// </summary>
     [Table("ServerDeposits")]
     public class ServerDeposit : INotifyPropertyChanged
     {

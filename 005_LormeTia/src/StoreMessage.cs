@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the StoreMessages table.
+    /// </summary>
     [Table("StoreMessages")]
     public class StoreMessage : INotifyPropertyChanged
     {

@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the Taxes table; the NotMapped members are filled by the code that reads it.
+    /// </summary>
     [Table("Taxes")]
     public class Tax : INotifyPropertyChanged
     {

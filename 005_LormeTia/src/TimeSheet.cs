@@ -6,6 +6,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the TimeSheet table; the NotMapped members are filled by the code that reads it.
+    /// </summary>
     [Table("TimeSheet")]
     public class TimeSheet : INotifyPropertyChanged
     {

@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the TimeSheetBreaks table.
+    /// </summary>
     [Table("TimeSheetBreaks")]
     public class TimeSheetBreak : INotifyPropertyChanged
     {

@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the VoidReasons table.
+    /// </summary>
     [Table("VoidReasons")]
     public class VoidReason : INotifyPropertyChanged
     {

@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the WebOrderReadyTime table.
+    /// </summary>
     [Table("WebOrderReadyTime")]
     public class WebOrderReadyTime : INotifyPropertyChanged
     {

@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the WebOrderStatus table.
+    /// </summary>
     [Table("WebOrderStatus")]
     public class WebOrderStatus : INotifyPropertyChanged
     {

@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the WordFilters table.
+    /// </summary>
     [Table("WordFilters")]
     public class WordFilter : INotifyPropertyChanged
     {

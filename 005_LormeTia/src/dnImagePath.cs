@@ -5,6 +5,9 @@ using System.ComponentModel.DataAnnotations.Schema;
 
 namespace LormeTia
 {
+    /// <summary>
+    /// One row of the DnImagePaths table.
+    /// </summary>
     [Table("DnImagePaths")]
     public class dnImagePath : INotifyPropertyChanged
     {

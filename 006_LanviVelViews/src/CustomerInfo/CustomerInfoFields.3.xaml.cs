@@ -2,7 +2,6 @@ using LanviVel.Controls.CustomerInfoControl;
 using LanviVel.Resources;
 using LanviVel.Services;
 using NormeVia.ViewModels.CustomerInfo;
-using NormeVia.ViewModels.Shared;
 using Syncfusion.SfAutoComplete.XForms;
 using Xamarin.CommunityToolkit.Extensions;
 using Xamarin.Essentials;

@@ -1,7 +1,6 @@
 using System;
 using Xamarin.Forms;
 using NormeVia.ViewModels.Base;
-using NormeVia.ViewModels.SingleScreen;
 using NormeVia.ViewModels.OrderEntry;
 using CommunityToolkit.Mvvm.DependencyInjection;
 using Syncfusion.SfAutoComplete.XForms;

@@ -9,8 +9,6 @@ using Xamarin.Forms.Internals;
 using Xamarin.Forms.Xaml;
 // ReSharper disable once CheckNamespace
 using LanviVel.Resources;
-using NormeVia.ViewModels.Common;
-using NormeVia.ViewModels.Common.ServiceArea;
 using Microsoft.AppCenter.Crashes;
 
 namespace LanviVel.Views.OrderEntry

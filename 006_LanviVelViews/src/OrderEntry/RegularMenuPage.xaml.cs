@@ -6,7 +6,6 @@ using System;
 using System.Collections.Concurrent;
 using LormeTia;
 using FontAwesome;
-using NormeVia.ViewModels.TimeClock;
 using Xamarin.Forms.Xaml;
 
 namespace LanviVel.Views.OrderEntry

@@ -1,5 +1,4 @@
 using NormeVia;
-using NormeViaStandard;
 using Xamarin.Forms;
 using Xamarin.Forms.Xaml;
 

@@ -602,7 +602,7 @@ Partial Public Class CreditCardsViewModel
                         Me.ChargeAmount = CDbl(ChargeAmountNumberPadText)
 
                         If ManagerButtonsVisible = True Then
-                            If ManagerFunction = eManagerFunction.TipEntry Then
+                            If ManagerFunction = eManagerFunction.AddGratuity Then
                                 ActiveCreditCardTransaction.Gratuity = CDbl(ChargeAmountNumberPadText)
                                 IDEntryConfirmationVisible = True
                             ElseIf ManagerFunction = eManagerFunction.Refund Then

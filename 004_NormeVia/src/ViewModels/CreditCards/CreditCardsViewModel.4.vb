@@ -78,7 +78,7 @@ Namespace ViewModels.CreditCards
                             ' With no matching user the name is Nothing and String concatenation
                             ' treats it as empty, so order 42 shows as "  #42".
                             x.ServerNameText = (From u In Dataservice.Users
-                                                Where u.Id = x.ServerId
+                                                Where u.UserId = x.ServerId
                                                 Select u.FullNameFirstLast).FirstOrDefault() + "  #" & x.OrderId
                         Next
                     Catch ex As Exception

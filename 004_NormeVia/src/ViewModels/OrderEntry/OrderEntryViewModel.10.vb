@@ -653,7 +653,7 @@ Partial Public Class OrderEntryViewModel
         Dim result As Double
         Try
             ' Should several tax entries share the id, only the first one counts on the next line.
-            Dim taxes As IEnumerable(Of Tax) = Dataservice.Taxes.Where(Function(x) x.Id = taxRateId)
+            Dim taxes As IEnumerable(Of Tax) = Dataservice.Taxes.Where(Function(x) x.TaxRateId = taxRateId)
             ' The three tax components are summed into a single rate, and the whole amount is
             ' divided by that sum once, rather than each tax being removed in turn.
             Dim taxRate As Double? = taxes.Select(Function(x) x.Tax1Value + x.Tax2Value + x.Tax3Value).FirstOrDefault()
