@@ -55,7 +55,7 @@ Partial Public Class TimeClockViewModel : Inherits ViewModels.Base.BaseViewModel
 
             ' Yields Nothing when no mapping has this id; reading UserId further down then throws
             ' into the catch, which only logs.
-            Dim permissionmapping = Dataservice.PermissionMapListAll.Where(Function(p) p.PermissionMappingId = permissionMapId).FirstOrDefault
+            Dim permissionmapping = Dataservice.PermissionMapListAll.Where(Function(p) p.PermissionMapId = permissionMapId).FirstOrDefault
 
             Dim breaksheetid As Integer = Await HttpClient.ClockIn(CurrentUser.UserId, permissionmapping)
 

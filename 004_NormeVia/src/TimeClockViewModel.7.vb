@@ -27,7 +27,7 @@ Partial Public Class TimeClockViewModel
 
                 ' Any break without an end time blocks clock-out. The return comes before the
                 ' permission check, so the tips page is never reached.
-                If CurrentUserTimeSheet.TimeSheetBreaks.Where(Function(x) x.BreakEndTime Is Nothing).Any() Then
+                If CurrentUserTimeSheet.TimeSheetBreaks.Where(Function(x) x.BreakEnd Is Nothing).Any() Then
                     Dim message = "You have an open break. Please end the break before clocking out."
                     WeakReferenceMessenger.Default.Send(New XamarinSnackBarMessage() With {
 .Text = message,

@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.ComponentModel;
 using System.ComponentModel.DataAnnotations;
 using System.ComponentModel.DataAnnotations.Schema;
@@ -30,6 +31,8 @@ namespace LormeTia
         public TimeSpan TimeSpanOff { get; set; }
         [NotMapped]
         public TimeSpan TimeSpanOn { get; set; }
+        [NotMapped]
+        public List<double> SpecialPrices { get; set; }
 
         public event PropertyChangedEventHandler PropertyChanged;
     }

@@ -992,6 +992,7 @@ public static class Enums
         mcPOSScreen = 61,
         mini = 62,
         shrink = 63,
+        POSPlaceOrder = 64,
     }
 
     public enum eSettleScreenChequeMode : int

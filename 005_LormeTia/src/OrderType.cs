@@ -12,6 +12,11 @@ namespace LormeTia
 {
     public class OrderType : INotifyPropertyChanged
     {
+        /// <summary>
+        /// The OrderTypeId of call-center orders; the orders list filters them by the same code, 77.
+        /// </summary>
+        public const int Call_Center = 77;
+
         private string ard;
 
         private bool? are;

@@ -118,6 +118,7 @@ public class TicketDetail : ICloneable, INotifyPropertyChanged
     private int? _menuTypeId = 0;
     private int? _terminalId = 0;
     private int? _originalTicketDetailsId = 0;
+    private int _parentDetailId;
     private string _itemNameLanguage2 = "";
     private string _itemName = "";
     private string _itemNameDisplay;
@@ -1232,6 +1233,20 @@ public class TicketDetail : ICloneable, INotifyPropertyChanged
             if (_originalTicketDetailsId == value) return;
             _originalTicketDetailsId = value;
             OnPropertyChanged(nameof(OriginalTicketDetailsId));
+        }
+    }
+    /// <summary>
+    /// The TicketDetailsId of the line this one was made from; the split by item matches lines by it.
+    /// </summary>
+    [NotMapped]
+    public int ParentDetailId
+    {
+        get => _parentDetailId;
+        set
+        {
+            if (_parentDetailId == value) return;
+            _parentDetailId = value;
+            OnPropertyChanged(nameof(ParentDetailId));
         }
     }
 

@@ -11,7 +11,7 @@ Public Class CredomaticSaveResponse
             Dim res = credomaticTransaction
             Dim CardNumber As Integer
 
-            If res.AmigoPosCCTransTypeID = 13 Then
+            If res.ZenraRexCCTransTypeID = 13 Then
 
                 CardNumber = res.OriginalCard4
                 Await mAdo.SqlExecuteAsync("Update CreditCardTransactions Set Void=1 Where (TransactionTypeId = 5 Or TransactionTypeId = 13) And TicketId = " & res.orderId.ToString & " And TxReference = '" + res.OriginalTxAuthNo.ToString.Replace("'", "''") + "'")
@@ -50,7 +50,7 @@ Public Class CredomaticSaveResponse
 
                 Dim cardTx = New LormeTia.CreditCardTransaction
 
-                cardTx.TransactionTypeId = credomaticTransaction.AmigoPosCCTransTypeID
+                cardTx.TransactionTypeId = credomaticTransaction.ZenraRexCCTransTypeID
                 cardTx.TxResult = credomaticTransaction.UniqueTransID
 
                 cardTx.TxAuthNo = credomaticTransaction.UniqueTransID
@@ -65,7 +65,7 @@ Public Class CredomaticSaveResponse
                 cardTx.Captured = True
                 cardTx.CardIssuer = credomaticTransaction.CardType
                 cardTx.CardMember = credomaticTransaction.Cardholder
-                cardTx.TxAmount = credomaticTransaction.AmigoPosChargeAmount
+                cardTx.TxAmount = credomaticTransaction.ZenraRexChargeAmount
                 cardTx.Gratuity = credomaticTransaction.TipAmount
 
                 cardTx.Card4 = CardNumber

@@ -79,7 +79,7 @@ Partial Public Class OrderEntry
             ' Prices are fetched with one call per special, after the context has been disposed.
             For Each special In mBarMenuSpecials
 
-                special.SpecialPrices = GetBarSpecialPrices(special.BarMenuSpecialId)
+                special.SpecialPrices = GetBarSpecialPrices(special.SpecialPriceId)
 
             Next
 
@@ -89,6 +89,35 @@ Partial Public Class OrderEntry
             ErrorLog.WriteErrorLog(ex, "BarMenuSpecialsList")
             Return Nothing
         End Try
+
+    End Function
+
+    ''' <summary>
+    ''' Returns the price amounts stored for a bar special, with an empty list on failure.
+    ''' </summary>
+    Private Shared Function GetBarSpecialPrices(specialPriceId As Integer) As List(Of Double)
+
+        Dim prices As New List(Of Double)
+
+        Try
+
+            Using conn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
+                conn.Open()
+                Using cmd As New SqlClient.SqlCommand("Select Amount From BarMenuSpecials Where SpecialPriceId = @SpecialPriceId", conn)
+                    cmd.Parameters.AddWithValue("@SpecialPriceId", specialPriceId)
+                    Using reader = cmd.ExecuteReader()
+                        While reader.Read()
+                            prices.Add(Common.DbHelpers.IsDoubleNullOrEmpty(reader("Amount"), 0))
+                        End While
+                    End Using
+                End Using
+            End Using
+
+        Catch ex As Exception
+            ErrorLog.WriteErrorLog(ex, "GetBarSpecialPrices")
+        End Try
+
+        Return prices
 
     End Function
 

@@ -3,7 +3,7 @@ Imports LormeTia
 Partial Public Class OrderEntry
     ''' <summary>
     ''' Each original line hands its inventory usage to the first new line that has its
-    ''' TicketDetailsId as ParentDetailId and the same MenuItemId. Lines with no match keep their
+    ''' TicketDetailsId as ParentDetailId and the same ItemId. Lines with no match keep their
     ''' usage. The first error is logged and stops the remaining updates.
     ''' </summary>
     Private Shared Async Function UpdateInventoryUsageTicketIds(originalOrderDetails As List(Of LormeTia.TicketDetail), newOrderDetails As List(Of LormeTia.TicketDetail)) As Task
@@ -13,7 +13,7 @@ Partial Public Class OrderEntry
             Dim matchingTicket As TicketDetail
 
             For Each originalDetail In originalOrderDetails
-                matchingTicket = newOrderDetails.FirstOrDefault(Function(td) td.ParentDetailId = originalDetail.TicketDetailsId AndAlso td.MenuItemId = originalDetail.MenuItemId)
+                matchingTicket = newOrderDetails.FirstOrDefault(Function(td) td.ParentDetailId = originalDetail.TicketDetailsId AndAlso td.ItemId = originalDetail.ItemId)
 
                 If matchingTicket Is Nothing Then Continue For
 

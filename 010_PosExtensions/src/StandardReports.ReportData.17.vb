@@ -43,12 +43,12 @@ Partial Public Class StandardReports
                 End If
                 customerInfo.Cashier = Await UserFirstLastInitial(CInt(DTComboDeliveries("UserId")))
                 customerInfo.PaymentMethod = Await PaymentMethod(CInt(DTComboDeliveries("TicketId")))
-                ' The street comes from the first detail flagged as the delivery address. It is
-                ' blank when none is flagged.
-                customerInfo.Customer = Trim($"{customerData.FullNameText}" & vbNewLine & $"{customerData.CustomerDetails.Where(Function(x) x.DeliveryAddress = True).Select(Function(x) x.Street).FirstOrDefault()}" & vbNewLine & $"{customerData.PhoneNumberFormatted}")
+                ' The street comes from the customer detail the order was placed with
+                ' (SelectedCustomerDetail). It is blank when the customer has no such detail.
+                customerInfo.Customer = Trim($"{customerData.FullNameText}" & vbNewLine & $"{customerData.CustomerDetails.Where(Function(x) x Is customerData.SelectedCustomerDetail).Select(Function(x) x.Street).FirstOrDefault()}" & vbNewLine & $"{customerData.PhoneNumberFormatted}")
                 customerInfo.Phone = customerData.PhoneNumber
-                customerInfo.Address = customerData.CustomerDetails.Where(Function(x) x.DeliveryAddress = True).Select(Function(x) x.Street).FirstOrDefault()
-                customerInfo.Total = FormatCurrency(Await RoundOrderTotal(CInt(DTComboDeliveries("TicketId")), vatTotal))
+                customerInfo.Address = customerData.CustomerDetails.Where(Function(x) x Is customerData.SelectedCustomerDetail).Select(Function(x) x.Street).FirstOrDefault()
+                customerInfo.Total = FormatCurrency(Await MiscUtilities.RoundOrderTotal(CInt(DTComboDeliveries("TicketId")), vatTotal))
                 customerInfo1.Add(customerInfo)
             End While
             ComboDeliveriesCommand.Dispose()

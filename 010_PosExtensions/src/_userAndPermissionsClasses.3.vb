@@ -71,7 +71,7 @@ Partial Public Class _userAndPermissionsClasses
     End Function
 
     ''' <summary>
-    ''' Returns True only when no time sheet, ticket, priced ticket, drawer reset or
+    ''' Returns True only when no time sheet, ticket, price-changed ticket line, drawer reset or
     ''' business-day record refers to the user. It stops at the first table with a match.
     ''' </summary>
     Public Shared Async Function AllowDeleteEmployee(userId As Integer) As Task(Of Boolean)
@@ -89,8 +89,9 @@ Partial Public Class _userAndPermissionsClasses
             If ticketCount > 0 Then
                 Return False
             End If
-            ' A ticket priced by this user blocks deletion even when another user owns it.
-            Dim markedAsPriced = Await _appDbContext.Tickets.Where(Function(x) x.PriceUserID = userid_).CountAsync
+            ' A ticket line whose price this user changed blocks deletion even when another user
+            ' owns the ticket.
+            Dim markedAsPriced = Await _appDbContext.TicketDetails.Where(Function(x) x.PriceChangeUserId = userid_).CountAsync
             If markedAsPriced > 0 Then
                 Return False
             End If

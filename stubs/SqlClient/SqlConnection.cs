@@ -21,7 +21,6 @@ namespace System.Data.SqlClient
         internal SqliteConnection Inner { get; private set; }
         internal SqlTransaction CurrentTransaction { get; set; }
         internal string Folder { get; private set; }
-        internal bool CatalogReady { get; set; }
 
         public override string ConnectionString
         {
@@ -66,7 +65,6 @@ namespace System.Data.SqlClient
             CurrentTransaction?.Dispose();
             Inner?.Dispose();
             Inner = null;
-            CatalogReady = false;
             _state = ConnectionState.Closed;
             OnStateChange(new StateChangeEventArgs(ConnectionState.Open, ConnectionState.Closed));
         }
@@ -79,7 +77,6 @@ namespace System.Data.SqlClient
             if (CurrentTransaction == null) Inner.Dispose(); else CurrentTransaction.CloseConnectionWhenDone = true;
             CurrentTransaction = null;
             Inner = next;
-            CatalogReady = false;
             _database = databaseName;
         }
 
@@ -91,7 +88,7 @@ namespace System.Data.SqlClient
         {
             if (_state != ConnectionState.Open) throw new InvalidOperationException("BeginTransaction requires an open and available Connection.");
             if (CurrentTransaction != null) throw new InvalidOperationException("SqlConnection does not support parallel transactions.");
-            return CurrentTransaction = new SqlTransaction(this, Inner.BeginTransaction(isolationLevel == IsolationLevel.ReadUncommitted), isolationLevel);
+            return CurrentTransaction = new SqlTransaction(this, Inner.BeginTransaction(), isolationLevel);
         }
 
         public new SqlCommand CreateCommand() => new SqlCommand(null, this);

@@ -88,7 +88,7 @@ namespace System.Data.SqlClient
             return DeclaredTypes.ContainsKey(name) && !(name is "INTEGER" or "REAL" or "TEXT" or "BLOB" && raw == name) ? name : raw == "INTEGER" ? "integer" : null;
         }
 
-        public override string GetDataTypeName(int ordinal) => Declared(ordinal) ?? _inner.GetDataTypeName(ordinal).ToLowerInvariant();
+        public override string GetDataTypeName(int ordinal) => (Declared(ordinal) ?? _inner.GetDataTypeName(ordinal)).ToLowerInvariant();
 
         public override Type GetFieldType(int ordinal)
         {

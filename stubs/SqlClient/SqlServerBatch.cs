@@ -6,6 +6,7 @@
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Text.RegularExpressions;
 using System.Data.SqlClient.TSql;
 using Microsoft.Data.Sqlite;
 using static System.Data.SqlClient.TSql.TokenEdit;
@@ -49,7 +50,7 @@ namespace System.Data.SqlClient
 
         void Translate(Statement st)
         {
-            var t = st.Tokens;
+            var t = TSqlRewriter.Unqualified(st.Tokens);
             var words = t.Where(x => !x.IsBlank).ToList();
             string first = st.FirstWord, second = words.Count > 1 ? words[1].Name.ToUpperInvariant() : "";
             switch (first)
@@ -126,7 +127,7 @@ namespace System.Data.SqlClient
                 var next = words.Count > 4 ? words[4] : null;
                 if (next == null || next.Is("CONSTRAINT") || next.Is("DEFAULT") || next.Is("PRIMARY") || next.Is("FOREIGN") || next.Is("UNIQUE") || next.Is("CHECK")) return;
                 foreach (var def in SplitTopLevel(t, at + 1))
-                    _pending.Add(TSqlRewriter.Rewrite(TSqlLexer.Tokenize(head + "ADD " + def)));
+                    _pending.Add(TSqlRewriter.Rewrite(TSqlLexer.Tokenize(head + "ADD " + AddedColumnDefault(def))));
             }
             else if (action.Is("DROP") && words.Count > 4 && words[4].Is("COLUMN"))
             {
@@ -135,6 +136,14 @@ namespace System.Data.SqlClient
             }
             else if (!(action.Is("ALTER") || action.Is("DROP") || action.Is("WITH") || action.Is("CHECK") || action.Is("NOCHECK") || action.Is("ENABLE") || action.Is("DISABLE")))
                 _pending.Add(TSqlRewriter.Rewrite(t));
+        }
+
+        /// <summary>SQLite adds a column only with a plain constant default: DEFAULT ((0)) becomes DEFAULT 0,
+        /// and a function default (GETDATE(), NEWID()) is left off, so new rows get NULL there.</summary>
+        static string AddedColumnDefault(string def)
+        {
+            def = Regex.Replace(def, @"(?i)\bDEFAULT\s*\(\s*\(?\s*(N?'[^']*'|-?[\d.]+)\s*\)?\s*\)", "DEFAULT $1");
+            return Regex.Replace(def, @"(?i)(\bCONSTRAINT\s+\S+\s+)?\bDEFAULT\s*\(?\s*\w+\s*\(\s*\)\s*\)?", "");
         }
 
         static IEnumerable<string> SplitTopLevel(List<Token> t, int start)

@@ -35,14 +35,16 @@ CREATE TEMP TABLE IF NOT EXISTS sysdatabases (name TEXT COLLATE NOCASE, dbid INT
             cmd.ExecuteNonQuery();
         }
 
-        /// <summary>Creates the catalog views once per open connection, before a statement that reads them.</summary>
+        /// <summary>Creates the catalog views on the connection (unless there already), before a statement that reads them.</summary>
         public static void Ensure(SqlConnection connection, string sql)
         {
-            if (connection.CatalogReady || !(sql.Contains("information_schema_") || sql.Contains("sys_") || sql.Contains("sysdatabases"))) return;
+            if (!(sql.Contains("information_schema_") || sql.Contains("sys_") || sql.Contains("sysdatabases"))) return;
             using var cmd = connection.Inner.CreateCommand();
+            cmd.Transaction = connection.CurrentTransaction?.Inner;
+            cmd.CommandText = "SELECT 1 FROM temp.sqlite_master WHERE name = 'sysdatabases'";
+            if (cmd.ExecuteScalar() != null) return;
             cmd.CommandText = Views;
             cmd.ExecuteNonQuery();
-            connection.CatalogReady = true;
         }
 
         /// <summary>Fills sysdatabases from the database files before a statement that reads it.</summary>

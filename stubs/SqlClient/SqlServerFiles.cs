@@ -22,10 +22,16 @@ namespace System.Data.SqlClient
             }
         }
 
-        public static string PathOf(string folder, string database) => Path.Combine(folder, (string.IsNullOrWhiteSpace(database) ? "master" : database.Trim().Trim('[', ']')) + ".db");
+        /// <summary>The file of a database; names compare without regard to case, as SQL Server's do.</summary>
+        public static string PathOf(string folder, string database)
+        {
+            var name = string.IsNullOrWhiteSpace(database) ? "master" : database.Trim().Trim('[', ']');
+            return Names(folder).FirstOrDefault(n => n.Equals(name, StringComparison.OrdinalIgnoreCase)) is string found
+                ? Path.Combine(folder, found + ".db") : Path.Combine(folder, name + ".db");
+        }
 
         public static bool IsMaster(string database) => string.IsNullOrWhiteSpace(database) || database.Trim().Trim('[', ']').Equals("master", StringComparison.OrdinalIgnoreCase);
 
-        public static string[] Names(string folder) => Directory.GetFiles(folder, "*.db").Select(Path.GetFileNameWithoutExtension).OrderBy(n => n).ToArray();
+        public static string[] Names(string folder) => Directory.GetFiles(folder, "*.db").Where(f => f.EndsWith(".db")).Select(Path.GetFileNameWithoutExtension).OrderBy(n => n).ToArray();
     }
 }

@@ -39,6 +39,7 @@ namespace System.Data.SqlClient
             c.CreateFunction("tsql_right", (string s, int n) => s?.Substring(s.Length - Math.Min(Math.Max(n, 0), s.Length)), true);
             c.CreateFunction("charindex", (string find, string s) => find == null || s == null ? (int?)null : s.IndexOf(find, StringComparison.OrdinalIgnoreCase) + 1, true);
             c.CreateFunction("charindex", (string find, string s, int start) => find == null || s == null ? (int?)null : s.IndexOf(find, Math.Min(Math.Max(start - 1, 0), s.Length), StringComparison.OrdinalIgnoreCase) + 1, true);
+            c.CreateFunction("datalength", (object v) => v is byte[] b ? b.Length : v is string s ? s.Length * 2 : v is null or DBNull ? (int?)null : 8, true);
             c.CreateFunction("space", (int n) => new string(' ', Math.Max(n, 0)), true);
             c.CreateFunction("str", (double? x) => Str(x, 10, 0), true);
             c.CreateFunction("str", (double? x, int length) => Str(x, length, 0), true);

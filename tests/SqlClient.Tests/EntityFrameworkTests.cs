@@ -49,6 +49,9 @@ namespace SqlClient.Tests
                 Assert.Equal(1, db.Shifts.Count(s => s.StartTime > start && !s.Active));
                 Assert.Equal("Dinner", db.Shifts.OrderBy(s => s.ShiftId).Skip(1).Take(1).Single().Name);
                 Assert.Equal(new[] { "Dinner" }, db.Shifts.Where(s => s.Name.Contains("inn")).Select(s => s.Name).ToArray());
+                Assert.Equal(0m, db.Shifts.Where(s => s.ShiftId == 9).Select(s => s.Pay ?? 0m).DefaultIfEmpty(0m).FirstOrDefaultAsync().Result);
+                Assert.Equal(2, db.Database.ExecuteSqlCommandAsync("Update Shifts Set Active = {0} Where Pay > {1}", true, 1m).Result);
+                Assert.Equal(new[] { 2, 1 }, db.Database.SqlQuery<int>("Select ShiftId From Shifts Order By ShiftId Desc").ToArray());
                 lunch.Pay = 13m;
                 db.SaveChanges();
             }

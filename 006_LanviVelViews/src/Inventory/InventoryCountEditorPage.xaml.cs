@@ -33,7 +33,7 @@ public partial class InventoryCountEditorPage : ContentPage {
 
         private void InitializeComponent()
         {
-            SetBinding(TitleProperty, "TT_INVENTORYCOUNT");
+            this.SetBinding(TitleProperty, "TT_INVENTORYCOUNT");
 
             var itemNameLabel = new Label
             {

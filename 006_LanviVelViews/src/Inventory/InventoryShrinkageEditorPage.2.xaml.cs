@@ -10,6 +10,8 @@ namespace LanviVel.Views.Inventory
 {
     public partial class InventoryShrinkageEditorPage : ContentPage
     {
+        private SfCheckBox ckResetToZero;
+
         /// <summary>
         /// Every reason and unit control binds to the negation of ResetToZero, so checking the box
         /// disables quantity and reason entry.

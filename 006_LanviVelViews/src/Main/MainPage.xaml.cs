@@ -75,7 +75,7 @@ namespace LanviVel.Views.Main
         {
             frontPage = this;
             Title = "MainPage";
-            SetBinding(BackgroundColorProperty, "AppTheme.AppThemeDark");
+            this.SetBinding(BackgroundColorProperty, "AppTheme.AppThemeDark");
             NavigationPage.SetHasNavigationBar(this, false);
 
             // Header: welcome text, current role and logout

@@ -15,6 +15,11 @@ namespace LanviVel.Views.OrderEntry
 {
     public partial class BarMenuPage : ContentPage
     {
+        private BarMenuPage barMenuView;
+        private Grid grdBarModifiers;
+        private SfListView lvBarModifiers;
+        private MultiBinding BarMenuUpcharge1, BarMenuUpcharge2, BarMenuUpcharge3, BarMenuUpcharge4, BarMenuUpcharge5, BarMenuUpcharge6;
+
         public BarMenuPage()
         {
             InitializeComponent();
@@ -35,8 +40,8 @@ namespace LanviVel.Views.OrderEntry
             pageResources.Add(navigationBarStyle);
             Resources = pageResources;
 
-            SetBinding(Page.TitleProperty, "SelectedMenuCategoryName");
-            SetBinding(VisualElement.BackgroundColorProperty, "AppTheme.AppThemeDark");
+            this.SetBinding(Page.TitleProperty, "SelectedMenuCategoryName");
+            this.SetBinding(VisualElement.BackgroundColorProperty, "AppTheme.AppThemeDark");
 
             var mainGrid = new Grid { Margin = new Thickness(10) };
             mainGrid.RowDefinitions.Add(new RowDefinition { Height = GridLength.Auto });
@@ -217,5 +222,28 @@ namespace LanviVel.Views.OrderEntry
 			return btnBarModifier;
 		});
 	
+
+        /// <summary>
+        /// Loads one bar menu item view for the bar menu list; root is the page that owns the
+        /// template, parentValues the template and the views around the list.
+        /// </summary>
+        private sealed class af
+        {
+            public BarMenuPage root;
+            public object[] parentValues;
+
+            public object LoadDataTemplate() => root.BarMenuItemTemplate.CreateContent();
+        }
+
+        /// <summary>
+        /// Loads one bar modifier view for the modifiers list, as af does for the bar menu.
+        /// </summary>
+        private sealed class ag
+        {
+            public BarMenuPage root;
+            public object[] parentValues;
+
+            public object LoadDataTemplate() => root.BarModifierTemplate.CreateContent();
+        }
     }
 }

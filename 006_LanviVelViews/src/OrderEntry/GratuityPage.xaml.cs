@@ -6,8 +6,8 @@ namespace LanviVel.Views.OrderEntry
     {
         private View CreateGratuityLayout()
         {
-            SetBinding(TitleProperty, "TT_GRATUITY");
-            SetBinding(BackgroundColorProperty, "AppTheme.AppThemeDark");
+            this.SetBinding(TitleProperty, "TT_GRATUITY");
+            this.SetBinding(BackgroundColorProperty, "AppTheme.AppThemeDark");
 
             var tabButtons = new Grid();
             tabButtons.Children.Add(CreateCommandButton("TT_AUTOMATICGRATUITY"), 0, 0);

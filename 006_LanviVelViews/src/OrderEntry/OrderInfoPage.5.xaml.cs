@@ -17,6 +17,9 @@ namespace LanviVel.Views.OrderEntry
     {
         private sealed partial class OrderTypeButtonTemplate
         {
+            /// <summary>The template and the views around the list that it is used in, nearest first.</summary>
+            internal object[] parentValues;
+
             /// <summary>
             /// Builds one order-type button in code and binds it to the item and to the enclosing
             /// page.

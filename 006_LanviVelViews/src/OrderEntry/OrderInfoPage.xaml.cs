@@ -50,8 +50,8 @@ namespace LanviVel.Views.OrderEntry
         private void InitializeComponent()
         {
             orderInfoView = this;
-            SetBinding(TitleProperty, "TT_ORDERSUMMARY");
-            SetBinding(BackgroundColorProperty, "AppTheme.AppThemeDark");
+            this.SetBinding(TitleProperty, "TT_ORDERSUMMARY");
+            this.SetBinding(BackgroundColorProperty, "AppTheme.AppThemeDark");
 
             var pageLayout = new StackLayout { Margin = new Thickness(10) };
             Grid.SetRow(pageLayout, 1);

@@ -7,6 +7,9 @@ namespace LanviVel.Views.OrdersList
 	{
 		private sealed partial class OrderItemTemplate
 		{
+			/// <summary>The template and the views around the list that it is used in, nearest first.</summary>
+			internal object[] parentValues;
+
 			/// <summary>
 			/// Builds one order card per item; bindings without an explicit source resolve against
 			/// the item, so OrderId, HeaderStatusText and the rest must exist on the item type.

@@ -6,8 +6,14 @@ namespace LanviVel.Views.OrdersList
 {
     public partial class OrdersListPage_Phone : ContentPage
     {
-        private sealed partial class ab
+        private sealed partial class OrdersListItemTemplate
         {
+            /// <summary>The page that owns the list.</summary>
+            internal OrdersListPage_Phone root;
+
+            /// <summary>The template and the views around the list that it is used in, nearest first.</summary>
+            internal object[] parentValues;
+
             /// <summary>
             /// Builds the view for one open-order row. Per-row values bind to the row's own
             /// BindingContext; the active order id and the actions command bind to the page found

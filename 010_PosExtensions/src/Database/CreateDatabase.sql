@@ -156,7 +156,8 @@ CREATE TABLE [dbo].[BusinessDayLog] (
     [TimeDateStamp] DATETIME NULL,
     [HistoricalNotes] NVARCHAR(MAX) NULL,
     [TemperatureId] INT NULL,
-    [WeatherImageId] INT NULL
+    [WeatherImageId] INT NULL,
+    [Id] INT NULL
 )
 GO
 CREATE TABLE [dbo].[CallCenterPayments] (
@@ -201,10 +202,10 @@ GO
 CREATE TABLE [dbo].[CallerIdEntries] (
     [CallerIdEntryId] INT IDENTITY(1,1) NOT NULL PRIMARY KEY,
     [LogId] INT NULL,
-    [CallerIDString] NVARCHAR(255) NULL,
-    [CallerIDLine] NVARCHAR(255) NULL,
-    [CallerIdPhone] NVARCHAR(255) NULL,
     [CallerIdName] NVARCHAR(255) NULL,
+    [CallerIdPhone] NVARCHAR(255) NULL,
+    [CallerIDLine] NVARCHAR(255) NULL,
+    [CallerIDString] NVARCHAR(255) NULL,
     [TimeDateStamp] DATETIME NULL,
     [CallerIdIO] NVARCHAR(255) NULL,
     [CallerIdType] INT NULL DEFAULT 0
@@ -394,7 +395,9 @@ CREATE TABLE [dbo].[Customers] (
     [CustomerTypeId] INT NULL,
     [CustomerImageId] INT NULL DEFAULT 0,
     [SignatureImageId] INT NULL DEFAULT 0,
-    [UserName] VARCHAR(100) NULL
+    [UserName] VARCHAR(100) NULL,
+    [DeliveryZoneId] INT NULL,
+    [Distance] NVARCHAR(255) NULL
 )
 GO
 CREATE TABLE [dbo].[CustomerTypes] (
@@ -568,6 +571,7 @@ CREATE TABLE [dbo].[DrawerCounts] (
     [UserId] INT NULL,
     [Status] NVARCHAR(255) NULL,
     [DrawerCountTypeId] INT NULL,
+    [CountTotal] FLOAT NULL DEFAULT 0,
     [ReferenceNumber] INT NULL DEFAULT 0
 )
 GO
@@ -590,12 +594,12 @@ CREATE TABLE [dbo].[DriverDeposits] (
     [Void] BIT NULL DEFAULT 0,
     [EndShift] BIT NULL DEFAULT 0,
     [Archived] BIT NULL DEFAULT 0,
-    [Amount] FLOAT NULL DEFAULT 0,
-    [UserId] INT NULL,
-    [DrawerReset] BIT NULL DEFAULT 0,
     [CashDrawerId] INT NULL,
-    [TimeDateStamp] DATETIME NULL,
-    [TerminalId] INT NULL
+    [Amount] FLOAT NULL DEFAULT 0,
+    [TerminalId] INT NULL,
+    [DrawerReset] BIT NULL DEFAULT 0,
+    [UserId] INT NULL,
+    [TimeDateStamp] DATETIME NULL
 )
 GO
 CREATE TABLE [dbo].[EmailMessages] (
@@ -930,7 +934,8 @@ CREATE TABLE [dbo].[InventoryUsage] (
     [QtyUsed] FLOAT NULL DEFAULT 0,
     [Cost] FLOAT NULL DEFAULT 0,
     [TimeStamp] DATETIME NULL,
-    [UserId] INT NULL DEFAULT 0
+    [UserId] INT NULL DEFAULT 0,
+    [Archived] BIT NULL DEFAULT 0
 )
 GO
 CREATE TABLE [dbo].[ItemTypes] (
@@ -1802,7 +1807,8 @@ CREATE TABLE [dbo].[RemoteDisplayLog] (
     [BumpedDateTime] DATETIME NULL,
     [OrderInstruction] NVARCHAR(20) NULL,
     [CustomerName] NVARCHAR(20) NULL,
-    [PhoneNumber] NVARCHAR(20) NULL
+    [PhoneNumber] NVARCHAR(20) NULL,
+    [Id] INT NULL
 )
 GO
 CREATE TABLE [dbo].[RemovedItemReasons] (
@@ -1936,7 +1942,8 @@ CREATE TABLE [dbo].[SeatingChartDetails] (
     [FontColor] NVARCHAR(255) NULL,
     [FontSize] INT NULL DEFAULT 0,
     [FontBold] BIT NULL DEFAULT 0,
-    [FontItalic] BIT NULL DEFAULT 0
+    [FontItalic] BIT NULL DEFAULT 0,
+    [AvgTurn] FLOAT NULL DEFAULT 0
 )
 GO
 CREATE TABLE [dbo].[SeatingCharts] (
@@ -2220,8 +2227,8 @@ CREATE TABLE [dbo].[Tickets] (
     [OrderStatus] INT NULL DEFAULT 0,
     [LoyaltyCardTrack] VARCHAR(100) NULL,
     [PosOrderId] INT NULL,
-    [PosReceived] NVARCHAR(255) NULL,
-    [OrderUpdated] NVARCHAR(255) NULL,
+    [PosReceived] BIT NULL DEFAULT 0,
+    [OrderUpdated] BIT NULL DEFAULT 0,
     [StoreId] NVARCHAR(36) NULL,
     [OrderType] INT NULL DEFAULT 0,
     [Permanant] NVARCHAR(255) NULL
@@ -2349,7 +2356,8 @@ CREATE TABLE [dbo].[Users] (
     [LoginPassword] NVARCHAR(255) NULL,
     [UserName] NVARCHAR(255) NULL,
     [CardTrackData] NVARCHAR(255) NULL,
-    [UberEatsPosUserId] INT NULL
+    [UberEatsPosUserId] INT NULL,
+    [MiddleName] NVARCHAR(50) NULL
 )
 GO
 CREATE TABLE [dbo].[VoidReasons] (

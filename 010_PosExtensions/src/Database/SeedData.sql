@@ -28,21 +28,29 @@ INSERT INTO [dbo].[OrderTypes] ([OrderTypeId], [OrderType], [ButtonPosition], [D
 INSERT INTO [dbo].[OrderTypes] ([OrderTypeId], [OrderType], [ButtonPosition], [Disable], [DefaultMenuCategoryId], [ShowRooms], [GuestAssignmentEnabled], [ShowGuestSelect], [ShowCustomerInfo], [ShowDeliveryZones], [ShowPhoneNumber], [QSCustomerNamePrompt], [PrintSuggestedGratuities], [IncludeInMinimumTipDeclaration], [RemoteDisplayColor], [RemoteDisplayTextColor], [SurchargeText]) VALUES (3, N'Delivery', 3, 0, 1, 0, 0, 0, 1, 1, 1, 0, 0, 1, N'Black', N'White', N'')
 SET IDENTITY_INSERT [dbo].[OrderTypes] OFF
 GO
+SET IDENTITY_INSERT [dbo].[uiLoginButtons] ON
+INSERT INTO [dbo].[uiLoginButtons] ([ButtonId], [ButtonDescription], [Disable]) VALUES (1, N'PIN', 0)
+INSERT INTO [dbo].[uiLoginButtons] ([ButtonId], [ButtonDescription], [Disable]) VALUES (2, N'USER NAME', 0)
+INSERT INTO [dbo].[uiLoginButtons] ([ButtonId], [ButtonDescription], [Disable]) VALUES (3, N'CARD', 1)
+INSERT INTO [dbo].[uiLoginButtons] ([ButtonId], [ButtonDescription], [Disable]) VALUES (4, N'FINGERPRINT', 1)
+INSERT INTO [dbo].[uiLoginButtons] ([ButtonId], [ButtonDescription], [Disable]) VALUES (5, N'IBUTTON', 1)
+SET IDENTITY_INSERT [dbo].[uiLoginButtons] OFF
+GO
 SET IDENTITY_INSERT [dbo].[MenuCategories] ON
-INSERT INTO [dbo].[MenuCategories] ([MenuCategoryId], [MenuCategoryName], [MenuTypeId], [ButtonPosition], [Visibility], [Availability], [IsRetail], [TaxRateId], [VisibleColumns], [VisibleRows], [Day1], [Day2], [Day3], [Day4], [Day5], [Day6], [Day7]) VALUES (1, N'Appetizers', 1, 1, 2, 0, 0, 1, 4, 5, 1, 1, 1, 1, 1, 1, 1)
-INSERT INTO [dbo].[MenuCategories] ([MenuCategoryId], [MenuCategoryName], [MenuTypeId], [ButtonPosition], [Visibility], [Availability], [IsRetail], [TaxRateId], [VisibleColumns], [VisibleRows], [Day1], [Day2], [Day3], [Day4], [Day5], [Day6], [Day7]) VALUES (2, N'Entrees', 1, 2, 2, 0, 0, 1, 4, 5, 1, 1, 1, 1, 1, 1, 1)
-INSERT INTO [dbo].[MenuCategories] ([MenuCategoryId], [MenuCategoryName], [MenuTypeId], [ButtonPosition], [Visibility], [Availability], [IsRetail], [TaxRateId], [VisibleColumns], [VisibleRows], [Day1], [Day2], [Day3], [Day4], [Day5], [Day6], [Day7]) VALUES (3, N'Drinks', 1, 3, 2, 0, 0, 1, 4, 5, 1, 1, 1, 1, 1, 1, 1)
-INSERT INTO [dbo].[MenuCategories] ([MenuCategoryId], [MenuCategoryName], [MenuTypeId], [ButtonPosition], [Visibility], [Availability], [IsRetail], [TaxRateId], [VisibleColumns], [VisibleRows], [Day1], [Day2], [Day3], [Day4], [Day5], [Day6], [Day7]) VALUES (4, N'Beer', 2, 1, 2, 0, 0, 1, 4, 5, 1, 1, 1, 1, 1, 1, 1)
-INSERT INTO [dbo].[MenuCategories] ([MenuCategoryId], [MenuCategoryName], [MenuTypeId], [ButtonPosition], [Visibility], [Availability], [IsRetail], [TaxRateId], [VisibleColumns], [VisibleRows], [Day1], [Day2], [Day3], [Day4], [Day5], [Day6], [Day7]) VALUES (5, N'Cocktails', 2, 2, 2, 0, 0, 1, 4, 5, 1, 1, 1, 1, 1, 1, 1)
+INSERT INTO [dbo].[MenuCategories] ([MenuCategoryId], [MenuCategoryName], [MenuTypeId], [ButtonPosition], [Visibility], [Availability], [IsRetail], [TaxRateId], [VisibleColumns], [VisibleRows], [TimeOn], [TimeOff], [Day1], [Day2], [Day3], [Day4], [Day5], [Day6], [Day7]) VALUES (1, N'Appetizers', 1, 1, 2, 0, 0, 1, 4, 5, N'1900-01-01 00:00:00', N'1900-01-01 23:59:00', 1, 1, 1, 1, 1, 1, 1)
+INSERT INTO [dbo].[MenuCategories] ([MenuCategoryId], [MenuCategoryName], [MenuTypeId], [ButtonPosition], [Visibility], [Availability], [IsRetail], [TaxRateId], [VisibleColumns], [VisibleRows], [TimeOn], [TimeOff], [Day1], [Day2], [Day3], [Day4], [Day5], [Day6], [Day7]) VALUES (2, N'Entrees', 1, 2, 2, 0, 0, 1, 4, 5, N'1900-01-01 00:00:00', N'1900-01-01 23:59:00', 1, 1, 1, 1, 1, 1, 1)
+INSERT INTO [dbo].[MenuCategories] ([MenuCategoryId], [MenuCategoryName], [MenuTypeId], [ButtonPosition], [Visibility], [Availability], [IsRetail], [TaxRateId], [VisibleColumns], [VisibleRows], [TimeOn], [TimeOff], [Day1], [Day2], [Day3], [Day4], [Day5], [Day6], [Day7]) VALUES (3, N'Drinks', 1, 3, 2, 0, 0, 1, 4, 5, N'1900-01-01 00:00:00', N'1900-01-01 23:59:00', 1, 1, 1, 1, 1, 1, 1)
+INSERT INTO [dbo].[MenuCategories] ([MenuCategoryId], [MenuCategoryName], [MenuTypeId], [ButtonPosition], [Visibility], [Availability], [IsRetail], [TaxRateId], [VisibleColumns], [VisibleRows], [TimeOn], [TimeOff], [Day1], [Day2], [Day3], [Day4], [Day5], [Day6], [Day7]) VALUES (4, N'Beer', 2, 1, 2, 0, 0, 1, 4, 5, N'1900-01-01 00:00:00', N'1900-01-01 23:59:00', 1, 1, 1, 1, 1, 1, 1)
+INSERT INTO [dbo].[MenuCategories] ([MenuCategoryId], [MenuCategoryName], [MenuTypeId], [ButtonPosition], [Visibility], [Availability], [IsRetail], [TaxRateId], [VisibleColumns], [VisibleRows], [TimeOn], [TimeOff], [Day1], [Day2], [Day3], [Day4], [Day5], [Day6], [Day7]) VALUES (5, N'Cocktails', 2, 2, 2, 0, 0, 1, 4, 5, N'1900-01-01 00:00:00', N'1900-01-01 23:59:00', 1, 1, 1, 1, 1, 1, 1)
 SET IDENTITY_INSERT [dbo].[MenuCategories] OFF
 GO
 SET IDENTITY_INSERT [dbo].[RegularMenu] ON
-INSERT INTO [dbo].[RegularMenu] ([RegularItemId], [ItemName], [PrepText], [MenuCategoryId], [ButtonPosition], [Visibility], [Availability], [Price], [TaxRateId], [Prep1], [OrderTypeId], [RestrictDays], [Day1], [Day2], [Day3], [Day4], [Day5], [Day6], [Day7]) VALUES (1, N'Wings', N'Wings', 1, 1, 2, 0, 8.99, 1, 1, 0, 0, 1, 1, 1, 1, 1, 1, 1)
-INSERT INTO [dbo].[RegularMenu] ([RegularItemId], [ItemName], [PrepText], [MenuCategoryId], [ButtonPosition], [Visibility], [Availability], [Price], [TaxRateId], [Prep1], [OrderTypeId], [RestrictDays], [Day1], [Day2], [Day3], [Day4], [Day5], [Day6], [Day7]) VALUES (2, N'Nachos', N'Nachos', 1, 2, 2, 0, 7.49, 1, 1, 0, 0, 1, 1, 1, 1, 1, 1, 1)
-INSERT INTO [dbo].[RegularMenu] ([RegularItemId], [ItemName], [PrepText], [MenuCategoryId], [ButtonPosition], [Visibility], [Availability], [Price], [TaxRateId], [Prep1], [OrderTypeId], [RestrictDays], [Day1], [Day2], [Day3], [Day4], [Day5], [Day6], [Day7]) VALUES (3, N'Burger', N'Burger', 2, 3, 2, 0, 11.99, 1, 1, 0, 0, 1, 1, 1, 1, 1, 1, 1)
-INSERT INTO [dbo].[RegularMenu] ([RegularItemId], [ItemName], [PrepText], [MenuCategoryId], [ButtonPosition], [Visibility], [Availability], [Price], [TaxRateId], [Prep1], [OrderTypeId], [RestrictDays], [Day1], [Day2], [Day3], [Day4], [Day5], [Day6], [Day7]) VALUES (4, N'Chicken Sandwich', N'Chicken Sandwich', 2, 4, 2, 0, 10.49, 1, 1, 0, 0, 1, 1, 1, 1, 1, 1, 1)
-INSERT INTO [dbo].[RegularMenu] ([RegularItemId], [ItemName], [PrepText], [MenuCategoryId], [ButtonPosition], [Visibility], [Availability], [Price], [TaxRateId], [Prep1], [OrderTypeId], [RestrictDays], [Day1], [Day2], [Day3], [Day4], [Day5], [Day6], [Day7]) VALUES (5, N'Soda', N'Soda', 3, 5, 2, 0, 1.99, 1, 0, 0, 0, 1, 1, 1, 1, 1, 1, 1)
-INSERT INTO [dbo].[RegularMenu] ([RegularItemId], [ItemName], [PrepText], [MenuCategoryId], [ButtonPosition], [Visibility], [Availability], [Price], [TaxRateId], [Prep1], [OrderTypeId], [RestrictDays], [Day1], [Day2], [Day3], [Day4], [Day5], [Day6], [Day7]) VALUES (6, N'Iced Tea', N'Iced Tea', 3, 6, 2, 0, 1.99, 1, 0, 0, 0, 1, 1, 1, 1, 1, 1, 1)
+INSERT INTO [dbo].[RegularMenu] ([RegularItemId], [ItemName], [PrepText], [MenuCategoryId], [ButtonPosition], [Visibility], [Availability], [Price], [TaxRateId], [Prep1], [OrderTypeId], [RestrictDays], [TimeOn], [TimeOff], [Day1], [Day2], [Day3], [Day4], [Day5], [Day6], [Day7]) VALUES (1, N'Wings', N'Wings', 1, 1, 2, 0, 8.99, 1, 1, 0, 0, N'1900-01-01 00:00:00', N'1900-01-01 23:59:00', 1, 1, 1, 1, 1, 1, 1)
+INSERT INTO [dbo].[RegularMenu] ([RegularItemId], [ItemName], [PrepText], [MenuCategoryId], [ButtonPosition], [Visibility], [Availability], [Price], [TaxRateId], [Prep1], [OrderTypeId], [RestrictDays], [TimeOn], [TimeOff], [Day1], [Day2], [Day3], [Day4], [Day5], [Day6], [Day7]) VALUES (2, N'Nachos', N'Nachos', 1, 2, 2, 0, 7.49, 1, 1, 0, 0, N'1900-01-01 00:00:00', N'1900-01-01 23:59:00', 1, 1, 1, 1, 1, 1, 1)
+INSERT INTO [dbo].[RegularMenu] ([RegularItemId], [ItemName], [PrepText], [MenuCategoryId], [ButtonPosition], [Visibility], [Availability], [Price], [TaxRateId], [Prep1], [OrderTypeId], [RestrictDays], [TimeOn], [TimeOff], [Day1], [Day2], [Day3], [Day4], [Day5], [Day6], [Day7]) VALUES (3, N'Burger', N'Burger', 2, 3, 2, 0, 11.99, 1, 1, 0, 0, N'1900-01-01 00:00:00', N'1900-01-01 23:59:00', 1, 1, 1, 1, 1, 1, 1)
+INSERT INTO [dbo].[RegularMenu] ([RegularItemId], [ItemName], [PrepText], [MenuCategoryId], [ButtonPosition], [Visibility], [Availability], [Price], [TaxRateId], [Prep1], [OrderTypeId], [RestrictDays], [TimeOn], [TimeOff], [Day1], [Day2], [Day3], [Day4], [Day5], [Day6], [Day7]) VALUES (4, N'Chicken Sandwich', N'Chicken Sandwich', 2, 4, 2, 0, 10.49, 1, 1, 0, 0, N'1900-01-01 00:00:00', N'1900-01-01 23:59:00', 1, 1, 1, 1, 1, 1, 1)
+INSERT INTO [dbo].[RegularMenu] ([RegularItemId], [ItemName], [PrepText], [MenuCategoryId], [ButtonPosition], [Visibility], [Availability], [Price], [TaxRateId], [Prep1], [OrderTypeId], [RestrictDays], [TimeOn], [TimeOff], [Day1], [Day2], [Day3], [Day4], [Day5], [Day6], [Day7]) VALUES (5, N'Soda', N'Soda', 3, 5, 2, 0, 1.99, 1, 0, 0, 0, N'1900-01-01 00:00:00', N'1900-01-01 23:59:00', 1, 1, 1, 1, 1, 1, 1)
+INSERT INTO [dbo].[RegularMenu] ([RegularItemId], [ItemName], [PrepText], [MenuCategoryId], [ButtonPosition], [Visibility], [Availability], [Price], [TaxRateId], [Prep1], [OrderTypeId], [RestrictDays], [TimeOn], [TimeOff], [Day1], [Day2], [Day3], [Day4], [Day5], [Day6], [Day7]) VALUES (6, N'Iced Tea', N'Iced Tea', 3, 6, 2, 0, 1.99, 1, 0, 0, 0, N'1900-01-01 00:00:00', N'1900-01-01 23:59:00', 1, 1, 1, 1, 1, 1, 1)
 SET IDENTITY_INSERT [dbo].[RegularMenu] OFF
 GO
 SET IDENTITY_INSERT [dbo].[OptionalLevels] ON
@@ -72,10 +80,10 @@ INSERT INTO [dbo].[MenuOptionalAssignments] ([MenuOptionalMapId], [RegularItemId
 SET IDENTITY_INSERT [dbo].[MenuOptionalAssignments] OFF
 GO
 SET IDENTITY_INSERT [dbo].[BarMenu] ON
-INSERT INTO [dbo].[BarMenu] ([BarItemId], [BarMenuItem], [MenuCategoryId], [ButtonPosition], [Visibility], [Availability], [Price]) VALUES (1, N'Draft Beer', 4, 1, 2, 0, 5.0)
-INSERT INTO [dbo].[BarMenu] ([BarItemId], [BarMenuItem], [MenuCategoryId], [ButtonPosition], [Visibility], [Availability], [Price]) VALUES (2, N'Bottled Beer', 4, 2, 2, 0, 4.5)
-INSERT INTO [dbo].[BarMenu] ([BarItemId], [BarMenuItem], [MenuCategoryId], [ButtonPosition], [Visibility], [Availability], [Price]) VALUES (3, N'Margarita', 5, 1, 2, 0, 8.0)
-INSERT INTO [dbo].[BarMenu] ([BarItemId], [BarMenuItem], [MenuCategoryId], [ButtonPosition], [Visibility], [Availability], [Price]) VALUES (4, N'Mojito', 5, 2, 2, 0, 8.5)
+INSERT INTO [dbo].[BarMenu] ([BarItemId], [BarMenuItem], [MenuCategoryId], [ButtonPosition], [Visibility], [Availability], [Price], [TimeOn], [TimeOff]) VALUES (1, N'Draft Beer', 4, 1, 2, 0, 5.0, N'1900-01-01 00:00:00', N'1900-01-01 23:59:00')
+INSERT INTO [dbo].[BarMenu] ([BarItemId], [BarMenuItem], [MenuCategoryId], [ButtonPosition], [Visibility], [Availability], [Price], [TimeOn], [TimeOff]) VALUES (2, N'Bottled Beer', 4, 2, 2, 0, 4.5, N'1900-01-01 00:00:00', N'1900-01-01 23:59:00')
+INSERT INTO [dbo].[BarMenu] ([BarItemId], [BarMenuItem], [MenuCategoryId], [ButtonPosition], [Visibility], [Availability], [Price], [TimeOn], [TimeOff]) VALUES (3, N'Margarita', 5, 1, 2, 0, 8.0, N'1900-01-01 00:00:00', N'1900-01-01 23:59:00')
+INSERT INTO [dbo].[BarMenu] ([BarItemId], [BarMenuItem], [MenuCategoryId], [ButtonPosition], [Visibility], [Availability], [Price], [TimeOn], [TimeOff]) VALUES (4, N'Mojito', 5, 2, 2, 0, 8.5, N'1900-01-01 00:00:00', N'1900-01-01 23:59:00')
 SET IDENTITY_INSERT [dbo].[BarMenu] OFF
 GO
 SET IDENTITY_INSERT [dbo].[BarOptionals] ON
@@ -381,13 +389,11 @@ INSERT INTO [dbo].[LocationSettingsBoolean] ([SettingKey], [SettingValue], [Loca
 INSERT INTO [dbo].[LocationSettingsBoolean] ([SettingKey], [SettingValue], [LocationSettingsTypeId]) VALUES (N'CustomerInfoAddressLine3', 0, 34)
 INSERT INTO [dbo].[LocationSettingsBoolean] ([SettingKey], [SettingValue], [LocationSettingsTypeId]) VALUES (N'CustomerInfoAddressNotes', 1, 34)
 INSERT INTO [dbo].[LocationSettingsBoolean] ([SettingKey], [SettingValue], [LocationSettingsTypeId]) VALUES (N'CustomerInfoBlockButton', 1, 34)
-INSERT INTO [dbo].[LocationSettingsBoolean] ([SettingKey], [SettingValue], [LocationSettingsTypeId]) VALUES (N'CustomerInfoCustomerImage', 0, 34)
 INSERT INTO [dbo].[LocationSettingsBoolean] ([SettingKey], [SettingValue], [LocationSettingsTypeId]) VALUES (N'CustomerInfoLoyaltyButton', 0, 34)
 INSERT INTO [dbo].[LocationSettingsBoolean] ([SettingKey], [SettingValue], [LocationSettingsTypeId]) VALUES (N'CustomerInfoMapButton', 1, 34)
 INSERT INTO [dbo].[LocationSettingsBoolean] ([SettingKey], [SettingValue], [LocationSettingsTypeId]) VALUES (N'CustomerInfoOrdersButton', 1, 34)
 INSERT INTO [dbo].[LocationSettingsBoolean] ([SettingKey], [SettingValue], [LocationSettingsTypeId]) VALUES (N'CustomerInfoReorderButton', 1, 34)
 INSERT INTO [dbo].[LocationSettingsBoolean] ([SettingKey], [SettingValue], [LocationSettingsTypeId]) VALUES (N'CustomerInfoRouteButton', 1, 34)
-INSERT INTO [dbo].[LocationSettingsBoolean] ([SettingKey], [SettingValue], [LocationSettingsTypeId]) VALUES (N'CustomerInfoSignatureImage', 0, 34)
 INSERT INTO [dbo].[LocationSettingsBoolean] ([SettingKey], [SettingValue], [LocationSettingsTypeId]) VALUES (N'CustomerInfoUserDefinedField1', 0, 34)
 INSERT INTO [dbo].[LocationSettingsBoolean] ([SettingKey], [SettingValue], [LocationSettingsTypeId]) VALUES (N'CustomerInfoUserDefinedField2', 0, 34)
 INSERT INTO [dbo].[LocationSettingsBoolean] ([SettingKey], [SettingValue], [LocationSettingsTypeId]) VALUES (N'CustomerInfoUserDefinedField3', 0, 34)

@@ -66,6 +66,7 @@ namespace System.Data.SqlClient.TSql
         Statement ParseIf()
         {
             var st = new IfStatement();
+            st.Tokens.Add(Current);
             _pos++;
             int depth = 0;
             while (Current != null && !(depth == 0 && st.Condition.Any(t => !t.IsBlank) && Current.Kind == TokenKind.Word && StatementStarts.Contains(Current.Text)))
@@ -91,7 +92,7 @@ namespace System.Data.SqlClient.TSql
             {
                 var t = Current;
                 if (depth == 0 && t.Is("VALUES")) first = "INSERT VALUES";
-                if (depth == 0 && caseDepth == 0 && previous != null && (t.IsSymbol(";") || (t.Kind == TokenKind.Word && StartsNew(first, previous, t))))
+                if (depth == 0 && caseDepth == 0 && previous != null && (t.IsSymbol(";") || (t.Kind == TokenKind.Word && StartsNew(first, previous, t, NextWord()))))
                     break;
                 if (t.IsSymbol("(")) depth++;
                 else if (t.IsSymbol(")")) depth--;
@@ -104,9 +105,10 @@ namespace System.Data.SqlClient.TSql
             return st;
         }
 
-        static bool StartsNew(string first, Token previous, Token t)
+        static bool StartsNew(string first, Token previous, Token t, Token next)
         {
             if (!StatementStarts.Contains(t.Text)) return false;
+            if ((t.Is("ALTER") || t.Is("DROP")) && next != null && (next.Is("COLUMN") || next.Is("CONSTRAINT"))) return false;
             if (t.Is("GO")) return true;
             if ((t.Is("UPDATE") || t.Is("DELETE")) && previous.Is("ON")) return false;
             if (t.Is("SET")) return first != "UPDATE" && first != "ALTER";
@@ -115,11 +117,13 @@ namespace System.Data.SqlClient.TSql
             return true;
         }
 
-        bool NextWordIs(params string[] words)
+        Token NextWord()
         {
             for (int i = _pos + 1; i < _tokens.Count; i++)
-                if (!_tokens[i].IsBlank) return words.Any(w => _tokens[i].Is(w));
-            return false;
+                if (!_tokens[i].IsBlank) return _tokens[i];
+            return null;
         }
+
+        bool NextWordIs(params string[] words) => NextWord() is Token next && words.Any(w => next.Is(w));
     }
 }

@@ -15,12 +15,13 @@ namespace System.Data.SqlClient.TSql
         static readonly HashSet<string> Types = new HashSet<string>(TextTypes.Concat(new[] { "int", "bigint", "smallint", "tinyint", "bit", "money", "smallmoney", "decimal", "numeric", "float", "real", "datetime", "datetime2", "smalldatetime", "date", "time", "datetimeoffset", "uniqueidentifier", "varbinary", "binary", "image", "timestamp", "rowversion" }), StringComparer.OrdinalIgnoreCase);
         static readonly HashSet<string> StringFunctions = new HashSet<string>(StringComparer.OrdinalIgnoreCase) { "ltrim", "rtrim", "str", "upper", "lower", "substring", "replace", "tsql_left", "tsql_right", "char", "space", "ifnull", "cast", "convert", "datename", "newid" };
         static readonly HashSet<string> TableHints = new HashSet<string>(StringComparer.OrdinalIgnoreCase) { "NOLOCK", "ROWLOCK", "UPDLOCK", "HOLDLOCK", "READPAST", "TABLOCK", "TABLOCKX", "PAD_INDEX", "STATISTICS_NORECOMPUTE", "IGNORE_DUP_KEY", "ALLOW_ROW_LOCKS", "ALLOW_PAGE_LOCKS", "FILLFACTOR", "OPTIMIZE_FOR_SEQUENTIAL_KEY", "DATA_COMPRESSION", "SORT_IN_TEMPDB", "ONLINE", "DROP_EXISTING" };
-        static readonly Regex UsDate = new Regex(@"^(\d{1,2})/(\d{1,2})/(\d{4})( +\d{1,2}:\d{2}(:\d{2}(\.\d+)?)?( *[AaPp][Mm])?)?$");
+        static readonly Regex UsDate = new Regex(@"^\d{1,2}/\d{1,2}/\d{4}( +\d{1,2}:\d{2}(:\d{2}(\.\d+)?)?( *[AaPp][Mm])?)?$");
+        static readonly Regex IsoDate = new Regex(@"^\d{4}-\d{2}-\d{2}([ T]\d{2}:\d{2}(:\d{2}(\.\d+)?)?)?$");
 
         /// <summary>The statement in SQLite's dialect, after every rule below, in this order.</summary>
         public static string Rewrite(IEnumerable<Token> statement)
         {
-            var passes = new Action<List<Token>>[] { Qualifiers, Convert, Casts, Functions, Literals, Concatenation, Top, OffsetFetch, Hints, InsertDelete, CreateTable };
+            var passes = new Action<List<Token>>[] { Qualifiers, Convert, Casts, Functions, Literals, Concatenation, Top, OffsetFetch, Hints, InsertDelete, Joins, UpdateSet, CreateTable };
             var tokens = statement.ToList();
             foreach (var pass in passes)
             {
@@ -28,6 +29,14 @@ namespace System.Data.SqlClient.TSql
                 tokens = TSqlLexer.Tokenize(TSqlLexer.Join(tokens));
             }
             return TSqlLexer.Join(tokens).Trim();
+        }
+
+        /// <summary>The statement's tokens without database and schema qualifiers.</summary>
+        public static List<Token> Unqualified(IEnumerable<Token> statement)
+        {
+            var tokens = statement.ToList();
+            Qualifiers(tokens);
+            return TSqlLexer.Tokenize(TSqlLexer.Join(tokens));
         }
 
         /// <summary>[db].[dbo].T, dbo.T and db..T become T; information_schema.x and sys.x the stand-in's views.</summary>
@@ -131,13 +140,14 @@ namespace System.Data.SqlClient.TSql
 
         static string UnqualifiedName(string name) => name.Split('.').Last().Trim('[', ']');
 
-        /// <summary>US date literals ('3/5/2024 14:05') become the ISO text that dates are kept in.</summary>
+        /// <summary>Date literals ('3/5/2024 14:05', '2024-03-05', '2024-03-05T14:05') become the text that
+        /// dates are kept in ('2024-03-05 14:05:00'), so that they compare as SQL Server compares dates.</summary>
         static void Literals(List<Token> t)
         {
             foreach (var s in t.Where(x => x.Kind == TokenKind.String))
             {
                 var v = s.StringValue.Trim();
-                if (UsDate.IsMatch(v) && DateTime.TryParse(v, Globalization.CultureInfo.GetCultureInfo("en-US"), Globalization.DateTimeStyles.None, out var d))
+                if ((UsDate.IsMatch(v) || IsoDate.IsMatch(v)) && DateTime.TryParse(v, Globalization.CultureInfo.GetCultureInfo("en-US"), Globalization.DateTimeStyles.None, out var d))
                     s.Text = Token.Str(SqlServerFunctions.DateText(d)).Text;
             }
         }
@@ -247,8 +257,55 @@ namespace System.Data.SqlClient.TSql
             if (t[first].Is("DELETE") && n >= 0 && !t[n].Is("FROM")) t.Insert(first + 1, new Token(TokenKind.Word, " FROM"));
         }
 
+        /// <summary>A JOIN B JOIN C ON c1 ON c2 (joins nested without parentheses) becomes
+        /// A JOIN (B JOIN C ON c1) ON c2, the form SQLite reads.</summary>
+        static void Joins(List<Token> t)
+        {
+            var stacks = new Dictionary<int, List<(int Table, bool Nested)>>();
+            int depth = 0;
+            for (int i = 0; i < t.Count; i++)
+            {
+                if (t[i].IsSymbol("(")) { depth++; stacks.Remove(depth); continue; }
+                if (t[i].IsSymbol(")")) { stacks.Remove(depth); depth--; continue; }
+                if (!stacks.TryGetValue(depth, out var open)) stacks[depth] = open = new List<(int, bool)>();
+                if (t[i].Is("JOIN") && Prev(t, i) >= 0 && !t[Prev(t, i)].Is("CROSS"))
+                {
+                    if (open.Count > 0) open[open.Count - 1] = (open[open.Count - 1].Table, true);
+                    open.Add((Next(t, i), false));
+                }
+                else if (t[i].Is("ON") && open.Count > 0)
+                {
+                    var join = open[open.Count - 1];
+                    open.RemoveAt(open.Count - 1);
+                    if (!join.Nested) continue;
+                    t.Insert(i, new Token(TokenKind.Symbol, ") "));
+                    t.Insert(join.Table, new Token(TokenKind.Symbol, "("));
+                    i += 2;
+                }
+            }
+        }
+
+        /// <summary>UPDATE T SET T.Column = ... : SQLite takes the column name alone.</summary>
+        static void UpdateSet(List<Token> t)
+        {
+            int first = Next(t, -1);
+            if (first < 0 || !t[first].Is("UPDATE")) return;
+            int depth = 0;
+            bool inSet = false;
+            for (int i = first; i < t.Count; i++)
+            {
+                if (t[i].IsSymbol("(")) depth++;
+                else if (t[i].IsSymbol(")")) depth--;
+                else if (depth == 0 && t[i].Is("SET")) inSet = true;
+                else if (depth == 0 && (t[i].Is("WHERE") || t[i].Is("FROM"))) return;
+                else if (inSet && depth == 0 && (t[i].Kind == TokenKind.Word || t[i].Kind == TokenKind.Identifier) && NextIs(t, i, ".")
+                         && (Prev(t, i) < 0 || t[Prev(t, i)].Is("SET") || t[Prev(t, i)].IsSymbol(",")))
+                    t.RemoveRange(i, Next(t, i) - i + 1);
+            }
+        }
+
         /// <summary>CREATE TABLE / ALTER TABLE ADD column definitions: IDENTITY becomes INTEGER PRIMARY KEY
-        /// AUTOINCREMENT, text columns compare case-insensitively as SQL Server's default collation does,
+        /// AUTOINCREMENT, text (and guid) columns compare case-insensitively as SQL Server's default collation does,
         /// DEFAULT f() gets the parentheses SQLite needs.</summary>
         static void CreateTable(List<Token> t)
         {
@@ -290,7 +347,8 @@ namespace System.Data.SqlClient.TSql
                             def.Insert(f, new Token(TokenKind.Symbol, "("));
                         }
                     text = TSqlLexer.Join(def);
-                    if (typeAt < def.Count && TextTypes.Contains(def[typeAt].Name) && !def.Any(x => x.Is("COLLATE"))) text = text.TrimEnd() + " COLLATE NOCASE";
+                    bool caseless = typeAt < def.Count && (TextTypes.Contains(def[typeAt].Name) || def[typeAt].Is("uniqueidentifier"));
+                    if (caseless && !def.Any(x => x.Is("COLLATE"))) text = text.TrimEnd() + " COLLATE NOCASE";
                 }
                 t.RemoveRange(start, end - start);
                 t.Insert(start, new Token(TokenKind.Word, text));

@@ -23,7 +23,7 @@ namespace System.Data.SqlClient.TSql
             get
             {
                 var start = Text.IndexOf('\'');
-                return Text.Substring(start + 1, Text.Length - start - 2).Replace("''", "'");
+                return Text.Substring(start + 1, Math.Max(Text.Length - start - 2, 0)).Replace("''", "'");
             }
         }
 

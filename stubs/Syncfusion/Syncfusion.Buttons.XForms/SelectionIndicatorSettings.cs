@@ -3,14 +3,6 @@ using Xamarin.Forms;
 
 namespace Syncfusion.XForms.Buttons
 {
-    public enum SelectionIndicatorPosition
-    {
-        Fill,
-        Top,
-        Bottom,
-        Border
-    }
-
     public class SelectionIndicatorSettings : BindableObject
     {
         public Color Color { get; set; }

@@ -129,29 +129,4 @@ namespace Syncfusion.SfAutoComplete.XForms
             return item.GetType().GetProperty(DisplayMemberPath)?.GetValue(item)?.ToString();
         }
     }
-
-    public enum SuggestionMode
-    {
-        StartsWith,
-        Contains
-    }
-
-    public enum AutoCompleteMode
-    {
-        Suggest,
-        Append,
-        SuggestAppend
-    }
-
-    public class SelectionChangedEventArgs : EventArgs
-    {
-        public SelectionChangedEventArgs(object value, object removedItems)
-        {
-            Value = value;
-            RemovedItems = removedItems;
-        }
-
-        public object Value { get; }
-        public object RemovedItems { get; }
-    }
 }

@@ -149,16 +149,4 @@ namespace Syncfusion.XForms.ComboBox
 
         private static string MemberText(object item, string path) => MemberValue(item, path)?.ToString();
     }
-
-    public class SelectionChangedEventArgs : EventArgs
-    {
-        public SelectionChangedEventArgs(object value, object removedItems)
-        {
-            Value = value;
-            RemovedItems = removedItems;
-        }
-
-        public object Value { get; }
-        public object RemovedItems { get; }
-    }
 }

@@ -17,16 +17,4 @@ namespace Syncfusion.ListView.XForms
         public int Position { get; }
         public bool Handled { get; set; }
     }
-
-    public class ItemSelectionChangedEventArgs : EventArgs
-    {
-        public ItemSelectionChangedEventArgs(IList<object> addedItems, IList<object> removedItems)
-        {
-            AddedItems = addedItems;
-            RemovedItems = removedItems;
-        }
-
-        public IList<object> AddedItems { get; }
-        public IList<object> RemovedItems { get; }
-    }
 }

@@ -16,17 +16,4 @@ namespace Syncfusion.ListView.XForms
         {
         }
     }
-
-    public class LinearLayout : LayoutBase
-    {
-    }
-
-    public class GridLayout : LayoutBase
-    {
-        public static readonly BindableProperty SpanCountProperty =
-            BindableProperty.Create(nameof(SpanCount), typeof(int), typeof(GridLayout), 2,
-                propertyChanged: (b, o, n) => ((GridLayout)b).OnLayoutChanged());
-
-        public int SpanCount { get => (int)GetValue(SpanCountProperty); set => SetValue(SpanCountProperty, value); }
-    }
 }

@@ -79,24 +79,4 @@ namespace Syncfusion.SfNumericTextBox.XForms
             _updating = false;
         }
     }
-
-    public enum SpinButtonsPlacement
-    {
-        None,
-        OnRight,
-        OnLeft
-    }
-
-    public class ValueEventArgs : EventArgs
-    {
-        public ValueEventArgs(object value) => Value = value;
-
-        public object Value { get; }
-    }
-
-    /// <summary>Reads a culture name such as "en-US" from XAML.</summary>
-    public class CultureInfoTypeConverter : Xamarin.Forms.TypeConverter
-    {
-        public override object ConvertFromInvariantString(string value) => new CultureInfo(value);
-    }
 }

@@ -52,11 +52,4 @@ namespace Syncfusion.SfNumericUpDown.XForms
             ValueChanged?.Invoke(this, new ValueEventArgs(value));
         }
     }
-
-    public class ValueEventArgs : EventArgs
-    {
-        public ValueEventArgs(object value) => Value = value;
-
-        public object Value { get; }
-    }
 }

@@ -499,9 +499,9 @@ Partial Public Class CreditCardsViewModel
             ' The command parameter must convert to Integer. That conversion happens here in the
             ' lambda, outside the handler's Try, so a failure is not logged by it.
             ChargeAmountNumberPadButtonCommand = New RelayCommand(Of Object)(Sub(x) ChargeAmountNumberPadClicked(x))
-            MainButtonCommand = New RelayCommand(Of Object)(Async Sub(x) MainButtonClicked())
+            MainButtonCommand = New RelayCommand(Of Object)(Async Sub(x) Await MainButtonClicked(CInt(x)))
 
-            IDEntryNumberPadCommand = New RelayCommand(Of Object)(Async Sub(x) IDEntryNumberPadClicked(x))
+            IDEntryNumberPadCommand = New RelayCommand(Of Object)(Async Sub(x) Await IdEntryNumberPadButtonClicked(CInt(x)))
             TransactionSelectedCommand = New RelayCommand(Of Object)(Async Sub(x) TransactionSelected(x))
 
             VoiceAuthNumberPadButtonCommand = New RelayCommand(Of Object)(Sub(x) VoiceAuthNumberPadClicked(x))

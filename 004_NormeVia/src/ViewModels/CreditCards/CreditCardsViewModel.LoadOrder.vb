@@ -63,7 +63,7 @@ Partial Public Class CreditCardsViewModel
                 .PaymentsReceived = Await HttpClient.OrderTransactionsTotal(.OrderId.GetValueOrDefault)
                 .PaymentsReceivedText = Strings.FormatCurrency(.PaymentsReceived)
                 ' An unknown server id shows the fallback text instead of Nothing.
-                .ServerNameText = (From x In Dataservice.Users Where x.UserId = .ServerUserId Select x.FullNameFirstLast).DefaultIfEmpty("server name error").FirstOrDefault
+                .ServerNameText = (From x In Dataservice.Users Where x.UserId = .UserId Select x.FullNameFirstLast).DefaultIfEmpty("server name error").FirstOrDefault
 
                 ' Bar tabs always charge the full balance. A split order charges its total divided
                 ' by the split, rounded to cents. For example, 50.00 split 3 ways gives 16.67, and

@@ -156,7 +156,7 @@ Partial Public Class OrderEntryViewModel
                 For Each item In check.OrderItems.Where(Function(x) x.ItemType = eItemTypeId.Regular And x.ItemStatusID = 0)
                     ' An ordered item with no match in RegularMenuItems throws here, and the whole
                     ' function then returns 0.
-                    Dim recipe = RegularMenuItems.Where(Function(x) x.itemId = item.ItemID).FirstOrDefault.Recipe
+                    Dim recipe = RegularMenuItems.Where(Function(x) x.RegularItemId = item.ItemID).FirstOrDefault.Recipe
                     For Each regItem In recipe
                         If regItem.ItemId = recipeItem.ItemId Then
                             total += regItem.Quantity * item.Qty

@@ -68,7 +68,7 @@ Namespace ViewModels.OrderEntry
 
                 Dim categoryId As Integer = 0
                 If MenuTypeID = 1 Then
-                    Dim foundMenuItem = RegularMenuItems.Where(Function(rm) rm.MenuItemId = ItemId).FirstOrDefault
+                    Dim foundMenuItem = RegularMenuItems.Where(Function(rm) rm.RegularItemId = ItemId).FirstOrDefault
                     categoryId = If(foundMenuItem Is Nothing, 0, foundMenuItem.MenuCategoryId.GetValueOrDefault)
                 Else
                     Dim foundItem = barMenuItems.Where(Function(rm) rm.BarItemId = ItemId).FirstOrDefault
@@ -149,7 +149,7 @@ Namespace ViewModels.OrderEntry
 
                 ' SpecialType 0 matches one menu item and SpecialType 1 matches its category. Only
                 ' the first match in regularMenuSpecials is applied.
-                Dim results = regularMenuSpecials.Where(Function(rs) IsInTimeRange(rs.TimeSpanOn, rs.TimeSpanOff) = True And IsSameDayOfWeekWithNextDayFix(rs.DayOfWeek, rs.TimeSpanOn, rs.TimeSpanOff) = True And ((rs.SpecialType = 0 And rs.MenuItemId = regularItem.MenuItemId) Or (rs.SpecialType = 1 And rs.MenuCategoryId = regularItem.MenuCategoryId)))
+                Dim results = regularMenuSpecials.Where(Function(rs) IsInTimeRange(rs.TimeSpanOn, rs.TimeSpanOff) = True And IsSameDayOfWeekWithNextDayFix(rs.DayOfWeek, rs.TimeSpanOn, rs.TimeSpanOff) = True And ((rs.SpecialType = 0 And rs.RegularItemId = regularItem.RegularItemId) Or (rs.SpecialType = 1 And rs.MenuCategoryId = regularItem.MenuCategoryId)))
 
                 For Each item In results
                     If IsInTimeRange(item.TimeSpanOn, item.TimeSpanOff) = True Then

@@ -14,8 +14,8 @@ Partial Public Class OrderEntryViewModel
 
             ' An unknown guid leaves lDiscount as Nothing, and the query then fails when counted,
             ' which ends in the Catch and returns False.
-            Dim lDiscount As Discount = (From d In DiscountsCurrentList Where d.Guid = currentDiscountGuid).FirstOrDefault
-            Dim lDiscountsList As IEnumerable(Of DiscountAssignment) = From d In Dataservice.DiscountAssignments Where d.MainDiscountId = lDiscount.DiscountId
+            Dim lDiscount As Discount = (From d In DiscountsCurrentList Where d.CurrentDiscountGuid = currentDiscountGuid).FirstOrDefault
+            Dim lDiscountsList As IEnumerable(Of DiscountAssignment) = From d In Dataservice.DiscountAssignments Where d.DiscountId = lDiscount.DiscountId
 
             If lDiscountsList.Count > 0 Then
 

@@ -18,7 +18,7 @@ Partial Public Class OrderEntryViewModel : Inherits BaseViewModel
     ''' </summary>
     Private Function GetBarItemPriceFromPriceRule(item As BarMenu, priceRuleId As Integer, upchargeSelected As Boolean) As BooleanDoubleValuePair
         Try
-            Dim priceRule As PriceRule = Dataservice.PriceRules.Where(Function(x) x.PriceRuleId = priceRuleId).FirstOrDefault()
+            Dim priceRule As PriceRule = Dataservice.PriceRules.Where(Function(x) x.Id = priceRuleId).FirstOrDefault()
             'something like 10% off this item
             If upchargeSelected AndAlso priceRule.ExcludeUpcharges Then
                 Return New BooleanDoubleValuePair With {.BooleanValue = False, .DoubleValue = item.Price.GetValueOrDefault()}

@@ -33,7 +33,7 @@ Partial Public Class OrderEntryViewModel
                 For Each order In gc.OrderItems.Where(Function(x) x.ItemType = eItemTypeId.MenuItem)
                     ' An item with no counter yields -1. That value is skipped below, so such
                     ' items have no limit.
-                    Dim lastOrderedQuantity = CInt(MenuItemCounters.Where(Function(x) x.MenuItemId = order.ItemId).Select(Function(x) x.CurrentQuantity).DefaultIfEmpty(-1).FirstOrDefault)
+                    Dim lastOrderedQuantity = CInt(MenuItemCounters.Where(Function(x) x.ItemId = order.ItemId).Select(Function(x) x.CurrentQuantity).DefaultIfEmpty(-1).FirstOrDefault)
                     ' is #ordered > #available.
                     If order.Qty > lastOrderedQuantity Then
                         If lastOrderedQuantity <> -1 Then
@@ -72,7 +72,7 @@ Partial Public Class OrderEntryViewModel
     ''' </summary>
     Private Async Function GetBarItemActivePriceRuleId(item As BarMenu) As Task(Of Integer)
         Try
-            Dim barItemPriceRules = (From x In Dataservice.PriceRules Where x.BarMenuItemId = item.BarMenuId).ToList
+            Dim barItemPriceRules = (From x In Dataservice.PriceRules Where x.ItemId = item.BarItemId).ToList
 
             ' Skips the service call when there is no rule to choose from.
             If barItemPriceRules.Count = 0 Then

@@ -79,7 +79,7 @@ Partial Public Class OrderEntryViewModel : Inherits BaseViewModel
                         Return False
                     Else
                         For Each Gcheck As GuestCheck In GuestCheckList
-                            Dim MenuItems As IEnumerable(Of TicketDetail) = Gcheck.OrderItems.Where(Function(l) l.ItemGuid = MenuItemGuid)
+                            Dim MenuItems As IEnumerable(Of TicketDetail) = Gcheck.OrderItems.Where(Function(l) l.OrderItemGuid = MenuItemGuid)
                             If MenuItems.Count > 0 Then
                                 'Found Item
                                 Dim CountTest As Double? = MenuItems.FirstOrDefault().Qty - MenuItems.FirstOrDefault().DiscountQty
@@ -111,7 +111,7 @@ Partial Public Class OrderEntryViewModel : Inherits BaseViewModel
                         If (MenuItemGuid <> String.Empty) Then
                             x += 1
                             For Each Gcheck As GuestCheck In GuestCheckList
-                                Dim MenuItems As IEnumerable(Of TicketDetail) = Gcheck.OrderItems.Where(Function(l) l.ItemGuid = DiscountAssign.MenuItemGuid)
+                                Dim MenuItems As IEnumerable(Of TicketDetail) = Gcheck.OrderItems.Where(Function(l) l.OrderItemGuid = DiscountAssign.MenuItemGuid)
                                 If MenuItems.Count > 0 Then
                                     'Found Item
                                     Dim CountTest As Double? = MenuItems.FirstOrDefault().Qty - MenuItems.FirstOrDefault().DiscountQty

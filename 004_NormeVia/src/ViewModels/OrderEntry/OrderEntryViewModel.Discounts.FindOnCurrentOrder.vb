@@ -23,7 +23,7 @@ Partial Public Class OrderEntryViewModel
             isNewDiscount = IsMultiPartDiscount(currentDiscountGuid)
             ' If no discount in the list has this Guid, this is Nothing and the first access to it
             ' throws, ending the walk through the Catch.
-            Dim currentDiscount As Discount = DiscountsCurrentList.Where(Function(x) x.GuidId = currentDiscountGuid).FirstOrDefault
+            Dim currentDiscount As Discount = DiscountsCurrentList.Where(Function(x) x.CurrentDiscountGuid = currentDiscountGuid).FirstOrDefault
             For Each g As GuestCheck In GuestCheckList
                 For Each td As TicketDetail In g.OrderItems
                     ' Read again for each item, so it includes items discounted earlier in this

@@ -34,7 +34,7 @@ Namespace ViewModels.OrderEntry
                         ' Lines in status 3 or 4 are left out of every total.
                         If item.ItemStatusID <> 3 And item.ItemStatusID <> 4 Then
                             If item.ItemStatusID = 6 Then
-                                Dim MenuItem As RegularMenu = RegularMenuItems.Where(Function(x) x.RegularMenuId = item.MenuItemDefId).FirstOrDefault
+                                Dim MenuItem As RegularMenu = RegularMenuItems.Where(Function(x) x.RegularItemId = item.ItemId).FirstOrDefault
                                 If item.ItemStatusID = 6 Then
                                     If MenuItem.TimeInterval = 0 Then
                                         ' DateDiff counts unit boundaries crossed, and the +1

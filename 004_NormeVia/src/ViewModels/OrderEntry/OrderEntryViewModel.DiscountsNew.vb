@@ -31,7 +31,7 @@ Partial Public Class OrderEntryViewModel
             End If
 
             ''*************** Find Discount Count
-            Dim discount = Me.DiscountsCurrentList.Where(Function(x) x.DiscountGuid = discountGuid).FirstOrDefault
+            Dim discount = Me.DiscountsCurrentList.Where(Function(x) x.CurrentDiscountGuid = discountGuid).FirstOrDefault
             For Each chk As GuestCheck In GuestCheckList
                 ' Only items whose PreTaxDiscountAmount is still zero and that are not marked for
                 ' removal are considered.
@@ -77,7 +77,7 @@ Partial Public Class OrderEntryViewModel
                             instacart.DiscountId = discount.DiscountId
                             ' The name comes from Dataservice.Discounts by guid, not from the
                             ' current-list entry.
-                            instacart.PreTaxDiscountName = Dataservice.Discounts.Where(Function(x) x.DiscountGuid = discountGuid).Select(Function(x) x.DiscountName).FirstOrDefault
+                            instacart.PreTaxDiscountName = Dataservice.Discounts.Where(Function(x) x.CurrentDiscountGuid = discountGuid).Select(Function(x) x.DiscountName).FirstOrDefault
                             ' For a partial quantity the count is appended, for example Qty 3 with
                             ' 2 discounted gives "Name (2)".
                             If instacart.Qty > 1 AndAlso instacart.Qty > discountItemCount Then instacart.PreTaxDiscountName &= " (" & discountItemCount & ")"
@@ -109,7 +109,7 @@ Partial Public Class OrderEntryViewModel
                             'Discounting Item
                             instacart.DiscountQty += discountItemCount
                             instacart.DiscountId = discount.DiscountId
-                            instacart.PreTaxDiscountName = Dataservice.Discounts.Where(Function(x) x.DiscountGuid = discountGuid).Select(Function(x) x.DiscountName).FirstOrDefault
+                            instacart.PreTaxDiscountName = Dataservice.Discounts.Where(Function(x) x.CurrentDiscountGuid = discountGuid).Select(Function(x) x.DiscountName).FirstOrDefault
                             If instacart.Qty > 1 AndAlso instacart.Qty > discountItemCount Then instacart.PreTaxDiscountName &= " (" & discountItemCount & ")"
                             instacart.PreTaxDiscountAmount = totalDiscAmt
                             instacart.PreTaxDiscountId = discount.DiscountId
@@ -140,7 +140,7 @@ Partial Public Class OrderEntryViewModel
                             'Discounting Item
                             instacart.DiscountQty += discountItemCount
                             instacart.DiscountId = discount.DiscountId
-                            instacart.PreTaxDiscountName = Dataservice.Discounts.Where(Function(x) x.DiscountGuid = discountGuid).Select(Function(x) x.DiscountName).FirstOrDefault
+                            instacart.PreTaxDiscountName = Dataservice.Discounts.Where(Function(x) x.CurrentDiscountGuid = discountGuid).Select(Function(x) x.DiscountName).FirstOrDefault
                             If instacart.Qty > 1 AndAlso instacart.Qty > discountItemCount Then instacart.PreTaxDiscountName &= " (" & discountItemCount & ")"
                             instacart.PreTaxDiscountAmount = totalDiscAmt
                             instacart.PreTaxDiscountId = discount.DiscountId

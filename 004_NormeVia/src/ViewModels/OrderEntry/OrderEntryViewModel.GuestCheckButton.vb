@@ -111,7 +111,6 @@ Namespace ViewModels.OrderEntry
                     Case "SPLITBYGUEST"
                         HideAllPrompts()
                         SplitByGuestVisible = True
-                        Await SplitByGuest()
                         PushPage(XamarinPageType.SplitByGuestPage)
                     Case "SPLITBYGUESTCANCEL"
                         SplitByGuestVisible = False
@@ -258,6 +257,31 @@ Namespace ViewModels.OrderEntry
                 Await GuestCheckButtonClicked(id)
             Catch ex As Exception
                 ErrorLog.WriteErrorLog(ex, NameOf(ApplyDiscount))
+            End Try
+        End Function
+
+        ''' <summary>
+        ''' Splits the order into one order per guest: each guest check is sent as an order of its
+        ''' own (the data service voids the original), each new order gets its receipt when the
+        ''' print toggle is on, and order entry closes.
+        ''' </summary>
+        Private Async Function SplitByGuestConfirmButtonClicked() As Task
+            Try
+                SplitByGuestVisible = False
+                Dim orders As New List(Of SubmitOrderDTO)
+                For Each guestCheck In GuestCheckList.Where(Function(x) x.OrderItems.Count > 0).ToList
+                    orders.Add(Await SaveOrderDTO(CurrentOrderInfo, New System.Collections.ObjectModel.ObservableCollection(Of GuestCheck) From {guestCheck}))
+                Next
+                Dim orderIds = Await HttpClient.SplitByGuest(orders)
+                If orderIds Is Nothing Then Return
+                For Each orderId In orderIds
+                    LastOrderIdSubmitted = orderId
+                    If PrintReceiptButtonValue Then Await PrintCustomerReceipt(orderId, False, False, False, False, False, "", False)
+                    Await Dataservice.SaveSevenShiftsReceipt(orderId, VatTax)
+                Next
+                HideOrderEntry()
+            Catch ex As Exception
+                ErrorLog.WriteErrorLog(ex, NameOf(SplitByGuestConfirmButtonClicked))
             End Try
         End Function
 

@@ -211,7 +211,7 @@ Partial Public Class OrderEntryViewModel
 
                     ' This is shown only for menu items priced by weight when the user may change
                     ' weight. An item missing from RegularMenuItems yields False.
-                    WeightChangeVisible = RegularMenuItems.Where(Function(x) x.ItemId = lOrderItem.ItemId).Select(Function(x) x.PriceByWeight).FirstOrDefault AndAlso CurrentUser.CurrentPermission.AllowWeightChange
+                    WeightChangeVisible = RegularMenuItems.Where(Function(x) x.RegularItemId = lOrderItem.ItemId).Select(Function(x) x.PriceByWeight).FirstOrDefault AndAlso CurrentUser.CurrentPermission.AllowWeightChange
 
                 Else
 

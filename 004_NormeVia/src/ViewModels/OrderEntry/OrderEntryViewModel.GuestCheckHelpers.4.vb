@@ -76,7 +76,7 @@ Partial Public Class OrderEntryViewModel
 
 
             For Each gc In GuestCheckList
-                For Each li In gc.TicketDetails
+                For Each li In gc.OrderItems
                     ' Add-on lines are skipped. The strict comparison keeps the first check found
                     ' on ties, and zero-priced beverages never qualify.
                     If li.AddOnItem = False And li.MinorGroupId = MandatoryBeverageCatId Then
@@ -95,7 +95,7 @@ Partial Public Class OrderEntryViewModel
                     Dim bestPrice = Await CurrentEnterprise.GetBevDiscountPrice(CurrentOrderInfo, highestAmount)
                     ' The discount goes on the newest beverage line of that check, which may not
                     ' be the priciest line.
-                    Dim lastBev = highestAmountCheck.TicketDetails.OrderByDescending(Function(o) o.TicketDetailId).FirstOrDefault(Function(z) z.MinorGroupId = MandatoryBeverageCatId)
+                    Dim lastBev = highestAmountCheck.OrderItems.OrderByDescending(Function(o) o.TicketDetailId).FirstOrDefault(Function(z) z.MinorGroupId = MandatoryBeverageCatId)
                     If bestPrice < highestAmount Then
 
                         ' For a highest price of 5.00 and a best price of 3.50, the discount is
@@ -175,9 +175,9 @@ Partial Public Class OrderEntryViewModel
             If CurrentOrderInfo.UserId = 1000 Then
                 Await CloudKVStoreUtils.SetValueAsync("PosPaidOrderId", CurrentOrderInfo.OrderId)
             End If
-            If Not CurrentOrderInfo.DiningRoomTableId = 0 And CurrentOrderInfo.PaidAmount = 0 Then
+            If Not CurrentOrderInfo.SeatingChartId = 0 And CurrentOrderInfo.PaidAmount = 0 Then
                 ' The key joins location and table, for example "12-7-PosPaidOrderId".
-                Await CloudKVStoreUtils.SetValueAsync(CurrentOrderInfo.LocationId & "-" & CurrentOrderInfo.DiningRoomTableId & "-PosPaidOrderId", CurrentOrderInfo.OrderId)
+                Await CloudKVStoreUtils.SetValueAsync(CurrentOrderInfo.LocationId & "-" & CurrentOrderInfo.SeatingChartId & "-PosPaidOrderId", CurrentOrderInfo.OrderId)
             End If
             ' The tender list is loaded once and reused afterwards.
             If TenderList Is Nothing Then

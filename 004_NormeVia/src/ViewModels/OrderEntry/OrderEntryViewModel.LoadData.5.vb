@@ -65,7 +65,7 @@ Namespace ViewModels.OrderEntry
                 For Each m As MenuItemCounter In MenuItemCounters
                     ' The first regular item sharing the counter id supplies the name. Nothing is
                     ' assigned when none matches.
-                    m.ItemName = (RegularMenuItems.Where(Function(x) x.ItemCounterId = m.ItemCounterId).Select(Function(x) x.ItemName)).FirstOrDefault
+                    m.ItemName = (RegularMenuItems.Where(Function(x) x.ItemCounterId = m.Id).Select(Function(x) x.ItemName)).FirstOrDefault
                 Next
 
             Catch ex As Exception

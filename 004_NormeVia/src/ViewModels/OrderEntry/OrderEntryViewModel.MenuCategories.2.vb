@@ -55,19 +55,19 @@ Namespace ViewModels.OrderEntry
                         Return
                     Else
                         ' No age verification required or customer previously verified as needed (for this selection)
-                        SelectedMenuCategoryName = (From mcat In MenuCategories Where mcat.MenuCategoryId = catId Select mcat.CategoryName).DefaultIfEmpty("-").FirstOrDefault()
+                        SelectedMenuCategoryName = (From mcat In MenuCategories Where mcat.MenuCategoryId = catId Select mcat.MenuCategoryName).DefaultIfEmpty("-").FirstOrDefault()
                         BarRecipiesVisible = False
 
                         WeakReferenceMessenger.Default.Send(New MessengerOrderEntryScreen() With {
                         .MessageType = eMessengerOrderEntryScreen.CategoryItemsChanged
                     })
 
-                        Dim categoryRowCount As Integer = (From mcat In MenuCategories Where mcat.MenuCategoryId = SelectedMenuCategoryId Select mcat.MenuItemsVisibleColumns).FirstOrDefault().GetValueOrDefault()
+                        Dim categoryRowCount As Integer = (From mcat In MenuCategories Where mcat.MenuCategoryId = SelectedMenuCategoryId Select mcat.VisibleColumns).FirstOrDefault().GetValueOrDefault()
                         ' An unset or zero column count falls back to 3 columns.
                         MenuItemsVisibleColumns = If(categoryRowCount > 0, categoryRowCount, 3)
 
 
-                        Dim categoryColumnCount As Integer = (From mcat In MenuCategories Where mcat.MenuCategoryId = SelectedMenuCategoryId Select mcat.MenuItemsVisibleRows).FirstOrDefault().GetValueOrDefault()
+                        Dim categoryColumnCount As Integer = (From mcat In MenuCategories Where mcat.MenuCategoryId = SelectedMenuCategoryId Select mcat.VisibleRows).FirstOrDefault().GetValueOrDefault()
                         ' An unset or zero row count falls back to 4 rows.
                         MenuItemsVisibleRows = If(categoryColumnCount > 0, categoryColumnCount, 4)
 

@@ -92,7 +92,7 @@ Partial Public Class OrderEntryViewModel
                 For Each ticketDetail As TicketDetail In orderMenuItems
                     If combos.Count > 0 Then
                         ' A menu item missing from RegularMenuItems gets category 0.
-                        If ticketDetail.ItemType = eItemTypeId.MenuItem Then ticketDetail.MenuCategoryId = (From x In RegularMenuItems Where x.MenuItemId = ticketDetail.MenuItemId Select x.MenuCategoryId.Value).FirstOrDefault
+                        If ticketDetail.ItemType = eItemTypeId.MenuItem Then ticketDetail.MenuCategoryId = (From x In RegularMenuItems Where x.RegularItemId = ticketDetail.ItemId Select x.MenuCategoryId.Value).FirstOrDefault
 
                     End If
                     ' Lines from another order get id 0, so they are not tied to that order's

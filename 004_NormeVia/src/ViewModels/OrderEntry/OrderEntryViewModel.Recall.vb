@@ -59,7 +59,7 @@ Partial Public Class OrderEntryViewModel
                         If tdl.ItemType = LormeTia.Enums.eItemTypeId.ITEM Then
                             ' This is refreshed only when combos exist, and an item not found in
                             ' the menu gets category 0.
-                            tdl.MenuCategoryId = (From rm In RegularMenuItems Where rm.MenuItemId = tdl.MenuItemId Select rm.MenuCategoryId).DefaultIfEmpty(0).FirstOrDefault
+                            tdl.MenuCategoryId = (From rm In RegularMenuItems Where rm.RegularItemId = tdl.ItemId Select rm.MenuCategoryId).DefaultIfEmpty(0).FirstOrDefault
                         End If
                     End If
                     Dim IsTakeoutNonTaxable As Boolean = False
@@ -68,15 +68,15 @@ Partial Public Class OrderEntryViewModel
                         Try
                             ' An item missing from the menu, or a failed lookup, counts as taxable
                             ' and discountable.
-                            IsTakeoutNonTaxable = (From rm As RegularMenu In RegularMenuItems Where rm.ItemId = tdl.ItemId Select isNonTaxable = rm.IsTakeOutNonTaxable).DefaultIfEmpty(False).FirstOrDefault
-                            ExcludeFromDiscounts = (From rm As RegularMenu In RegularMenuItems Where rm.ItemId = tdl.ItemId Select isExcluded = rm.ExcludeFromDiscounts).DefaultIfEmpty(False).FirstOrDefault
+                            IsTakeoutNonTaxable = (From rm As RegularMenu In RegularMenuItems Where rm.RegularItemId = tdl.ItemId Select isNonTaxable = rm.TakeoutNonTaxable).DefaultIfEmpty(False).FirstOrDefault
+                            ExcludeFromDiscounts = (From rm As RegularMenu In RegularMenuItems Where rm.RegularItemId = tdl.ItemId Select isExcluded = rm.ExcludeFromDiscounts).DefaultIfEmpty(False).FirstOrDefault
                         Catch ex As Exception
                             IsTakeoutNonTaxable = False
                             ExcludeFromDiscounts = False
                         End Try
                     ElseIf tdl.ItemType = LormeTia.Enums.eItemTypeId.BARITEM Then
-                        IsTakeoutNonTaxable = (From rm As BarMenu In barMenuItems Where rm.BarMenuItemId = tdl.ItemId Select isNonTaxable = rm.IsTakeOutNonTaxable).DefaultIfEmpty(False).FirstOrDefault
-                        ExcludeFromDiscounts = (From rm As BarMenu In barMenuItems Where rm.BarMenuItemId = tdl.ItemId Select isExcluded = rm.ExcludeFromDiscounts).DefaultIfEmpty(False).FirstOrDefault
+                        IsTakeoutNonTaxable = (From rm As BarMenu In barMenuItems Where rm.BarItemId = tdl.ItemId Select isNonTaxable = rm.IsTakeOutNonTaxable).DefaultIfEmpty(False).FirstOrDefault
+                        ExcludeFromDiscounts = (From rm As BarMenu In barMenuItems Where rm.BarItemId = tdl.ItemId Select isExcluded = rm.ExcludeFromDiscounts).DefaultIfEmpty(False).FirstOrDefault
                     End If
                     tdl.TakeoutNonTaxable = IsTakeoutNonTaxable
                     tdl.ExcludeFromDiscounts = ExcludeFromDiscounts
@@ -87,9 +87,9 @@ Partial Public Class OrderEntryViewModel
                             If tdl.ItemType = eItemTypeId.ITEM Then
                                 ' A missing menu entry shows a regular price of 0; -1 uses the
                                 ' regional default number of decimals.
-                                tdl.SpecialPriceText = TT_SPECIALPRICE & " (" & TT_REGULARPRICE & " " & FormatCurrency((From rm As RegularMenu In RegularMenuItems Where rm.ItemId = tdl.ItemId Select rm.Price).DefaultIfEmpty(0).FirstOrDefault, -1) & ")"
+                                tdl.SpecialPriceText = TT_SPECIALPRICE & " (" & TT_REGULARPRICE & " " & FormatCurrency((From rm As RegularMenu In RegularMenuItems Where rm.RegularItemId = tdl.ItemId Select rm.Price).DefaultIfEmpty(0).FirstOrDefault, -1) & ")"
                             ElseIf tdl.ItemType = eItemTypeId.BARITEM Then
-                                tdl.SpecialPriceText = TT_SPECIALPRICE & " (" & TT_REGULARPRICE & " " & FormatCurrency((From rm As BarMenu In barMenuItems Where rm.BarMenuItemId = tdl.ItemId Select rm.Price).DefaultIfEmpty(0).FirstOrDefault, -1) & ")"
+                                tdl.SpecialPriceText = TT_SPECIALPRICE & " (" & TT_REGULARPRICE & " " & FormatCurrency((From rm As BarMenu In barMenuItems Where rm.BarItemId = tdl.ItemId Select rm.Price).DefaultIfEmpty(0).FirstOrDefault, -1) & ")"
                             End If
                         End If
                     End If

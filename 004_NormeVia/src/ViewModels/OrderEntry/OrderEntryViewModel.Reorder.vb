@@ -46,7 +46,7 @@ Partial Public Class OrderEntryViewModel
                 ' none match the ItemId. The first match wins.
                 menuItem.RemainingQuantity = -1
                 If MenuItemCounters.Count > 0 Then
-                    Dim foundMenuCounter = (From mx In MenuItemCounters Where mx.ItemId = menuItem.ItemId Select mx.RemainingQuantity).DefaultIfEmpty(-1)
+                    Dim foundMenuCounter = (From mx In MenuItemCounters Where mx.ItemId = menuItem.RegularItemId Select mx.CurrentQuantity).DefaultIfEmpty(-1)
                     menuItem.RemainingQuantity = foundMenuCounter.FirstOrDefault
                 End If
 

@@ -63,7 +63,7 @@ Namespace ViewModels.OrderEntry
                 If IsNumeric(itemWeight) = True Then
                     ' If the selected order item has no matching menu item, item is Nothing and
                     ' the next lines throw into the log.
-                    Dim item As RegularMenu = RegularMenuItems.Where(Function(a) a.RegularItemId = SelectedOrderItem.RegularItemId).FirstOrDefault
+                    Dim item As RegularMenu = RegularMenuItems.Where(Function(a) a.RegularItemId = SelectedOrderItem.ItemId).FirstOrDefault
                     Dim itemPrice As Double = SpecialPriceRegularMenuItem(item)
                     Dim orgPrice As Double = itemPrice
                     ' For example, 4.00 per unit, weight 2.5 and multiplier 1 give 10.00.

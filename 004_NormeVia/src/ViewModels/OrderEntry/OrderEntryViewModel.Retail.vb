@@ -29,13 +29,13 @@ Namespace ViewModels.OrderEntry
 
                 ' Matching ignores spaces and case. Bar items are searched only when no regular
                 ' item matches, so this id may be a BarItemId. Zero means no match.
-                Dim regularItemId As Integer = RegularMenuItems.Where(Function(x) Replace(x.ItemSku, " ", "").ToLower = Replace(sku, " ", "").ToLower).Select(Function(x) x.RegularItemId).DefaultIfEmpty(0).FirstOrDefault()
+                Dim regularItemId As Integer = RegularMenuItems.Where(Function(x) Replace(x.SKU, " ", "").ToLower = Replace(sku, " ", "").ToLower).Select(Function(x) x.RegularItemId).DefaultIfEmpty(0).FirstOrDefault()
                 If regularItemId = 0 Then
                     regularItemId = barMenuItems.Where(Function(x) Replace(x.ItemSku, " ", "").ToLower = Replace(sku, " ", "").ToLower).Select(Function(x) x.BarItemId).DefaultIfEmpty(0).FirstOrDefault()
                 End If
                 ' The discount is looked up whatever the item lookup found, so a code matching
                 ' both adds the item and applies the discount.
-                Dim discountId As Integer = DiscountsAllList.Where(Function(x) Replace(x.DiscountSKU, " ", "").ToLower = Replace(sku, " ", "").ToLower).Select(Function(x) x.DiscountId).DefaultIfEmpty(0).FirstOrDefault
+                Dim discountId As Integer = DiscountsAllList.Where(Function(x) Replace(x.SKU, " ", "").ToLower = Replace(sku, " ", "").ToLower).Select(Function(x) x.DiscountId).DefaultIfEmpty(0).FirstOrDefault
 
                 If regularItemId > 0 Then
                     ' Passes the scanned text unchanged, not the spaceless lowercase form used for

@@ -149,7 +149,7 @@ Namespace ViewModels.OrderEntry
                         ' A ticket whose employee is not in Users gets "server name error" instead
                         ' of an empty name.
                         ticket.OrderHeaderText = TT_SERVER & " " &
-                                   Dataservice.Users.Where(Function(x) x.UserId = ticket.EmployeeId).Select(Function(x) x.FullNameFirstLast).DefaultIfEmpty("server name error").
+                                   Dataservice.Users.Where(Function(x) x.UserId = ticket.UserId).Select(Function(x) x.FullNameFirstLast).DefaultIfEmpty("server name error").
                                        FirstOrDefault()
 
                     End If

@@ -177,9 +177,9 @@ Partial Public Class OrderEntryViewModel
                     ' When no order type matches, FirstOrDefault gives Nothing, which concatenates
                     ' as an empty string and leaves two spaces between the prefix and TT_ORDER.
                     .OrderTypeText = TT_NEW & " " &
-                                        (From orderTypeEntry In Dataservice.OrderTypes Where orderTypeEntry.OrderTypeId = .OrderTypeId Select orderTypeEntry.OrderTypeText).FirstOrDefault() & " " & TT_ORDER
+                                        (From orderTypeEntry In Dataservice.OrderTypes Where orderTypeEntry.OrderTypeId = .OrderTypeId Select orderTypeEntry.OrderType1).FirstOrDefault() & " " & TT_ORDER
 
-                    .OrderTypeTextLCDDisplay = (From orderTypeEntry In Dataservice.OrderTypes Where orderTypeEntry.OrderTypeId = .OrderTypeId Select orderTypeEntry.OrderTypeTextLCD).FirstOrDefault() & " " & TT_ORDER
+                    .OrderTypeTextLCDDisplay = (From orderTypeEntry In Dataservice.OrderTypes Where orderTypeEntry.OrderTypeId = .OrderTypeId Select orderTypeEntry.OrderType1).FirstOrDefault() & " " & TT_ORDER
 
                     ' Initialize the CurrentOrderInfo model's properties
                     .OrderId = 0
@@ -207,7 +207,7 @@ Partial Public Class OrderEntryViewModel
 
                     ' Recalled orders end with the order id. Id 42 gives the type text, then
                     ' TT_ORDER, then 42, and the LCD line shows the same text.
-                    .OrderTypeText = (From orderTypeEntry In Dataservice.OrderTypes Where orderTypeEntry.OrderTypeId = .OrderTypeId Select orderTypeEntry.OrderTypeText).FirstOrDefault() & " " & TT_ORDER & " " & .OrderId
+                    .OrderTypeText = (From orderTypeEntry In Dataservice.OrderTypes Where orderTypeEntry.OrderTypeId = .OrderTypeId Select orderTypeEntry.OrderType1).FirstOrDefault() & " " & TT_ORDER & " " & .OrderId
                     .OrderTypeTextLCDDisplay = .OrderTypeText
                 End If
 

@@ -49,7 +49,7 @@ Partial Public Class SettleScreenViewModel
 
                 .PaymentsReceived = Await Me.HttpClient.OrderTransactionsTotal(.OrderId.GetValueOrDefault)
                 .PaymentsReceivedText = FormatCurrency(.PaymentsReceived)
-                .ServerNameText = (From x In Me.Dataservice.Users Where x.UserID = .EmployeeId Select x.FullNameFirstLast).DefaultIfEmpty("").FirstOrDefault()
+                .ServerNameText = (From x In Me.Dataservice.Users Where x.UserID = .UserId Select x.FullNameFirstLast).DefaultIfEmpty("").FirstOrDefault()
 
                 ' A zero or negative balance blocks further payments and the preset method below.
                 Me.AdditionalPaymentEnabled = (.BalanceDue > 0)
