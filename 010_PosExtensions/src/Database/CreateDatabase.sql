@@ -114,7 +114,8 @@ CREATE TABLE [dbo].[BarPrep] (
     [dnButtonForeground] NVARCHAR(MAX) NULL,
     [dnButtonImagePathFill] NVARCHAR(MAX) NULL,
     [dnImagePathId] INT NULL,
-    [dnImageType] INT NULL DEFAULT 0
+    [dnImageType] INT NULL DEFAULT 0,
+    [PrepText] NVARCHAR(50) NULL
 )
 GO
 CREATE TABLE [dbo].[BarRecipeCategories] (
@@ -143,7 +144,7 @@ CREATE TABLE [dbo].[BarTabs] (
     [Hide] BIT NULL DEFAULT 0,
     [PreAuthTransactionId] INT NULL,
     [CustomerName] NVARCHAR(50) NULL,
-    [TimeDateStamp] DATETIME2(7) NULL,
+    [TimeDateStamp] DATETIME2(7) NULL DEFAULT GETDATE(),
     [RowGuid] UNIQUEIDENTIFIER NOT NULL DEFAULT NEWID(),
     [IsSynced] BIT NULL DEFAULT 0
 )
@@ -153,7 +154,7 @@ CREATE TABLE [dbo].[BusinessDayLog] (
     [TextReport] NVARCHAR(MAX) NULL,
     [UserId] INT NULL,
     [SpecialEventId] INT NULL,
-    [TimeDateStamp] DATETIME NULL,
+    [TimeDateStamp] DATETIME NULL DEFAULT GETDATE(),
     [HistoricalNotes] NVARCHAR(MAX) NULL,
     [TemperatureId] INT NULL,
     [WeatherImageId] INT NULL,
@@ -202,11 +203,11 @@ GO
 CREATE TABLE [dbo].[CallerIdEntries] (
     [CallerIdEntryId] INT IDENTITY(1,1) NOT NULL PRIMARY KEY,
     [LogId] INT NULL,
-    [CallerIdName] NVARCHAR(255) NULL,
-    [CallerIdPhone] NVARCHAR(255) NULL,
-    [CallerIDLine] NVARCHAR(255) NULL,
     [CallerIDString] NVARCHAR(255) NULL,
-    [TimeDateStamp] DATETIME NULL,
+    [CallerIDLine] NVARCHAR(255) NULL,
+    [CallerIdPhone] NVARCHAR(255) NULL,
+    [TimeDateStamp] DATETIME NULL DEFAULT GETDATE(),
+    [CallerIdName] NVARCHAR(255) NULL,
     [CallerIdIO] NVARCHAR(255) NULL,
     [CallerIdType] INT NULL DEFAULT 0
 )
@@ -215,7 +216,7 @@ CREATE TABLE [dbo].[CashDrops] (
     [CashDropId] INT IDENTITY(1,1) NOT NULL PRIMARY KEY,
     [DrawerResetId] INT NULL DEFAULT 0,
     [Archived] BIT NULL DEFAULT 0,
-    [TimeDateStamp] DATETIME NULL,
+    [TimeDateStamp] DATETIME NULL DEFAULT GETDATE(),
     [Amount] FLOAT NULL DEFAULT 0,
     [UserId] INT NULL,
     [CashDrawerId] INT NULL,
@@ -280,7 +281,7 @@ CREATE TABLE [dbo].[CreditCardTransactions] (
     [Swiped] BIT NULL DEFAULT 0,
     [TicketEntryId] INT NULL,
     [TicketId] INT NULL,
-    [TimeDateStamp] DATETIME NULL,
+    [TimeDateStamp] DATETIME NULL DEFAULT GETDATE(),
     [TransactionTypeId] INT NULL,
     [TroutD] INT NULL DEFAULT 0,
     [TxAmount] FLOAT NULL DEFAULT 0,
@@ -326,7 +327,7 @@ CREATE TABLE [dbo].[CustomerAccountTransactions] (
     [DepositAmount] FLOAT NULL DEFAULT 0,
     [UserId] INT NULL,
     [TicketId] INT NULL,
-    [TimeDateStamp] DATETIME2(7) NULL,
+    [TimeDateStamp] DATETIME2(7) NULL DEFAULT GETDATE(),
     [Void] BIT NULL DEFAULT 0,
     [VoidReason] NVARCHAR(50) NULL,
     [RowGuid] UNIQUEIDENTIFIER NOT NULL DEFAULT NEWID(),
@@ -353,20 +354,10 @@ CREATE TABLE [dbo].[CustomerDetails] (
     [Distance] NVARCHAR(20) NULL,
     [Duration] NVARCHAR(25) NULL,
     [Geocode] NVARCHAR(35) NULL,
-    [IsBlocked] BIT NULL DEFAULT 0,
-    [SendOffers] BIT NULL DEFAULT 0,
-    [TaxExempt] BIT NULL DEFAULT 0,
-    [PhoneNumberType] BIT NULL DEFAULT 0,
-    [Email] NVARCHAR(100) NULL,
-    [FirstName] NVARCHAR(100) NULL,
-    [LastName] NVARCHAR(100) NULL,
-    [LoyaltyCardId] NVARCHAR(100) NULL,
-    [LoyaltyCardTrack] NVARCHAR(100) NULL,
-    [ReasonBlocked] NVARCHAR(100) NULL,
-    [UserDefinedField1] NVARCHAR(100) NULL,
-    [UserDefinedField2] NVARCHAR(100) NULL,
-    [UserDefinedField3] NVARCHAR(100) NULL,
-    [UserName] NVARCHAR(100) NULL
+    [PhoneNumberType] INT NULL DEFAULT 0,
+    [LastName] NVARCHAR(255) NULL,
+    [FirstName] NVARCHAR(255) NULL,
+    [Email] NVARCHAR(255) NULL
 )
 GO
 CREATE TABLE [dbo].[Customers] (
@@ -435,7 +426,7 @@ CREATE TABLE [dbo].[DataServiceReceiptPrinters] (
 GO
 CREATE TABLE [dbo].[DBUpdateStatus] (
     [ForceUpdate] DATETIME NULL,
-    [TimeDateStamp] DATETIME NULL,
+    [TimeDateStamp] DATETIME NULL DEFAULT GETDATE(),
     [TerminalId] INT NULL
 )
 GO
@@ -580,7 +571,7 @@ CREATE TABLE [dbo].[DrawerResetLog] (
     [BusinessDayLogId] INT NULL,
     [TextReport] NVARCHAR(MAX) NULL,
     [UserId] INT NULL,
-    [TimeDateStamp] DATETIME NULL,
+    [TimeDateStamp] DATETIME NULL DEFAULT GETDATE(),
     [TerminalId] INT NULL,
     [CashDrawerId] INT NULL,
     [CashInDrawer] FLOAT NULL DEFAULT 0,
@@ -597,14 +588,14 @@ CREATE TABLE [dbo].[DriverDeposits] (
     [CashDrawerId] INT NULL,
     [Amount] FLOAT NULL DEFAULT 0,
     [TerminalId] INT NULL,
-    [DrawerReset] BIT NULL DEFAULT 0,
     [UserId] INT NULL,
-    [TimeDateStamp] DATETIME NULL
+    [TimeDateStamp] DATETIME NULL DEFAULT GETDATE(),
+    [DrawerReset] BIT NULL DEFAULT 0
 )
 GO
 CREATE TABLE [dbo].[EmailMessages] (
     [Id] INT IDENTITY(1,1) NOT NULL PRIMARY KEY,
-    [TimeStamp] DATETIME NULL,
+    [TimeStamp] DATETIME NULL DEFAULT GETDATE(),
     [Subject] NVARCHAR(255) NULL,
     [Message] NVARCHAR(MAX) NULL,
     [Email] NVARCHAR(255) NULL,
@@ -628,14 +619,14 @@ CREATE TABLE [dbo].[EmployeeActionsLog] (
     [ActionId] INT NULL,
     [TicketId] INT NULL,
     [PosStationId] INT NULL,
-    [TimeDateStamp] DATETIME NULL
+    [TimeDateStamp] DATETIME NULL DEFAULT GETDATE()
 )
 GO
 CREATE TABLE [dbo].[EmployeeFingerprints] (
     [EmployeeFingerprintId] INT IDENTITY(1,1) NOT NULL PRIMARY KEY,
     [UserId] INT NULL,
     [CreatedByUserId] INT NULL,
-    [TimeDateStamp] DATETIME2(7) NULL,
+    [TimeDateStamp] DATETIME2(7) NULL DEFAULT GETDATE(),
     [FingerPosition] INT NULL DEFAULT 0,
     [XMLFingerprint] NVARCHAR(MAX) NULL,
     [RowGuid] UNIQUEIDENTIFIER NOT NULL DEFAULT NEWID(),
@@ -657,7 +648,7 @@ CREATE TABLE [dbo].[EndOfDayReports] (
 GO
 CREATE TABLE [dbo].[EndShiftLog] (
     [EndShiftLogID] INT IDENTITY(1,1) NOT NULL PRIMARY KEY,
-    [TimeDateStamp] DATETIME NULL,
+    [TimeDateStamp] DATETIME NULL DEFAULT GETDATE(),
     [ManagerID] INT NULL,
     [UserId] INT NULL,
     [IsDriver] BIT NULL DEFAULT 0,
@@ -731,7 +722,7 @@ CREATE TABLE [dbo].[GiftCards] (
     [GiftCardStripe] NVARCHAR(200) NULL,
     [UserId] INT NULL,
     [Disable] BIT NULL DEFAULT 0,
-    [TimeDateStamp] DATETIME2(7) NULL,
+    [TimeDateStamp] DATETIME2(7) NULL DEFAULT GETDATE(),
     [Expires] DATETIME2(7) NULL,
     [VoidBy] INT NULL DEFAULT 0,
     [PinNumber] INT NULL DEFAULT 0,
@@ -743,7 +734,7 @@ CREATE TABLE [dbo].[GiftCards] (
 GO
 CREATE TABLE [dbo].[GiftCardServerLog] (
     [GiftCardServerLogId] INT IDENTITY(1,1) NOT NULL PRIMARY KEY,
-    [TimeDateStamp] SMALLDATETIME NULL,
+    [TimeDateStamp] SMALLDATETIME NULL DEFAULT GETDATE(),
     [OperatorID] INT NULL,
     [TranCode] NVARCHAR(50) NULL,
     [AcctNo] NVARCHAR(50) NULL,
@@ -763,7 +754,7 @@ CREATE TABLE [dbo].[GiftCardTransactions] (
     [TransactionId] INT IDENTITY(1,1) NOT NULL PRIMARY KEY,
     [GiftCardStripe] NVARCHAR(200) NULL,
     [UserId] INT NULL,
-    [TimeDateStamp] DATETIME2(7) NULL,
+    [TimeDateStamp] DATETIME2(7) NULL DEFAULT GETDATE(),
     [SaleAmount] FLOAT NULL DEFAULT 0,
     [AddValueAmount] FLOAT NULL DEFAULT 0,
     [VoidReason] NVARCHAR(200) NULL,
@@ -822,7 +813,7 @@ CREATE TABLE [dbo].[Inventory] (
     [RetailAisleId] INT NULL,
     [SecondarySupplierId] INT NULL,
     [SupplierId] INT NULL,
-    [TimeDateStamp] DATETIME NULL,
+    [TimeDateStamp] DATETIME NULL DEFAULT GETDATE(),
     [UnitSKU] NVARCHAR(MAX) NULL,
     [LastCount] DATETIME NULL
 )
@@ -834,7 +825,7 @@ CREATE TABLE [dbo].[InventoryAdjustLog] (
     [Cost] FLOAT NULL DEFAULT 0,
     [InventoryAdjustReasonId] INT NULL,
     [UserId] INT NULL,
-    [TimeStamp] DATETIME NULL,
+    [TimeStamp] DATETIME NULL DEFAULT GETDATE(),
     [StoreId] NVARCHAR(MAX) NULL,
     [IsSynced] BIT NULL DEFAULT 0,
     [RowGuid] UNIQUEIDENTIFIER NOT NULL DEFAULT NEWID()
@@ -909,7 +900,7 @@ CREATE TABLE [dbo].[InventoryReceived] (
     [UnitCost] FLOAT NULL DEFAULT 0,
     [UserId] INT NULL,
     [SupplierId] INT NULL,
-    [TimeDateStamp] DATETIME NULL,
+    [TimeDateStamp] DATETIME NULL DEFAULT GETDATE(),
     [InvoiceNumber] NVARCHAR(MAX) NULL,
     [IsSynced] BIT NULL DEFAULT 0,
     [Notes] NVARCHAR(MAX) NULL,
@@ -933,7 +924,7 @@ CREATE TABLE [dbo].[InventoryUsage] (
     [TicketDetailsId] INT NULL,
     [QtyUsed] FLOAT NULL DEFAULT 0,
     [Cost] FLOAT NULL DEFAULT 0,
-    [TimeStamp] DATETIME NULL,
+    [TimeStamp] DATETIME NULL DEFAULT GETDATE(),
     [UserId] INT NULL DEFAULT 0,
     [Archived] BIT NULL DEFAULT 0
 )
@@ -1068,7 +1059,7 @@ CREATE TABLE [dbo].[LoyaltyCardTransactions] (
     [Amount] FLOAT NULL DEFAULT 0,
     [UserId] INT NULL,
     [TerminalId] INT NULL,
-    [TimeDateStamp] DATETIME NULL,
+    [TimeDateStamp] DATETIME NULL DEFAULT GETDATE(),
     [Void] BIT NULL DEFAULT 0,
     [VoidByUserId] INT NULL,
     [Archived] BIT NULL DEFAULT 0
@@ -1174,7 +1165,7 @@ CREATE TABLE [dbo].[MenuOptionalAssignments] (
 GO
 CREATE TABLE [dbo].[Messages] (
     [MessageId] INT IDENTITY(1,1) NOT NULL PRIMARY KEY,
-    [TimeDateStamp] DATETIME NULL,
+    [TimeDateStamp] DATETIME NULL DEFAULT GETDATE(),
     [SenderId] INT NULL,
     [RecipientId] INT NULL,
     [MessageSubject] NVARCHAR(255) NULL,
@@ -1207,7 +1198,7 @@ CREATE TABLE [dbo].[NoSaleLog] (
     [NoSaleReasonId] INT NULL,
     [PosStationId] INT NULL,
     [CashDrawerId] INT NULL,
-    [TimeDateStamp] DATETIME NULL
+    [TimeDateStamp] DATETIME NULL DEFAULT GETDATE()
 )
 GO
 CREATE TABLE [dbo].[NoSaleReasons] (
@@ -1419,7 +1410,7 @@ CREATE TABLE [dbo].[PaidOutTransactions] (
     [PaidOutReasonId] INT NULL,
     [PaidOutVendorId] INT NULL,
     [TerminalId] INT NULL,
-    [TimeDateStamp] DATETIME NULL,
+    [TimeDateStamp] DATETIME NULL DEFAULT GETDATE(),
     [UserId] INT NULL,
     [Void] BIT NULL DEFAULT 0,
     [RowGuid] UNIQUEIDENTIFIER NOT NULL DEFAULT NEWID()
@@ -1577,7 +1568,7 @@ CREATE TABLE [dbo].[PrepTicketLog] (
     [PrepText] NVARCHAR(MAX) NULL,
     [PrepPrinterId] INT NULL DEFAULT 1,
     [ReprintCount] INT NULL DEFAULT 0,
-    [TimeDateStamp] DATETIME NULL,
+    [TimeDateStamp] DATETIME NULL DEFAULT GETDATE(),
     [StoreId] NVARCHAR(36) NULL
 )
 GO
@@ -1635,7 +1626,7 @@ CREATE TABLE [dbo].[QBUpdateLog] (
     [QBReceiptId] INT NULL,
     [StatusCode] INT NULL DEFAULT 0,
     [StatusDescription] NVARCHAR(200) NULL,
-    [TimeDateStamp] DATETIME NULL,
+    [TimeDateStamp] DATETIME NULL DEFAULT GETDATE(),
     [TxnId] NVARCHAR(50) NULL
 )
 GO
@@ -1685,7 +1676,7 @@ CREATE TABLE [dbo].[Refunds] (
     [RefundType] INT NULL DEFAULT 0,
     [TerminalId] INT NULL,
     [TicketId] INT NULL,
-    [TimeDateStamp] DATETIME NULL,
+    [TimeDateStamp] DATETIME NULL DEFAULT GETDATE(),
     [UserId] INT NULL,
     [Void] BIT NULL DEFAULT 0,
     [RowGuid] UNIQUEIDENTIFIER NOT NULL DEFAULT NEWID()
@@ -1892,7 +1883,7 @@ CREATE TABLE [dbo].[RoomCharges] (
     [FolioNumber] INT NULL DEFAULT 0,
     [TxAmount] FLOAT NULL DEFAULT 0,
     [GratuityAmount] FLOAT NULL DEFAULT 0,
-    [TimeDateStamp] DATETIME NULL,
+    [TimeDateStamp] DATETIME NULL DEFAULT GETDATE(),
     [PMSSent] NVARCHAR(MAX) NULL,
     [PMSResponse] NVARCHAR(MAX) NULL,
     [TerminalId] INT NULL,
@@ -1967,7 +1958,7 @@ CREATE TABLE [dbo].[ServerDeposits] (
     [Archived] BIT NULL DEFAULT 0,
     [DrawerReset] BIT NULL DEFAULT 0,
     [Amount] FLOAT NULL DEFAULT 0,
-    [TimeDateStamp] DATETIME NULL
+    [TimeDateStamp] DATETIME NULL DEFAULT GETDATE()
 )
 GO
 CREATE TABLE [dbo].[SevenShiftsLog] (
@@ -2011,7 +2002,7 @@ CREATE TABLE [dbo].[StoreMessages] (
     [ToStore] BIT NULL DEFAULT 0,
     [IsRead] BIT NULL DEFAULT 0,
     [PosReceived] BIT NULL DEFAULT 0,
-    [TimeDateStamp] DATETIME NULL,
+    [TimeDateStamp] DATETIME NULL DEFAULT GETDATE(),
     [MerchantId] NVARCHAR(36) NULL,
     [Received] BIT NULL DEFAULT 0,
     [RowGuid] UNIQUEIDENTIFIER NOT NULL DEFAULT NEWID(),
@@ -2116,7 +2107,7 @@ CREATE TABLE [dbo].[TextMessages] (
 GO
 CREATE TABLE [dbo].[TicketDetails] (
     [TicketDetailsId] INT IDENTITY(1,1) NOT NULL PRIMARY KEY,
-    [TimeDateStamp] DATETIME2(7) NULL,
+    [TimeDateStamp] DATETIME2(7) NULL DEFAULT GETDATE(),
     [TicketId] INT NULL,
     [ItemTypeId] INT NULL,
     [ItemId] INT NULL,
@@ -2194,7 +2185,7 @@ CREATE TABLE [dbo].[Tickets] (
     [VoidUserId] INT NULL,
     [VoidReasonId] INT NULL,
     [Notes] NVARCHAR(MAX) NULL,
-    [TimeDateStamp] DATETIME2(7) NULL,
+    [TimeDateStamp] DATETIME2(7) NULL DEFAULT GETDATE(),
     [DeliveryStatus] INT NULL DEFAULT 0,
     [DrawerId] INT NULL,
     [DrawerReset] BIT NULL DEFAULT 0,
@@ -2276,7 +2267,7 @@ CREATE TABLE [dbo].[Transactions] (
     [GratuityAmount] FLOAT NULL DEFAULT 0,
     [AmountTendered] FLOAT NULL DEFAULT 0,
     [Void] BIT NULL DEFAULT 0,
-    [TimeDateStamp] DATETIME2(7) NULL,
+    [TimeDateStamp] DATETIME2(7) NULL DEFAULT GETDATE(),
     [BankCheckNumber] INT NULL DEFAULT 0,
     [Archived] BIT NULL DEFAULT 0,
     [DrawerReset] BIT NULL DEFAULT 0,

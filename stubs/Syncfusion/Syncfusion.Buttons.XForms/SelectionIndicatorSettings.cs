@@ -1,4 +1,4 @@
-// Stand-in for Syncfusion.XForms.Buttons.SelectionIndicatorSettings and its position (Syncfusion.Buttons.XForms, not served here).
+// Stand-in for Syncfusion.XForms.Buttons.SelectionIndicatorSettings (Syncfusion.Buttons.XForms, not served here).
 using Xamarin.Forms;
 
 namespace Syncfusion.XForms.Buttons

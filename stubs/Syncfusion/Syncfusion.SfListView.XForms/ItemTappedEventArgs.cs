@@ -1,5 +1,4 @@
-// Stand-in for Syncfusion.ListView.XForms.ItemTappedEventArgs and ItemSelectionChangedEventArgs
-// (Syncfusion.SfListView.XForms, not served here).
+// Stand-in for Syncfusion.ListView.XForms.ItemTappedEventArgs (Syncfusion.SfListView.XForms, not served here).
 using System;
 using System.Collections.Generic;
 

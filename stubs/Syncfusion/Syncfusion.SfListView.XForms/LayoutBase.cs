@@ -1,5 +1,5 @@
-// Stand-in for Syncfusion.ListView.XForms.LayoutBase, LinearLayout and GridLayout
-// (Syncfusion.SfListView.XForms, not served here): how SfListView lays its item views out.
+// Stand-in for Syncfusion.ListView.XForms.LayoutBase (Syncfusion.SfListView.XForms, not served here): the base
+// of the layouts by which SfListView lays its item views out.
 using System;
 using Xamarin.Forms;
 
