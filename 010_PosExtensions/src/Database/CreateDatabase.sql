@@ -49,9 +49,7 @@ CREATE TABLE [dbo].[BarMenu] (
     [RevenueCenterId] INT NULL DEFAULT 0,
     [WebImageId] INT NULL DEFAULT 0,
     [WebDescription] VARCHAR(255) NULL,
-    [dnButtonImagePathFill] VARCHAR(50) NULL,
-    [Prep11] NVARCHAR(255) NULL,
-    [Prep12] NVARCHAR(255) NULL
+    [dnButtonImagePathFill] VARCHAR(50) NULL
 )
 GO
 CREATE TABLE [dbo].[BarMenuSpecials] (
@@ -353,11 +351,7 @@ CREATE TABLE [dbo].[CustomerDetails] (
     [RowGuid] UNIQUEIDENTIFIER NOT NULL DEFAULT NEWID(),
     [Distance] NVARCHAR(20) NULL,
     [Duration] NVARCHAR(25) NULL,
-    [Geocode] NVARCHAR(35) NULL,
-    [PhoneNumberType] INT NULL DEFAULT 0,
-    [LastName] NVARCHAR(255) NULL,
-    [FirstName] NVARCHAR(255) NULL,
-    [Email] NVARCHAR(255) NULL
+    [Geocode] NVARCHAR(35) NULL
 )
 GO
 CREATE TABLE [dbo].[Customers] (
@@ -642,8 +636,7 @@ CREATE TABLE [dbo].[EndOfDayReports] (
     [IsSynced] BIT NULL DEFAULT 0,
     [ReportId] INT NULL,
     [ReportName] NVARCHAR(MAX) NULL,
-    [RowGuid] UNIQUEIDENTIFIER NOT NULL DEFAULT NEWID(),
-    [StoreId] NVARCHAR(36) NULL
+    [RowGuid] UNIQUEIDENTIFIER NOT NULL DEFAULT NEWID()
 )
 GO
 CREATE TABLE [dbo].[EndShiftLog] (
@@ -932,7 +925,6 @@ GO
 CREATE TABLE [dbo].[ItemTypes] (
     [ItemTypeId] INT IDENTITY(1,1) NOT NULL PRIMARY KEY,
     [ReportCaption] VARCHAR(50) NULL,
-    [IsOptional] BIT NULL DEFAULT 0,
     [ItemTypeDescription] NVARCHAR(255) NULL,
     [ItemTypeParentCategoryId] INT NULL
 )
@@ -990,8 +982,7 @@ CREATE TABLE [dbo].[LocationSettingsBoolean] (
     [LocationSettingsTypeId] INT NULL,
     [HelpID] INT NULL,
     [IsSynced] BIT NULL DEFAULT 0,
-    [RowGuid] UNIQUEIDENTIFIER NOT NULL DEFAULT NEWID(),
-    [StoreId] NVARCHAR(36) NULL
+    [RowGuid] UNIQUEIDENTIFIER NOT NULL DEFAULT NEWID()
 )
 GO
 CREATE TABLE [dbo].[LocationSettingsDate] (
@@ -1013,8 +1004,7 @@ CREATE TABLE [dbo].[LocationSettingsNumeric] (
     [LocationSettingsTypeId] INT NULL,
     [HelpID] INT NULL,
     [IsSynced] BIT NULL DEFAULT 0,
-    [RowGuid] UNIQUEIDENTIFIER NOT NULL DEFAULT NEWID(),
-    [StoreId] NVARCHAR(36) NULL
+    [RowGuid] UNIQUEIDENTIFIER NOT NULL DEFAULT NEWID()
 )
 GO
 CREATE TABLE [dbo].[LocationSettingsStrings] (
@@ -1924,17 +1914,7 @@ CREATE TABLE [dbo].[SeatingChartDetails] (
     [RoomID] INT NULL,
     [ShowCaption] BIT NULL DEFAULT 0,
     [StyleKey] NVARCHAR(MAX) NULL,
-    [TableCaption] NVARCHAR(MAX) NULL,
-    [Smoking] BIT NULL DEFAULT 0,
-    [Window] BIT NULL DEFAULT 0,
-    [Booth] BIT NULL DEFAULT 0,
-    [Private] BIT NULL DEFAULT 0,
-    [ImageId] INT NULL,
-    [FontColor] NVARCHAR(255) NULL,
-    [FontSize] INT NULL DEFAULT 0,
-    [FontBold] BIT NULL DEFAULT 0,
-    [FontItalic] BIT NULL DEFAULT 0,
-    [AvgTurn] FLOAT NULL DEFAULT 0
+    [TableCaption] NVARCHAR(MAX) NULL
 )
 GO
 CREATE TABLE [dbo].[SeatingCharts] (
@@ -2156,8 +2136,7 @@ CREATE TABLE [dbo].[TicketDetails] (
     [ItemNameLanguage2] NVARCHAR(MAX) NULL,
     [ItemName] NVARCHAR(50) NULL,
     [ItemStatusID] INT NULL,
-    [PreTaxDiscountCount] INT NULL DEFAULT 0,
-    [ActualQty] FLOAT NULL DEFAULT 0
+    [PreTaxDiscountCount] INT NULL DEFAULT 0
 )
 GO
 CREATE TABLE [dbo].[Tickets] (
@@ -2315,8 +2294,7 @@ CREATE TABLE [dbo].[uiTransactionButtons] (
     [Disable] BIT NULL DEFAULT 0,
     [ButtonImageId] INT NULL,
     [RowGuid] UNIQUEIDENTIFIER NOT NULL DEFAULT NEWID(),
-    [IsSynced] BIT NULL DEFAULT 0,
-    [StoreId] NVARCHAR(36) NULL
+    [IsSynced] BIT NULL DEFAULT 0
 )
 GO
 CREATE TABLE [dbo].[Users] (

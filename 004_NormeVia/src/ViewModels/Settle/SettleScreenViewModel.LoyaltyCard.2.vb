@@ -37,7 +37,7 @@ Partial Public Class SettleScreenViewModel
 
             If RewardsEnabled = True Then
 
-                Dim transaction As New LoyaltyCardTransaction
+                Dim transaction As New CloudClient.LoyaltyCardTransaction
 
                 With transaction
                     .MerchantId = Dataservice.CloudServiceSettings.MerchantId
