@@ -6,14 +6,13 @@ using System.ComponentModel.DataAnnotations.Schema;
 namespace LormeTia
 {
     /// <summary>
-    /// One row of the ForeignLanguages table; the NotMapped members are filled by the code that reads it.
+    /// One row of the ForeignLanguages table.
     /// </summary>
     [Table("ForeignLanguages")]
     public class ForeignLanguage : INotifyPropertyChanged
     {
         [Key]
         public int ForeignLanguageId { get; set; }
-        [NotMapped]
         public string EnglishText { get; set; }
         public string Language1 { get; set; }
         public string Language10 { get; set; }

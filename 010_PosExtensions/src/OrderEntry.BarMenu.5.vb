@@ -74,7 +74,7 @@ Partial Public Class OrderEntry
     Public Shared Async Function ModifierLevels() As Task(Of IEnumerable(Of OptionalLevel))
         Try
             Using db = New AppDBContext
-                Dim levels = Await db.OptionalLevels.OrderBy(Function(x) x.ItemName).ToListAsync
+                Dim levels = Await db.OptionalLevels.OrderBy(Function(x) x.ButtonCaption).ToListAsync
                 Return New List(Of OptionalLevel)(levels)
             End Using
         Catch ex As Exception

@@ -1,6 +1,6 @@
 // Stands in for System.Data.SqlClient.SqlDataReader: reads SQLite rows and gives each value the
 // .NET type that SQL Server would, from the column's declared T-SQL type (datetime -> DateTime,
-// money/decimal -> Decimal, bit -> Boolean, uniqueidentifier -> Guid, int -> Int32, ...).
+// time -> TimeSpan, money/decimal -> Decimal, bit -> Boolean, uniqueidentifier -> Guid, int -> Int32, ...).
 using System.Collections;
 using System.Collections.Generic;
 using System.Data.Common;
@@ -16,7 +16,7 @@ namespace System.Data.SqlClient
             ["int"] = typeof(int), ["integer"] = typeof(int), ["bigint"] = typeof(long), ["smallint"] = typeof(short), ["tinyint"] = typeof(byte),
             ["bit"] = typeof(bool), ["money"] = typeof(decimal), ["smallmoney"] = typeof(decimal), ["decimal"] = typeof(decimal), ["numeric"] = typeof(decimal),
             ["float"] = typeof(double), ["real"] = typeof(double), ["datetime"] = typeof(DateTime), ["datetime2"] = typeof(DateTime),
-            ["smalldatetime"] = typeof(DateTime), ["date"] = typeof(DateTime), ["uniqueidentifier"] = typeof(Guid),
+            ["smalldatetime"] = typeof(DateTime), ["date"] = typeof(DateTime), ["time"] = typeof(TimeSpan), ["uniqueidentifier"] = typeof(Guid),
             ["char"] = typeof(string), ["varchar"] = typeof(string), ["nchar"] = typeof(string), ["nvarchar"] = typeof(string), ["text"] = typeof(string),
             ["ntext"] = typeof(string), ["xml"] = typeof(string), ["sysname"] = typeof(string),
             ["varbinary"] = typeof(byte[]), ["binary"] = typeof(byte[]), ["image"] = typeof(byte[]), ["blob"] = typeof(byte[]), ["timestamp"] = typeof(byte[]), ["rowversion"] = typeof(byte[]),
@@ -109,7 +109,8 @@ namespace System.Data.SqlClient
             if (_inner.IsDBNull(ordinal)) return DBNull.Value;
             var declared = Declared(ordinal);
             var value = Raw(ordinal);
-            if (declared == null) return value;
+            // An expression has no declared type: in a statement that casts to time, a time's text is a time.
+            if (declared == null) return value is string s && _command?.CommandText.Contains("tsql_time(") == true && SqlServerFunctions.IsTimeText(s) ? SqlServerFunctions.ToTime(s) : value;
             var type = DeclaredTypes[declared];
             try { return To(type, value); }
             catch (FormatException) { return value; }
@@ -121,6 +122,7 @@ namespace System.Data.SqlClient
         {
             if (value.GetType() == type) return value;
             if (type == typeof(DateTime)) return SqlServerFunctions.ToDate(value) ?? value;
+            if (type == typeof(TimeSpan)) return SqlServerFunctions.ToTime(value) ?? value;
             if (type == typeof(bool)) return value is string s ? (object)(bool.TryParse(s, out var b) ? b : s != "0") : Convert.ToInt64(value, CultureInfo.InvariantCulture) != 0;
             if (type == typeof(Guid)) return value is byte[] bytes ? new Guid(bytes) : Guid.Parse(Convert.ToString(value, CultureInfo.InvariantCulture));
             if (type == typeof(byte[])) return value is string text ? Text.Encoding.UTF8.GetBytes(text) : value;

@@ -3,6 +3,7 @@
 using System.Globalization;
 using System.IO;
 using System.Linq;
+using System.Text.RegularExpressions;
 using Microsoft.Data.Sqlite;
 
 namespace System.Data.SqlClient
@@ -28,6 +29,13 @@ namespace System.Data.SqlClient
             }
         }
 
+        static readonly Regex TimeText = new Regex(@"^\d{2}:\d{2}:\d{2}(\.\d{1,7})?$");
+
+        /// <summary>Whether the text is a time as the stand-in keeps it (hh:mm:ss[.fffffff], as TimeSpan's "c" form).</summary>
+        public static bool IsTimeText(string s) => s != null && TimeText.IsMatch(s.Trim());
+
+        public static TimeSpan? ToTime(object value) => value is string s && IsTimeText(s) ? TimeSpan.Parse(s.Trim(), CultureInfo.InvariantCulture) : ToDate(value)?.TimeOfDay;
+
         public static void Register(SqliteConnection c, string folder)
         {
             c.CreateFunction("getdate", () => DateText(DateTime.Now), false);
@@ -52,6 +60,7 @@ namespace System.Data.SqlClient
             c.CreateFunction("dateadd", (string part, double n, object d) => ToDate(d) is DateTime x ? DateText(DateAdd(part, n, x)) : null, true);
             c.CreateFunction("datediff", (string part, object a, object b) => DateDiff(part, ToDate(a), ToDate(b)), true);
             c.CreateFunction("tsql_datetime", (object d) => ToDate(d) is DateTime x ? DateText(x) : null, true);
+            c.CreateFunction("tsql_time", (object d) => ToTime(d)?.ToString("c", CultureInfo.InvariantCulture), true);
             c.CreateFunction("tsql_date", (object d) => ToDate(d) is DateTime x ? x.ToString("yyyy-MM-dd", CultureInfo.InvariantCulture) : null, true);
             c.CreateFunction("isdate", (object d) => d is string && ToDate(d) != null ? 1 : 0, true);
             c.CreateFunction("isnumeric", (object v) => v is long || v is double || (v is string s && double.TryParse(s, NumberStyles.Any, CultureInfo.InvariantCulture, out _)) ? 1 : 0, true);

@@ -11,7 +11,7 @@ namespace SqlClient.Tests
     public class AdoTests
     {
         const string Schema = @"CREATE TABLE Tickets (TicketId Int Identity(1,1) Primary Key, CustomerName NVarChar(50), Subtotal Money,
-            Void Bit Default 0, TimeDateStamp DateTime Default GetDate(), RowGuid UniqueIdentifier Default NewId(), Notes NVarChar(Max))";
+            Void Bit Default 0, TimeDateStamp DateTime Default GetDate(), RowGuid UniqueIdentifier Default NewId(), Notes NVarChar(Max), Opens Time(7))";
 
         [Fact]
         public void ScriptRunnerCreatesDatabasesThroughMaster()
@@ -52,7 +52,7 @@ namespace SqlClient.Tests
             var when = new DateTime(2024, 3, 5, 14, 5, 9, 250);
             using var c = new SqlConnection(cs);
             c.Open();
-            var insert = new SqlCommand("Insert Into Tickets (CustomerName, Subtotal, Void, TimeDateStamp, Notes) Values (@Name, @Subtotal, @Void, @When, @Notes)", c);
+            var insert = new SqlCommand("Insert Into Tickets (CustomerName, Subtotal, Void, TimeDateStamp, Notes, Opens) Values (@Name, @Subtotal, @Void, @When, @Notes, '04:00:00')", c);
             insert.Parameters.AddWithValue("@Name", "Ann");
             insert.Parameters.AddWithValue("@Subtotal", 12.35m);
             insert.Parameters.AddWithValue("@Void", true);
@@ -70,6 +70,8 @@ namespace SqlClient.Tests
             Assert.Equal(true, r["Void"]);
             Assert.Equal(when, r.GetDateTime(r.GetOrdinal("TimeDateStamp")));
             Assert.IsType<Guid>(r["RowGuid"]);
+            Assert.Equal(new TimeSpan(4, 0, 0), r["Opens"]);
+            Assert.Equal(new TimeSpan(4, 0, 0), new SqlCommand("Select Case When Opens Is Null Then convert(Time, '02:27:16.06', 121) Else Opens End From Tickets", c).ExecuteScalar());
             Assert.Equal(DBNull.Value, r["Notes"]);
             Assert.True(r.IsDBNull(r.GetOrdinal("Notes")));
             Assert.False(await r.ReadAsync());

@@ -26,13 +26,16 @@ namespace SqlClient.Tests
         // functions
         [InlineData("SELECT DATEDIFF(minute, StartTime, EndTime), DatePart(dw, d), dateadd(dd,-720,getdate()) FROM t", "SELECT DATEDIFF('minute', StartTime, EndTime), DatePart('dw', d), dateadd('dd',-720,getdate()) FROM t")]
         [InlineData("Select IsNull(Price, 0), Left(Street,25), Right(s, 2) From t", "Select ifnull(Price, 0), tsql_left(Street,25), tsql_right(s, 2) From t")]
-        [InlineData("Update t Set Price = CONVERT(DECIMAL(10,2),Price*2), d = CAST(x As DateTime), e = Cast(y As Date)", "Update t Set Price = CAST(Price*2 AS DECIMAL(10,2)), d = tsql_datetime(x), e = tsql_date(y)")]
+        [InlineData("Update t Set Price = CONVERT(DECIMAL(10,2),Price*2), d = CAST(x As DateTime), e = Cast(y As Date), f = convert(Time, '02:27:16.06', 121)", "Update t Set Price = CAST(Price*2 AS DECIMAL(10,2)), d = tsql_datetime(x), e = tsql_date(y), f = tsql_time('02:27:16.06')")]
+        [InlineData("SELECT datepart(\"ww\", [d]), DateDiff(\"mi\", a, b) FROM t", "SELECT datepart('ww', [d]), DateDiff('mi', a, b) FROM t")]
         [InlineData("SELECT str(DATEPART(mm, d)) + N'-' + lTrim(str(n)) AS Day, a + b FROM t", "SELECT str(DATEPART('mm', d)) || '-' || lTrim(str(n)) AS Day, a + b FROM t")]
         [InlineData("SELECT cast(serverproperty('EngineEdition') as int), SCOPE_IDENTITY(), @@IDENTITY", "SELECT cast(serverproperty('EngineEdition') as int), last_insert_rowid(), last_insert_rowid()")]
         // statements
         [InlineData("INSERT [dbo].[Shifts]([Name]) VALUES (@0)\nSELECT [Id] FROM [dbo].[Shifts] WHERE @@ROWCOUNT > 0 AND [Id] = scope_identity()", "INSERT INTO [Shifts]([Name]) VALUES (@0); SELECT [Id] FROM [Shifts] WHERE changes() > 0 AND [Id] = last_insert_rowid()")]
         [InlineData("DELETE [dbo].[Shifts] WHERE ([Id] = @0)", "DELETE FROM [Shifts] WHERE ([Id] = @0)")]
         [InlineData("UPDATE Tickets Set Tickets.Settled = 1, Void = 0 Where Tickets.TicketId = 1", "UPDATE Tickets Set Settled = 1, Void = 0 Where Tickets.TicketId = 1")]
+        [InlineData("Update Deliveries Set Archived = 1 From Deliveries INNER JOIN Tickets On Deliveries.TicketId = Tickets.TicketId Where (Tickets.DeliveryStatus = 2)",
+            "Update Deliveries Set Archived = 1 WHERE rowid IN (SELECT Deliveries.rowid From Deliveries INNER JOIN Tickets On Deliveries.TicketId = Tickets.TicketId Where (Tickets.DeliveryStatus = 2))")]
         [InlineData("SELECT * FROM A INNER JOIN B INNER JOIN C ON B.c = C.c ON A.b = B.b", "SELECT * FROM A INNER JOIN (B INNER JOIN C ON B.c = C.c ) ON A.b = B.b")]
         [InlineData("SELECT * FROM A INNER JOIN B ON A.b = B.b INNER JOIN C ON B.c = C.c", "SELECT * FROM A INNER JOIN B ON A.b = B.b INNER JOIN C ON B.c = C.c")]
         public void Rewrites(string tsql, string sqlite) => Assert.Equal(sqlite, Rewrite(tsql));

@@ -20,6 +20,9 @@ namespace LanviVel.Views.OrderEntry
             /// <summary>The template and the views around the list that it is used in, nearest first.</summary>
             internal object[] parentValues;
 
+            /// <summary>The page whose order types the buttons show.</summary>
+            internal OrderInfoPage root;
+
             /// <summary>
             /// Builds one order-type button in code and binds it to the item and to the enclosing
             /// page.

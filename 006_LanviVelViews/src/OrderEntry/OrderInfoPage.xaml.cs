@@ -86,7 +86,7 @@ namespace LanviVel.Views.OrderEntry
                     Span = 1,
                     VerticalItemSpacing = 20
                 },
-                ItemTemplate = new DataTemplate(new OrderTypeTemplate { parentValues = new object[] { this }, root = this }.LoadDataTemplate)
+                ItemTemplate = new DataTemplate(new OrderTypeButtonTemplate { parentValues = new object[] { this }, root = this }.LoadDataTemplate)
             };
             cvOrderTypes.SetBinding(VisualElement.BackgroundColorProperty, "AppTheme.AppThemeDark");
             cvOrderTypes.SetBinding(ItemsView.ItemsSourceProperty, new Binding("OrderTypes", BindingMode.OneWay));

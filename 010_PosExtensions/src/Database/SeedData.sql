@@ -1,5 +1,6 @@
 -- What a store needs before its first use: two users and their job types, a tax, the order types,
--- the login buttons, a menu with modifiers, a bar menu, a seating chart, the payment types, the screens' texts and the
+-- the login buttons, a menu with modifiers, a bar menu, a seating chart, the payment types, the card transaction types,
+-- the void / removed item / refund / no sale reasons, a receipt template, the screens' texts and the
 -- location settings that the code reads without a default. Runs on the new database
 -- (SqlServerHelpers.RunSqlServerScript with the database's name) after CreateDatabase.sql.
 -- Sign in with login id 1234 (manager) or 5678 (server); user names manager / server, same passwords.
@@ -571,4 +572,24 @@ INSERT INTO [dbo].[LocationSettingsTypes] ([LocationSettingsTypeId], [SettingTyp
 INSERT INTO [dbo].[LocationSettingsTypes] ([LocationSettingsTypeId], [SettingTypeDesc], [ParentCategoryId]) VALUES (49, N'Phone Number Format', 49)
 INSERT INTO [dbo].[LocationSettingsTypes] ([LocationSettingsTypeId], [SettingTypeDesc], [ParentCategoryId]) VALUES (50, N'Hotel Interface', 50)
 INSERT INTO [dbo].[LocationSettingsTypes] ([LocationSettingsTypeId], [SettingTypeDesc], [ParentCategoryId]) VALUES (56, N'Rewards', 56)
+GO
+INSERT INTO [dbo].[VoidReasons] ([VoidReason], [ButtonPosition], [Disabled]) VALUES (N'CUSTOMER CHANGED MIND', 1, 0)
+INSERT INTO [dbo].[VoidReasons] ([VoidReason], [ButtonPosition], [Disabled]) VALUES (N'ENTERED IN ERROR', 2, 0)
+INSERT INTO [dbo].[RemovedItemReasons] ([RemovedItemReason], [ButtonPosition], [Disabled]) VALUES (N'CUSTOMER CHANGED MIND', 1, 0)
+INSERT INTO [dbo].[RemovedItemReasons] ([RemovedItemReason], [ButtonPosition], [Disabled]) VALUES (N'ENTERED IN ERROR', 2, 0)
+INSERT INTO [dbo].[RefundReasons] ([RefundReason], [ButtonPosition], [Disabled]) VALUES (N'CUSTOMER COMPLAINT', 1, 0)
+INSERT INTO [dbo].[RefundReasons] ([RefundReason], [ButtonPosition], [Disabled]) VALUES (N'WRONG ITEM', 2, 0)
+INSERT INTO [dbo].[NoSaleReasons] ([NoSaleReason]) VALUES (N'Change Drawer')
+INSERT INTO [dbo].[NoSaleReasons] ([NoSaleReason]) VALUES (N'Customer Change')
+GO
+INSERT INTO [dbo].[CreditCardTransactionTypes] ([CCTransactionTypeId], [CCTransactionTypeAbb], [CCTransactionType]) VALUES (1, N'SALE', 1)
+INSERT INTO [dbo].[CreditCardTransactionTypes] ([CCTransactionTypeId], [CCTransactionTypeAbb], [CCTransactionType]) VALUES (2, N'REFUND', 2)
+INSERT INTO [dbo].[CreditCardTransactionTypes] ([CCTransactionTypeId], [CCTransactionTypeAbb], [CCTransactionType]) VALUES (4, N'PREAUTH', 4)
+INSERT INTO [dbo].[CreditCardTransactionTypes] ([CCTransactionTypeId], [CCTransactionTypeAbb], [CCTransactionType]) VALUES (5, N'POSTAUTH', 5)
+INSERT INTO [dbo].[CreditCardTransactionTypes] ([CCTransactionTypeId], [CCTransactionTypeAbb], [CCTransactionType]) VALUES (13, N'ADJUST', 13)
+GO
+INSERT INTO [dbo].[ReceiptTemplates] ([Name], [Template], [OrderItems], [Payments], [DiscountDetails], [IsDefault]) VALUES (N'Default Receipt Template', N'Sample Store
+<CustomerStreet />
+<CustomerPhone />
+THANK YOU', N'', N'', N'', 1)
 GO

@@ -21,7 +21,7 @@ namespace System.Data.SqlClient.TSql
         /// <summary>The statement in SQLite's dialect, after every rule below, in this order.</summary>
         public static string Rewrite(IEnumerable<Token> statement)
         {
-            var passes = new Action<List<Token>>[] { Qualifiers, Convert, Casts, Functions, Literals, Concatenation, Top, OffsetFetch, Hints, InsertDelete, Joins, UpdateSet, CreateTable };
+            var passes = new Action<List<Token>>[] { Qualifiers, Convert, Casts, Functions, Literals, Concatenation, Top, OffsetFetch, Hints, InsertDelete, Joins, UpdateSet, UpdateFrom, CreateTable };
             var tokens = statement.ToList();
             foreach (var pass in passes)
             {
@@ -78,7 +78,7 @@ namespace System.Data.SqlClient.TSql
             }
         }
 
-        /// <summary>CAST(x AS datetime/date) normalizes the date text; (MAX) lengths go.</summary>
+        /// <summary>CAST(x AS datetime/date/time) normalizes the date or time text; (MAX) lengths go.</summary>
         static void Casts(List<Token> t)
         {
             for (int i = t.Count - 1; i >= 0; i--)
@@ -98,13 +98,13 @@ namespace System.Data.SqlClient.TSql
                 }
                 if (asAt < 0) continue;
                 string type = t[Next(t, asAt)].Name.ToLowerInvariant();
-                string function = type == "date" ? "tsql_date" : type.Contains("datetime") ? "tsql_datetime" : null;
+                string function = type == "date" ? "tsql_date" : type.Contains("datetime") ? "tsql_datetime" : type == "time" ? "tsql_time" : null;
                 if (function != null) Replace(t, i, close, function + "(" + Span(t, open + 1, asAt) + ")");
             }
         }
 
         /// <summary>Functions whose form differs: ISNULL, LEFT, RIGHT, SCOPE_IDENTITY, @@ globals,
-        /// OBJECT_ID, COL_LENGTH, and the bare date parts of DATEADD/DATEDIFF/DATEPART/DATENAME.</summary>
+        /// OBJECT_ID, COL_LENGTH, and the bare or quoted date parts of DATEADD/DATEDIFF/DATEPART/DATENAME.</summary>
         static void Functions(List<Token> t)
         {
             for (int i = t.Count - 1; i >= 0; i--)
@@ -133,7 +133,7 @@ namespace System.Data.SqlClient.TSql
                 else if (call && (name == "DATEADD" || name == "DATEDIFF" || name == "DATEPART" || name == "DATENAME"))
                 {
                     int part = Next(t, Next(t, i));
-                    if (t[part].Kind == TokenKind.Word) t[part] = Token.Str(t[part].Text);
+                    if (t[part].Kind == TokenKind.Word || t[part].Kind == TokenKind.Identifier) t[part] = Token.Str(t[part].Name);
                 }
             }
         }
@@ -301,6 +301,25 @@ namespace System.Data.SqlClient.TSql
                 else if (inSet && depth == 0 && (t[i].Kind == TokenKind.Word || t[i].Kind == TokenKind.Identifier) && NextIs(t, i, ".")
                          && (Prev(t, i) < 0 || t[Prev(t, i)].Is("SET") || t[Prev(t, i)].IsSymbol(",")))
                     t.RemoveRange(i, Next(t, i) - i + 1);
+            }
+        }
+
+        /// <summary>UPDATE T SET ... FROM T JOIN ... [WHERE ...]: SQLite's UPDATE can't name T again in a FROM,
+        /// so the rows are picked by rowid: UPDATE T SET ... WHERE rowid IN (SELECT T.rowid FROM T JOIN ... [WHERE ...]).</summary>
+        static void UpdateFrom(List<Token> t)
+        {
+            int first = Next(t, -1);
+            if (first < 0 || !t[first].Is("UPDATE")) return;
+            int target = Next(t, first), depth = 0;
+            for (int i = target + 1; i < t.Count; i++)
+            {
+                if (t[i].IsSymbol("(")) depth++;
+                else if (t[i].IsSymbol(")")) depth--;
+                else if (depth == 0 && t[i].Is("FROM"))
+                {
+                    Replace(t, i, t.Count - 1, "WHERE rowid IN (SELECT " + t[target].Text + ".rowid " + Span(t, i, t.Count) + ")");
+                    return;
+                }
             }
         }
 

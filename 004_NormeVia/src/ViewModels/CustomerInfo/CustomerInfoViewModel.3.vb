@@ -459,7 +459,7 @@ Namespace ViewModels.CustomerInfo
 
         Private Sub PhoneNumberTypeButtonClicked(buttonId As Integer)
             Try
-                SelectedCustomer.PhoneNumberType = If(buttonId = 0, PhoneNumberTypeEnum.Home, PhoneNumberTypeEnum.Cell)
+                SelectedCustomer.PhoneNumberType = If(buttonId = 0, LormeTia.Enums.ePhoneNumberType.eLandLine, LormeTia.Enums.ePhoneNumberType.eMobilePhone)
             Catch ex As Exception
                 ErrorLog.WriteErrorLog(ex)
             End Try

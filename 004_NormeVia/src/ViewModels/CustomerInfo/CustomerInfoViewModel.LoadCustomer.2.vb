@@ -48,7 +48,7 @@ Partial Public Class CustomerInfoViewModel
             ' keypad.
             PhoneNumberText = FormatPhoneCallerId(SelectedCustomer.PhoneNumber, Dataservice.PhoneFormatSettings)
             AlternatePhoneText = FormatPhoneCallerId(SelectedCustomer.AlternatePhone, Dataservice.PhoneFormatSettings)
-            Me.SelectedCustomer.PhoneNumberType = CustomerInfo.ePhoneType.Home
+            Me.SelectedCustomer.PhoneNumberType = LormeTia.Enums.ePhoneNumberType.eLandLine
 
             CustomerAccountsButtonVisible = (CustomerAccountsButtonEnabled AndAlso CustomerAccountsButtonPermission)
             If _IsFromCustomerAccountButton = True Then

@@ -30,7 +30,7 @@ Partial Public Class OrderEntryViewModel
                     If Len(item.ItemNotes) > 0 Then
                         itemText = itemText & Environment.NewLine & "   " & item.ItemNotes
                     End If
-                    If item.ItemStatusID = eTicketItemStatus.Hold Then
+                    If item.ItemStatusID = LormeTia.Enums.eItemStatusID.HoldItem Then
                         itemText = itemText & Environment.NewLine & "   " & TT_HOLDITEM
                     End If
                     'LineItemDiscountAmount
@@ -299,7 +299,7 @@ Partial Public Class OrderEntryViewModel
                 .OrderItemGuid = Guid.NewGuid.ToString()
                 .ParentItemGuid = .OrderItemGuid
                 .BoundItem = .OrderItemGuid
-                .ItemStatusID = eTicketItemStatus.Normal
+                .ItemStatusID = LormeTia.Enums.eItemStatusID.NewItem
                 .ItemNameDisplay = orderItem.ItemNameDisplay
                 REM Use a default value for ForeGround color reset
                 .ItemStatusIconFill = AppTheme.AppThemeDark
@@ -311,7 +311,7 @@ Partial Public Class OrderEntryViewModel
                     modifier.OrderItemGuid = Guid.NewGuid.ToString()
                     modifier.ParentItemGuid = .OrderItemGuid
                     modifier.BoundItem = .OrderItemGuid
-                    modifier.ItemStatusID = eTicketItemStatus.Normal
+                    modifier.ItemStatusID = LormeTia.Enums.eItemStatusID.NewItem
                     modifier.ItemNameDisplay = modifier.ItemNameDisplay
                     modifier.ItemStatusIconFill = AppTheme.AppThemeDark
                     modifier.ForegroundColor = modifier.ItemStatusIconFill

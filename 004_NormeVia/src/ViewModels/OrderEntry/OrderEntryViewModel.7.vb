@@ -405,7 +405,7 @@ Partial Public Class OrderEntryViewModel
             ' Totals are computed while the item still has its running status. The TimeStop set
             ' below is not reflected until the next GetTotals call.
             GetTotals(CurrentOrderInfo, GuestCheckList)
-            SelectedOrderItem.ItemStatusID = eOrderItemStatus.TimeStop
+            SelectedOrderItem.ItemStatusID = LormeTia.Enums.eItemStatusID.TimeBasedStopped
             StopTimerButtonVisible = False
         Catch ex As Exception
             WriteErrorLog(ex)
@@ -422,8 +422,8 @@ Partial Public Class OrderEntryViewModel
                 For Each orderitem In guestcheck.OrderItems
                     ' Only running count-up timers are stopped. Items already stopped or not
                     ' time-based keep their status.
-                    If orderitem.ItemStatusID = eOrderItemStatus.TimeCountUp Then
-                        orderitem.ItemStatusID = eOrderItemStatus.TimeStop
+                    If orderitem.ItemStatusID = LormeTia.Enums.eItemStatusID.TimeBasedActive Then
+                        orderitem.ItemStatusID = LormeTia.Enums.eItemStatusID.TimeBasedStopped
                     End If
                 Next
             Next
@@ -459,7 +459,7 @@ Partial Public Class OrderEntryViewModel
                 For Each orderitem In guestcheck.OrderItems
                     ' Only running timers count. An order whose timed items are all stopped
                     ' returns False.
-                    If orderitem.ItemStatusID = eOrderItemStatus.TimeCountUp Then
+                    If orderitem.ItemStatusID = LormeTia.Enums.eItemStatusID.TimeBasedActive Then
                         Return True
                     End If
                 Next

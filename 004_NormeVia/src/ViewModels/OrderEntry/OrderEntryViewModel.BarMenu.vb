@@ -52,7 +52,7 @@ Partial Public Class OrderEntryViewModel : Inherits BaseViewModel
 
     Private Function BarMenuInUse() As Boolean
         Try
-            Return MenuCategories.Where(Function(x) x.MenuTypeId = eMenuTypeId.Bar).Count() > 0
+            Return MenuCategories.Where(Function(x) x.MenuTypeId = LormeTia.Enums.MenuTypeId.BarMenu).Count() > 0
         Catch ex As Exception
             Call ErrorLog.WriteErrorLog(ex)
             Return False
@@ -109,7 +109,7 @@ Partial Public Class OrderEntryViewModel : Inherits BaseViewModel
 
             For Each GuestCheck In GuestCheckList
                 For Each orderItem In GuestCheck.OrderItems
-                    If (orderItem.ItemType = eItemTypeId.BarItem And orderItem.ItemStatusID = eItemStatus.Sent) Then
+                    If (orderItem.ItemType = eItemTypeId.BarItem And orderItem.ItemStatusID = LormeTia.Enums.eItemStatusID.RecallItem) Then
                         tmpTotal = tmpTotal + (orderItem.InitialQty * orderItem.PriceEach)
                     End If
                 Next
@@ -129,7 +129,7 @@ Partial Public Class OrderEntryViewModel : Inherits BaseViewModel
             End If
             For Each GuestCheck In GuestCheckList
                 For Each orderItem In GuestCheck.OrderItems
-                    If (orderItem.ItemType = eItemTypeId.BarItem And orderItem.ItemStatusID = eItemStatus.Sent) Then
+                    If (orderItem.ItemType = eItemTypeId.BarItem And orderItem.ItemStatusID = LormeTia.Enums.eItemStatusID.RecallItem) Then
 
                         ''This is the original qty sent for
                         ''total qty = original + addRound

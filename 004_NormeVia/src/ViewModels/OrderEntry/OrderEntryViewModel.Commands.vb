@@ -161,7 +161,7 @@ Partial Public Class OrderEntryViewModel
             ' or Nothing, because RelayCommand(Of String) rejects other types before the lambda
             ' runs.
             SplitByGuestConfirmCommand = New RelayCommand(Of String)(Sub()
-                                                                         SplitByGuestConfirmButtonClicked()
+                                                                         SplitByGuest()
                                                                      End Sub)
 
             ' AddressOf binds the handler directly, so its parameter type must match the command's

@@ -41,11 +41,11 @@ Namespace ViewModels.OrderEntry
                                         ' bills a hold that has just started as one unit. Held
                                         ' 10:58, now 11:03: 5 minutes gives 6, while 1 hour
                                         ' boundary gives 2.
-                                        item.Qty = DateDiff(DateInterval.Minute, item.HoldDateTime, Now) + 1
+                                        item.Qty = DateDiff(DateInterval.Minute, item.HoldDateTime.Value, Now) + 1
                                     ElseIf MenuItem.TimeInterval = 1 Then
-                                        item.Qty = DateDiff(DateInterval.Hour, item.HoldDateTime, Now) + 1
+                                        item.Qty = DateDiff(DateInterval.Hour, item.HoldDateTime.Value, Now) + 1
                                     Else
-                                        item.Qty = DateDiff(DateInterval.Minute, item.HoldDateTime, Now) + 1
+                                        item.Qty = DateDiff(DateInterval.Minute, item.HoldDateTime.Value, Now) + 1
                                     End If
 
                                     ' A hold time later than Now gives zero or less, which is

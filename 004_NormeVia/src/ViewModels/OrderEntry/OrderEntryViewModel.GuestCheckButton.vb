@@ -191,6 +191,43 @@ Namespace ViewModels.OrderEntry
             End Try
         End Function
 
+        ''' <summary>
+        ''' Adds a bar menu item to the current guest's check at its price, or at the price of its
+        ''' active price rule, selects it so the bar modifiers pressed next go onto it, and works out
+        ''' the totals again.
+        ''' </summary>
+        Private Async Function AddBarMenuItem(barItemId As Integer) As Task
+            Try
+                Dim barItem = barMenuItems?.FirstOrDefault(Function(x) x.BarItemId = barItemId)
+                If barItem Is Nothing Then Return
+                Dim price As Double = barItem.Price.GetValueOrDefault
+                Dim priceRuleId As Integer = Await GetBarItemActivePriceRuleId(barItem)
+                If priceRuleId > 0 Then
+                    Dim rulePrice = GetBarItemPriceFromPriceRule(barItem, priceRuleId, False)
+                    If rulePrice.BooleanValue Then price = rulePrice.DoubleValue
+                End If
+                Dim orderItem As New TicketDetail With {.ItemNameLength = itemNameLength, .AppThemeDark = Dataservice.AppTheme.AppThemeDark.ToString,
+                    .Qty = 1, .UserId = CurrentUser.UserId, .ItemStatusID = 0, .ItemId = barItem.BarItemId, .ItemType = eItemTypeId.BarItem,
+                    .ItemName = barItem.ItemName, .PriceEach = price, .PriceTotal = price, .OriginalPrice = price,
+                    .MenuCategoryId = barItem.MenuCategoryId, .TakeoutNonTaxable = barItem.IsTakeOutNonTaxable,
+                    .ExcludeFromDiscounts = barItem.ExcludeFromDiscounts, .HoldTime = Now, .InventoryAdjust = 1,
+                    .Modifiers = New System.Collections.ObjectModel.ObservableCollection(Of TicketDetail),
+                    .OrderItemGuid = Guid.NewGuid.ToString}
+                Dim guestCheck = GuestCheckList.FirstOrDefault(Function(x) x.GuestID = CurrentOrderInfo.CurrentGuestId)
+                If guestCheck Is Nothing Then
+                    guestCheck = New GuestCheck With {.GuestID = CurrentOrderInfo.CurrentGuestId.GetValueOrDefault}
+                    GuestCheckList.Add(guestCheck)
+                End If
+                guestCheck.OrderItems.Add(orderItem)
+                SelectedOrderItem = orderItem
+                PoleDisplayOutput(orderItem.ItemName, FormatCurrency(orderItem.PriceEach), False)
+                GetTotals(CurrentOrderInfo, GuestCheckList)
+                SetGuestCheckSelectedItemIndex()
+            Catch ex As Exception
+                ErrorLog.WriteErrorLog(ex, NameOf(AddBarMenuItem))
+            End Try
+        End Function
+
         Private Sub PushPage(pageType As XamarinPageType)
             WeakReferenceMessenger.Default.Send(New XamarinPushMessage With {.PageType = pageType})
         End Sub
@@ -257,31 +294,6 @@ Namespace ViewModels.OrderEntry
                 Await GuestCheckButtonClicked(id)
             Catch ex As Exception
                 ErrorLog.WriteErrorLog(ex, NameOf(ApplyDiscount))
-            End Try
-        End Function
-
-        ''' <summary>
-        ''' Splits the order into one order per guest: each guest check is sent as an order of its
-        ''' own (the data service voids the original), each new order gets its receipt when the
-        ''' print toggle is on, and order entry closes.
-        ''' </summary>
-        Private Async Function SplitByGuestConfirmButtonClicked() As Task
-            Try
-                SplitByGuestVisible = False
-                Dim orders As New List(Of SubmitOrderDTO)
-                For Each guestCheck In GuestCheckList.Where(Function(x) x.OrderItems.Count > 0).ToList
-                    orders.Add(Await SaveOrderDTO(CurrentOrderInfo, New System.Collections.ObjectModel.ObservableCollection(Of GuestCheck) From {guestCheck}))
-                Next
-                Dim orderIds = Await HttpClient.SplitByGuest(orders)
-                If orderIds Is Nothing Then Return
-                For Each orderId In orderIds
-                    LastOrderIdSubmitted = orderId
-                    If PrintReceiptButtonValue Then Await PrintCustomerReceipt(orderId, False, False, False, False, False, "", False)
-                    Await Dataservice.SaveSevenShiftsReceipt(orderId, VatTax)
-                Next
-                HideOrderEntry()
-            Catch ex As Exception
-                ErrorLog.WriteErrorLog(ex, NameOf(SplitByGuestConfirmButtonClicked))
             End Try
         End Function
 

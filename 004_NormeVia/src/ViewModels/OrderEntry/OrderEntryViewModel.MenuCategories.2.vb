@@ -74,7 +74,7 @@ Namespace ViewModels.OrderEntry
                         ' Menu types other than regular and bar change no visibility and push no
                         ' page, but stock counts are still refreshed.
                         Select Case menuTypeid
-                            Case eCategoryTypes.RegularMenu
+                            Case LormeTia.Enums.MenuTypeId.RegularMenu
                                 Await GetRegularMenuSelected()
                                 BarMenuVisible = False
                                 RegularMenuVisible = True
@@ -85,7 +85,7 @@ Namespace ViewModels.OrderEntry
                                 WeakReferenceMessenger.Default.Send(New XamarinPushMessage() With {
                                 .PageType = XamarinPageType.itemListPage
                             })
-                            Case eCategoryTypes.BarMenu
+                            Case LormeTia.Enums.MenuTypeId.BarMenu
                                 GetBarMenuSelected()
                                 BarMenuVisible = True
                                 RegularMenuVisible = False

@@ -247,7 +247,7 @@ Partial Public Class OrderEntryViewModel
 
     Public Sub ModifierLevelButtonClicked(optionalLevelGuid As String)
         Try
-            For Each modifierGroupSelected In _RegularMenuItemModifierGroupsSelected
+            For Each modifierGroupSelected As ModifierGroupsSelected In _RegularMenuItemModifierGroupsSelected
                 For Each modifierLevel In modifierGroupSelected.ModifierLevels
                     ' This toggles the clicked level. If it was already selected, every level ends
                     ' up unselected, and all other levels are always cleared.
@@ -280,7 +280,7 @@ Partial Public Class OrderEntryViewModel
 
     Private Sub ResetModifierLevels()
         Try
-            For Each modifierGroupSelected In RegularMenuItemModifierGroupsSelected
+            For Each modifierGroupSelected As ModifierGroupsSelected In RegularMenuItemModifierGroupsSelected
                 For Each modifierLevel In modifierGroupSelected.ModifierLevels
                     modifierLevel.IsSelected = False
                     modifierLevel.dnButtonBackground = modifierLevel.OriginaldnButtonBackground

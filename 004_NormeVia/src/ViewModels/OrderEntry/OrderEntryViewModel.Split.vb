@@ -18,10 +18,29 @@ Namespace ViewModels.OrderEntry
 
 #Region "Split By Guest"
 
+        ''' <summary>
+        ''' Splits the order into one order per guest: each guest check is sent as an order of its
+        ''' own (the data service voids the original), each new order gets its receipt when the
+        ''' print toggle is on, and order entry closes.
+        ''' </summary>
         Public Async Function SplitByGuest() As Task
-
-            SplitByGuestNumGuest = _SplitByGuestNumGuestRefresh
-
+            Try
+                SplitByGuestVisible = False
+                Dim orders As New List(Of SubmitOrderDTO)
+                For Each guestCheck In GuestCheckList.Where(Function(x) x.OrderItems.Count > 0).ToList
+                    orders.Add(Await SaveOrderDTO(CurrentOrderInfo, New System.Collections.ObjectModel.ObservableCollection(Of GuestCheck) From {guestCheck}))
+                Next
+                Dim orderIds = Await HttpClient.SplitByGuest(orders)
+                If orderIds Is Nothing Then Return
+                For Each orderId In orderIds
+                    LastOrderIdSubmitted = orderId
+                    If PrintReceiptButtonValue Then Await PrintCustomerReceipt(orderId, False, False, False, False, False, "", False)
+                    Await Dataservice.SaveSevenShiftsReceipt(orderId, VatTax)
+                Next
+                HideOrderEntry()
+            Catch ex As Exception
+                ErrorLog.WriteErrorLog(ex, NameOf(SplitByGuest))
+            End Try
         End Function
         Private Async Function FilterCustomerSearchResults() As Task
 

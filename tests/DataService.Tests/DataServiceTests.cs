@@ -1,0 +1,88 @@
+using System.Collections.Generic;
+using System.Linq;
+using System.Net.Http;
+using System.Threading.Tasks;
+using LormeTia;
+using Xunit;
+
+namespace DataService.Tests
+{
+    /// <summary>
+    /// One route of each area, called through the app's client (008) against the seeded database.
+    /// </summary>
+    public class DataServiceTests : IClassFixture<RunningDataService>
+    {
+        readonly RunningDataService _service;
+        HttpClientAPI.Repository Client => _service.Client;
+
+        public DataServiceTests(RunningDataService service) => _service = service;
+
+        [Fact]
+        public async Task HeartbeatAndRawHeartbeatAnswerTrue()
+        {
+            Assert.True(await Client.HeartBeat());
+            using var http = new HttpClient();
+            Assert.Equal("true", await http.GetStringAsync(_service.BaseAddress + "utilities/heartbeat"));
+        }
+
+        [Fact]
+        public async Task SeededManagerLogsInWithLoginId()
+        {
+            var status = await Client.UserLogin(Enums.LoginMethod.LoginId, 1234);
+            Assert.Equal(1, status.UserId);
+            Assert.Equal(Enums.UserStatus.Valid, status.UserStatus);
+            Assert.Contains(await Client.GetUsers(), u => u.UserId == 1);
+        }
+
+        [Fact]
+        public async Task OrderTypesMenuAndSeatingChartAreTheSeededOnes()
+        {
+            Assert.Contains(await Client.OrderTypes(), t => t.OrderType1 == "Dine In");
+            Assert.Contains(await Client.MenuCategories(), c => c.MenuCategoryName == "Appetizers");
+            Assert.Contains(await Client.GetSeatingCharts(), s => s.ButtonCaption == "Main Room");
+        }
+
+        [Fact]
+        public async Task SettingsReadTheSeededValues()
+        {
+            Assert.Equal("Sample Store", await Client.GetString("BusinessName"));
+        }
+
+        [Fact]
+        public async Task SavedOrderIsSettledByACashPaymentOfItsTotal()
+        {
+            var order = new Ticket { UserId = 2, TerminalId = 1, OrderTypeId = 1, SeatingChartId = 1, Guests = 1, Subtotal = 10, Tax1 = 0.8, CustomerName = "", Notes = "" };
+            var item = new TicketDetail { Qty = 1, ItemName = "Burger", PriceEach = 10, TaxRateId = 1, ItemType = Enums.eItemTypeId.RegularItem, ItemId = 3, GuestId = 1 };
+            var orderId = await Client.SaveOrder(new SubmitOrderDTO { Order = order, OrderDetails = new List<TicketDetail> { item }, UserId = 2 });
+            Assert.True(orderId > 0);
+
+            var toSettle = await Client.LoadOrderToSettle(orderId, false);
+            Assert.Equal(10.8, toSettle.OrderTotal.GetValueOrDefault(), 2);
+            var status = await Client.SaveTransaction(1, 10.8, 20, 0, 0, toSettle, 1, false, false, 0, 0, 0);
+            Assert.True(status.TransactionId > 0);
+            Assert.True(status.IsSettled);
+        }
+
+        [Fact]
+        public async Task NewUserIsNotClockedIn()
+        {
+            Assert.False(await Client.UserIsClockedIn(2));
+        }
+
+        [Fact]
+        public async Task ItemWithoutRecipeNeedsNoStock()
+        {
+            var result = await Client.VerifyRetailInventory(new RegularMenu { RegularItemId = 1 }, 2);
+            Assert.True(result.IsSuccessful);
+            Assert.False(string.IsNullOrEmpty(result.ItemName));
+        }
+
+        [Fact]
+        public async Task SavedCustomerReadsBack()
+        {
+            var saved = await Client.SaveCustomer(new Customer { FirstName = "Ann", LastName = "Buyer", PhoneNumber = "5551234567" });
+            Assert.True(saved.CustomerId > 0);
+            Assert.Equal(saved.CustomerId, await Client.CustomerIdFromPhoneNumber("5551234567"));
+        }
+    }
+}
