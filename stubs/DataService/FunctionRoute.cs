@@ -82,7 +82,7 @@ namespace DataService
         }
 
         /// <summary>The value of a Task, awaited; a function that returns nothing reads as True.</summary>
-        public static async Task<object> Result(MethodInfo method, object returned)
+        static async Task<object> Result(MethodInfo method, object returned)
         {
             if (returned is Task task)
             {
