@@ -626,7 +626,7 @@ Namespace ViewModels.GiftCards
                 ' With duplicate transaction ids, the first match is selected. With no match,
                 ' SelectedTransaction becomes Nothing and the confirmation is still shown, so
                 ' whatever reads SelectedTransaction has to handle Nothing.
-                SelectedTransaction = GiftCardServerLog.Where(Function(x) x.TransactionId = transactionId).FirstOrDefault
+                SelectedTransaction = GiftCardServerLog.Where(Function(x) x.GiftCardServerLogId = transactionId).FirstOrDefault
                 GiftCardLogVoidConfirmVisible = True
                 ' True means the confirmation was shown and False means an exception was logged.
                 ' The command wrapper discards this result.

@@ -396,10 +396,10 @@ Public Class InventoryReceivePageViewModel
     ''' </summary>
     Private Async Function InitialSetup() As Task(Of Boolean)
         Try
-            _unitText = Await _Translations.TranStr(eScreenID.GeneralInventoryScreen, "Unit")
-            _packText = Await _Translations.TranStr(eScreenID.GeneralInventoryScreen, "Pack")
-            _caseText = Await _Translations.TranStr(eScreenID.GeneralInventoryScreen, "Case")
-            _rowsText = Await _Translations.TranStr(eScreenID.GeneralInventoryScreen, "Rows")
+            _unitText = Await PosExtensions._translations.TranStr(eScreenID.GeneralInventoryScreen, "Unit")
+            _packText = Await PosExtensions._translations.TranStr(eScreenID.GeneralInventoryScreen, "Pack")
+            _caseText = Await PosExtensions._translations.TranStr(eScreenID.GeneralInventoryScreen, "Case")
+            _rowsText = Await PosExtensions._translations.TranStr(eScreenID.GeneralInventoryScreen, "Rows")
             _users = (Await HttpClient.UsersListAll(True)).ToList
 
             _aisles = (Await HttpClient.GetInventoryAislesList).ToList
@@ -417,7 +417,7 @@ Public Class InventoryReceivePageViewModel
             ' It is inserted at index 0 and selected by default.
             Dim allCategories As New InventoryCategory
             With allCategories
-                .InventoryCategory1 = Await _Translations.TranStr(eScreenID.GeneralInventoryScreen, "All Categories")
+                .InventoryCategory1 = Await PosExtensions._translations.TranStr(eScreenID.GeneralInventoryScreen, "All Categories")
                 .InventoryCategoryId = 0
             End With
             Categories.Insert(0, allCategories)
@@ -537,7 +537,7 @@ Public Class InventoryReceivePageViewModel
                     SelectedItem = (From x In _items Where x.PackSKU = Barcode Or x.CaseSKU = Barcode Or x.UnitSKU = Barcode).FirstOrDefault
                     If SelectedItem Is Nothing Then
                         SelectedItem = New LormeTia.Inventory
-                        Call WeakReferenceMessenger.Default.Send(Of XamarinSnackBarMessage)(New XamarinSnackBarMessage With {.Text = Await _Translations.TranStr(eScreenID.GeneralInventoryScreen, "No matching inventory items found with unit, pack or case SKU = ") & _Barcode, .BackgroundColor = "red", .TextColor = "white"})
+                        Call WeakReferenceMessenger.Default.Send(Of XamarinSnackBarMessage)(New XamarinSnackBarMessage With {.Text = Await PosExtensions._translations.TranStr(eScreenID.GeneralInventoryScreen, "No matching inventory items found with unit, pack or case SKU = ") & _Barcode, .BackgroundColor = "red", .TextColor = "white"})
                         Exit Function
                     Else
                         ' The unit SKU is checked first, so a code used as both the unit and the

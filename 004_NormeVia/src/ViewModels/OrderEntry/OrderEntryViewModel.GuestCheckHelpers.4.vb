@@ -95,7 +95,7 @@ Partial Public Class OrderEntryViewModel
                     Dim bestPrice = Await CurrentEnterprise.GetBevDiscountPrice(CurrentOrderInfo, highestAmount)
                     ' The discount goes on the newest beverage line of that check, which may not
                     ' be the priciest line.
-                    Dim lastBev = highestAmountCheck.OrderItems.OrderByDescending(Function(o) o.TicketDetailId).FirstOrDefault(Function(z) z.MinorGroupId = MandatoryBeverageCatId)
+                    Dim lastBev = highestAmountCheck.OrderItems.OrderByDescending(Function(o) o.TicketDetailsId).FirstOrDefault(Function(z) z.MinorGroupId = MandatoryBeverageCatId)
                     If bestPrice < highestAmount Then
 
                         ' For a highest price of 5.00 and a best price of 3.50, the discount is

@@ -49,7 +49,7 @@ Partial Public Class OrderEntryViewModel
             Dim regularItem = Dataservice.RegularMenuItems.FirstOrDefault(Function(x) x.Id = regularItemId)
         Dim retailInventoryCheck As New VerifyRetailInventoryResult With {
                 .RetailCount = 0,
-                .IsValid = True
+                .IsSuccessful = True
             }
 
         If regularItem Is Nothing Then Return False
@@ -58,7 +58,7 @@ Partial Public Class OrderEntryViewModel
                 If TurnInventoryTrackingOn = True Then
                     Dim itemRecipeInventoryCheck = Await HttpClient.VerifyRetailItemRecipeInventory(regularItem.Id, 1)
 
-                    If itemRecipeInventoryCheck.IsValid = False Then
+                    If itemRecipeInventoryCheck.IsSuccessful = False Then
 
                         WeakReferenceMessenger.Default.Send(New NotificationMessageInfo With {
                                 .Message = itemRecipeInventoryCheck.NotValidMessage,
@@ -71,7 +71,7 @@ Partial Public Class OrderEntryViewModel
 
                         retailInventoryCheck = Await HttpClient.VerifyRetailInventory(regularItem, 1)
 
-                        If retailInventoryCheck.IsValid = False Then
+                        If retailInventoryCheck.IsSuccessful = False Then
 
                         WeakReferenceMessenger.Default.Send(New NotificationMessageInfo With {
                             .Message = retailInventoryCheck.NotValidMessage,
