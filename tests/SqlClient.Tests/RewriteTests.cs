@@ -22,6 +22,7 @@ namespace SqlClient.Tests
         [InlineData("Insert Into CustomerTypes (Description) Values (N'VIP')", "Insert Into CustomerTypes (Description) Values ('VIP')")]
         [InlineData("Select * From Tickets Where TimeDateStamp > '3/5/2024 9:07'", "Select * From Tickets Where TimeDateStamp > '2024-03-05 09:07:00'")]
         [InlineData("Select * From Tickets Where TimeDateStamp Between '2024-03-05' And '2024-03-05T23:59:59.5'", "Select * From Tickets Where TimeDateStamp Between '2024-03-05 00:00:00' And '2024-03-05 23:59:59.5'")]
+        [InlineData("Select * From EmployeeMessages Where RecipientId = 1Order By Id", "Select * From EmployeeMessages Where RecipientId = 1 Order By Id")]
         [InlineData("Select TABLE_NAME FROM information_schema.tables", "Select TABLE_NAME FROM information_schema_tables")]
         // functions
         [InlineData("SELECT DATEDIFF(minute, StartTime, EndTime), DatePart(dw, d), dateadd(dd,-720,getdate()) FROM t", "SELECT DATEDIFF('minute', StartTime, EndTime), DatePart('dw', d), dateadd('dd',-720,getdate()) FROM t")]

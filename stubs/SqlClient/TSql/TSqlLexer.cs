@@ -59,6 +59,8 @@ namespace System.Data.SqlClient.TSql
                     while (i < n && (char.IsDigit(sql[i]) || sql[i] == '.')) i++;
                     if (i < n && (sql[i] == 'e' || sql[i] == 'E') && (char.IsDigit(At(sql, i + 1)) || ((At(sql, i + 1) == '-' || At(sql, i + 1) == '+') && char.IsDigit(At(sql, i + 2))))) { i += 2; while (i < n && char.IsDigit(sql[i])) i++; }
                     tokens.Add(new Token(TokenKind.Number, sql.Substring(start, i - start)));
+                    // SQL Server ends a number where a word starts ("1Order By"); SQLite needs a space there.
+                    if (i < n && (char.IsLetter(sql[i]) || sql[i] == '_')) tokens.Add(new Token(TokenKind.Space, " "));
                 }
                 else
                 {
