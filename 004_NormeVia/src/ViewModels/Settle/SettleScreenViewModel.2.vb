@@ -163,6 +163,16 @@ Namespace ViewModels.Settle
         ''' These are the payment buttons shown for the current user. Each entry carries
         ''' HasPermission and ButtonVisible, which LoadPaymentButtonsCurrentUser sets.
         ''' </summary>
+        ''' <summary>
+        ''' Every payment method of the store, as LoadPaymentButtonsAll loaded it; the current user's
+        ''' list is built from it.
+        ''' </summary>
+        Public ReadOnly Property PaymentMethodsAll As List(Of TransactionType)
+            Get
+                Return _paymentMethodsAll
+            End Get
+        End Property
+
         Public Property PaymentMethodsCurrentUser As ObservableCollection(Of TransactionType)
             Get
                 Return _PaymentMethodsCurrentUser

@@ -33,22 +33,22 @@ Partial Public Class SettleScreenViewModel
             ' view model alive. The handler is an Async Sub, so exceptions thrown after its first
             ' Await are not caught by this Try.
             WeakReferenceMessenger.Default.Register(Of ViewModelInitialSetupMessage)(Me,
-                    Async Sub(r, x) Await SettleViewModelCreated(x))
+                    Async Sub(r, x) Await InitialSetup())
 
             LoyaltyCardInfo = New LoyaltyCard
             MainButtonCommand = New RelayCommand(Of Object)(Async Sub(x) Await MainButtonClicked(x))
             ' CInt throws if the command parameter is not numeric.
             ForeignCurrencySelectedCommand = New RelayCommand(Of Object)(Sub(x) ForeignCurrencyButtonClicked(CInt(x)))
             TransactionVoidCancelCommand = New RelayCommand(Of Object)(Async Sub(x) Await TransactionVoidCancelClicked(x))
-            TransactionVoidConfirmCommand = New RelayCommand(Of Object)(Async Sub(x) Await TransactionVoidConfirmClicked(x))
-            TransactionVoidCommand = New RelayCommand(Of Object)(Async Sub(x) Await TransactionVoidClicked(x))
-            TransactionCompleteCommand = New RelayCommand(Of Object)(Async Sub(x) Await TransactionCompleteClicked(x))
-            ChequeNumberPadButtonCommand = New RelayCommand(Of Object)(Async Sub(x) Await ChequeNumberPadButtonClicked(x))
-            CreditManualNumberPadButtonCommand = New RelayCommand(Of Object)(Async Sub(x) Await CreditManualNumberPadButtonClicked(x))
-            CustomPaymentNumberPadCommand = New RelayCommand(Of Object)(Async Sub(x) Await CustomPaymentNumberPadClicked(x))
+            TransactionVoidConfirmCommand = New RelayCommand(Of Object)(Async Sub(x) Await TransactionVoidConfirmClicked(CInt(x)))
+            TransactionVoidCommand = New RelayCommand(Of Object)(Async Sub(x) Await TransactionVoidClicked(CInt(x)))
+            TransactionCompleteCommand = New RelayCommand(Of Object)(Async Sub(x) Await TransactionCompleteClicked(CInt(x)))
+            ChequeNumberPadButtonCommand = New RelayCommand(Of Object)(Async Sub(x) Await ChequeNumberPadClicked(CInt(x)))
+            CreditManualNumberPadButtonCommand = New RelayCommand(Of Object)(Async Sub(x) Await ManualCreditNumberPadClicked(CInt(x)))
+            CustomPaymentNumberPadCommand = New RelayCommand(Of Object)(Async Sub(x) Await CustomPaymentNumberPadClicked(CInt(x)))
             IDEntryNumberPadCommand = New RelayCommand(Of Object)(Async Sub(x) Await IDEntryNumberPadClicked(x))
             ChangePaymentMethodCommand = New RelayCommand(Of Object)(AddressOf ChangePaymentMethodSelected)
-            PaymentMethodSelectedCommand = New RelayCommand(Of Object)(Async Sub(x) Await PaymentMethodSelectedClicked(x))
+            PaymentMethodSelectedCommand = New RelayCommand(Of Object)(Async Sub(x) Await PaymentMethodSelected(CInt(x)))
             AmountTenderedNumberPadButtonCommand = New RelayCommand(Of Object)(Async Sub(x) Await AmountTenderedNumberPadButtonClicked(x))
             CustomerAccountDetailsCommand = New RelayCommand(Of Object)(Async Sub(x) Await CustomerAccountDetailsClicked(x))
             ' CInt throws if the command parameter is not numeric.
@@ -87,11 +87,11 @@ Partial Public Class SettleScreenViewModel
             ' A zero-star height collapses the void row until a void option is shown.
             Dim Row4 As New GridLength(0, GridUnitType.Star)
             ResponseVoidRowHeight = Row4
-            ' Task.Run keeps the awaits inside SetDataservice off the caller's context, so
+            ' Task.Run keeps the awaits inside InitialSetup off the caller's context, so
             ' blocking on Result here cannot deadlock the UI thread. The constructor waits until
-            ' the data service is ready, and any failure arrives wrapped in an AggregateException
+            ' the settings are loaded, and any failure arrives wrapped in an AggregateException
             ' that the Catch below logs.
-            Dim dataserviceReady As Boolean = Task.Run(Async Function() Await SetDataservice()).Result
+            Dim dataserviceReady As Boolean = Task.Run(Async Function() Await InitialSetup()).Result
 
         Catch ex As Exception
             Settingshelpers.errorlog.WriteErrorLog(ex)
