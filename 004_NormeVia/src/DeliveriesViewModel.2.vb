@@ -330,39 +330,7 @@ Partial Public Class DeliveriesViewModel
             ' keep the view model alive.
             WeakReferenceMessenger.Default.Register(Of ViewModelInitialSetupMessage)(Me,
         Async Sub(r, x)
-            ' DeviceCode keeps the leading part of the MAC address with dots removed, so it
-            ' can be shorter than the prefix taken. For example, a prefix of "A1.B" becomes
-            ' "A1B".
-            DeviceCode = Os.GetDevicesMacAddress.Left(4).Replace(".", "")
-            SetupTable2()
-            Me.SpecialTrace(Constants.Fire9)
-
-            ' This is cleared at the start of setup so the load counts as unfinished until it
-            ' completes again.
-            Me.InitialLoadComplete = False
-            ' One WebHelper is created lazily and shared through POSHandler. Its server is
-            ' whatever LastWebServerUsed held when it was first created, and later changes to
-            ' that setting do not reach this instance.
-            If GlobalVars.POSHandler.wfhelpers Is Nothing Then
-                GlobalVars.POSHandler.wfhelpers = New WebHelper(GlobalVars.POSHandler.GetFireHelper.localSettings.LastWebServerUsed)
-            End If
-            WebHelper = GlobalVars.POSHandler.wfhelpers
-            Dim lxoo As List(Of Integer)
-            Dim amother = Await Me.WebHelper.GetOpenOrderIds(lxoo, 22)
-            Dim rrs As String = ""
-            Dim czz As TriState = TriState.NotSet
-            If Me.HomeDeliveryScreenMode = HomeDeliveryScreenModes.MyOrders_And_DriverPayouts Then
-                rrs = "0"
-                czz = TriState.False
-            Else
-                If Me.DriversTill IsNot Nothing Then
-                    rrs = Me.DriversTill.UserId.ToString
-                    czz = Me.DriversTill.Bool9
-                End If
-
-            End If
-
-
+            Await InitialSetup()
         End Sub)
             ' These collections are created inside the same Try as the registration. If
             ' anything above throws, they stay Nothing.
@@ -375,42 +343,52 @@ Partial Public Class DeliveriesViewModel
             GoogleMapsList = New List(Of GoogleMapsAddressInfo)
             DriverSelectedCommand = New RelayCommand(Of Object)(
         Async Sub(x)
+            Await DriverSelected(CInt(x))
         End Sub)
             OpenDeliveryButtonCommand = New RelayCommand(Of Object)(AddressOf OpenDeliveryButtonClicked)
             MainButtonCommand = New RelayCommand(Of Object)(
         Async Sub(x)
+            Await MainButtonClicked(CStr(x))
         End Sub)
             CheckInCancelCommand = New RelayCommand(Of Object)(
         Async Sub(x)
+            Await CheckInButtonCancel(CInt(x))
         End Sub)
             CheckInSettleCommand = New RelayCommand(Of Object)(
         Async Sub(x)
+            Await CheckInButtonSettle(CInt(x))
         End Sub)
             CheckInSettleCashCommand = New RelayCommand(Of Object)(
         Async Sub(x)
+            Await CheckInButtonSettleCash(CInt(x))
         End Sub)
             CheckInCheckInCommand = New RelayCommand(Of Object)(
         Async Sub(x)
+            Await CheckInButtonCheckInOnly(CInt(x))
         End Sub)
             UndoCheckInCommand = New RelayCommand(Of Object)(
         Async Sub(x)
+            Await UndoCheckIn(CInt(x))
         End Sub)
             DeviceSelectedCommand = New RelayCommand(Of Object)(
         Async Sub(x)
+            Await DeviceSelected(CInt(x))
         End Sub)
             ' The command parameter must be an Integer driver id. It is stored without
             ' checking that the driver exists.
             NewDeviceRegistrationDriverSelectedCommand = New RelayCommand(Of Integer)(Sub(x) NewDeviceRegistrationSelectedDriverId = x)
             RemoveDeviceRegistrationCommand = New RelayCommand(Of Object)(
         Async Sub(x)
+            Await RemoveDeviceRegistration(CInt(x))
         End Sub)
             Dim initialLoadResult As Boolean = Task.Run(Of Boolean)(
         Async Function() As Task(Of Boolean)
+            Return Await InitialSetup()
         End Function).Result
         Catch ex As Exception
             ' Errors are logged and swallowed, so construction still returns an instance that
             ' may be only partly set up.
-            ex.WriteErrorLog(".ctor")
+            WriteErrorLog(ex, ".ctor")
         End Try
 
     End Sub
@@ -428,7 +406,7 @@ Partial Public Class DeliveriesViewModel
             End If
             Return 0
         Catch ex As Exception
-            ex.WriteErrorLog()
+            WriteErrorLog(ex)
             Return 0
         End Try
     End Function
@@ -460,7 +438,7 @@ Partial Public Class DeliveriesViewModel
             SubmitButtonEnabled = OpenDeliveriesSelectedButtonCount > 0
 
         Catch ex As Exception
-            ex.WriteErrorLog()
+            WriteErrorLog(ex)
         End Try
     End Sub
 
@@ -475,7 +453,7 @@ Partial Public Class DeliveriesViewModel
             OpenClosedButtonIcon = If(OpenClosedButtonIsClosed, _checkInIcon, _deliveryIcon)
 
         Catch ex As Exception
-            ex.WriteErrorLog()
+            WriteErrorLog(ex)
         End Try
     End Sub
 
@@ -502,7 +480,7 @@ Partial Public Class DeliveriesViewModel
             Await GetActiveDriverDeliveries()
             Await GetDrivers()
         Catch ex As Exception
-            ex.WriteErrorLog()
+            WriteErrorLog(ex)
         End Try
     End Function
 

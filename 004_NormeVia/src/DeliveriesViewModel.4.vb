@@ -33,12 +33,12 @@ Partial Public Class DeliveriesViewModel
             SelectedDriverID = If(SelectedDriverID = userId, 0, userId)
 
             ' With no matching user, including after a deselect, the name falls back to "driver".
-            SelectedDriverName = Dataservice.Users.Where(Function(f) f.UserId = SelectedDriverID).Select(Function(s) s.Name).DefaultIfEmpty("driver").FirstOrDefault
+            SelectedDriverName = Dataservice.Users.Where(Function(f) f.UserId = SelectedDriverID).Select(Function(s) s.FullNameFirstLast).DefaultIfEmpty("driver").FirstOrDefault
             ' This matches on the clicked userId, so after a deselect it still holds that driver's
             ' info.
-            SelectedDriverInfo = Drivers.Where(Function(w) w.UserId = userId).FirstOrDefault
+            SelectedDriverInfo = Drivers.Where(Function(w) w.UserInfo.UserId = userId).FirstOrDefault
             ' With no matching user, this is a new random GUID on every call.
-            SelectedDriverGuid = Dataservice.Users.Where(Function(w) w.UserId = SelectedDriverID).Select(Function(s) s.UserGuid).DefaultIfEmpty(Guid.NewGuid).FirstOrDefault.ToString
+            SelectedDriverGuid = Dataservice.Users.Where(Function(w) w.UserId = SelectedDriverID).Select(Function(s) s.RowGuid).DefaultIfEmpty(Guid.NewGuid).FirstOrDefault.ToString
 
             ' Cleared first so the previous driver's message never remains when no new one is set
             ' below.

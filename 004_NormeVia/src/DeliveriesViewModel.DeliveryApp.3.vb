@@ -15,7 +15,7 @@ Partial Public Class DeliveriesViewModel
 
                 ' The name is Nothing when no loaded driver matches, so Drivers must be filled
                 ' first.
-                Dim driver = Drivers.Where(Function(x) x.UserInfo.UserID = reg.DriverUserID).Select(Function(x) x.UserInfo.FullNameFirstLast).FirstOrDefault
+                Dim driver = Drivers.Where(Function(x) x.UserInfo.UserID = reg.DriverId).Select(Function(x) x.UserInfo.FullNameFirstLast).FirstOrDefault
                 reg.DriverName = driver
                 reg.CurrentLocation = Await GetCurrentLocation(reg.Code)
 

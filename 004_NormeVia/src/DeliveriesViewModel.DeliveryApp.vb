@@ -50,7 +50,7 @@ Partial Public Class DeliveriesViewModel
             Dim paramstr As String = "code=" & NewDeviceVerificationCode
             paramstr = paramstr & "&driverId=" & NewDeviceRegistrationSelectedDriverId.ToString
             ' If no driver matches the id, the driver name is left empty.
-            paramstr = paramstr & "&driverName=" & Drivers.Where(Function(x) x.Id = NewDeviceRegistrationSelectedDriverId).Select(Function(x) x.Name).FirstOrDefault()
+            paramstr = paramstr & "&driverName=" & Drivers.Where(Function(x) x.UserInfo.UserId = NewDeviceRegistrationSelectedDriverId).Select(Function(x) x.UserInfo.FullNameFirstLast).FirstOrDefault()
 
             Dim response As HttpResponseMessage = Await deliveryServiceHttpClient.GetAsync(DeliveryServiceUrl & "api/pos/activatedevice?" & paramstr)
             ' Only status 200 counts as verified; any other status, even another 2xx, is
@@ -93,10 +93,10 @@ Partial Public Class DeliveriesViewModel
 
             If LocationHistory.Count > 0 Then
                 labelId = 0
-                For Each loc In LocationHistory
+                For Each loc As GpsPost In LocationHistory
                     ' Each position gets its own awaited reverse-geocode call. One failure
                     ' stops the loop and leaves the later entries without an address.
-                    loc.Address = Await Geocode.ReverseGeocode(loc.Latitude.ToString, loc.Longitude.ToString, Dataservice.DeliveryMapSettings.GoogleMapsGeocodingApiKey)
+                    loc.Address = (Await GeocodeAddress(loc.Latitude & "," & loc.Longitude)).results(0).formatted_address
                     loc.MarkerIndex = labelId.ToString
 
                     ' Only the first returned position supplies the current address and driver

@@ -131,4 +131,13 @@ Partial Public Class DeliveriesViewModel
         End Try
 
     End Function
+
+    ''' <summary>
+    ''' The orders list filter the delivery screen goes back to: the Delivery order type (id 3).
+    ''' </summary>
+    Private Class PosEnums
+        Public Enum iTaskPanelButtons
+            DeliveriesSelectDriver = 3
+        End Enum
+    End Class
 End Class

@@ -74,7 +74,7 @@ Partial Public Class DeliveriesViewModel
                             los.IsSynced = False
                             ' If no driver matches, FirstOrDefault gives Nothing and the note ends
                             ' after the colon.
-                            los.Note = TT_Driver & ": " & Drivers.Where(Function(d) d.DriverId = SelectedDriverID).Select(Function(d) d.Name).FirstOrDefault
+                            los.Note = TT_Driver & ": " & Drivers.Where(Function(d) d.UserInfo.UserId = SelectedDriverID).Select(Function(d) d.UserInfo.FullNameFirstLast).FirstOrDefault
                             los.OrderStatusId = 6
                             los.PosOrderId = item.OrderId
                             los.StoreId = Dataservice.StoreId

@@ -44,9 +44,9 @@ Partial Public Class ManagerViewModel
             ShowLogo()
             SetWindowsStartupButtonText()
 
-            ' Blocks the constructor until InitializeData finishes. A failure arrives wrapped in
+            ' Blocks the constructor until InitialSetup finishes. A failure arrives wrapped in
             ' an AggregateException and is logged below, leaving the earlier setup in place.
-            Dim _taskResult = Task.Run(Function() InitializeData()).Result
+            Dim _taskResult = Task.Run(Function() InitialSetup()).Result
 
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)

@@ -28,7 +28,8 @@ Partial Public Class ManagerViewModel
             Dim msgResult As Integer = 0
             If msgResult = 1 Then
                 If saveDrawerCount Then
-                    Dim drawerCount = Await vmd.ShowDialogAsync(14, "", "OK", "Cancel", "Enter the current drawer total", AmountToDouble)
+                    ' The current drawer total is the one entered on the drawer count screen.
+                    Dim drawerCount = ActiveCashDrawerInfo.DrawerCount
                     If drawerCount > -1 Then
 
                         drawerCount = 0

@@ -290,5 +290,15 @@ Partial Public Class ManagerViewModel
     End Sub
 #End Region
 
+    ''' <summary>
+    ''' The pad button ids that select a drawer count section.
+    ''' </summary>
+    Private Enum DrawerCountFields
+        Currency = 901
+        Coin = 902
+        Checks = 903
+        GiftCertificates = 904
+    End Enum
+
 
 End Class

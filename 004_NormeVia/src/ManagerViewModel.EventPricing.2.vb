@@ -41,5 +41,17 @@ Partial Public Class ManagerViewModel
 		End Try
 	End Sub
 
+	''' <summary>
+	''' Shows the name of the manual event that is on, or nothing when none is.
+	''' </summary>
+	Private Sub SetEventPricingText()
+		Try
+			Dim selectedEvent As EventPricing = EventPricingManual.FirstOrDefault(Function(x) x.EventId = EventPricingSelectedID)
+			EventPricingSelectedText = If(selectedEvent Is Nothing, String.Empty, selectedEvent.EventName)
+		Catch ex As Exception
+			SettingsHelpers.ErrorLog.WriteErrorLog(ex)
+		End Try
+	End Sub
+
 
 End Class

@@ -14,7 +14,9 @@ Partial Public Class ManagerViewModel
       If EventPricingSelectedID = eventId Then
         EventPricingSelectedID = 0
       Else
-        Await Dataservice.SqlExecute("Update EventPricing Set Disable = 0 Where EventId = @key", New With {.key = eventId})
+        Dim selectedEvent As EventPricing = EventPricingManual.First(Function(x) x.EventId = eventId)
+        selectedEvent.Disable = False
+        Await HttpClient.UpdateEventPricing(selectedEvent)
         EventPricingSelectedID = eventId
       End If
       GetEventPricing()

@@ -1,21 +1,42 @@
+
 Imports System.Threading.Tasks
+Imports System.Collections.ObjectModel
+Imports LormeTia
 
 Partial Public Class ManagerViewModel
 
 
+  ''' <summary>
+  ''' Loads the manager screen's lists: the mini reports (translated), the special events, the
+  ''' employee banking list with its deposits, end-shift logs and cash drops, the event pricing,
+  ''' the drawer start amount settings and the payment methods. A failed load is logged and the
+  ''' lists loaded before it stay.
+  ''' </summary>
   Public Async Function InitialSetup() As Task(Of Boolean)
-    ' ManagerId is taken from the logged-in employee and must be set first, because the tip and
-    ' mini-report loads below use it.
-    ManagerId = The_Main_ViewModel.EmployeeId
-    ManagerTips = Await Dataservice.ManagerLogInfo(ManagerId)
-    EndofDaySettings = Await Dataservice.GetEndOfDaySettings()
-    ShiftReports = New List(Of LormeTia.ManagerMiniReportInfo)(Await Dataservice.LoadMiniReport(ManagerId, Al_Settings.CurrentShift))
-    Dim res As Boolean = Await LoadLiabilityReportAsync()
-    Dim specialEvents As IEnumerable(Of LormeTia.SpecialEvent) = Await Dataservice.LoadSpecialEvent
-    GetEventPricing()
-    GetCategoryDepartments()
-
+    Try
+      ManagerReportsList = New ObservableCollection(Of ManagerMiniReportInfo)(Await HttpClient.ManagerReportsList())
+      TranslateManagerReports()
+      EndOfDaySpecialEvents = New ObservableCollection(Of SpecialEvent)(Await HttpClient.SpecialEvents())
+      EmployeeBankingList = New ObservableCollection(Of EmployeeBankingInfo)(Await HttpClient.EmployeeBankingList(ServerPermissionId, DriverPermissionId, VatTax, TT_MAXIMUMAMOUNT))
+      EmployeeBankDepositsList = New ObservableCollection(Of EmployeeBankDepositInfo)(Await HttpClient.DepositsList())
+      EmployeeBankEndShiftLogList = New ObservableCollection(Of EndShiftLogInfo)(Await HttpClient.EndShiftLogsList())
+      CashDropsList = New ObservableCollection(Of CashDropInfo)(Await HttpClient.CashDropsList())
+      GetEventPricing()
+      GetDrawerStartAmountSettings()
+      GetPaymentMethods()
+      Return True
+    Catch ex As Exception
+      SettingsHelpers.ErrorLog.WriteErrorLog(ex)
+      Return False
+    End Try
   End Function
+
+  ''' <summary>
+  ''' The start sends this once the data service is set up; the lists are loaded again then.
+  ''' </summary>
+  Private Async Sub OnViewModelInitialSetupMessage(recipient As Object, message As ViewModelInitialSetupMessage)
+    Await InitialSetup()
+  End Sub
 
 
 End Class

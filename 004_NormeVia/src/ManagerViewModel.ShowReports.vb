@@ -7,39 +7,35 @@ Partial Public Class ManagerViewModel
 #Region "End Shift as well as dealing with backup intervals"
 
 
+  ''' <summary>
+  ''' Ends the shift of the employee selected in the banking list: the deliveries of the open
+  ''' orders on the employee's liability report are archived, the employee's deposits are closed,
+  ''' and the shift is logged with the report text, which is printed when the setting for servers
+  ''' or drivers asks for it.
+  ''' </summary>
   Private Async Function EndShift() As Task
     Try
+      Dim employee As LormeTia.EmployeeBankingInfo = EmployeeBankingSelectedUserInfo
 
-
-      Dim openOrders As IEnumerator(Of LormeTia.LiabilityReportOpenOrderInfo) = LiabilityReportOpenOrderInfos.GetEnumerator
+      Dim openOrders As IEnumerator(Of LormeTia.LiabilityReportOpenOrderInfo) = employee.LiabilityReport.OpenOrders.GetEnumerator
 
       While openOrders.MoveNext
         Dim openOrderInfo As LormeTia.LiabilityReportOpenOrderInfo = openOrders.Current
 
-        Dim orderTicket As LormeTia.Ticket = Await Dataservice.LoadOrder(openOrderInfo.OrderId)
-        'Must reset the order Status to 2 in case the close out is done multiple times
-        Await Dataservice.SqlExecute("Update Tickets Set OrderType = 2  Where TicketId = @key", New With {.key = openOrderInfo.OrderId})
+        'Archives the order's delivery, so a second close out finds it done
+        Await HttpClient.EndShiftUpdateDeliveries(openOrderInfo.OrderId)
       End While
 
-      Await Dataservice.SetPromptVoidAmount(EndofDaySettings.PromptVoidAmount)
-      Dim shiftStatus = Await Dataservice.EndShift()
-      ' The permanent flag, shift log, end-of-day dates, backup and logout run only when the shift
-      ' ends Good; otherwise nothing further changes.
-      If shiftStatus = LormeTia.TransactionStatus.Good Then
-        Await Dataservice.SqlExecute("Update Tickets Set Permanant = @key  Where OrderType = 2", New With {.key = True})
+      ' The shift log and the report run only when the deposits were closed; otherwise nothing
+      ' further changes.
+      If Await HttpClient.EndShiftUpdateDeposits(employee.User.UserId, employee.IsDriver) Then
+        Await HttpClient.SaveEndShift(New LormeTia.EndShiftLogInfo With {.UserId = employee.User.UserId, .IsDriver = employee.IsDriver,
+                                      .ManagerID = CurrentUser.UserId, .PosStationId = PosExtensions.Utilities.MiscUtilities.GetPosStationId(),
+                                      .TextReport = employee.LiabilityReport.Report, .TimeDateStamp = Date.Now})
 
-        ' The returned row id ties each per-employee log line below to this shift's totals row.
-        Dim iLogRowId As Integer = Await Dataservice.LogEndShiftData(EndofDaySettings.TotalCash, EndofDaySettings.CreditTips, EndofDaySettings.TotalTips, EndofDaySettings.TotalCharges)
-        For Each line As LormeTia.EndShiftLogInfo In EndShiftLogInfos
-          Await Dataservice.LogEndShiftLogLine(iLogRowId, line.EmployeeId, line.ClassType, line.SalesCash, line.SalesCredit)
-        Next
-
-        Await Dataservice.SetEndOfDay(Date.Now)
-        Await Dataservice.SetLastEndDay(Date.Now)
-        Await Dataservice.LoadEndofDay()
-
-        Await Dataservice.DSProcess.BackupTask("ShiftEnd")
-        The_Main_ViewModel.AttendanceViewModel.EndOfDayLogout()
+        If If(employee.IsDriver, _endShiftPrintDriverReport, _endShiftPrintServerReport) Then
+          PosExtensions.MiniReportFormat.PrintMiniReport(employee.LiabilityReport.Report, "end shift report")
+        End If
       End If
 
     Catch ex As Exception

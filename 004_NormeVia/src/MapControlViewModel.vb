@@ -1015,7 +1015,7 @@ Partial Public Class MapControlViewModel
             StartNewDelivery(True, Dataservice.DeliveryMapSettings.GoogleMapsTravelMode, "12", "0", Dataservice.DeliveryMapSettings.Language, printDirections, deviceId, driverName, driverId, code)
 
             For Each addressInfo As GoogleMapsAddressInfo In googleMapsList
-                AddOrder(addressInfo.OrderId, addressInfo.CustomerName, addressInfo.AddressStreet, addressInfo.AddressNotes, addressInfo.City, addressInfo.PostalCode, addressInfo.Phone, addressInfo.OrderDateTime, addressInfo.OrderTotal, addressInfo.Geocode)
+                AddOrder(addressInfo.OrderId, addressInfo.CustomerName, addressInfo.AddressStreet, addressInfo.AddressNotes, addressInfo.City, addressInfo.PostalCode, addressInfo.Phone, addressInfo.OrderDateTime.GetValueOrDefault, addressInfo.OrderTotal.GetValueOrDefault, addressInfo.Geocode)
             Next
 
             ' The directions arrive later through the DirectionsComplete handler, which builds the
@@ -1093,6 +1093,37 @@ Partial Public Class MapControlViewModel
         End Try
     End Function
 
+#End Region
+
+#Region "Map"
+    ''' <summary>
+    ''' Draws the map: a Google static map at the current centre, zoom and map type, with the
+    ''' route's polyline and a numbered marker on each stop. MapImage takes the map's address and
+    ''' the downloaded image is returned; Nothing when it can't be had (logged).
+    ''' </summary>
+    Private Function GetMap(Optional resetLatLng As Boolean = False) As System.Drawing.Bitmap
+        Try
+            Dim inv = Globalization.CultureInfo.InvariantCulture
+            Dim url As String = "https://maps.googleapis.com/maps/api/staticmap?size=640x640" &
+                "&center=" & CenterLat.ToString(inv) & "," & CenterLng.ToString(inv) & "&zoom=" & zoom & "&maptype=" & MapType &
+                BuildPolylineString() & BuildPathString(resetLatLng)
+            For i As Integer = 0 To 8
+                If wpLat(i) <> 0 OrElse wpLng(i) <> 0 Then
+                    url &= "&markers=label:" & (i + 1) & "%7C" & wpLat(i).ToString(inv) & "," & wpLng(i).ToString(inv)
+                End If
+            Next
+            url &= "&key=" & DeliveryMapSettings.GoogleMapsGeocodingApiKey
+            MapImage = url
+            Using client As New Net.Http.HttpClient
+                Using ms As New MemoryStream(client.GetByteArrayAsync(url).Result)
+                    Return New System.Drawing.Bitmap(System.Drawing.Image.FromStream(ms))
+                End Using
+            End Using
+        Catch ex As Exception
+            ErrorLog.WriteErrorLog(ex)
+            Return Nothing
+        End Try
+    End Function
 #End Region
 
 End Class

@@ -25,6 +25,9 @@ namespace LormeTia
         public bool? ExcludeFromSpecialPricing { get; set; }
         [NotMapped]
         public bool? IsTakeOutNonTaxable { get; set; }
+        /// <summary>The tax rate of the item's menu category, set when the bar menu is loaded.</summary>
+        [NotMapped]
+        public int? TaxRateId { get; set; }
         [NotMapped]
         public string ItemName { get; set; }
         public string ItemSku { get; set; }

@@ -186,26 +186,26 @@ public static class Enums
     }
 
     /// <summary>
-    /// How an order is paid, as the settle screen names its payment buttons.
+    /// How an order is paid: its TransactionTypes id, as the settle screen names its payment buttons.
     /// </summary>
     public enum PaymentMethods : int
     {
-        Cash = 0,
-        Credit = 1,
-        DebitCard = 2,
-        Cheque = 3,
+        Cash = 1,
+        Credit = 2,
+        DebitCard = 3,
         GiftCard = 4,
         GiftCertificate = 5,
-        CustomerAccount = 6,
+        RoomCharge = 6,
         ForeignCurrency = 7,
-        LoyaltyCard = 8,
-        RoomCharge = 9,
-        InRoomDining = 10,
-        MobileCashNet = 11,
-        MobilesByMosambee = 12,
-        MobilesListener = 13,
-        MobilesiPay = 14,
-        fuzio = 15,
+        CustomerAccount = 8,
+        Cheque = 13,
+        LoyaltyCard = 14,
+        InRoomDining = 20,
+        MobileCashNet = 21,
+        MobilesByMosambee = 22,
+        MobilesListener = 23,
+        MobilesiPay = 24,
+        fuzio = 25,
     }
 
     public enum PmsAction : int
@@ -325,6 +325,14 @@ public static class Enums
     {
         DeductAmount = 0,
         DeductPercentage = 1,
+    }
+
+    /// <summary>
+    /// PriceRules.PriceMethod: 0 sets the price outright; any other value takes Price percent off.
+    /// </summary>
+    public enum eMenuPriceMethodId : int
+    {
+        SetPrice = 0
     }
 
     public enum eBarSpecialType : int
@@ -459,6 +467,11 @@ public static class Enums
         REFUND = _return,
         VOID_RELOAD = _voidReload,
         VOID_SALE = _voidSale,
+        GiftStatus = _balance,
+        GiftDeactivate = DeactivateCard,
+        GiftReload = _reload,
+        GiftReturn = _return,
+        GiftCashOut = _cashOut,
     }
 
     /// <summary>
@@ -492,6 +505,7 @@ public static class Enums
         ReturnItem = _return,
         ServiceLog = _log,
         SurrenderCard = _cashOut,
+        SingleColumnOnly = 8,
     }
 
     /// <summary>
@@ -875,6 +889,7 @@ public static class Enums
         UberEatsAdjustPriceReason = orderListUberEatsAdjustPriceReason,
         UberEatsDenyOrderReason = orderListUberEatsDenyOrderReason,
         VoidGiftCardTransaction = giftCardTransactionVoidReason,
+        GiftCardVoidTransactionReason = giftCardTransactionVoidReason,
         XamarinNotesMixed = 61,
         eMessageSubject = employeeMessageSubject,
         eMessageText = smsMessage,
@@ -1033,6 +1048,20 @@ public static class Enums
         None = 3,
     }
 
+    /// <summary>
+    /// Keys of the settle screen's customer account number pad beside the digits 0 to 9, numbered
+    /// as the other settle pads number them: 100 OK (the submit confirmation sends 100), 99 clear,
+    /// 199 the gratuity field, 299 the second field. The signature slip key takes 300.
+    /// </summary>
+    public enum eNumberPadButtons : int
+    {
+        ACC_Clear = 99,
+        ACC_OK = 100,
+        ACC_Gratuity_Clear = 199,
+        ACC_Tips_Clear = 299,
+        ACC_Print_Signature_Slip = 300,
+    }
+
     public enum eSettleScreenManualCreditMode : int
     {
         _authcode = 0,
@@ -1079,6 +1108,17 @@ public static class Enums
         Transactions = 14,
         UserAccessLog = 15,
         PMS = 16
+    }
+
+    /// <summary>
+    /// Taxes.TaxRateId values that the code names. Rate 5 is the one listed even with no tax
+    /// values (the misc item and surcharge code test for 5), so a non-taxable and a newly added
+    /// rate are both 5.
+    /// </summary>
+    public enum eTaxRateId : int
+    {
+        NonTaxable = 5,
+        NewTaxRate = NonTaxable
     }
 
     /// <summary>

@@ -597,6 +597,26 @@ namespace LormeTia
         }
 
         [Category("Order Entry")]
+        [Display(Name = "Show Menu Items", Description = "Check the box to show the menu on the order entry screen for this order type.")]
+        public bool? ShowMenuItems
+        {
+            get
+            {
+                return showMenuItems;
+            }
+            set
+            {
+                if (showMenuItems == value)
+                {
+                    return;
+                }
+                showMenuItems = value;
+                OnPropertyChanged(new PropertyChangedEventArgs(nameof(ShowMenuItems)));
+            }
+        }
+        private bool? showMenuItems;
+
+        [Category("Order Entry")]
         [Display(Name = "Show Seating Chart", Description = "The user will prompted to select a table immediately after the order type button is selected on the main screen")]
         public bool? ShowRooms
         {

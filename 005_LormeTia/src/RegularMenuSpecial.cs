@@ -47,6 +47,45 @@ namespace LormeTia
         }
         int? _regularItemId;
 
+        /// <summary>
+        /// 0: the special is for the item RegularItemId; 1: for every item of MenuCategoryId.
+        /// </summary>
+        public int? SpecialType
+        {
+            get
+            {
+                return _specialType;
+            }
+
+            set
+            {
+                if (_specialType != value)
+                {
+                    _specialType = value;
+                    OnPropertyChanged(new PropertyChangedEventArgs(nameof(SpecialType)));
+                }
+            }
+        }
+        int? _specialType;
+
+        public int? MenuCategoryId
+        {
+            get
+            {
+                return _menuCategoryId;
+            }
+
+            set
+            {
+                if (_menuCategoryId != value)
+                {
+                    _menuCategoryId = value;
+                    OnPropertyChanged(new PropertyChangedEventArgs(nameof(MenuCategoryId)));
+                }
+            }
+        }
+        int? _menuCategoryId;
+
         [Column(TypeName = "datetime2")]
         public DateTime? StartTime
         {

@@ -234,6 +234,33 @@ namespace LormeTia
             public string Button { get; set; } = "";
         }
 
+        /// <summary>
+        /// Asks the view to open the on-screen number pad; the limits travel unchecked.
+        /// </summary>
+        public class DisplayNumberPadMessageInfo
+        {
+            public Enums.OnScreenNumberPadType OnScreenNumberPadType { get; set; }
+            public string HeaderText { get; set; }
+            public double MaximumAmount { get; set; }
+            public double MinimumAmount { get; set; }
+            public bool IsCurrency { get; set; }
+        }
+
+        /// <summary>
+        /// Asks the view to open the on-screen keyboard; the order id and receipt flag are for
+        /// whoever handles the entered text.
+        /// </summary>
+        public class DisplayKeyboardMessageInfo
+        {
+            public Enums.eOnScreenKeyboardType OnScreenKeyboardType { get; set; }
+            public string HeaderText { get; set; }
+            public int ItemNameMaximumLength { get; set; }
+            public string SelectedItemGUID { get; set; }
+            public string ExistingText { get; set; }
+            public int OrderId { get; set; }
+            public bool PrintCustomerReceipt { get; set; }
+        }
+
         #endregion
 
         #region StationIdNotSetWindow

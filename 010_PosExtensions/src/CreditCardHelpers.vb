@@ -6,6 +6,21 @@ Public Module CreditCardHelpers
     Public Enum CCTransMethod
         PreAuthCapture
         SaleAddGratuity
+        ''' <summary>
+        ''' Other names of PreAuthCapture (the settings' "Preauth/Capture", stored 0), as the credit
+        ''' card screen calls it.
+        ''' </summary>
+        PreAuth = PreAuthCapture
+        Capture = PreAuthCapture
+        DCDirectPreAuth = PreAuthCapture
+        ''' <summary>
+        ''' Methods that no stored setting selects: CCProcessingMethod never returns them.
+        ''' </summary>
+        Simulator = 2
+        ProcessOnline = 3
+        Datacap = 4
+        Heartland = 5
+        DCDirect = 6
     End Enum
 
     Public Enum tCCProcessingMethod
@@ -20,9 +35,47 @@ Public Module CreditCardHelpers
         ''' ccMethod also maps a stored 4 to ccDatacap.
         ''' </summary>
         ccDatacap = 4 + 1
+        ''' <summary>
+        ''' The three NCH interfaces, stored 5 to 7 (between Datacap and Credomatic); ccMethod
+        ''' does not list them, so it gives ccManual for them.
+        ''' </summary>
+        NCHWelsanexDevice = 5 + 1
+        NCHWelsanexXT = 6 + 1
+        NCHApp = 7 + 1
         ccCredomatic = 8 + 1
         ccTransactor = 9 + 1
         ccDCDirect = 10 + 1
+        ''' <summary>
+        ''' Other names for the members above, as the settle and credit card screens call them
+        ''' (the settings offer "Enter Manually" 0 and "DC Direct" 11).
+        ''' </summary>
+        ManualEnter = ccManual
+        NotSet = ccManual
+        Datacap = ccDatacap
+        DCDirect = ccDCDirect
+        ''' <summary>
+        ''' Interfaces that no stored setting selects: ccMethod gives ccManual for them.
+        ''' </summary>
+        CreditCardTerminal = 12
+        DatacapP2PE = 13
+        DatacapWebservice = 14
+        DataCapPreAuthWithRA = 15
+        DcDirectModule = 16
+        EMVDcPreAuthModule = 17
+        Magensa = 18
+        NewGenEPX = 19
+        cPOSDc = 20
+        cPOSDcISO = 21
+    End Enum
+
+    ''' <summary>
+    ''' The stored PrintSignatureSlips setting: 0 (also a missing setting) prints no slip, 1 the
+    ''' merchant slip, 2 the customer slip; any other number prints both.
+    ''' </summary>
+    Public Enum tPCCPrintSignatureSlips
+        PearlDefault = 0
+        MerchantOnly = 1
+        CustomerOnly = 2
     End Enum
     Public Function DCDirectDeviceId() As Integer
         Try

@@ -138,7 +138,9 @@ Partial Public Class OrderEntry
                     .PriceMethod = Common.DbHelpers.IsIntNullOrEmpty(myReader("PriceMethod"), 0),
                     .Price = Common.DbHelpers.IsDoubleNullOrEmpty(myReader("Price"), 0),
                     .ApplyDiscountOptionals = myReader("ApplyDiscountOptionals"),
-                    .Disable = myReader("Disable")
+                    .Disable = myReader("Disable"),
+                    .SpecialType = Common.DbHelpers.IsIntNullOrEmpty(myReader("SpecialType"), 0),
+                    .MenuCategoryId = Common.DbHelpers.IsIntNullOrEmpty(myReader("MenuCategoryId"), 0)
                 }
                 ' Outside call-center mode StoreId is not read and is set to 0.
                 If StartupParameters.IsCallCenter() Then mySpecial.StoreId = Common.DbHelpers.IsStringNullOrEmpty(myReader("StoreId"), String.Empty) Else mySpecial.StoreId = 0

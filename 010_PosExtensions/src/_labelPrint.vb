@@ -41,4 +41,21 @@ Public Class _labelPrint
         End Try
     End Function
 
+    ''' <summary>
+    ''' Queues one label with the given text for one label printer; nothing when the printer is not
+    ''' configured or not enabled.
+    ''' </summary>
+    Public Shared Sub PrintLabel(labelPrinterDeviceSetting As LabelPrinterDeviceSetting, label As String, labelPrinterSettings As LabelPrinterSettings)
+        Try
+            If labelPrinterDeviceSetting Is Nothing OrElse Not labelPrinterDeviceSetting.IsEnabled.GetValueOrDefault Then Return
+            Using db As New AppDBContext
+                db.LabelPrintJobs.Add(New LabelPrintJob With {.Label = label, .LabelPrinterId = labelPrinterDeviceSetting.LabelPrinterId, .Count = 1,
+                                      .TimeStamp = Now, .IsPrinted = False, .StoreId = String.Empty})
+                db.SaveChanges()
+            End Using
+        Catch ex As Exception
+            ErrorLog.WriteErrorLog(ex, "PrintLabel")
+        End Try
+    End Sub
+
 End Class

@@ -149,4 +149,29 @@ Public Class PoleDisplay
         End Try
     End Function
 
+    ''' <summary>
+    ''' Writes two lines to the customer display on its serial port (COM and CommPort). With
+    ''' defaultText the idle text of the settings (Line1, Line2) is shown instead of the given
+    ''' lines, blinking when BlinkIdleText is set; blink makes the given lines blink. Each line is
+    ''' cut or padded to the 20 characters of a two-line display. A failure is only logged.
+    ''' </summary>
+    Public Sub PoleDisplayOutput(topLine As String, bottomLine As String, defaultText As Boolean, settings As PoleDisplaySettings, blink As Boolean)
+        Try
+            If defaultText Then
+                topLine = settings.Line1
+                bottomLine = settings.Line2
+                blink = settings.BlinkIdleText
+            End If
+            Using port As New SerialPort("COM" & settings.CommPort, CInt(settings.Baud), settings.Parity, settings.DataBits, CType(settings.StopBits, StopBits))
+                port.Handshake = CType(CInt(settings.FlowControl), Handshake)
+                port.Open()
+                ' ESC @ resets the display, FF clears it, US E n sets the blink interval (0 = off).
+                port.Write(New Byte() {&H1B, &H40, &HC, &H1F, &H45, CByte(If(blink, 10, 0))}, 0, 6)
+                port.Write(Left(If(topLine, "").PadRight(20), 20) & Left(If(bottomLine, "").PadRight(20), 20))
+            End Using
+        Catch ex As Exception
+            ErrorLog.WriteErrorLog(ex)
+        End Try
+    End Sub
+
 End Class

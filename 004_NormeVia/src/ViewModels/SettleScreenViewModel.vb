@@ -88,7 +88,7 @@ Partial Public Class SettleScreenViewModel
             ' If no payment method has the Cash type, FirstOrDefault returns Nothing and reading
             ' OpenDrawer throws. The catch then logs it, and the receipt, table status and
             ' scheduling steps below are all skipped.
-            If (From pm In Me._paymentMethodsAll Where pm.TransactionTypeId = eTransactionType.Cash).FirstOrDefault().OpenDrawer Then
+            If (From pm In Me._paymentMethodsAll Where pm.TransactionTypeId = PosExtensions.eTransactionType.Cash).FirstOrDefault().OpenDrawer Then
                 Await OpenCashDrawer()
             End If
 

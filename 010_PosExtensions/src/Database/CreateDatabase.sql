@@ -1353,6 +1353,7 @@ CREATE TABLE [dbo].[OrderTypes] (
     [ForceBeverageSelection] BIT NULL DEFAULT 0,
     [UseExactChangeForCash] BIT NULL DEFAULT 0,
     [StayOnOrderEntryScreen] BIT NULL DEFAULT 0,
+    [ShowMenuItems] BIT NULL DEFAULT 1,
     [ShowRooms] BIT NULL DEFAULT 0,
     [GuestAssignmentEnabled] BIT NULL DEFAULT 0,
     [ShowGuestSelect] BIT NULL DEFAULT 0,
@@ -1757,6 +1758,8 @@ GO
 CREATE TABLE [dbo].[RegularMenuSpecials] (
     [SpecialPriceId] INT IDENTITY(1,1) NOT NULL PRIMARY KEY,
     [RegularItemId] INT NULL,
+    [SpecialType] INT NULL DEFAULT 0,
+    [MenuCategoryId] INT NULL,
     [StartTime] DATETIME2(7) NULL,
     [EndTime] DATETIME2(7) NULL,
     [DayOfWeek] INT NULL DEFAULT 0,

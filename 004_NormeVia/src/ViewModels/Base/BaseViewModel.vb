@@ -1,5 +1,6 @@
 Imports CommunityToolkit.Mvvm.Messaging
 Imports CommunityToolkit.Mvvm.Input
+Imports LormeTia.StandardMessages
 
 Namespace ViewModels.Base
     Partial Public MustInherit Class BaseViewModel

@@ -23,7 +23,7 @@ Partial Public Class CreditCardsViewModel
             With DataCapRequest
                 .DCDirectDevice = DCDirectDevice
                 .PosPackageId = PosPackageId()
-                .MerchantId = DCDirectMerchantId()
+                .MerchantId = DCDirectTransaction.DCDirectMerchantId()
                 .TerminalId = GetPosStationId().ToString
                 .SequenceNo = Await HttpClient.GetSequenceNumber
                 ' TerminalId starts as the station id. A configured DCDirect terminal id replaces

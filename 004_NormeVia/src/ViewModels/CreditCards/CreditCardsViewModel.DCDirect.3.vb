@@ -12,6 +12,19 @@ Partial Public Class CreditCardsViewModel
 
 
     ''' <summary>
+    ''' The loaded transaction that a refund is for: shown, not voided, with the ticket entry id
+    ''' typed on the number pad, as the void looks it up. Text that is not a number matches none.
+    ''' </summary>
+    Private Function MatchesRefundTransaction(t As CreditCardTransaction) As Boolean
+        Try
+            Return t.IsHideDelete = False AndAlso t.Void = False AndAlso t.TicketEntryId = IDEntryNumberPadText
+        Catch ex As Exception
+            ErrorLog.WriteErrorLog(ex)
+            Return False
+        End Try
+    End Function
+
+    ''' <summary>
     ''' Sends a ReturnByRecordNo credit to the DCDirect device. On approval it voids the original
     ''' records, saves the refund and prints a slip.
     ''' </summary>
@@ -54,7 +67,7 @@ Partial Public Class CreditCardsViewModel
             Dim request As DatacapRequest = DataCapRequest
             request.DCDirectDevice = dcDirectDevice
             request.PosPackageId = PosPackageId()
-            request.MerchantId = DCDirectMerchantId()
+            request.MerchantId = DCDirectTransaction.DCDirectMerchantId()
             request.SequenceNo = Await HttpClient.GetSequenceNumber()
             If Len(DCDirectTerminalId()) > 0 Then
                 request.TerminalId = DCDirectTerminalId()
@@ -95,7 +108,7 @@ Partial Public Class CreditCardsViewModel
 
             dcDirectResponse.OperatorID = CurrentUser.UserId.ToString
             dcDirectResponse.AmountGratuity = 0
-            dcDirectResponse.OriginalCard4 = ccTransaction.Card4.GetValueOrDefault()
+            dcDirectResponse.OriginalCard4 = ccTransaction.Card4
             dcDirectResponse.OriginalTxAuthNo = ccTransaction.TxAuthNo
             dcDirectResponse.CardType = ccTransaction.CardIssuer
             ' Overrides the IsSwiped value set from DataCapRequest above, so the original card

@@ -196,7 +196,7 @@ Partial Public Class CreditCardsViewModel
 
                         ' A capture that already carries a gratuity is marked captured straight
                         ' away.
-                        If ProcessDCDirectTransactionResponse.ZenraRexCCTransTypeID = CreditCardTransactionTypeEnum.CaptureTransaction AndAlso
+                        If ProcessDCDirectTransactionResponse.ZenraRexCCTransTypeID = CreditCardTransTypes.CaptureTransaction AndAlso
                             ResponseAmountGratuity > 0 Then
 
                             Dim SqlExec = "Update CreditCardTransactions Set Captured = 1 Where TransactionId = " & DataCapRequest.NewCCTransactionId
@@ -207,8 +207,8 @@ Partial Public Class CreditCardsViewModel
 
                         ' Only captures and debits write an order payment. Authorisations and
                         ' bar-tab pre-auths leave the order balance alone.
-                        If ProcessDCDirectTransactionResponse.ZenraRexCCTransTypeID = CreditCardTransactionTypeEnum.CaptureTransaction Or
-                           ProcessDCDirectTransactionResponse.ZenraRexCCTransTypeID = CreditCardTransactionTypeEnum.DebitTransaction Then
+                        If ProcessDCDirectTransactionResponse.ZenraRexCCTransTypeID = CreditCardTransTypes.CaptureTransaction Or
+                           ProcessDCDirectTransactionResponse.ZenraRexCCTransTypeID = CreditCardTransTypes.DebitTransaction Then
 
                             ' CInt of the last four card digits throws if they are not numeric,
                             ' and leading zeros are lost: "0042" becomes 42.
@@ -316,8 +316,8 @@ Partial Public Class CreditCardsViewModel
                         ' Any reply whose CmdStatus is neither Success nor Approved, declines
                         ' included, is saved as a void record with its status in CustomerCode, and
                         ' a void slip is printed.
-                        If Not (DCDirectCmdStatusMatch(ProcessDCDirectTransactionResponse.XMLResponse, "Success") Or
-                           DCDirectCmdStatusMatch(ProcessDCDirectTransactionResponse.XMLResponse, "Approved")) Then
+                        If Not (DatacapHelpers.DCDirectCmdStatusMatch(ProcessDCDirectTransactionResponse.XMLResponse, "Success") Or
+                           DatacapHelpers.DCDirectCmdStatusMatch(ProcessDCDirectTransactionResponse.XMLResponse, "Approved")) Then
 
                             ' Replaces whatever invoice the reply carried, so the void record
                             ' always points at this order.
@@ -326,7 +326,7 @@ Partial Public Class CreditCardsViewModel
                             DataCapRequest.NewCCTransactionId = Await HttpClient.SaveDataCapCreditCardTransactionAndReturnId(ProcessDCDirectTransactionResponse)
 
                             Dim SqlExec = "Update CreditCardTransactions Set Void = 1, " &
-                                          "CustomerCode = '" & Replace(DCDirectCmdStatusValue(ProcessDCDirectTransactionResponse.XMLResponse), "'", "''") & "' " &
+                                          "CustomerCode = '" & Replace(DatacapHelpers.DCDirectCmdStatusValue(ProcessDCDirectTransactionResponse.XMLResponse), "'", "''") & "' " &
                                           "Where TransactionId = " & DataCapRequest.NewCCTransactionId
 
                             Await Dataservice.SqlExecute(SqlExec)
@@ -355,7 +355,7 @@ Partial Public Class CreditCardsViewModel
                 ' response.
                 Await HttpClient.AddDatacapTransactionLogEntry(New DatacapTransactionLogInfo With
                                                            {
-                                                           .Approved = DCDirectCmdStatusValue(ProcessDCDirectTransactionResponse.XMLResponse) = "Approved",
+                                                           .Approved = DatacapHelpers.DCDirectCmdStatusValue(ProcessDCDirectTransactionResponse.XMLResponse) = "Approved",
                                                            .TicketId = CurrentOrder.OrderId.Value,
                                                            .PosStationId = GetPosStationId(),
                                                            .TransactionType = DataCapRequest.TranCode,

@@ -10,6 +10,20 @@ Partial Public Class CreditCardsViewModel
     Inherits Base.BaseViewModel
 
     ''' <summary>
+    ''' The loaded approved transaction that a tip is added to: not voided, its result (the
+    ''' terminal's CmdStatus) Approved, with the ticket entry id typed on the number pad.
+    ''' </summary>
+    Private Function CreditCardTransactionByApproved(t As CreditCardTransaction) As Boolean
+        Try
+            Return t.Void = False AndAlso String.Equals(t.TxResult, "Approved", StringComparison.OrdinalIgnoreCase) AndAlso
+                t.TicketEntryId = _IDEntryNumberPadText
+        Catch ex As Exception
+            ErrorLog.WriteErrorLog(ex)
+            Return False
+        End Try
+    End Function
+
+    ''' <summary>
     ''' Adds a tip to an already approved card payment through the direct-connected terminal, then
     ''' records the result. Any exception is logged and only the wait indicator is hidden, so the
     ''' other panels keep whatever state they had.
@@ -169,16 +183,16 @@ Partial Public Class CreditCardsViewModel
                 ' Captures and zero-auth sales void existing post-auth records for the order and
                 ' card, then save a new sale transaction.
                 If response.ZenraRexCCTransTypeID = CreditCardTransTypes.PreAuthCapture Or DataCapRequest.IsZeroAuthSale Then
-                    Dim transactionstatus = Await HttpClient.VoidExistingDataCapPostAuthTransactions(creditCardTransaction.OrderId, creditCardTransaction.Card4.GetValueOrDefault)
+                    Dim transactionstatus = Await HttpClient.VoidExistingDataCapPostAuthTransactions(creditCardTransaction.OrderId, creditCardTransaction.Card4)
                     Dim status As TransactionStatus
                     If creditCardTransaction.BarTabId > 0 Then
                         ' On a bar tab the fee is charged on the whole order total. For example, 3
                         ' percent of 80.00 gives 2.40.
                         Dim feeAmount = (CreditCardProcessingFees * 0.01) * CurrentOrder.Total
-                        status = Await HttpClient.SaveTransaction(2, CurrentOrder.Total, CurrentOrder.Total, creditCardTransaction.Card4.GetValueOrDefault, If(DataCapRequest.IsZeroAuthSale, 0, ChargeAmount), CurrentOrder, CurrentUser.CashDrawerAssignment, AutoSettleFractionalBalance, AutoSettleOrdersWithNoTransactions, 0, 0, feeAmount)
+                        status = Await HttpClient.SaveTransaction(2, CurrentOrder.Total, CurrentOrder.Total, creditCardTransaction.Card4, If(DataCapRequest.IsZeroAuthSale, 0, ChargeAmount), CurrentOrder, CurrentUser.CashDrawerAssignment, AutoSettleFractionalBalance, AutoSettleOrdersWithNoTransactions, 0, 0, feeAmount)
                     Else
                         Dim feeAmount = (CreditCardProcessingFees * 0.01) * creditCardTransaction.TxAmount
-                        status = Await HttpClient.SaveTransaction(2, creditCardTransaction.TxAmount.GetValueOrDefault, creditCardTransaction.TxAmount.GetValueOrDefault, creditCardTransaction.Card4.GetValueOrDefault, 0, CurrentOrder, CurrentUser.CashDrawerAssignment, AutoSettleFractionalBalance, AutoSettleOrdersWithNoTransactions, 0, 0, feeAmount.GetValueOrDefault)
+                        status = Await HttpClient.SaveTransaction(2, creditCardTransaction.TxAmount.GetValueOrDefault, creditCardTransaction.TxAmount.GetValueOrDefault, creditCardTransaction.Card4, 0, CurrentOrder, CurrentUser.CashDrawerAssignment, AutoSettleFractionalBalance, AutoSettleOrdersWithNoTransactions, 0, 0, feeAmount.GetValueOrDefault)
                     End If
                     If Not DataCapRequest.IsZeroAuthSale Then
                         ' Str always writes a period as the decimal separator, whatever the

@@ -93,20 +93,20 @@ Partial Public Class CreditCardsViewModel
         .OperatorID = CurrentUser.UserId.ToString
         ' Bar tab voids report the current order total instead of the stored amount.
         If CCTrans.BarTabId > 0 Then
-          .WelsanexPosChargeAmount = CurrentOrder.Total.Value
+          .ZenraRexChargeAmount = CurrentOrder.Total.Value
         Else
-          .WelsanexPosChargeAmount = CCTrans.TxAmount.GetValueOrDefault
+          .ZenraRexChargeAmount = CCTrans.TxAmount.GetValueOrDefault
         End If
         .AmountGratuity = ChargeAmount.ToString
-        .OriginalCard4 = CCTrans.Card4.GetValueOrDefault
+        .OriginalCard4 = CCTrans.Card4
         .OriginalTxAuthNo = CCTrans.TxAuthNo
         .CardType = CCTrans.CardIssuer
         .IsSwiped = CCTrans.Swiped.GetValueOrDefault
         .BarTabId = CCTrans.BarTabId.GetValueOrDefault
         If CreditCardHelpers.CCProcessingMethod() = CreditCardHelpers.CCTransMethod.DCDirect Then
-          .WelsanexPosCCTransTypeID = 5
+          .ZenraRexCCTransTypeID = 5
         Else
-          .WelsanexPosCCTransTypeID = 13
+          .ZenraRexCCTransTypeID = 13
         End If
         AddGratuityResponseButtonEnabled = False
         TransactionResultHeaderText = UCase(.CmdStatus)

@@ -419,14 +419,14 @@ Namespace ViewModels.GiftCards
                 ' The messenger holds this instance only weakly, so registering does not keep the
                 ' view model alive. The Try around this covers only the registration; the handler
                 ' runs later, outside it.
-                WeakReferenceMessenger.Default.Register(Of ViewModelInitialSetupMessage)(Me, Async Sub(r, x) Await Receive(r, x))
-                MainButtonCommand = New RelayCommand(Of Object)(Async Sub(x) Await ActiveGiftCardNextStep(x))
+                WeakReferenceMessenger.Default.Register(Of ViewModelInitialSetupMessage)(Me, Async Sub(r, x) Await InitialSetup())
+                MainButtonCommand = New RelayCommand(Of Object)(Async Sub(x) Await MainButtonClicked(x))
                 ' The command parameter arrives as Object and is converted to each method's
                 ' parameter type at the call. That conversion happens before the method's own Try,
                 ' so a parameter that cannot convert is not logged there.
                 PrintCustomerReceiptCommand = New RelayCommand(Of Object)(Sub(a0) PrintCustomerReceiptClicked(a0))
                 VoidCloudTransactionCommand = New RelayCommand(Of Object)(Sub(a0) VoidCloudTransactionClicked(a0))
-                VoidTransactionConfirmCommand = New RelayCommand(Of Object)(Async Sub(x) Await VoidTransaction(x))
+                VoidTransactionConfirmCommand = New RelayCommand(Of Object)(Async Sub(x) Await VoidTransactionConfirm(x))
                 VoidTransactionCancelCommand = New RelayCommand(Of Object)(Sub(a0) VoidTransactionCancel())
                 GiftCardsLogVoidShowConfirmationCommand = New RelayCommand(Of Object)(Sub(a0) GiftCardsLogVoidShowConfirmation(a0))
 

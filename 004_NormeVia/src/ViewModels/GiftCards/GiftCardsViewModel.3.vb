@@ -12,6 +12,19 @@ Partial Public Class GiftCardsViewModel
 
 
     ''' <summary>
+    ''' A random invoice number, 1 to 999999, for a new GIFTePay request; the server log keeps it
+    ''' as an integer.
+    ''' </summary>
+    Private Function RandomInvoiceNumber() As Integer
+        Try
+            Return Random.Shared.Next(1, 1000000)
+        Catch ex As Exception
+            WriteErrorLog(ex)
+            Return 1
+        End Try
+    End Function
+
+    ''' <summary>
     ''' Builds the processor request for one gift card operation. Void codes require
     ''' giftCardServerLogEntry, because its amount and identifiers are read; without it the call
     ''' fails into the catch below.

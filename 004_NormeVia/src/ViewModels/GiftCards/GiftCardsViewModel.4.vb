@@ -48,16 +48,16 @@ Partial Public Class GiftCardsViewModel
 
             PleaseWaitHeaderText = TT_WAITINGFORSERVICE
 
-            If _giftCards.GiftCardMethod = PosExtensions.eGiftCardMethod.WelsanexCloud Then
+            If PosExtensions._giftCards.GiftCardMethod = PosExtensions.eGiftCardMethod.WelsanexCloud Then
                 _activeCard = New Card
                 PleaseWaitHeaderText = TT_WAITINGFORSERVICE
             End If
 
-            EnableDisableGiftCardVisible = _giftCards.GiftCardMethod = PosExtensions.eGiftCardMethod.GivexDirect
+            EnableDisableGiftCardVisible = PosExtensions._giftCards.GiftCardMethod = PosExtensions.eGiftCardMethod.GivexDirect
             ' Keyboard entry, the border, return, cash out and the log button are hidden for both
             ' GivexDirect and WelsanexCloud and shown for every other method.
-            ContinueKeyboardEntryVisible = Not (_giftCards.GiftCardMethod = PosExtensions.eGiftCardMethod.GivexDirect Or _giftCards.GiftCardMethod = PosExtensions.eGiftCardMethod.WelsanexCloud)
-            HideCardNumberBorderVisible = Not (_giftCards.GiftCardMethod = PosExtensions.eGiftCardMethod.GivexDirect Or _giftCards.GiftCardMethod = PosExtensions.eGiftCardMethod.WelsanexCloud)
+            ContinueKeyboardEntryVisible = Not (PosExtensions._giftCards.GiftCardMethod = PosExtensions.eGiftCardMethod.GivexDirect Or PosExtensions._giftCards.GiftCardMethod = PosExtensions.eGiftCardMethod.WelsanexCloud)
+            HideCardNumberBorderVisible = Not (PosExtensions._giftCards.GiftCardMethod = PosExtensions.eGiftCardMethod.GivexDirect Or PosExtensions._giftCards.GiftCardMethod = PosExtensions.eGiftCardMethod.WelsanexCloud)
             ' CInt rounds a fractional setting to the nearest whole day. If either setting lookup
             ' throws, every default below is left unapplied and the error is only logged.
             _giftCardValidDays = CInt(Await GetNumericSetting("GiftCardValidDays"))
@@ -94,12 +94,12 @@ Partial Public Class GiftCardsViewModel
             InputMethodArrowVisible = False
             ErrorVisible = False
 
-            GiftCardReturnVisible = Not (_giftCards.GiftCardMethod = PosExtensions.eGiftCardMethod.GivexDirect Or _giftCards.GiftCardMethod = PosExtensions.eGiftCardMethod.WelsanexCloud)
-            GiftCardCashOutVisible = Not (_giftCards.GiftCardMethod = PosExtensions.eGiftCardMethod.GivexDirect Or _giftCards.GiftCardMethod = PosExtensions.eGiftCardMethod.WelsanexCloud)
-            GiftCardLogButtonVisible = Not (_giftCards.GiftCardMethod = PosExtensions.eGiftCardMethod.GivexDirect Or _giftCards.GiftCardMethod = PosExtensions.eGiftCardMethod.WelsanexCloud)
+            GiftCardReturnVisible = Not (PosExtensions._giftCards.GiftCardMethod = PosExtensions.eGiftCardMethod.GivexDirect Or PosExtensions._giftCards.GiftCardMethod = PosExtensions.eGiftCardMethod.WelsanexCloud)
+            GiftCardCashOutVisible = Not (PosExtensions._giftCards.GiftCardMethod = PosExtensions.eGiftCardMethod.GivexDirect Or PosExtensions._giftCards.GiftCardMethod = PosExtensions.eGiftCardMethod.WelsanexCloud)
+            GiftCardLogButtonVisible = Not (PosExtensions._giftCards.GiftCardMethod = PosExtensions.eGiftCardMethod.GivexDirect Or PosExtensions._giftCards.GiftCardMethod = PosExtensions.eGiftCardMethod.WelsanexCloud)
             ' Deactivate is shown for any method except the zero value of the enum.
-            GiftCardDeactivateVisible = _giftCards.GiftCardMethod <> 0
-            GiftCardTransactionsButtonVisible = _giftCards.GiftCardMethod = PosExtensions.eGiftCardMethod.WelsanexCloud
+            GiftCardDeactivateVisible = PosExtensions._giftCards.GiftCardMethod <> 0
+            GiftCardTransactionsButtonVisible = PosExtensions._giftCards.GiftCardMethod = PosExtensions.eGiftCardMethod.WelsanexCloud
 
             GiftCardReturnEnabled = True
 

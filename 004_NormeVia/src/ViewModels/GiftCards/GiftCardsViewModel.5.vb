@@ -35,7 +35,7 @@ Partial Public Class GiftCardsViewModel
                     ' The local route makes no request here; it only shows the status panel.
                     GiftCardStatusVisible = True
                 Case eGiftCardMethod.ClientSide
-                    Await ProcessCloudService(CloudServiceTransactionType.giftCardStatus)
+                    Await ProcessCloudService(CloudServiceTransactionType.VerifyCard)
             End Select
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
@@ -46,7 +46,7 @@ Partial Public Class GiftCardsViewModel
         Try
             Select Case _giftCards.GiftCardMethod
                 Case eGiftCardMethod.ClientSide
-                    Await ProcessCloudService(CloudServiceTransactionType.GiftCardReload)
+                    Await ProcessCloudService(CloudServiceTransactionType.GiftTransaction)
                 Case eGiftCardMethod.Local
                     ' Value is added before the card lookup so that the fetched card info already
                     ' includes the reloaded balance.
@@ -98,7 +98,7 @@ Partial Public Class GiftCardsViewModel
         Try
             Select Case _giftCards.GiftCardMethod()
                 Case eGiftCardMethod.ClientSide
-                    Await ProcessCloudService(CloudServiceTransactionType.GiftCardDeactivation)
+                    Await ProcessCloudService(CloudServiceTransactionType.DeactivateCard)
                 Case eGiftCardMethod.ePay
                     Await ProcessGiftEPay(isSwiped, eGIFTePayTranCode.GiftDeactivate, Nothing)
                 Case eGiftCardMethod.Local

@@ -21,7 +21,7 @@ Namespace ViewModels.GiftCards
                 If CheckFields() = False Then Exit Function
                 If _ScreenMode = eGiftCardScreenMode.Activate Then
                     ActiveGiftCardInfo = Await HttpClient.GetGiftCardInfoByCardTrack(CardNumberText, _giftCardsNeverExpire)
-                    If ActiveGiftCardInfo.GiftCardTypeID <> PosExtensions.eGiftCardTypeId.Pending AndAlso PosExtensions._giftCards.GiftCardMethod = PosExtensions.eGiftCardMethod.CurrentSystem Then
+                    If ActiveGiftCardInfo.GiftCardTypeID <> eGiftCardTypeId.Pending AndAlso PosExtensions._giftCards.GiftCardMethod = PosExtensions.eGiftCardMethod.CurrentSystem Then
                         ErrorText = "THIS GIFT CARD WAS PREVIOUSLY ACTIVATED. USE ADD VALUE TO REPLENISH THE CARD"
                         ErrorVisible = True
                         Exit Function
@@ -30,7 +30,7 @@ Namespace ViewModels.GiftCards
 
                 ElseIf _ScreenMode = eGiftCardScreenMode.AddValue Then
                     ActiveGiftCardInfo = Await HttpClient.GetGiftCardInfoByCardTrack(CardNumberText, _giftCardsNeverExpire)
-                    If ActiveGiftCardInfo.GiftCardTypeID = PosExtensions.eGiftCardTypeId.Pending AndAlso PosExtensions._giftCards.GiftCardMethod = PosExtensions.eGiftCardMethod.CurrentSystem Then
+                    If ActiveGiftCardInfo.GiftCardTypeID = eGiftCardTypeId.Pending AndAlso PosExtensions._giftCards.GiftCardMethod = PosExtensions.eGiftCardMethod.CurrentSystem Then
                         ErrorText = TT_CARDNOTFOUND
                         ErrorVisible = True
                         Exit Function
@@ -45,7 +45,7 @@ Namespace ViewModels.GiftCards
 
                 ElseIf _ScreenMode = eGiftCardScreenMode.GetStatus Then
                     ActiveGiftCardInfo = Await HttpClient.GetGiftCardInfoByCardTrack(CardNumberText, _giftCardsNeverExpire)
-                    If ActiveGiftCardInfo.GiftCardTypeID = PosExtensions.eGiftCardTypeId.Pending AndAlso PosExtensions._giftCards.GiftCardMethod = PosExtensions.eGiftCardMethod.CurrentSystem Then
+                    If ActiveGiftCardInfo.GiftCardTypeID = eGiftCardTypeId.Pending AndAlso PosExtensions._giftCards.GiftCardMethod = PosExtensions.eGiftCardMethod.CurrentSystem Then
                         ErrorText = TT_CARDNOTFOUND
                         ErrorVisible = True
                         Exit Function

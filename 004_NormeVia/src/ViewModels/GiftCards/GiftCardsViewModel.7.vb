@@ -25,7 +25,7 @@ Partial Public Class GiftCardsViewModel
             Select Case _giftCards.GiftCardMethod
                 Case 1
                     '   Log this transaction with Cloud Server
-                    Await ProcessCloudService(CloudServiceTransactionType.GiftCardActivationLocal)
+                    Await ProcessCloudService(CloudServiceTransactionType.ActivateGiftCard)
                 Case 2
                     Await ProcessGiftEPay(isSwiped, eGIFTePayTranCode.Activate, Nothing)
                 Case 0
@@ -76,7 +76,7 @@ Partial Public Class GiftCardsViewModel
         Try
             ' FirstOrDefault yields Nothing when the id is not among the loaded transactions; the
             ' next line then throws, the error is only logged, and nothing is voided.
-            Dim x = (From t In ActiveGiftCardInfo.GiftCardTransactions Where t.GiftCardTransactionId = transactionId).FirstOrDefault()
+            Dim x = (From t In ActiveGiftCardInfo.GiftCardTransactions Where t.TransactionId = transactionId).FirstOrDefault()
             ' A sale is reversed by its sale amount, otherwise by its added value; SaleAmount 0
             ' with AddValueAmount 25 voids 25.
             Dim amount = If(x.SaleAmount > 0, CDbl(x.SaleAmount), CDbl(x.AddValueAmount))
@@ -105,7 +105,7 @@ Partial Public Class GiftCardsViewModel
 
                 Case 1
                     ScreenMode = eGiftCardScreenMode.SingleColumnOnly
-                    Await ProcessCloudService(CloudServiceTransactionType.GiftCardPrintLocal)
+                    Await ProcessCloudService(CloudServiceTransactionType.PrintStatus)
                 Case 2
                     ' Non-numeric response fields fall back to 0 instead of throwing.
                     Dim cellPhone As Double = If(IsNumeric(ResponseFieldValue6), CDbl(ResponseFieldValue6), 0D)

@@ -34,7 +34,7 @@ Partial Public Class GiftCardsViewModel
             Dim NewGiftCard As New GiftCard
             With NewGiftCard
                 .GiftCardID = 0
-                .GiftCardTypeID = GiftCard.GiftCardTypes.Prepaid
+                .GiftCardTypeID = Enums.eGiftCardTypeID.GiftCardOnly
                 .GiftCardStripe = CardNumberText
                 .UserId = CurrentUser.UserId
                 .Disable = False
@@ -54,7 +54,7 @@ Partial Public Class GiftCardsViewModel
             ActiveGiftCardInfo.SettleOrderId = OrderIdToPrint
             SettleButtonVisible = True
             _activeCard.LastPosOrderId = OrderIdToPrint
-            Await ProcessCloudService(CloudServiceTransactionType.ActivateNewGiftCard)
+            Await ProcessCloudService(CloudServiceTransactionType.ActivateGiftCard)
 
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
@@ -72,7 +72,7 @@ Partial Public Class GiftCardsViewModel
             Dim NewGiftCard As New GiftCard
             With NewGiftCard
                 .GiftCardID = 0
-                .GiftCardTypeID = GiftCard.GiftCardTypes.Prepaid
+                .GiftCardTypeID = Enums.eGiftCardTypeID.GiftCardOnly
                 .GiftCardStripe = CardNumberText
                 .UserId = CurrentUser.UserId
                 .Disable = False

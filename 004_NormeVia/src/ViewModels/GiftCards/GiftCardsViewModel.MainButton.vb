@@ -184,7 +184,7 @@ Namespace ViewModels.GiftCards
 
                     Case "giftcardsettle"
                         ' A card with no settle order id passes 0.
-                        Await SettleScreenRef.LoadOrder(ActiveGiftCardInfo.SettleOrderId.GetValueOrDefault(), CurrentUser.UserId, 1, False, 0)
+                        Await SettleScreenRef.LoadOrder(ActiveGiftCardInfo.SettleOrderId.GetValueOrDefault(), CurrentUser.UserId, 1, False, 0, False, False, False)
                         MainWindowRef.SettleVisible = True
                         MainWindowRef.GiftCardsVisible = False
                     Case "continue", "continuekeyboardentry"
@@ -215,7 +215,7 @@ Namespace ViewModels.GiftCards
                             If Len(NumberPadText) < NumberPadInputLimit Then
                                 ' buttonId + 48 gives the digit's character code, e.g. "5" gives
                                 ' 53.
-                                NumberPadText = PosExtensions._settleScreenClasses.CurrencyField(_NumberPadText & buttonId.ToString(), buttonId + 48)
+                                NumberPadText = PosExtensions._settleScreenClasses.CurrencyField(_NumberPadText & buttonId.ToString(), buttonId + 48, False)
                             End If
                         Else
                             ' Card numbers are taken as raw digits, up to 25 of them.

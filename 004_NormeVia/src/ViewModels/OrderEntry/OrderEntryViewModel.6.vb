@@ -20,7 +20,7 @@ Partial Public Class OrderEntryViewModel
             If lDiscountsList.Count > 0 Then
 
                 ' True is returned after the multi-part discount has been applied.
-                FindMultiPartDiscountOnCurrentOrderPreTax(currentDiscountGuid) 'get highest and then remove or reduce this discount total amount
+                DiscountMenuAssignmentPreTax(currentDiscountGuid) 'get highest and then remove or reduce this discount total amount
 
                 Return True
 

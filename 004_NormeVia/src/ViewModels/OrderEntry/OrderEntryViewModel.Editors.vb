@@ -17,7 +17,7 @@ Partial Public Class OrderEntryViewModel
 
 
                 Case EditorType.MenuItems
-                    Dim lastItem = RegularMenuItems.Where(Function(p) p.RegularItemId = args.ItemId).FirstOrDefault()
+                    Dim lastItem = RegularMenuItems.Where(Function(p) p.RowGuid = args.RowGuid).FirstOrDefault()
                     EditRegularMenuItem = Await HttpClient.GetRegularMenuItem(lastItem.RegularItemId)
                     EditorHeader = "EDIT MENU ITEM"
                     ItemEditorVisible = True

@@ -58,138 +58,68 @@ Partial Public Class OrderEntryViewModel
         End Try
     End Function
     ''' <summary>
-    ''' Returns True when there is nothing to do or the discount step finished; False only after a
-    ''' logged exception.
+    ''' For order types that force a beverage: False when a guest check with items has no item of
+    ''' the mandatory beverage category (the numeric setting MandatoryBeverageCatId); True when
+    ''' every such check has one, or when no category is set.
     ''' </summary>
     Private Async Function MandatoryBeverageSelected() As Task(Of Boolean)
-        Dim result As Boolean = False
         Try
-
-
-            ' The beverage discount is only considered once some check is out for food.
-            If Not GuestCheckList.Any(Function(z) z.SendState = SendState.OutForFood) Then
-                Return True
-            End If
-
-            Dim highestAmount As Double = 0.0
-            Dim highestAmountCheck As GuestCheck
-
-
-            For Each gc In GuestCheckList
-                For Each li In gc.OrderItems
-                    ' Add-on lines are skipped. The strict comparison keeps the first check found
-                    ' on ties, and zero-priced beverages never qualify.
-                    If li.AddOnItem = False And li.MinorGroupId = MandatoryBeverageCatId Then
-                        If li.PriceEach > highestAmount Then
-                            highestAmount = li.PriceEach
-                            highestAmountCheck = gc
-                        End If
-
-                    End If
-                Next
-            Next
-            If Not highestAmountCheck Is Nothing Then
-                ' The flag is set whether or not a saving results, so each check is priced at most
-                ' once.
-                If Not highestAmountCheck.BevDiscountApplied Then
-                    Dim bestPrice = Await CurrentEnterprise.GetBevDiscountPrice(CurrentOrderInfo, highestAmount)
-                    ' The discount goes on the newest beverage line of that check, which may not
-                    ' be the priciest line.
-                    Dim lastBev = highestAmountCheck.OrderItems.OrderByDescending(Function(o) o.TicketDetailsId).FirstOrDefault(Function(z) z.MinorGroupId = MandatoryBeverageCatId)
-                    If bestPrice < highestAmount Then
-
-                        ' For a highest price of 5.00 and a best price of 3.50, the discount is
-                        ' 1.50.
-                        lastBev.BevDiscountAmount = highestAmount - bestPrice
-                        lastBev.BevDiscountText = BevDiscountText
-                        highestAmountCheck.BevDiscountApplied = True
-                    Else
-                        lastBev.BevDiscountAmount = 0.0
-                        lastBev.BevDiscountText = String.Empty
-                        highestAmountCheck.BevDiscountApplied = True
-                    End If
-
-                End If
-            End If
-            Return True
-
+            Dim mandatoryBeverageCatId As Integer = CInt(Await GetNumericSetting("MandatoryBeverageCatId"))
+            If mandatoryBeverageCatId = 0 Then Return True
+            Return GuestCheckList.Where(Function(g) g.OrderItems.Count > 0).
+                All(Function(g) g.OrderItems.Any(Function(i) i.MenuCategoryId.GetValueOrDefault = mandatoryBeverageCatId))
         Catch ex As Exception
-            ErrorLog.WriteErrorLog(ex)
+            ErrorLog.WriteErrorLog(ex, NameOf(MandatoryBeverageSelected))
+            Return False
         End Try
-        Return False
     End Function
+
     ''' <summary>
-    ''' New orders create guest one and return early, skipping the pod, key-value and tender steps
-    ''' below.
+    ''' Loads what the order entry screen shows, when the start sends ViewModelInitialSetupMessage:
+    ''' the menu categories first (the bar menu takes their tax rates), then the regular menu (the
+    ''' retail and weight lists are taken from it), the modifiers, the bar menu, specials, combos,
+    ''' discounts and item counters. Each loader logs its own failure and the next one still runs.
     ''' </summary>
     Public Async Function InitialSetup() As Task(Of Boolean)
         Try
-            Dim SkipIpadChecks As Boolean = False
-            If CurrentOrderInfo.OrderId > 0 Then
-                If CurrentOrderInfo.OrderType = 1 Then
-
-                    CurrentGuest = 1
-                    Dim guestCheckID As Integer = 0
-                    If GuestCheckList.Count > 0 Then
-                        ' Guests are numbered from 1 and the list is indexed from 0.
-                        guestCheckID = GuestCheckList.Item(CurrentGuest - 1).GuestCheckId
-                        For Each menuCategory In MajorMenu
-                            If menuCategory.MenuCategoryId = SelectedMenuCategoryId Then
-                                menuCategory.IsSelected = False
-                            End If
-                        Next
-
-                        ' The selected category id is taken from a guest check id, so categories
-                        ' here are keyed by guest check.
-                        SelectedMenuCategoryId = GuestCheckList.FirstOrDefault(Function(o) o.GuestCheckId = guestCheckID).GuestCheckId
-                        Dim selectedMenuCategory As MenuCategory = MajorMenu.FirstOrDefault(Function(o) o.MenuCategoryId = SelectedMenuCategoryId)
-                        selectedMenuCategory.IsSelected = True
-                    Else
-                        SelectedMenuCategoryId = Nothing
-                    End If
-                    GetTotals(CurrentOrderInfo, GuestCheckList)
-                    SetupPaymentStatusView(CurrentOrderInfo, 1)
-                    Await MenuCategorySelected(SelectedMenuCategoryId)
-                    SkipIpadChecks = True
-
-                End If
-
-            Else
-                NewGuest()
-                CurrentGuest = 1
-                GuestCheckList(0).AddedSeat = False
-                CurrentGuest = 1
-                SelectedMenuCategoryId = GuestCheckList(0).GuestCheckId
-                Await MenuCategorySelected(SelectedMenuCategoryId)
-                Return True
-            End If
-            ' The pod call is sent only if the order was neither called nor accepted, and never
-            ' for user 1000.
-            If EnablePodScreen AndAlso CurrentOrderInfo.PodCalled = False AndAlso CurrentOrderInfo.PickUpAccepted = False AndAlso Not CurrentOrderInfo.UserId = 1000 Then
-                Dim parameterList As New List(Of String)
-
-                parameterList.Add(CommandNames.PODCALLED)
-                parameterList.Add(CurrentOrderInfo.OrderId)
-                ApiCommunications.SendParameters(parameterList)
-            End If
-            If CurrentOrderInfo.UserId = 1000 Then
-                Await CloudKVStoreUtils.SetValueAsync("PosPaidOrderId", CurrentOrderInfo.OrderId)
-            End If
-            If Not CurrentOrderInfo.SeatingChartId = 0 And CurrentOrderInfo.PaidAmount = 0 Then
-                ' The key joins location and table, for example "12-7-PosPaidOrderId".
-                Await CloudKVStoreUtils.SetValueAsync(CurrentOrderInfo.LocationId & "-" & CurrentOrderInfo.SeatingChartId & "-PosPaidOrderId", CurrentOrderInfo.OrderId)
-            End If
-            ' The tender list is loaded once and reused afterwards.
-            If TenderList Is Nothing Then
-                Await PopulateTenderList()
-            End If
-
+            orderMenuItemsAlphabetically = Await GetBooleanSetting("OrderMenuItemsAlphabetically")
+            Await GetMenuCategories()
+            Await GetRegularMenu()
+            GetRetailFavorites()
+            GetRetailItemsAll()
+            GetPriceByWeightList()
+            Await GetModifierGroups()
+            Await GetModifierMap()
+            Await GetModifiers()
+            Await GetModifierLevels()
+            Await GetRegularMenuSpecials()
+            Await GetBarMenu()
+            Await GetBarModifiers()
+            Await GetBarPrep()
+            Await GetBarMenuSpecials()
+            Await GetBarRecipeCategories()
+            Await GetBarRecipies()
+            Await GetCombos()
+            GetDiscountsAll()
+            Await GetMenuItemCounters()
             Return True
         Catch ex As Exception
-            ErrorLog.WriteErrorLog(ex)
+            ErrorLog.WriteErrorLog(ex, NameOf(InitialSetup))
+            Return False
         End Try
-        Return False
     End Function
+
+    ''' <summary>
+    ''' The regular menu items of this device (menu/RegularMenu); on failure the list stays as it was.
+    ''' </summary>
+    Private Async Function GetRegularMenu() As Task
+        Try
+            RegularMenuItems = New List(Of RegularMenu)(Await HttpClient.RegularMenu(orderMenuItemsAlphabetically, StartupParameters.IsAndroidDevice()))
+        Catch ex As Exception
+            ErrorLog.WriteErrorLog(ex, NameOf(GetRegularMenu))
+        End Try
+    End Function
+
     ''' <summary>
     ''' LineItemDiscountMethod 0 means a fixed amount and 1 means a percentage.
     ''' </summary>
@@ -268,6 +198,111 @@ Partial Public Class OrderEntryViewModel
             End Select
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
+        End Try
+    End Function
+
+
+    ''' <summary>
+    ''' True when adding an item at this price takes a bar-tab order past its tab amount (the
+    ''' BarTab.Amount that the tab was started with). The item is remembered, the over-limit
+    ''' screen is shown and the item is not added; BarTabLimitOverrideAddItem adds it later.
+    ''' Orders without a tab, tabs without an amount and an override in progress are never over.
+    ''' </summary>
+    Private Function BarTabIsOverLimit(price As Double, itemType As Enums.eItemTypeId, itemId As Integer) As Boolean
+        Try
+            If Not BarTabIsOverLimitAddRound(price) Then Return False
+            barTabLimitOverrideItemType = itemType
+            barTabLimitOverrideItemId = itemId
+            Return True
+        Catch ex As Exception
+            ErrorLog.WriteErrorLog(ex, NameOf(BarTabIsOverLimit))
+            Return False
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' True when the order total plus the amount to add is more than the tab amount; shows the
+    ''' over-limit screen then.
+    ''' </summary>
+    Private Function BarTabIsOverLimitAddRound(amountToAdd As Double) As Boolean
+        Try
+            If barTabLimitOverrideAllowed OrElse CurrentOrderInfo.BarTabId.GetValueOrDefault = 0 OrElse CurrentOrderInfo.BarTab Is Nothing Then Return False
+            Dim tabLimit As Double = CurrentOrderInfo.BarTab.Amount.GetValueOrDefault
+            If tabLimit <= 0 OrElse CurrentOrderInfo.OrderTotal.GetValueOrDefault + amountToAdd <= tabLimit Then Return False
+            BarTabOverLimitVisible = True
+            PushPage(StandardMessages.XamarinPageType.BarTabLimitView)
+            Return True
+        Catch ex As Exception
+            ErrorLog.WriteErrorLog(ex, NameOf(BarTabIsOverLimitAddRound))
+            Return False
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' The price added to items while a price event is active (the event's AddAmount); 0 when no
+    ''' event is active.
+    ''' </summary>
+    Public Function GetActiveEventAmount() As Double
+        Try
+            Dim lEventId As Integer = GetActiveEventId()
+            Dim activeEvent As EventPricing = Dataservice.EventPricing.FirstOrDefault(Function(ep) ep.EventId = lEventId)
+            Return If(activeEvent Is Nothing, 0, activeEvent.AddAmount.GetValueOrDefault)
+        Catch ex As Exception
+            ErrorLog.WriteErrorLog(ex, NameOf(GetActiveEventAmount))
+            Return 0
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Counts the modifier groups mapped to a regular menu item, and the mandatory ones among them.
+    ''' </summary>
+    Private Function GetRegularMenuItemModifiersSelectedCount(regularItemId As Integer) As RegularModifiersSelected
+        Dim result As New RegularModifiersSelected
+        Try
+            Dim itemGroups = modifierMap.Where(Function(m) m.RegularItemId = regularItemId).ToList
+            result.TotalGroupsCount = itemGroups.Count
+            result.MandatoryGroupsCount = itemGroups.Where(Function(m) m.Mandatory.GetValueOrDefault).Count
+        Catch ex As Exception
+            ErrorLog.WriteErrorLog(ex, NameOf(GetRegularMenuItemModifiersSelectedCount))
+        End Try
+        Return result
+    End Function
+
+    ''' <summary>
+    ''' True when a bar modifier applies to the bar item's category (all categories or one of its
+    ''' five), so the bar modifiers can be opened for it.
+    ''' </summary>
+    Private Function GetBarMenuModifiersZoom(barItemId As Integer) As Boolean
+        Try
+            Dim barItem = barMenuItems.FirstOrDefault(Function(x) x.BarItemId = barItemId)
+            If barItem Is Nothing OrElse barModifiers Is Nothing Then Return False
+            Dim catId = barItem.MenuCategoryId
+            Return barModifiers.Any(Function(m) m.AllCategories.GetValueOrDefault OrElse
+                                        m.Category1 = catId OrElse m.Category2 = catId OrElse m.Category3 = catId OrElse
+                                        m.Category4 = catId OrElse m.Category5 = catId)
+        Catch ex As Exception
+            ErrorLog.WriteErrorLog(ex, NameOf(GetBarMenuModifiersZoom))
+            Return False
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' How many more modifiers of a group the selected item may take: the group's MaximumAllowed
+    ''' less the modifiers of that group already on the item, each counted by its level multiplier
+    ''' (InventoryAdjust). A group without a maximum allows any number.
+    ''' </summary>
+    Private Function ModifierSelectedQtyAllowedToAdd(modifierGroupId As Integer) As Double
+        Try
+            Dim group = modifierGroups.FirstOrDefault(Function(g) g.OptionalGroupId = modifierGroupId)
+            Dim maximumAllowed As Double = If(group Is Nothing, 0, group.MaximumAllowed.GetValueOrDefault)
+            If maximumAllowed <= 0 Then Return Double.MaxValue
+            Dim groupModifierIds = modifiers.Where(Function(x) x.OptionalGroupId = modifierGroupId).Select(Function(x) x.OptionalId).ToList
+            Dim selectedCount As Double = SelectedOrderItem.Modifiers.Where(Function(m) groupModifierIds.Contains(m.ItemId.GetValueOrDefault)).
+                                              Sum(Function(m) m.InventoryAdjust.GetValueOrDefault(1))
+            Return maximumAllowed - selectedCount
+        Catch ex As Exception
+            ErrorLog.WriteErrorLog(ex, NameOf(ModifierSelectedQtyAllowedToAdd))
+            Return Double.MaxValue
         End Try
     End Function
 

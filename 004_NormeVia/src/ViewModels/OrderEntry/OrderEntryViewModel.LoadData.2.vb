@@ -20,7 +20,7 @@ Partial Public Class OrderEntryViewModel
             Dim usersTransfer = New List(Of LormeTia.User)
             For Each transferUser As User In Dataservice.Users
                 Dim isNotCurrentUser = transferUser.UserId <> CurrentOrderInfo.UserId
-                Dim hasModifyPerms = Dataservice.PermissionMapListAll.Where(Function(x) x.UserId = CurrentOrderInfo.UserId AndAlso x.PermissionId = ePermissionId.ModifyTickets).Count > 0
+                Dim hasModifyPerms = Dataservice.PermissionMapListAll.Where(Function(x) x.UserId = CurrentOrderInfo.UserId AndAlso Dataservice.PermissionsListAll.Any(Function(p) p.PermissionId = x.PermissionId AndAlso p.AllowCrossEdit.GetValueOrDefault)).Count > 0
                 If isNotCurrentUser AndAlso hasModifyPerms Then
                     If displayOnlyClockedInServers Then
                         ' Each candidate costs one awaited HTTP call, made one after another, so

@@ -28,7 +28,7 @@ Partial Public Class OrderEntryViewModel
                 If Not MiscUtilities.IsColorNotAsync(barMenuItem.dnButtonForeground) Then barMenuItem.dnButtonForeground = "White"
                 ' Only a matching category marked NonTaxable can set this, and its
                 ' TakeoutNonTaxable value decides. With no such category the result is False.
-                barMenuItem.IsTakeOutNonTaxable = MenuCategories.Where(Function(x) x.MenuCategoryId = barMenuItem.MenuCategoryId AndAlso x.NonTaxable).Count > 0 AndAlso MenuCategories.Where(Function(x) x.MenuCategoryId = barMenuItem.MenuCategoryId AndAlso x.NonTaxable).Select(Function(x) x.TakeoutNonTaxable.Value).DefaultIfEmpty(False).FirstOrDefault
+                barMenuItem.IsTakeOutNonTaxable = MenuCategories.Where(Function(x) x.MenuCategoryId = barMenuItem.MenuCategoryId AndAlso x.TakeoutNonTaxable).Count > 0 AndAlso MenuCategories.Where(Function(x) x.MenuCategoryId = barMenuItem.MenuCategoryId AndAlso x.TakeoutNonTaxable).Select(Function(x) x.TakeoutNonTaxable.Value).DefaultIfEmpty(False).FirstOrDefault
                 ' AndAlso binds tighter than Or, so this reads (retail check and retail category)
                 ' or show stock. Or still evaluates both sides.
                 If (verifyRetailInventory AndAlso MenuCategoryIsRetail(barMenuItem.MenuCategoryId) Or displayQuantityInStockOnMenuItemButtons) Then

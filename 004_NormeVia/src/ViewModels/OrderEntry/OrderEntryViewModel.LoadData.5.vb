@@ -63,9 +63,9 @@ Namespace ViewModels.OrderEntry
                 MenuItemCounters = New List(Of MenuItemCounter)(myList)
 
                 For Each m As MenuItemCounter In MenuItemCounters
-                    ' The first regular item sharing the counter id supplies the name. Nothing is
+                    ' The regular item the counter counts supplies the name. Nothing is
                     ' assigned when none matches.
-                    m.ItemName = (RegularMenuItems.Where(Function(x) x.ItemCounterId = m.Id).Select(Function(x) x.ItemName)).FirstOrDefault
+                    m.ItemName = (RegularMenuItems.Where(Function(x) x.RegularItemId = m.ItemId).Select(Function(x) x.ItemName)).FirstOrDefault
                 Next
 
             Catch ex As Exception

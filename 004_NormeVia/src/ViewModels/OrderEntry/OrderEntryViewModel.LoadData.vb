@@ -128,7 +128,7 @@ Partial Public Class OrderEntryViewModel
         Try
             ' The card is sent as JSON and the call waits for the response. Any failure returns
             ' Nothing, so callers must check for it.
-            Dim res = Dataservice.CloudServiceClient.PostRequest(CloudClient.DatabaseRoutines.CloudServiceTransactionType.Loyalty, "api/rewards/cardstatus",
+            Dim res = Dataservice.CloudServiceClient.PostRequest(CloudClient.DatabaseRoutines.CloudServiceTransactionType.RewardsCardStatus, "api/rewards/cardstatus",
                                                                  Newtonsoft.Json.JsonConvert.SerializeObject(card)).Result
             Return Newtonsoft.Json.JsonConvert.DeserializeObject(Of CloudClient.Card)(res)
         Catch ex As Exception

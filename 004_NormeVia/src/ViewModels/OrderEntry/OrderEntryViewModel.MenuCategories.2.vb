@@ -44,7 +44,7 @@ Namespace ViewModels.OrderEntry
 
                     ' A Nothing requirement makes the comparison below Nothing, which If treats as
                     ' False, so the category opens without verification.
-                    Dim AgeVerified As Integer? = (From mcat In MenuCategories Where mcat.MenuCategoryId = catId Select mcat.AgeVerificationTypeId).FirstOrDefault()
+                    Dim AgeVerified As Integer? = (From mcat In MenuCategories Where mcat.MenuCategoryId = catId Select mcat.MinimumAgeVerification).FirstOrDefault()
                     ' ================================================================================================================
                     ' Age Verifications
                     ' ================================================================================================================

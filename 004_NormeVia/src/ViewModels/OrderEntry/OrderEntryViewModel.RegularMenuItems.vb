@@ -21,7 +21,7 @@ Partial Public Class OrderEntryViewModel
     Private Async Function GetRegularItemActivePriceRuleId(item As RegularMenu) As Task(Of Integer)
         Try
             Dim priceRules = Dataservice.PriceRules.
-                                    Where(Function(x) item.PriceRuleIds.Contains(x.Id)).ToList()
+                                    Where(Function(x) x.ItemId = item.RegularItemId AndAlso x.ItemTypeId = Enums.eItemTypeId.RegularItem).ToList()
 
             If priceRules.Count = 0 Then
                 Return 0
@@ -46,7 +46,7 @@ Partial Public Class OrderEntryViewModel
     Public Async Function AddRegularMenuItemAsync(regularItemId As Integer, Optional skipRetailInventoryCheck As Boolean = False, Optional isReorder As Boolean = False) As Task(Of Boolean)
         Try
 
-            Dim regularItem = Dataservice.RegularMenuItems.FirstOrDefault(Function(x) x.Id = regularItemId)
+            Dim regularItem = RegularMenuItems.FirstOrDefault(Function(x) x.RegularItemId = regularItemId)
         Dim retailInventoryCheck As New VerifyRetailInventoryResult With {
                 .RetailCount = 0,
                 .IsSuccessful = True
@@ -55,8 +55,8 @@ Partial Public Class OrderEntryViewModel
         If regularItem Is Nothing Then Return False
 
         If skipRetailInventoryCheck = False Then
-                If TurnInventoryTrackingOn = True Then
-                    Dim itemRecipeInventoryCheck = Await HttpClient.VerifyRetailItemRecipeInventory(regularItem.Id, 1)
+                If Await GetBooleanSetting("TurnInventoryTrackingOn") = True Then
+                    Dim itemRecipeInventoryCheck = Await HttpClient.VerifyRetailItemRecipeInventory(regularItem.RegularItemId, 1)
 
                     If itemRecipeInventoryCheck.IsSuccessful = False Then
 
@@ -67,7 +67,7 @@ Partial Public Class OrderEntryViewModel
                         Return False
                     End If
 
-                    If (regularItem.isRetail) Then
+                    If MenuItemIsRetail(regularItem.RegularItemId) Then
 
                         retailInventoryCheck = Await HttpClient.VerifyRetailInventory(regularItem, 1)
 
@@ -86,141 +86,69 @@ Partial Public Class OrderEntryViewModel
                 End If
             End If
 
-            Dim foundExistingGuestCheck = False
+            'Add the item to the current guest's check, or to a new check for that guest
+            Dim price As Double = SpecialPriceRegularMenuItem(regularItem)
 
-        'Count the guest check
-        For Each item In GuestCheckList
-            If item.GuestCheckName = $"{TT_GUEST} {CurrentGuestCheckNameCount}" Then
-                foundExistingGuestCheck = True
-                Exit For
-            End If
-        Next
+            'Add the priceRuleId
+            Dim activePriceRuleId = Await GetRegularItemActivePriceRuleId(regularItem)
 
-
-        If foundExistingGuestCheck = False Then
-
-            Await AddGuestCheck($"{TT_GUEST} {CurrentGuestCheckNameCount}")
-
-        End If
-        If Dataservice.SelectedGuestCheck Is Nothing Then
-            Await AddGuestCheck($"{TT_GUEST} {CurrentGuestCheckNameCount}")
-            GuestCheckList.Add(Dataservice.SelectedGuestCheck)
-        End If
-
-        ReturnToInventoryVisible = False
-
-        If (Not DefaultMultiRowsEnabled AndAlso Dataservice.SelectedGuestCheck.Tickets.Any()) OrElse (Dataservice.SelectedGuestCheck.Tickets.Any() AndAlso Dataservice.SelectedGuestCheck.Tickets.FirstOrDefault().ItemStatusID = 3) Then
-            If SettingsHelpers.StartupParameters.AddItemToSeperateOrder Then
-
-                ReturnToInventoryVisible = False
-
-                CheckAddItemtoSeperateOrder()
-            End If
-            Dim appTicket = Dataservice.SelectedGuestCheck.Tickets.FirstOrDefault()
-
-            If appTicket IsNot Nothing AndAlso appTicket.ItemStatusID <> 3 Then
-                appTicket.IsChecked = True
-
-                GuestCheckClicked("Checkedonly")
-
-
-            End If
-        End If
-
-        PendingOrders = True
-        QuantityVisible = False
-
-        'Add the Pos Menu item
-        Dim posMenuItem As New POSMenuItem
-        posMenuItem.MenuItemId = regularItemId
-        posMenuItem.MenuItemTypeId = 3
-        posMenuItem.MenuItemName = regularItem.MenuItemName
-        posMenuItem.MenuItemPrice = regularItem.Price
-
-
-        'Add a random guid
-        'Needed since update order item will go to all with the same guid.
-        posMenuItem.OrderItemGuid = Guid.NewGuid.ToString
-
-        'Own field since the tickets name could change on us
-        posMenuItem.POSMenuItemName = regularItem.POSMenuItemName
-
-        'This price could change, so save it with the item.
-        posMenuItem.Price = regularItem.Price
-
-
-        If SelectedHeaderItem IsNot Nothing Then
-            posMenuItem.HeaderItemId = SelectedHeaderItem.Id
-        End If
-
-        If Dataservice.SelectedAppTicket Is Nothing Then
-            If Dataservice.SelectedGuestCheck Is Nothing Then
-
-                Dim guestCount = 0
-
-                If GuestCheckList IsNot Nothing Then
-                    guestCount = GuestCheckList.Count + 1
-                End If
-
-                Dataservice.SelectedGuestCheck = New AppGuestCheck With {
-                                    .TicketCount = 1,
-                                    .GuestCheckName = $"{TT_GUEST} {guestCount}",
-                                    .Id = guestCount
-                                }
-
-            End If
-            Dataservice.SelectedAppTicket = Await ConvertPosMenuItemToTicket(posMenuItem, True, True, False, regularItem)
-
-            Dataservice.SelectedGuestCheck.Tickets.Add(Dataservice.SelectedAppTicket)
-        Else
-            Dim newAppTicket = Await ConvertPosMenuItemToTicket(posMenuItem, True, True, False, regularItem)
-
-            Dataservice.SelectedAppTicket.Ticketdetails.Add(newAppTicket)
-        End If
-
-        'Add the priceRuleId
-        Dim activePriceRuleId = Await GetRegularItemActivePriceRuleId(regularItem)
-
-        If activePriceRuleId > 0 Then
-            posMenuItem.ActivePriceRuleId = activePriceRuleId
-            Dataservice.SelectedAppTicket.ActivePriceRuleId = activePriceRuleId
-        End If
-
-        If regularItem.ModifierGroupCount > 0 Then
-                If Not isReorder AndAlso
-                       (UseQuantitySelector AndAlso
-                       ItemHasOnlyOneModifierAndForced(regularItem)) _
-                       Then
-                    Dim quantity As Double = 1
-
-                    If regularItem.AutoAddForcedModifier = True Then
-                        quantity = regularItem.ModifierGroupCount
-                    End If
-
-                    Await AddItemQuantity(quantity)
-
-                Else
-                    Await ShowModifiers()
-                End If
-            Else
-                itemAddedThisSession = True
+            If activePriceRuleId > 0 Then
+                price = GetRegularItemPriceFromPriceRule(regularItem, activePriceRuleId)
             End If
 
+            If BarTabIsOverLimit(price, Enums.eItemTypeId.RegularMenuItem, regularItemId) Then Return False
 
-        'Add reorder text
-        If isReorder Then
-            Dataservice.SelectedAppTicket.KitchenName = "REORDER " & regularItem.POSMenuItemName.ToUpper
+            Dim orderItem As New TicketDetail With {.ItemNameLength = itemNameLength, .AppThemeDark = Dataservice.AppTheme.AppThemeDark.ToString}
+            With regularItem
+                orderItem.Qty = 1
+                orderItem.InitialQty = 1
+                orderItem.UserId = CurrentUser.UserId
+                orderItem.ItemStatusID = 0
+                orderItem.ItemId = .RegularItemId
+                orderItem.ItemType = Enums.eItemTypeId.RegularItem
+                orderItem.ItemName = .ItemName
+                'This price could change, so save it with the item.
+                orderItem.PriceEach = price
+                orderItem.PriceTotal = price
+                orderItem.OriginalPrice = .Price.GetValueOrDefault
+                orderItem.TaxRateId = .TaxRateId
+                orderItem.MenuCategoryId = .MenuCategoryId
+                orderItem.TakeoutNonTaxable = .TakeoutNonTaxable
+                orderItem.ExcludeFromDiscounts = .ExcludeFromDiscounts
+                orderItem.InventoryAdjust = 1
+                orderItem.Modifiers = New System.Collections.ObjectModel.ObservableCollection(Of TicketDetail)
+                orderItem.HoldTime = Now
+                'Add a random guid
+                'Needed since update order item will go to all with the same guid.
+                orderItem.OrderItemGuid = Guid.NewGuid.ToString
+                orderItem.PrepText = .PrepText
+                orderItem.PrepPrinterString = MiscUtilities.PrepPrinterBinaryString(.Prep1, .Prep2, .Prep3, .Prep4, .Prep5, .Prep6, .Prep7, .Prep8, .Prep9, .Prep10, .Prep11, .Prep12)
+                orderItem.LabelPrinterString = MiscUtilities.LabelPrinterBinaryString(.Label1, .Label2, .Label3, .Label4, .Label5)
+                orderItem.RevenueCenterId = .RevenueCenterId
+            End With
 
-            'add prefix
-            PlaySoundfile(NotificationSystemSound)
-        End If
+            Dim guestCheck = GuestCheckList.FirstOrDefault(Function(x) x.GuestID = CurrentOrderInfo.CurrentGuestId)
+            If guestCheck Is Nothing Then
+                guestCheck = New GuestCheck With {.GuestID = CurrentOrderInfo.CurrentGuestId.GetValueOrDefault}
+                GuestCheckList.Add(guestCheck)
+            End If
+            guestCheck.OrderItems.Add(orderItem)
+            SelectedOrderItem = orderItem
+            SetGuestCheckSelectedItemIndex()
+            QuantityVisible = False
 
-        'Speak the item name
-        If SettingsHelpers.Settings.TextToSpeechEnabled = True Then
+            'Add reorder text
+            If isReorder Then
+                orderItem.PrepText = "REORDER " & regularItem.PrepText
+            End If
 
-            TextToSpeechService.Speak(regularItem.MenuItemName)
+            If poleDisplayEnabled Then PoleDisplayOutput(orderItem.ItemName, FormatCurrency(orderItem.PriceEach), False)
 
-        End If
+            'Show the modifiers screen when the item has modifiers
+            If modifierMap IsNot Nothing AndAlso modifierMap.Any(Function(m) m.RegularItemId = regularItem.RegularItemId) Then
+                GetModifiers(regularItem.RegularItemId)
+                Await ShowModifiers()
+            End If
 
 
         GetTotals(CurrentOrderInfo, GuestCheckList)

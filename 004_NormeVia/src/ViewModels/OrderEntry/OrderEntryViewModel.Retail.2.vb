@@ -41,8 +41,8 @@ Namespace ViewModels.OrderEntry
                 If Strings.Len(upc) < 1 Then Return
                 RetailLastBarcodeScanned = $"{TT_LASTBARCODESCANNED}: {upc}"
                 Dim p As RegularMenu
-                ' Matches on Framework, and if several items share a code the first one wins.
-                p = RegularMenuItems.Where(Function(a) a.Framework = upc).FirstOrDefault
+                ' Matches on SKU, and if several items share a code the first one wins.
+                p = RegularMenuItems.Where(Function(a) a.SKU = upc).FirstOrDefault
                 If p Is Nothing = False Then
                     result = Await AddRegularMenuItemAsync(p.RegularItemId, skipRetailInventoryCheck, False)
                 Else

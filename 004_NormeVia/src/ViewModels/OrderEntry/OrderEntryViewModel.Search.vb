@@ -22,7 +22,7 @@ Partial Public Class OrderEntryViewModel
                     ' matches alphabetically.
                     For Each f In (From x As RegularMenu In RegularMenuItems
                                    Where (x.ItemName IsNot Nothing AndAlso x.ItemName.ToLower().Contains(query)) OrElse
-                                       (x.Barcode IsNot Nothing AndAlso x.Barcode.ToLower() = query)
+                                       (x.SKU IsNot Nothing AndAlso x.SKU.ToLower() = query)
                                    Order By x.ItemName).Take(25)
                         ' The pair stores RegularItemId here but BarItemId in the bar branch, so
                         ' callers must know which menu was searched.

@@ -866,30 +866,30 @@ Namespace ViewModels.Settle
 
                 For Each tempTransactionType In _paymentMethodsAll
                     'Add the transaction types to the paymentMethodsCurrentUser collection
-                    If tempTransactionType.TransactionTypeId = enumTransactionType.TenderType_Cash Then
+                    If tempTransactionType.TransactionTypeId = PosExtensions.eTransactionType.TenderType_Cash Then
                         ' GetValueOrDefault turns an unset permission into False, so a missing
                         ' flag denies the payment method.
                         tempTransactionType.HasPermission = CurrentUser.CurrentPermission.AllowCashSale.GetValueOrDefault()
                         tempTransactionType.ButtonVisible = LocalPaymentMethodEnabled("CASH")
-                    ElseIf tempTransactionType.TransactionTypeId = enumTransactionType.TenderType_CreditCardUS Or
-                    tempTransactionType.TransactionTypeId = enumTransactionType.TenderType_CreditCardCanadian Or
-                    tempTransactionType.TransactionTypeId = enumTransactionType.TenderType_CreditCardOT Then
+                    ElseIf tempTransactionType.TransactionTypeId = PosExtensions.eTransactionType.TenderType_CreditCardUS Or
+                    tempTransactionType.TransactionTypeId = PosExtensions.eTransactionType.TenderType_CreditCardCanadian Or
+                    tempTransactionType.TransactionTypeId = PosExtensions.eTransactionType.TenderType_CreditCardOT Then
                         ' All three credit card types share the single AllowCreditCardSale
                         ' permission and the "CREDIT" key.
                         tempTransactionType.HasPermission = CurrentUser.CurrentPermission.AllowCreditCardSale.GetValueOrDefault()
                         tempTransactionType.ButtonVisible = LocalPaymentMethodEnabled("CREDIT")
-                    ElseIf tempTransactionType.TransactionTypeId = enumTransactionType.TenderType_Room Then
+                    ElseIf tempTransactionType.TransactionTypeId = PosExtensions.eTransactionType.TenderType_Room Then
                         tempTransactionType.HasPermission = CurrentUser.CurrentPermission.AllowRoomCharge.GetValueOrDefault()
                         tempTransactionType.ButtonVisible = LocalPaymentMethodEnabled("ROOM")
-                    ElseIf tempTransactionType.TransactionTypeId = enumTransactionType.TenderType_HouseAccount Then
+                    ElseIf tempTransactionType.TransactionTypeId = PosExtensions.eTransactionType.TenderType_HouseAccount Then
                         tempTransactionType.HasPermission = CurrentUser.CurrentPermission.AllowHouseAccounts.GetValueOrDefault()
                         tempTransactionType.ButtonVisible = LocalPaymentMethodEnabled("HOUSE")
-                    ElseIf tempTransactionType.TransactionTypeId = enumTransactionType.TenderType_GiftCard Or
-                    tempTransactionType.TransactionTypeId = enumTransactionType.TenderType_SouthernGiftCard Then
+                    ElseIf tempTransactionType.TransactionTypeId = PosExtensions.eTransactionType.TenderType_GiftCard Or
+                    tempTransactionType.TransactionTypeId = PosExtensions.eTransactionType.TenderType_SouthernGiftCard Then
                         ' Both gift card types share AllowGiftCards and the "GIFTCARD" key.
                         tempTransactionType.HasPermission = CurrentUser.CurrentPermission.AllowGiftCards.GetValueOrDefault()
                         tempTransactionType.ButtonVisible = LocalPaymentMethodEnabled("GIFTCARD")
-                    ElseIf tempTransactionType.TransactionTypeId = enumTransactionType.TenderType_Check Then
+                    ElseIf tempTransactionType.TransactionTypeId = PosExtensions.eTransactionType.TenderType_Check Then
                         ' Cheque payments are governed by AllowSettle, not by a cheque-specific
                         ' permission.
                         tempTransactionType.HasPermission = CurrentUser.CurrentPermission.AllowSettle.GetValueOrDefault()

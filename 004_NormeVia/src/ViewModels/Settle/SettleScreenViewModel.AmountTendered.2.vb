@@ -29,9 +29,9 @@ Partial Public Class SettleScreenViewModel
                         Await AmountTenderedTransactionProcess(False, False)
                     End If
                 Case 107 ' Exact amount
-                    If SelectedTransactionType.TransactionTypeId = FoodService.TransactionType.Gratuity Then
+                    If SelectedTransactionType.TransactionTypeId = eTransactionType.Gratuity Then
                         AmountTenderedText = FormatNumber(CurrentOrder.BalanceDue, 2)
-                    ElseIf SelectedTransactionType.TransactionTypeId = FoodService.TransactionType.Cash Then
+                    ElseIf SelectedTransactionType.TransactionTypeId = eTransactionType.Cash Then
                         ' Get cash discount amount
                         Dim discount = Await CalculateCashDiscount(CurrentOrder.BalanceDue)
                         ' For cash, the exact amount is the balance due less the discount, e.g.
@@ -44,7 +44,7 @@ Partial Public Class SettleScreenViewModel
                     Await AmountTenderedTransactionProcess(False, False)
 
                 Case 108 ' Whole amount
-                    If SelectedTransactionType.TransactionTypeId <> FoodService.TransactionType.Gratuity Then
+                    If SelectedTransactionType.TransactionTypeId <> eTransactionType.Gratuity Then
                         ' Always rounds up to the next whole amount, even for a whole balance:
                         ' 12.40 becomes 13 and 12.00 becomes 13.
                         AmountTenderedText = FormatCurrency(Int(CurrentOrder.BalanceDue) + 1)
@@ -60,15 +60,15 @@ Partial Public Class SettleScreenViewModel
                     ' Only Enter runs verification and routes by transaction type. A failed check
                     ' leaves the keypad visible.
                     If AmountTenderedVerify() Then
-                        If SelectedTransactionType.TransactionTypeId = FoodService.TransactionType.Cash Then
+                        If SelectedTransactionType.TransactionTypeId = eTransactionType.Cash Then
                             Await AmountTenderedTransactionProcess(False, False)
-                        ElseIf SelectedTransactionType.TransactionTypeId = FoodService.TransactionType.GiftCard Then
+                        ElseIf SelectedTransactionType.TransactionTypeId = eTransactionType.GiftCard Then
                             Await GiftCardTransactionProcess()
-                        ElseIf SelectedTransactionType.TransactionTypeId = FoodService.TransactionType.GiftCertificate Then
+                        ElseIf SelectedTransactionType.TransactionTypeId = eTransactionType.GiftCertificate Then
                             Await GiftCertificateTransactionProcess()
-                        ElseIf SelectedTransactionType.TransactionTypeId = FoodService.TransactionType.Gratuity Then
+                        ElseIf SelectedTransactionType.TransactionTypeId = eTransactionType.Gratuity Then
                             Await AmountTenderedTransactionProcess(False, False)
-                        ElseIf SelectedTransactionType.TransactionTypeId = FoodService.TransactionType.LoyaltyCard Then
+                        ElseIf SelectedTransactionType.TransactionTypeId = eTransactionType.LoyaltyCard Then
                             Await LoyaltyCardTransactionProcess()
                         End If
                         AmountTenderedVisible = False
@@ -83,7 +83,7 @@ Partial Public Class SettleScreenViewModel
                     If Len(_AmountTenderedText) < _numberPadInputLimit Then
                         Dim temp As String = AmountTenderedText + buttonId.ToString
                         ' For digit ids 0 to 9, buttonId + 48 is that digit's character code.
-                        AmountTenderedText = _settleScreenClasses.CurrencyField(temp, buttonId + 48, SelectedTransactionType.TransactionTypeId = FoodService.TransactionType.Gratuity)
+                        AmountTenderedText = _settleScreenClasses.CurrencyField(temp, buttonId + 48, SelectedTransactionType.TransactionTypeId = eTransactionType.Gratuity)
                     End If
 
                     OnPropertyChanged(NameOf(AmountTenderedText))

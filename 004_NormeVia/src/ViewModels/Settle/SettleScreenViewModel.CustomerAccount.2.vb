@@ -13,7 +13,7 @@ Namespace ViewModels.Settle
             Try
                 SelectedCustomerAccount = CustomerAccountsListFiltered.Where(Function(c) c.CustomerAccountId = customerAccountId).FirstOrDefault
                 ServiceReferences.CustomerInfoRef().ResetFields()
-                ServiceReferences.CustomerInfoRef().SetOrderTypeId(OrderTypes.CustomerAccounts, True)
+                ServiceReferences.CustomerInfoRef().SetOrderTypeId(PosExtensions.ButtonId.CustomerAccount, True)
                 Await ServiceReferences.CustomerInfoRef().LoadCustomer(SelectedCustomerAccount.DefaultCustomerDetailsId, True)
             Catch ex As Exception
                 ErrorLog.WriteErrorLog(ex)

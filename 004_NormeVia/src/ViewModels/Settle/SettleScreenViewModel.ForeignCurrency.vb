@@ -67,6 +67,32 @@ Namespace ViewModels.Settle
         End Sub
 
         ''' <summary>
+        ''' Fills the foreign exchange confirmation for the selected currency and shows it: the
+        ''' currency, its rate, and the change in both currencies. The amount tendered is in the
+        ''' foreign currency and the amount applied is in local currency; a rate of zero or below
+        ''' counts as 1, as the tender does. For example, 100 tendered at a rate of 1.25 with 60
+        ''' applied gives 20.00 local and 25.00 foreign change.
+        ''' </summary>
+        Private Sub SetForeignExchangeConfirmation(ByVal amountAppliedLocal As Double)
+            Try
+                For Each curr In ForeignCurrencyList
+                    If curr.ForeignCurrencyId = _SelectedForeignCurrencyId Then
+                        Dim rate As Double = If(curr.ExchangeRate.GetValueOrDefault > 0, curr.ExchangeRate.GetValueOrDefault, 1)
+                        Dim changeLocal As Double = Double.Parse(_AmountTenderedText, Globalization.NumberStyles.Currency) / rate - amountAppliedLocal
+                        ForeignExchangeCurrencyText = curr.CurrencyDescriptionButtonText
+                        ForeignExchangeRateText = curr.ExchangeRateButtonText
+                        ForeignExchangeChangeDueForeignText = curr.Symbol & FormatNumber(changeLocal * rate)
+                        ForeignExchangeChangeDueLocalText = FormatCurrency(changeLocal)
+                        ForeignExchangeCompleteVisible = True
+                        Exit For
+                    End If
+                Next
+            Catch ex As Exception
+                SettingsHelpers.ErrorLog.WriteErrorLog(ex, "SetForeignExchangeConfirmation")
+            End Try
+        End Sub
+
+        ''' <summary>
         ''' Converts the order's balance due into each currency. For example, 20.00 at a rate of
         ''' 0.92 gives the symbol followed by 18.40.
         ''' </summary>

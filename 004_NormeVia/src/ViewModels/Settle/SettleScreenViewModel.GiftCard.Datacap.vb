@@ -750,7 +750,7 @@ Partial Public Class SettleScreenViewModel
             }
             ' Type and order id are set after the initializer. They come from the current state of
             ' CurrentOrder, so a null CurrentOrder throws here and is logged.
-            myGiftCardCloudTransaction.TransactionType = PosExtensions.Utilities.TransactionType.Sale
+            myGiftCardCloudTransaction.TransactionType = PosExtensions.GiftCardTransactionType.Sale
             myGiftCardCloudTransaction.OrderId = CurrentOrder.OrderId
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
