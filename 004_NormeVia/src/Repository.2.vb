@@ -160,6 +160,13 @@ Partial Public Class Repository
 
 
     ''' <summary>
+    ''' The start hands in the data service client, made from the saved connection setting.
+    ''' </summary>
+    Public Sub New(Optional httpClient As HttpClientAPI.Repository = Nothing)
+        _HttpClient = httpClient
+    End Sub
+
+    ''' <summary>
     ''' This property is read-only and raises no change notification. Its value comes only from
     ''' assignments to _HttpClient inside the class.
     ''' </summary>

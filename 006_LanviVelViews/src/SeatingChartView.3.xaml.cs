@@ -36,14 +36,14 @@ namespace LanviVel.Views
                     var tableStatus = detail.TableStatus;
                     // The boolean setting is awaited once per detail, inside the loop.
                     string colorFromTableStatus =
-                    PosExtensions.SeatingChartHelpers.ColorFromTableStatus (tableStatus, await vm().GetBooleanSetting("TableStatusEnabled"));
+                    PosExtensions.SeatingChartHelpers.ColorFromTableStatus ((LormeTia.Enums.TableStatus)tableStatus, await vm().GetBooleanSetting("TableStatusEnabled"));
 
                     var brush = new SolidColorBrush((Color)converter.ConvertFromInvariantString(colorFromTableStatus));
                     var data = new GeometryGroup();
 
                     // A style key may map to several stencils; each becomes one child of the same
                     // geometry group.
-                    List<string> stencils = SeatingChart.Stencils.StencilFromKey(detail.StyleKey);
+                    List<string> stencils = LanviVel.SeatingChart.Stencils.StencilFromKey(detail.StyleKey);
 
                     foreach (var item in stencils)
                     {

@@ -60,7 +60,7 @@ public partial class SeatingChartView : ContentPage
                 var curTableStatus = seat.TableStatus;
                 // The fill colour depends on both the table's status and the TableStatusEnabled
                 // setting, which is read again for every table.
-                var tableFillColor = new SolidColorBrush(System.Drawing.Color.FromName(SeatingChartHelpers.ColorFromTableStatus(curTableStatus, await vm().GetBooleanSetting("TableStatusEnabled"))));
+                var tableFillColor = new SolidColorBrush(System.Drawing.Color.FromName(PosExtensions.SeatingChartHelpers.ColorFromTableStatus((LormeTia.Enums.TableStatus)curTableStatus, await vm().GetBooleanSetting("TableStatusEnabled"))));
                 Color tableStrokeColor = System.Drawing.Color.FromName("White");
                 var tableStrokeColorB = new SolidColorBrush(tableStrokeColor);
                 var tmpGrid = new Grid();
@@ -135,7 +135,7 @@ public partial class SeatingChartView : ContentPage
                 // The calling function is set before the room loads so the selection command sees
                 // how the page was opened.
                 vm().CallingFunction = SeatingChartCallingFunction.LeftPosClosingTab;
-                await LoadSeatingChart(vm().SelectedRoomId);
+                await LoadSeatingChartX(vm().SelectedRoomId);
             }
             return true;
         }

@@ -46,7 +46,7 @@ namespace LanviVel.Views.CreditCards
             chargeAmount.Triggers.Add(new DataTrigger(typeof(Entry))
             {
                 Binding = new Binding(nameof(CreditCardsViewModel.ManagerFunction)),
-                Value = CreditCardsViewModel.eManagerFunction.VoidSale,
+                Value = CreditCardsViewModel.eManagerFunction.Void,
                 Setters = { new Setter { Property = VisualElement.IsEnabledProperty, Value = false } }
             });
             // TwoWay, so the amount typed here is written back to ChargeAmountNumberPadText in the

@@ -10,10 +10,16 @@ using Xamarin.Forms.Xaml;
 namespace LanviVel.Views.CustomerInfo
 {
     using Xamarin.Forms.PlatformConfiguration;
-    using Xamarin.Forms.PlatformConfiguration.AndroidSpecific;
 
     public partial class CustomerInfoFieldsPage : ContentPage
     {
+        private Editor txtPhone;
+        private Editor txtAlternatePhone;
+        private SfBorder bdAddresses;
+        private CollectionView lvDeliveryZones;
+        private SfBorder bdDeliveryZones;
+        private SfAutoComplete txtAddressStreet;
+
         /// <summary>
         /// Builds the page in code; every binding path is resolved against the BindingContext, so
         /// nothing shows until the view model is set and paths must match its property names

@@ -10,6 +10,9 @@ namespace LanviVel.Views.CustomerInfo
     {
         private sealed partial class cb
         {
+            /// <summary>The template and the views around the list that it is used in, nearest first.</summary>
+            internal object[] parentValues;
+
             internal object LoadDataTemplate()
             {
                 // Null when the template is created outside this page.

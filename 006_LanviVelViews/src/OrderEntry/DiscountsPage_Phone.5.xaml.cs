@@ -14,7 +14,7 @@ namespace LanviVel.Views.OrderEntry
 		{
 			var rootBorder = new SfBorder();
 			rootBorder.SetValue(View.MarginProperty, new Thickness(0, 5));
-			rootBorder.SetValue(Layout.PaddingProperty, new Thickness(10));
+			rootBorder.SetValue(Xamarin.Forms.Layout.PaddingProperty, new Thickness(10));
 			rootBorder.SetValue(SfBorder.BackgroundColorProperty, Color.DimGray);
 			rootBorder.SetValue(SfBorder.BorderColorProperty, Color.White);
 			rootBorder.SetValue(SfBorder.BorderThicknessProperty, new Thickness(1));

@@ -21,7 +21,7 @@ namespace LanviVel.Views.OrdersList
 
 				// The card gets its own name scope so "bdHeader" is found within this card and
 				// does not clash with the same name in other cards.
-				var nameScope = new NameScope();
+				INameScope nameScope = new NameScope();
 				NameScope.SetNameScope(rootGrid, nameScope);
 				nameScope.RegisterName("bdHeader", headerFrame);
 				// StyleId is filled from the registered name only when nothing else has set it.

@@ -8,6 +8,13 @@ namespace LanviVel.Views.OrdersList
 {
     public partial class OrdersListPage_Phone
     {
+        private OrdersListPage_Phone ordersListPage;
+        private Grid grdTopButtons;
+        private VoidOrderPage_Phone VoidOrder;
+        private OrdersListTransfer_Phone OrdersListTransfer;
+        private PrintOrderView_Phone PrintOrder;
+        private VoidOrderErrorPage_Phone VoidOrderError;
+
         /// <summary>
         /// Builds the page in code; later overlays stack above earlier ones in rows 1-3.
         /// </summary>

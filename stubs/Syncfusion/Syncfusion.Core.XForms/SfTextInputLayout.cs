@@ -61,6 +61,7 @@ namespace Syncfusion.XForms.TextInputLayout
             _hintLabel.Text = Hint;
             _hintLabel.IsVisible = ShowHint && !string.IsNullOrEmpty(Hint);
             if (HintLabelStyle != null && HintLabelStyle.FontSize > 0) _hintLabel.FontSize = HintLabelStyle.FontSize;
+            if (HintLabelStyle != null) _hintLabel.FontAttributes = HintLabelStyle.FontAttributes;
         }
 
         private void UpdateInput(View oldView, View newView)

@@ -16,6 +16,8 @@ namespace LanviVel.Views.OrderEntry.GuestCheck
     {
         private const string RegularIconFont = "fa-regular-400.ttf#Font Awesome 5 Pro Regular";
 
+        private GuestCheckView guestCheckView;
+
         /// <summary>
         /// Builds the view in code; dialogs go into Resources before the buttons, since submit and
         /// cancel buttons fetch them by key as their command parameter.

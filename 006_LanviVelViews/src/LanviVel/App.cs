@@ -1,0 +1,120 @@
+using System;
+using CommunityToolkit.Mvvm.DependencyInjection;
+using LanviVel.Utilities;
+using LanviVel.ViewModels;
+using LanviVel.Views.Connection;
+using LanviVel.Views.Main;
+using Microsoft.AppCenter.Crashes;
+using Microsoft.Extensions.DependencyInjection;
+using NormeVia;
+using NormeVia.ViewModels;
+using NormeVia.ViewModels.BarcodeScannerPage;
+using NormeVia.ViewModels.CreditCards;
+using NormeVia.ViewModels.CustomerInfo;
+using NormeVia.ViewModels.GiftCards;
+using NormeVia.ViewModels.Inventory;
+using NormeVia.ViewModels.OrderEntry;
+using NormeVia.ViewModels.Settle;
+using NormeVia.ViewModels.SmsEditor;
+using Syncfusion.Licensing;
+using Xamarin.Forms;
+
+namespace LanviVel
+{
+    /// <summary>
+    /// The application that the Android head creates. It registers the Syncfusion licence key, the
+    /// application resources, and in Ioc.Default the Repository (with the data service client made
+    /// from the saved connection setting) and every view model that the views resolve; then it
+    /// shows the connection page, or the main page once the data service answers.
+    /// </summary>
+    public class App : Application
+    {
+        /// <summary>
+        /// The services that Ioc.Default resolves; view models are single instances, so the
+        /// messages that one registers reach the instance the views show.
+        /// </summary>
+        public static IServiceProvider ServiceProvider { get; private set; }
+
+        public App()
+        {
+            try
+            {
+                SyncfusionLicenseProvider.RegisterLicense(SyncfusionUtilities.License.LicenseKey());
+
+                Resources.MergedDictionaries.Add(new global::LanviVel.Resources.AppResources());
+                Resources.MergedDictionaries.Add(new global::LanviVel.Resources.AppConverters());
+
+                ServiceProvider = new ServiceCollection()
+                    .AddSingleton<IRepository>(_ => new Repository(new HttpClientAPI.Repository(SettingsHelpers.BaseAddress())))
+                    .AddSingleton<ConnectionPageViewModel>()
+                    .AddSingleton<ProgramInfoViewModel>()
+                    .AddSingleton<MainWindowViewModel>()
+                    .AddSingleton<LoginViewModel>()
+                    .AddSingleton<SettingsEditorViewModel>()
+                    .AddSingleton<NewOrderViewModel>()
+                    .AddSingleton<OrderEntryViewModel>()
+                    .AddSingleton<OrdersListViewModel>()
+                    .AddSingleton<SeatingChartXamarinViewModel>()
+                    .AddSingleton<SeatingChartDesignerViewModel>()
+                    .AddSingleton<CustomerInfoViewModel>()
+                    .AddSingleton<CreditCardsViewModel>()
+                    .AddSingleton<SettleScreenViewModel>()
+                    .AddSingleton<TimeClockViewModel>()
+                    .AddSingleton<InventoryMainPageViewModel>()
+                    .AddSingleton<InventoryCountPageViewModel>()
+                    .AddSingleton<InventoryCountEditorPageViewModel>()
+                    .AddSingleton<InventoryReceivePageViewModel>()
+                    .AddSingleton<InventoryShrinkagePageViewModel>()
+                    .AddSingleton<InventoryShrinkageEditorPageViewModel>()
+                    .AddSingleton<InventoryNewItemPageViewModel>()
+                    .AddSingleton<BarcodeScannerPageViewModel>()
+                    .AddSingleton<SmsEditorViewModel>()
+                    .AddSingleton<OnScreenKeyboardViewModel>()
+                    .AddSingleton<OnScreenNumberPadViewModel>()
+                    .AddSingleton<SubmitConfirmationViewModel>()
+                    .AddSingleton<AgeVerificationViewModel>()
+                    .AddSingleton<BarTabStartViewModel>()
+                    .AddSingleton<CloudbedsViewModel>()
+                    .AddSingleton<DateTimeSelectionViewModel>()
+                    .AddSingleton<DeliveriesViewModel>()
+                    .AddSingleton<EmployeeMessagesViewModel>()
+                    .AddSingleton<GiftCardsViewModel>()
+                    .AddSingleton<ManagerViewModel>()
+                    .AddSingleton<MapControlViewModel>()
+                    .AddSingleton<NoSaleViewModel>()
+                    .AddSingleton<PayoutViewModel>()
+                    .AddSingleton<ReservationsViewModel>()
+                    .AddSingleton<RoomChargeViewModel>()
+                    .AddSingleton<TableStatusViewModel>()
+                    .AddSingleton<TransactionButtonsViewModel>()
+                    .AddSingleton<UberEatsViewModel>()
+                    .AddSingleton<WebOrderStatusViewModel>()
+                    .BuildServiceProvider();
+                Ioc.Default.ConfigureServices(ServiceProvider);
+            }
+            catch (Exception ex)
+            {
+                Crashes.TrackError(ex);
+            }
+        }
+
+        /// <summary>
+        /// With no saved address, or no answer from the data service, the connection page comes
+        /// first; otherwise the main page with its login overlay.
+        /// </summary>
+        protected override async void OnStart()
+        {
+            try
+            {
+                if (await ConnectivityHelpers.ServiceCheck() == ConnectivityHelpers.ServiceCheckResult.ok)
+                    MainPage = new NavigationPage(Device.Idiom == TargetIdiom.Phone ? new MainPage_Phone() : new MainPage());
+                else
+                    MainPage = new NavigationPage(new ConnectionPage());
+            }
+            catch (Exception ex)
+            {
+                Crashes.TrackError(ex);
+            }
+        }
+    }
+}
