@@ -134,7 +134,7 @@ public partial class SeatingChartView : ContentPage
             {
                 // The calling function is set before the room loads so the selection command sees
                 // how the page was opened.
-                vm().CallingFunction = SeatingChartCallingFunction.LeftPosClosingTab;
+                vm().CallingFunction = SeatingChartCallingFunction.ChangeTable;
                 await LoadSeatingChartX(vm().SelectedRoomId);
             }
             return true;

@@ -1,8 +1,8 @@
 // Part of stubs/AndroidHost, the stand-in for the Android device and the app's Android head
 // (MainActivity's part): starts Xamarin.Forms and the App, shows each page as text and takes
 // touches from a reader:
-//   tap <number|text>      touch a button, list item, tappable view or dialog button
-//   type <number> <text>   type into an entry (then Completed), or choose a picker item
+//   tap <#number|text>     touch a button, list item, tappable view or dialog button
+//   type <#number> <text>  type into an entry (then Completed), or choose a picker item
 //   back                   the device's back button      show   print the screen again
 //   wait <ms>              let the app work for a while   quit   end the app
 using System;
@@ -109,12 +109,12 @@ namespace AndroidHost
                     return;
                 case "type":
                     var words = arg.Split(' ', 2);
-                    var field = screen.Find(words[0]);
+                    var field = screen.Find(words[0].StartsWith("#") ? words[0] : "#" + words[0]);
                     if (field?.Type == null) output.WriteLine($"! no entry numbered \"{words[0]}\"");
                     else field.Type(words.Length > 1 ? words[1] : "");
                     return;
                 default:
-                    output.WriteLine("! commands: tap <n|text>, type <n> <text>, back, show, wait <ms>, quit");
+                    output.WriteLine("! commands: tap <#n|text>, type <#n> <text>, back, show, wait <ms>, quit");
                     return;
             }
         }

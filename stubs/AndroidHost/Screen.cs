@@ -182,10 +182,10 @@ namespace AndroidHost
             }
         }
 
-        /// <summary>Finds the target named by its number or text (exact first, then a part of it).</summary>
+        /// <summary>Finds the target named by #number, or by its text (exact first, then a part of it).</summary>
         public Target Find(string what)
         {
-            if (int.TryParse(what, out var n) && n >= 1 && n <= Targets.Count) return Targets[n - 1];
+            if (what.StartsWith("#") && int.TryParse(what.Substring(1), out var n)) return n >= 1 && n <= Targets.Count ? Targets[n - 1] : null;
             return Targets.LastOrDefault(t => t.Kind == "dialog" && string.Equals(t.Text, what, StringComparison.OrdinalIgnoreCase))
                 ?? Targets.FirstOrDefault(t => string.Equals(t.Text, what, StringComparison.OrdinalIgnoreCase))
                 ?? Targets.FirstOrDefault(t => t.Text.Split(" | ").Any(p => string.Equals(p, what, StringComparison.OrdinalIgnoreCase)))

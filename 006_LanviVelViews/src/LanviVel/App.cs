@@ -1,9 +1,12 @@
 using System;
+using System.Runtime.CompilerServices;
+using CommunityToolkit.Mvvm.Messaging;
 using CommunityToolkit.Mvvm.DependencyInjection;
 using LanviVel.Utilities;
 using LanviVel.ViewModels;
 using LanviVel.Views.Connection;
 using LanviVel.Views.Main;
+using LormeTia;
 using Microsoft.AppCenter.Crashes;
 using Microsoft.Extensions.DependencyInjection;
 using NormeVia;
@@ -43,9 +46,10 @@ namespace LanviVel
 
                 Resources.MergedDictionaries.Add(new global::LanviVel.Resources.AppResources());
                 Resources.MergedDictionaries.Add(new global::LanviVel.Resources.AppConverters());
+                Resources.MergedDictionaries.Add(new global::LanviVel.Resources.AppMoreConverters());
 
                 ServiceProvider = new ServiceCollection()
-                    .AddSingleton<IRepository>(_ => new Repository(new HttpClientAPI.Repository(SettingsHelpers.BaseAddress())))
+                    .AddSingleton<IRepository>(_ => new Repository(new HttpClientAPI.Repository(Utilities.SettingsHelpers.BaseAddress())))
                     .AddSingleton<ConnectionPageViewModel>()
                     .AddSingleton<ProgramInfoViewModel>()
                     .AddSingleton<MainWindowViewModel>()
@@ -96,6 +100,17 @@ namespace LanviVel
             {
                 Crashes.TrackError(ex);
             }
+        }
+
+        /// <summary>
+        /// Whichever way the main page comes (here at start, or from the connection page after its
+        /// test), the data load follows it, as the login view's sync asks for it.
+        /// </summary>
+        protected override void OnPropertyChanged([CallerMemberName] string propertyName = null)
+        {
+            base.OnPropertyChanged(propertyName);
+            if (propertyName == nameof(MainPage) && MainPage is NavigationPage navigation && (navigation.RootPage is MainPage || navigation.RootPage is MainPage_Phone))
+                WeakReferenceMessenger.Default.Send(new StandardMessages.ReloadData());
         }
 
         /// <summary>

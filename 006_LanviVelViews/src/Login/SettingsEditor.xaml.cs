@@ -52,9 +52,9 @@ namespace LanviVel.Views.Login
         /// <param name="e"></param>
         private void SegmentedControl_SelectedIndexChanged(object sender, Syncfusion.XForms.Buttons.SelectionChangedEventArgs e)
         {
-            // Segment 0 stores TT_SETTINGS and every other index stores AUTO_SETTINGS, so adding a
-            // third segment would also map to AUTO_SETTINGS.
-            viewModel.AppTheme.AppThemeDark = e.NewValue == 0 ? viewModel.TT_SETTINGS : viewModel.AUTO_SETTINGS;
+            // Segment 0 stores TT_SETTINGS and every other index stores TT_AUTOMATIC, so adding a
+            // third segment would also map to TT_AUTOMATIC.
+            viewModel.AppTheme.AppThemeDark = e.NewValue == 0 ? viewModel.TT_SETTINGS : viewModel.TT_AUTOMATIC;
         }
     }
 }

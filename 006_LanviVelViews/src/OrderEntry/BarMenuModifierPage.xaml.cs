@@ -17,13 +17,13 @@ namespace LanviVel.Views.OrderEntry
 		}
 
 		/// <summary>
-		/// Command does not await this async lambda, so the tap returns before SelectOptional
+		/// Command does not await this async lambda, so the tap returns before AddBarModifier
 		/// finishes and the view model is looked up on every tap.
 		/// </summary>
 		Command BarModifiersCommand { get; } = new Command<BarOptional>(async (BarOptional BarOptionalDetail) =>
 		{
 			var vm = MobileHelper.GetViewModel<OrderEntryViewModel>();
-			await vm.SelectOptional(BarOptionalDetail.BarOptionalId);
+			await vm.AddBarModifier(BarOptionalDetail.BarOptionalId);
 		});
 	}
 }

@@ -9,6 +9,10 @@ Partial Public Class CustomerInfoViewModel
 
 #Region "Search Results"
 
+    ''' <summary>
+    ''' The phone screen's entries run this on Done: it looks the customer up by the phone number typed.
+    ''' </summary>
+    Public ReadOnly Property GetCustomerInfoCommand As ICommand = New CommunityToolkit.Mvvm.Input.AsyncRelayCommand(Function() FillCustomerSearchResults(True))
 
     Private Async Function GetCustomerSearchResults(searchQuery As String, isPhoneNumber As Boolean) As Task
         Try

@@ -207,5 +207,25 @@ Partial Public Class OrderEntryViewModel
         End Try
     End Function
 
+    ''' <summary>
+    ''' Puts into BarModifiersSelected the bar modifiers that apply to the bar item's category (all
+    ''' categories or one of its five), so the modifier buttons show for it. With addItem True the
+    ''' item is first added to the order, which selects it for the modifiers pressed next.
+    ''' </summary>
+    Public Async Function GetBarModifiers(barItemId As Integer, addItem As Boolean) As Task
+        Try
+            If addItem Then Await AddBarMenuItem(barItemId)
+            Dim barItem = barMenuItems?.FirstOrDefault(Function(x) x.BarItemId = barItemId)
+            If barItem Is Nothing OrElse barModifiers Is Nothing Then Return
+            Dim catId = barItem.MenuCategoryId
+            BarModifiersSelected = New System.Collections.Concurrent.ConcurrentQueue(Of BarOptional)(
+                barModifiers.Where(Function(m) m.AllCategories.GetValueOrDefault OrElse
+                                       m.Category1 = catId OrElse m.Category2 = catId OrElse m.Category3 = catId OrElse
+                                       m.Category4 = catId OrElse m.Category5 = catId))
+        Catch ex As Exception
+            ErrorLog.WriteErrorLog(ex, NameOf(GetBarModifiers))
+        End Try
+    End Function
+
 End Class
 End Namespace

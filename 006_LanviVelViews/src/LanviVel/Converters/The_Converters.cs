@@ -18,10 +18,10 @@ namespace LanviVel.Converters
             {
                 // Text is shown only for these four button types. A null or non-int value throws
                 // and hides the text.
-                if ((int)value == (int)Enums.ButtonType.Default ||
-                    (int)value == (int)Enums.ButtonType.XmlPath ||
-                    (int)value == (int)Enums.ButtonType.PngPath ||
-                    (int)value == (int)Enums.ButtonType.BuiltIn)
+                if ((int)value == (int)Enums.ButtonImageType.TextOnly ||
+                    (int)value == (int)Enums.ButtonImageType.VectorImageAndText ||
+                    (int)value == (int)Enums.ButtonImageType.BitmapImageAndText ||
+                    (int)value == (int)Enums.ButtonImageType.BuiltInImageAndText)
                 {
                     return true;
                 }
@@ -424,9 +424,9 @@ namespace LanviVel.Converters
         {
             try
             {
-                // Vector images cover both the path and the id form of XML buttons. On failure the
+                // Vector images cover both the form with text and the one without. On failure the
                 // result is a string, not a bool.
-                return (int)value == (int)Enums.ButtonType.XmlPath | (int)value == (int)Enums.ButtonType.XmlGuid;
+                return (int)value == (int)Enums.ButtonImageType.VectorImageAndText | (int)value == (int)Enums.ButtonImageType.VectorImageNoText;
             }
             catch (Exception ex)
             {
@@ -441,8 +441,8 @@ namespace LanviVel.Converters
         {
             try
             {
-                // Bitmap images cover both the path and the id form of PNG buttons.
-                return (int)value == (int)Enums.ButtonType.PngPath | (int)value == (int)Enums.ButtonType.PngGuid;
+                // Bitmap images cover both the form with text and the one without.
+                return (int)value == (int)Enums.ButtonImageType.BitmapImageAndText | (int)value == (int)Enums.ButtonImageType.BitmapImageNoText;
             }
             catch (Exception ex)
             {
@@ -458,8 +458,8 @@ namespace LanviVel.Converters
         {
             try
             {
-                // Built-in images include the PLU variant.
-                return (int)value == (int)Enums.ButtonType.BuiltIn | (int)value == (int)Enums.ButtonType.BuiltInPLU;
+                // Built-in images cover both the form with text and the one without.
+                return (int)value == (int)Enums.ButtonImageType.BuiltInImageAndText | (int)value == (int)Enums.ButtonImageType.BuiltInImageNoText;
             }
             catch (Exception ex)
             {
