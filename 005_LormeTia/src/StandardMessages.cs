@@ -539,7 +539,6 @@ namespace LormeTia
             Transfer,
             VerifyRetailInventory,
             // Names that senders and the page factory use for the pages above, and pages only they name.
-            AboutInfoPage,
             AsyncBarGunModal,
             AsyncModifyModifiersPage,
             AsyncRemoveItemReasonPage,
@@ -556,6 +555,7 @@ namespace LormeTia
             SettleOrderCashPage,
             WifiTerminalPage,
             itemListPage,
+            AboutInfoPage = ProgramInfo,
             BarMenuPage = BarMenu,
             BarModifiersView = BarModifiers,
             BarRecipesView = BarRecipes,

@@ -25,6 +25,14 @@ namespace DataService
                 using var db = new AppDBContext();
                 return await db.Database.SqlQuery<int>("SELECT 1").SingleAsync() == 1;
             });
+            // The release feed that the app's program info page asks (its UpdateServer setting points here):
+            // the release beside this service is the one its PosExtensions was built as.
+            Get(api, "androidposversion", q =>
+            {
+                var pos = typeof(_employeeMessages).Assembly;
+                var version = pos.GetName().Version.ToString();
+                return Task.FromResult<object>(new { Version = version, PosVersion = version, TimeStamp = System.IO.File.GetLastWriteTimeUtc(pos.Location) });
+            });
             Get(api, "utilities/datetimeecho", q => Task.FromResult<object>(DateTime.Now.ToString()));
             Get(api, "utilities/nosalereasons", async q =>
             {

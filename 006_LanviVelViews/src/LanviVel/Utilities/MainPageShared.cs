@@ -133,6 +133,17 @@ public static class MainPageShared
             });
 
 
+            //Counts the auto-logout interval (setting AutoLogoutInterval, seconds) down while a user is logged in
+            var secondsRemaining = 0;
+            Device.StartTimer(TimeSpan.FromSeconds(1), () =>
+            {
+                var main = vm();
+                if (main.LoginScreenVisible || main.AutoLogoutValue <= 0) { secondsRemaining = main.AutoLogoutValue; return true; }
+                main.SetAutoLogout((--secondsRemaining).ToString(), "Red", false, main.AutoLogoutValue, page.Width);
+                if (secondsRemaining <= 0) _ = main.Logout();
+                return true;
+            });
+
             // This is required to get things going
             var vm1 = Ioc.Default.GetRequiredService<OrderEntryViewModel>();
             var vm2 = Ioc.Default.GetRequiredService<SeatingChartXamarinViewModel>();
@@ -187,6 +198,7 @@ public static class MainPageShared
 
                 //Hides the exclamation point
                 WeakReferenceMessenger.Default.Send(new SyncDataMessage { IsVisible = false });
+                MessagingCenter.Send(Ioc.Default.GetRequiredService<LoginViewModel>(), Views.Message.SyncDataSuccessfully);
                 await Task.Delay(1000);
             });
 

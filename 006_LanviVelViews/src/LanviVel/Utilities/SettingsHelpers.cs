@@ -59,6 +59,22 @@ public static class SettingsHelpers
         }
     }
 
+    /// <summary>
+    /// Where the new-release check asks (setting UpdateServer); without one, the data service's machine.
+    /// </summary>
+    public static string UpdateServer()
+    {
+        try
+        {
+            return Preferences.Get("UpdateServer", "http://" + Ip() + ":" + Port() + "/");
+        }
+        catch (Exception ex)
+        {
+            Crashes.TrackError(ex);
+            return "http://" + Ip() + ":" + Port() + "/";
+        }
+    }
+
     public static void SaveSetting(string key, string value)
     {
         try

@@ -145,7 +145,7 @@ namespace LanviVel.ViewModels
                 using (HttpClient client = new HttpClient())
                 {
                     string currentRelease = VersionTracking.CurrentVersion;
-                    client.BaseAddress = new Uri("https://zenrarex.example/");
+                    client.BaseAddress = new Uri(Utilities.SettingsHelpers.UpdateServer());
                     client.DefaultRequestHeaders.Accept.Clear();
                     client.DefaultRequestHeaders.Accept.Add(new System.Net.Http.Headers.MediaTypeWithQualityHeaderValue("application/json"));
 

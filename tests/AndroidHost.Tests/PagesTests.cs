@@ -1,0 +1,64 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using Xamarin.Forms;
+using Xamarin.Forms.Internals;
+using Xunit;
+
+namespace AndroidHost.Tests
+{
+    /// <summary>Every page and view of 006 opens in the host with no XAML error and no binding that names nothing.</summary>
+    public class PagesTests
+    {
+        /// <summary>The App with one page shown at start instead of the connection check.</summary>
+        private sealed class PageApp : LanviVel.App
+        {
+            private readonly Type type;
+            public PageApp(Type type) => this.type = type;
+
+            protected override void OnStart()
+            {
+                var created = Activator.CreateInstance(type);
+                MainPage = new NavigationPage(created as Page ?? new ContentPage { Title = type.Name, Content = (View)created });
+            }
+        }
+
+        /// <summary>
+        /// Not yet whole (README, "Parts not whole yet"): CustomerInfoFields binds a people-title list
+        /// and CreditCardsOrderSummaryView a tip view model that no view model or entity holds.
+        /// </summary>
+        private static readonly string[] NotWhole = { "CustomerInfoFields", "CustomerInfoFieldsPage", "CreditCardsOrderSummaryView", "CreditCardsPage" };
+
+        public static IEnumerable<object[]> Screens() =>
+            typeof(LanviVel.App).Assembly.GetTypes()
+                .Where(t => (typeof(Page).IsAssignableFrom(t) || typeof(ContentView).IsAssignableFrom(t)) && !t.IsAbstract && t.GetConstructor(Type.EmptyTypes) != null && !NotWhole.Contains(t.Name))
+                .Select(t => new object[] { t.FullName });
+
+        [Theory]
+        [MemberData(nameof(Screens))]
+        public void OpensWithoutXamlOrBindingErrors(string typeName)
+        {
+            Environment.SetEnvironmentVariable("WELSANEX_PREFERENCES", Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".json"));
+            Environment.SetEnvironmentVariable("APPCENTER_STDERR", "1");
+            var problems = new List<string>();
+            var listener = new DelegateLogListener((category, message) => { if (category == "Binding") problems.Add(message); });
+            Log.Listeners.Add(listener);
+            var errors = new StringWriter();
+            var stderr = Console.Error;
+            Console.SetError(errors);
+            try
+            {
+                var type = typeof(LanviVel.App).Assembly.GetType(typeName);
+                new Host(new StringWriter()).Run(() => new PageApp(type), new StringReader("quit\n"));
+            }
+            finally
+            {
+                Console.SetError(stderr);
+                Log.Listeners.Remove(listener);
+            }
+            problems.AddRange(errors.ToString().Split('\n').Where(l => l.Contains("Xaml") && l.Contains("Exception")));
+            Assert.Empty(problems);
+        }
+    }
+}
