@@ -9,6 +9,7 @@ using LanviVel.Views;
 using System.Timers;
 using NormeVia.ViewModels;
 using LormeTia;
+using LormeTia.Enums;
 using NormeVia.ViewModels.Base;
 
 namespace LanviVel.Views.Login
@@ -35,6 +36,28 @@ namespace LanviVel.Views.Login
             catch (Exception ex)
             {
                 // Reporting the error instead of rethrowing keeps the view constructible.
+                Crashes.TrackError(ex);
+            }
+        }
+
+        /// <summary>
+        /// A reader's input (card track data, the user id a fingerprint matched, an iButton serial
+        /// number) goes to the device login of the method that the entry stands for.
+        /// </summary>
+        private async void DeviceEntry_Completed(object sender, EventArgs e)
+        {
+            try
+            {
+                var entry = (Entry)sender;
+                var read = entry.Text ?? "";
+                entry.Text = "";
+                var method = (LoginMethod)Enum.Parse(typeof(LoginMethod), entry.ClassId);
+                int.TryParse(read, out var userId);
+                await ((LoginViewModel)BindingContext).DeviceLogin(method, method == LoginMethod.Fingerprint ? userId : 0,
+                    method == LoginMethod.CardSwipe ? read : "", method == LoginMethod.Ibutton ? read : "");
+            }
+            catch (Exception ex)
+            {
                 Crashes.TrackError(ex);
             }
         }
