@@ -610,7 +610,7 @@ public static class Enums
         Modifier = RegularModifier,
         ModifierGroup = RegularModifierGroup,
         ModifierLevel = RegularModifierLevel,
-        OrderItem = 32,
+        OrderItem = BarItem,
         PizzaMenuItem = PizzaItem,
         PizzaSize = PizzaStyle,
         PizzaTopping = PizzaIngredient,

@@ -592,9 +592,9 @@ namespace LormeTia
             OrderEntryPage = OrderEntry,
             OrderInfoPage = OrderInfo,
             OrderItemView = OrderItem,
-            Orders = OrdersList,
+            Orders = OrderEntry,
             OrdersListPage = OrdersList,
-            OrdersPage = OrdersList,
+            OrdersPage = NewOrder,
             ViewOrdersPage = OrdersList,
             PermissionSelection = TimeClockJobType,
             TimeClockJobTypePage = TimeClockJobType,
@@ -619,7 +619,7 @@ namespace LormeTia
             TimeClockReportPage = TimeClockReport,
             TransferView = Transfer,
             VerifyRetailInventoryView = VerifyRetailInventory,
-            frmCustomer = CustomerInfo,
+            frmCustomer = CustomerInfoFields,
             SeatingChart = SeatingChartView,
         }
 

@@ -9,7 +9,7 @@ using LanviVel.Views;
 using System.Timers;
 using NormeVia.ViewModels;
 using LormeTia;
-using LormeTia.Enums;
+using static LormeTia.Enums;
 using NormeVia.ViewModels.Base;
 
 namespace LanviVel.Views.Login

@@ -1,0 +1,144 @@
+using System;
+using System.Diagnostics;
+using System.IO;
+using System.Text;
+using System.Threading;
+using System.Threading.Tasks;
+using DataService.Tests;
+using Xunit;
+
+namespace AndroidHost.Tests
+{
+    /// <summary>
+    /// Jobs A1-A9 from the program's start: the app runs in its host (a child process, as a user
+    /// starts it) on a typed script, against one data service over a fresh store database.
+    /// </summary>
+    public class SessionJobsTests : IClassFixture<RunningDataService>
+    {
+        const string Pin1234 = "tap 1\ntap 2\ntap 3\ntap 4\ntap OK\nwait 2500\n";
+        readonly RunningDataService service;
+        readonly int port;
+
+        public SessionJobsTests(RunningDataService service)
+        {
+            this.service = service;
+            port = new Uri(service.BaseAddress).Port;
+        }
+
+        /// <summary>Starts the host with its own preferences, types the script and returns what it printed (screen and tracked errors).</summary>
+        (string Screen, string Errors, bool Exited) Run(string preferences, string script, bool quit = true)
+        {
+            if (preferences == null)
+            {
+                preferences = Path.Combine(service.Folder, Guid.NewGuid() + ".json");
+                File.WriteAllText(preferences, $"{{\"DataServiceIp\":\"127.0.0.1\",\"DataServicePort\":\"{port}\"}}");
+            }
+            var start = new ProcessStartInfo("dotnet", Path.Combine(AppContext.BaseDirectory, "AndroidHost.dll"))
+            {
+                RedirectStandardInput = true, RedirectStandardOutput = true, RedirectStandardError = true, UseShellExecute = false
+            };
+            start.Environment["WELSANEX_PREFERENCES"] = preferences;
+            start.Environment["APPCENTER_STDERR"] = "1";
+            using var host = Process.Start(start);
+            var errors = host.StandardError.ReadToEndAsync();
+            var screen = host.StandardOutput.ReadToEndAsync();
+            host.StandardInput.Write("wait 4000\n" + script + (quit ? "quit\n" : ""));
+            host.StandardInput.Flush();
+            if (quit) host.StandardInput.Close();
+            var exited = host.WaitForExit(90000);
+            if (!exited) host.Kill(true);
+            File.WriteAllText("/tmp/h11/t-" + Guid.NewGuid().ToString("N")[..6] + ".txt", script + "\n----\n" + screen.Result + "\n----\n" + errors.Result); // H11DEBUG
+            return (screen.Result, errors.Result, exited);
+        }
+
+        [Fact]
+        public void A1_ConnectionPageSavesTheServiceAndShowsTheLoginOverlay()
+        {
+            var preferences = Path.Combine(service.Folder, Guid.NewGuid() + ".json");
+            var run = Run(preferences, $"type 1 127.0.0.1\ntype 2 {port}\ntap Save & Test\nwait 3000\nshow\n");
+            Assert.Contains("Connection successful", run.Screen);
+            Assert.Matches("PIN ?LOGIN", run.Screen.Substring(run.Screen.LastIndexOf("=== MainPage ===")));
+            Assert.Contains($"\"DataServicePort\":\"{port}\"", File.ReadAllText(preferences));
+        }
+
+        [Fact]
+        public async Task A2_PinLogsInShowsTheTilesAndAnUnknownOrDisabledPinIsRefused()
+        {
+            await service.Client.SQLExecute("INSERT INTO Users (UserId, FirstName, LastName, LoginId, UserName, LoginPassword, PermissionId, LanguageId, Disable, TimeClockMandatory) VALUES (3, 'Dan', 'Disabled', 4321, 'dan', 'dan', 2, 1, 1, 0)");
+            var run = Run(null, "tap 9\ntap 9\ntap OK\nwait 1500\ntap 4\ntap 3\ntap 2\ntap 1\ntap OK\nwait 1500\ntap 7\ntap C\n" + Pin1234);
+            Assert.Contains("INVALID LOGINID", run.Screen);
+            Assert.Contains("USER DISABLED", run.Screen);
+            Assert.Contains("PINLOGIN\n            [", run.Screen);
+            Assert.Contains("WELCOME MARY MANAGER", run.Screen);
+            Assert.Contains("| TIME CLOCK", run.Screen);
+        }
+
+        [Fact]
+        public void A3_UserNameAndPasswordLogIn()
+        {
+            var run = Run(null, "tap ABC\ntap LOGIN\ntype 10 manager\ntype 11 wrong\ntap LOGIN\nwait 1500\ntype 11 manager\ntap LOGIN\nwait 2500\n");
+            Assert.Contains("ENTERAUSERNAME", run.Screen);
+            Assert.Contains("INVALID PASSWORD", run.Screen);
+            Assert.Contains("WELCOME MARY MANAGER", run.Screen);
+        }
+
+        [Fact]
+        public async Task A4_CardSwipeReachesTheDeviceLogin()
+        {
+            await service.Client.SQLExecute("UPDATE Users SET CardTrackData = 'SERVERCARD' WHERE UserId = 2");
+            var run = Run(null, "tap CARDSWIPE\ntype 9 SERVERCARD\nwait 2500\n");
+            Assert.Contains("WELCOME SAM SERVER", run.Screen);
+        }
+
+        [Fact]
+        public async Task A5_LogoutAndAutoLogoutReturnToTheLoginOverlay()
+        {
+            await service.Client.SQLExecute("UPDATE LocationSettingsNumeric SET SettingValue = 3 WHERE SettingKey = 'AutoLogoutInterval'");
+            try
+            {
+                var run = Run(null, Pin1234 + "tap #1\nwait 1000\n" + Pin1234 + "wait 5000\n");
+                var screens = run.Screen.Split("=== MainPage ===");
+                Assert.True(screens.Length > 3);
+                Assert.Contains("PINLOGIN", screens[^1]);
+                Assert.Contains("WELCOME MARY MANAGER", run.Screen);
+            }
+            finally { await service.Client.SQLExecute("UPDATE LocationSettingsNumeric SET SettingValue = 0 WHERE SettingKey = 'AutoLogoutInterval'"); }
+        }
+
+        [Fact]
+        public void A6_SyncReloadsTheData()
+        {
+            var run = Run(null, "tap Sync\nwait 6000\n");
+            Assert.Equal(2, run.Errors.Split("Session Started").Length - 1);
+        }
+
+        [Fact]
+        public void A7_ProgramInfoShowsTheVersionAndTheUpdateCheck()
+        {
+            var run = Run(null, "tap Info\nwait 2000\n");
+            Assert.Contains("=== PROGRAM INFORMATION ===", run.Screen);
+            Assert.Matches(@"\d+\.\d+\.\d+\.\d+   -   (up to date|update available)", run.Screen);
+        }
+
+        [Fact]
+        public void A8_CloseAppEndsTheApp()
+        {
+            var preferences = Path.Combine(service.Folder, Guid.NewGuid() + ".json");
+            var run = Run(preferences, $"type 1 127.0.0.1\ntype 2 {port}\ntap Close App\nwait 3000\nshow\n", quit: false);
+            Assert.True(run.Exited);
+            Assert.DoesNotContain("> show", run.Screen);
+            Assert.Contains("\"DataServiceIp\":\"127.0.0.1\"", File.ReadAllText(preferences));
+        }
+
+        [Fact]
+        public void A9_SettingsEditorSavesAndReadsBackAfterARestart()
+        {
+            var preferences = Path.Combine(service.Folder, Guid.NewGuid() + ".json");
+            File.WriteAllText(preferences, $"{{\"DataServiceIp\":\"127.0.0.1\",\"DataServicePort\":\"{port}\"}}");
+            Run(preferences, Pin1234 + "tap SETTINGS\nwait 2000\ntype 4 3\nwait 500\ntap Close\nwait 500\n");
+            Assert.Contains("\"TabletId\":\"53\"", File.ReadAllText(preferences));
+            var run = Run(preferences, Pin1234 + "tap SETTINGS\nwait 2000\n");
+            Assert.Contains("[4] picker: 3 (items:", run.Screen);
+        }
+    }
+}
