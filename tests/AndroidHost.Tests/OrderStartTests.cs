@@ -17,8 +17,10 @@ namespace AndroidHost.Tests
 
         public OrderStartTests(RunningDataService service) => port = new Uri(service.BaseAddress).Port;
 
+        string Run(string script) => RunAt(port, script);
+
         /// <summary>Runs the host on the script after logging in; returns what it printed from the first New Order tap on.</summary>
-        string Run(string script)
+        internal static string RunAt(int port, string script)
         {
             var preferences = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".json");
             File.WriteAllText(preferences, $"{{\"DataServiceIp\":\"127.0.0.1\",\"DataServicePort\":\"{port}\"}}");
@@ -54,6 +56,45 @@ namespace AndroidHost.Tests
             Assert.Contains("=== SELECT THE TABLE ===", screen);
             Assert.Contains("button: Main Room", screen);
             Assert.Contains("NEW Dine In ORDER", screen.Substring(screen.IndexOf("=== OrderEntryPage ===")));
+        }
+
+        [Fact]
+        public void C1_AnUnknownPhoneNumberOffersANewCustomerWhoIsThenFoundByThatNumber()
+        {
+            var added = Run("tap NEW ORDER\ntap #6\nwait 1000\ntype 1 5557654321\ntap #2\nwait 2000\n");
+            Assert.Contains("=== CustomerInfoFieldsPage ===", added);
+            var found = Run("tap NEW ORDER\ntap #6\nwait 1000\ntype 1 5557654321\nwait 1500\nshow\n");
+            Assert.Contains("item: 5557654321", found);
+        }
+
+        [Fact]
+        public void B5_ChoosingAFoundCustomerStartsADeliveryOrderForThem()
+        {
+            Run("tap NEW ORDER\ntap #6\nwait 1000\ntype 1 5553334444\ntap #2\nwait 2000\n");
+            var screen = Run("tap NEW ORDER\ntap #6\nwait 1000\ntype 1 5553334444\nwait 1500\ntap #5\nwait 2000\n");
+            var order = screen.Substring(screen.IndexOf("=== OrderEntryPage ==="));
+            Assert.Contains("NEW Delivery ORDER", order);
+            Assert.Contains("555-333-4444", order);
+        }
+    }
+
+    /// <summary>B4 on its own database, where every table of the seeded room has an open order.</summary>
+    public class OccupiedTableTests : IClassFixture<RunningDataService>
+    {
+        readonly RunningDataService service;
+
+        public OccupiedTableTests(RunningDataService service) => this.service = service;
+
+        [Fact]
+        public void B4_AnOccupiedTableOffersItsActionsAndRecallOpensItsOrder()
+        {
+            for (var table = 1; table <= 6; table++)
+                Assert.Equal(1, service.Client.SQLExecute("INSERT INTO Tickets (UserId, OrderTypeId, SeatingChartId, Subtotal, Settled, Void, Archived, CheckIn, TimeDateStamp) VALUES (1, 1, " + table + ", 12.5, 0, 0, 0, 0, GETDATE())").Result);
+            var screen = OrderStartTests.RunAt(new Uri(service.BaseAddress).Port, "tap NEW ORDER\ntap #2\nwait 1000\ntap #1\nwait 1500\nshow\ntap RECALL\nwait 2000\n");
+            Assert.Contains("1 ORDER - 0 GUESTS", screen);
+            foreach (var action in new[] { "START NEW", "RECALL", "TRANSFER", "SPLIT", "COMBINE", "VOID" })
+                Assert.Contains("button: " + action, screen);
+            Assert.Contains("Dine In ORDER ", screen.Substring(screen.IndexOf("=== OrderEntryPage ===")));
         }
     }
 }

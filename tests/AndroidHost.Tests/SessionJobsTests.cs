@@ -1,8 +1,6 @@
 using System;
 using System.Diagnostics;
 using System.IO;
-using System.Text;
-using System.Threading;
 using System.Threading.Tasks;
 using DataService.Tests;
 using Xunit;
@@ -47,18 +45,28 @@ namespace AndroidHost.Tests
             if (quit) host.StandardInput.Close();
             var exited = host.WaitForExit(90000);
             if (!exited) host.Kill(true);
-            File.WriteAllText("/tmp/h11/t-" + Guid.NewGuid().ToString("N")[..6] + ".txt", script + "\n----\n" + screen.Result + "\n----\n" + errors.Result); // H11DEBUG
             return (screen.Result, errors.Result, exited);
         }
 
         [Fact]
-        public void A1_ConnectionPageSavesTheServiceAndShowsTheLoginOverlay()
+        public async Task A1_ConnectionPageSavesTheServiceAndTheHeartbeatReturnsToItWhenTheServiceStops()
         {
+            var stopping = new RunningDataService();
+            await stopping.InitializeAsync();
+            var stoppingPort = new Uri(stopping.BaseAddress).Port;
             var preferences = Path.Combine(service.Folder, Guid.NewGuid() + ".json");
-            var run = Run(preferences, $"type 1 127.0.0.1\ntype 2 {port}\ntap Save & Test\nwait 3000\nshow\n");
+            var running = Task.Run(() => Run(preferences, $"type 1 127.0.0.1\ntype 2 {stoppingPort}\ntap Save & Test\nwait 3000\nshow\nwait 16000\n"));
+            await Task.Delay(11000);
+            await stopping.DisposeAsync();
+            // A data service sets the SQL folder for the whole process: the shared one's again.
+            Environment.SetEnvironmentVariable("WELSANEX_SQL_FOLDER", service.Folder);
+            var run = await running;
+
             Assert.Contains("Connection successful", run.Screen);
-            Assert.Matches("PIN ?LOGIN", run.Screen.Substring(run.Screen.LastIndexOf("=== MainPage ===")));
-            Assert.Contains($"\"DataServicePort\":\"{port}\"", File.ReadAllText(preferences));
+            var main = run.Screen.Substring(run.Screen.IndexOf("> show"));
+            Assert.Matches("=== MainPage ===[^=]*PIN ?LOGIN", main);
+            Assert.Contains("=== Connection Settings ===", main);
+            Assert.Contains($"\"DataServicePort\":\"{stoppingPort}\"", File.ReadAllText(preferences));
         }
 
         [Fact]
@@ -68,7 +76,8 @@ namespace AndroidHost.Tests
             var run = Run(null, "tap 9\ntap 9\ntap OK\nwait 1500\ntap 4\ntap 3\ntap 2\ntap 1\ntap OK\nwait 1500\ntap 7\ntap C\n" + Pin1234);
             Assert.Contains("INVALID LOGINID", run.Screen);
             Assert.Contains("USER DISABLED", run.Screen);
-            Assert.Contains("PINLOGIN\n            [", run.Screen);
+            var afterDelete = run.Screen.Substring(run.Screen.IndexOf("> tap C"));
+            Assert.DoesNotContain("●", afterDelete.Substring(0, afterDelete.IndexOf("> tap 1")));
             Assert.Contains("WELCOME MARY MANAGER", run.Screen);
             Assert.Contains("| TIME CLOCK", run.Screen);
         }
@@ -93,14 +102,15 @@ namespace AndroidHost.Tests
         [Fact]
         public async Task A5_LogoutAndAutoLogoutReturnToTheLoginOverlay()
         {
-            await service.Client.SQLExecute("UPDATE LocationSettingsNumeric SET SettingValue = 3 WHERE SettingKey = 'AutoLogoutInterval'");
+            await service.Client.SQLExecute("UPDATE LocationSettingsNumeric SET SettingValue = 8 WHERE SettingKey = 'AutoLogoutInterval'");
             try
             {
-                var run = Run(null, Pin1234 + "tap #1\nwait 1000\n" + Pin1234 + "wait 5000\n");
-                var screens = run.Screen.Split("=== MainPage ===");
-                Assert.True(screens.Length > 3);
-                Assert.Contains("PINLOGIN", screens[^1]);
-                Assert.Contains("WELCOME MARY MANAGER", run.Screen);
+                var run = Run(null, Pin1234 + "wait 1000\ntap #1\nwait 1000\n" + Pin1234 + "wait 8000\n");
+                var logout = run.Screen.Substring(run.Screen.IndexOf("> tap #1"));
+                Assert.Contains("PINLOGIN", logout.Substring(0, logout.IndexOf("> tap 1")));
+                var again = logout.Substring(logout.IndexOf("> tap OK"));
+                Assert.Contains("WELCOME MARY MANAGER", again);
+                Assert.Contains("PINLOGIN", again.Substring(again.LastIndexOf("=== MainPage ===")));
             }
             finally { await service.Client.SQLExecute("UPDATE LocationSettingsNumeric SET SettingValue = 0 WHERE SettingKey = 'AutoLogoutInterval'"); }
         }

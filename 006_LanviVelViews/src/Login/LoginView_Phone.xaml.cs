@@ -59,12 +59,12 @@ namespace LanviVel.Views.Login
             lblHeader.SetBinding(Label.TextColorProperty, new Binding("AppTheme.AppThemeDark", converter: themeColor));
             slMain.Children.Add(lblHeader);
 
-            var btnShowKeyboard = new Button { Text = "ABC", CommandParameter = "Keyboard" };
+            var btnShowKeyboard = new Button { Text = "ABC", CommandParameter = "203" };
             btnShowKeyboard.SetBinding(Button.CommandProperty, "NumberPadLoginButtonCommand");
             btnShowKeyboard.SetBinding(IsVisibleProperty, "NumberPadVisible");
             slMain.Children.Add(btnShowKeyboard);
 
-            var btnShowNumberPad = new Button { Text = "123", CommandParameter = "NumberPad" };
+            var btnShowNumberPad = new Button { Text = "123", CommandParameter = "201" };
             btnShowNumberPad.SetBinding(BackgroundColorProperty, new Binding("AppTheme.AppThemeDark", converter: themeColor));
             btnShowNumberPad.SetBinding(Button.CommandProperty, "NumberPadLoginButtonCommand");
             btnShowNumberPad.SetBinding(IsVisibleProperty, "KeyboardVisible");
@@ -84,7 +84,7 @@ namespace LanviVel.Views.Login
             txtPassword.SetBinding(Entry.TextProperty, "PasswordText", BindingMode.TwoWay);
             slKeyboard.Children.Add(txtPassword);
 
-            var btnLogin = new Button { CommandParameter = "Login" };
+            var btnLogin = new Button { CommandParameter = "501" };
             btnLogin.SetBinding(Button.CommandProperty, "NumberPadLoginButtonCommand");
             btnLogin.SetBinding(Button.TextProperty, "TT_LOGIN");
             slKeyboard.Children.Add(btnLogin);
@@ -128,12 +128,12 @@ namespace LanviVel.Views.Login
         }
 
         /// <summary>
-        /// Every pad key sends its own label as the command parameter, so the view model gets
-        /// "0"–"9", "C" or "OK". A null converter leaves the button's default background.
+        /// Every pad key sends the view model's button id: its digit, 99 for "C" (delete) or 100 for
+        /// "OK" (log in). A null converter leaves the button's default background.
         /// </summary>
         private void AddNumberPadButton(string key, int column, int row, IValueConverter themeColor)
         {
-            var button = new Button { Text = key, CommandParameter = key };
+            var button = new Button { Text = key, CommandParameter = key == "C" ? "99" : key == "OK" ? "100" : key };
             if (themeColor != null)
                 button.SetBinding(BackgroundColorProperty, new Binding("AppTheme.AppThemeDark", converter: themeColor));
             button.SetBinding(Button.CommandProperty, "NumberPadLoginButtonCommand");
@@ -146,10 +146,12 @@ namespace LanviVel.Views.Login
 
         async void btnProgramInfo_Clicked(System.Object sender, System.EventArgs e)
         {
+            ((LoginViewModel)BindingContext).ProgramInfoCommand.Execute(null);
         }
 
         async void btnDatabaseUpdate_Clicked(System.Object sender, System.EventArgs e)
         {
+            ((LoginViewModel)BindingContext).UpdateDatabaseCommand.Execute(null);
         }
 
         private sealed class ThemeColorConverter : IValueConverter

@@ -42,17 +42,18 @@ namespace LanviVel.Views.SeatingChart
             var activeOrder = new StackLayout();
             var activeOrderTap = new TapGestureRecognizer();
             activeOrderTap.SetBinding(TapGestureRecognizer.CommandProperty, "MainButtonCommand");
+            activeOrderTap.CommandParameter = "vieworders";
             activeOrder.GestureRecognizers.Add(activeOrderTap);
             activeOrder.Children.Add(CreateLabel("TableInUseOrders.Count"));
             activeOrder.Children.Add(CreateLabel("SelectedTableActiveOrder.Order.OrderTotal"));
             actions.Children.Add(activeOrder);
 
-            actions.Children.Add(CreateActionButton("TT_STARTNEW"));
-            actions.Children.Add(CreateActionButton("TT_RECALL"));
-            actions.Children.Add(CreateActionButton("TT_TRANSFER"));
-            actions.Children.Add(CreateActionButton("TT_SPLIT"));
-            actions.Children.Add(CreateActionButton("TT_COMBINE"));
-            actions.Children.Add(CreateActionButton("TT_VOID"));
+            actions.Children.Add(CreateActionButton("TT_STARTNEW", "startnew"));
+            actions.Children.Add(CreateActionButton("TT_RECALL", "recall"));
+            actions.Children.Add(CreateActionButton("TT_TRANSFER", "transfer"));
+            actions.Children.Add(CreateActionButton("TT_SPLIT", "split"));
+            actions.Children.Add(CreateActionButton("TT_COMBINE", "combine"));
+            actions.Children.Add(CreateActionButton("TT_VOID", "void"));
             root.Children.Add(actions);
 
             // List of the orders open on the table
@@ -65,7 +66,7 @@ namespace LanviVel.Views.SeatingChart
             lvTableInUseOrders.SetBinding(ItemsView.ItemsSourceProperty, "TableInUseOrders");
             inUseOrders.Children.Add(lvTableInUseOrders);
 
-            inUseOrders.Children.Add(CreateActionButton("TT_STARTNEWORDER"));
+            inUseOrders.Children.Add(CreateActionButton("TT_STARTNEWORDER", "startnew"));
             root.Children.Add(inUseOrders);
 
             // Status of a table that is not in use
@@ -91,15 +92,15 @@ namespace LanviVel.Views.SeatingChart
         }
 
         /// <summary>
-        /// Every action button binds Command to the same MainButtonCommand with no
-        /// CommandParameter, so the command cannot tell which button was pressed from this binding
-        /// alone.
+        /// Every action button binds Command to the same MainButtonCommand; its id tells the
+        /// command which button was pressed.
         /// </summary>
-        private static Button CreateActionButton(string textPath)
+        private static Button CreateActionButton(string textPath, string id)
         {
             var button = new Button();
             button.SetBinding(Button.TextProperty, textPath);
             button.SetBinding(Button.CommandProperty, "MainButtonCommand");
+            button.CommandParameter = id;
             return button;
         }
     }

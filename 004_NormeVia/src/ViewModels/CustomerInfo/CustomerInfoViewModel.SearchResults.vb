@@ -15,9 +15,9 @@ Namespace ViewModels.CustomerInfo
                 Await LoadCustomer(customerDetailsId, False)
 
                 ' The customer is always loaded. The continue message goes out only when not
-                ' opened from the account button and the customer isn't blocked.
+                ' opened from the account button and the customer isn't blocked (no value counts as not blocked).
                 If IsFromCustomerAccountButton = False Then
-                    If SelectedCustomer.IsBlocked <> True Then
+                    If Not SelectedCustomer.IsBlocked.GetValueOrDefault Then
                         Dim customerInfoMessage As New CustomerInfoContinueMessage
                         With customerInfoMessage
                             .CustomerDetailsId = SelectedCustomerDetail.CustomerDetailsId
@@ -27,7 +27,7 @@ Namespace ViewModels.CustomerInfo
                             ' is sent.
                             .TaxExempt = SelectedCustomer.TaxExempt.Value
                             .DeliveryZoneId = SelectedCustomerDetail.DeliveryZoneId
-                            .LoyaltyCardId = CInt(SelectedCustomer.LoyaltyCardId)
+                            .LoyaltyCardId = If(IsNumeric(SelectedCustomer.LoyaltyCardId), CInt(SelectedCustomer.LoyaltyCardId), 0)
                             .IsFromCustomerAccountButton = IsFromCustomerAccountButton
                             .CalledFromCallCenterScreen = CalledFromCallCenterScreen
                         End With
