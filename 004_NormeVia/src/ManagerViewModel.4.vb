@@ -16,9 +16,10 @@ Partial Public Class ManagerViewModel
 
     ''' <summary>
     ''' Run key under the current user, opened writable so automatic startup can be switched on or
-    ''' off. OpenSubKey returns Nothing when the key is missing.
+    ''' off. OpenSubKey returns Nothing when the key is missing; where there is no registry (not
+    ''' Windows) the key is Nothing.
     ''' </summary>
-    Private rk As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\\Microsoft\\Windows\\CurrentVersion\\Run", True)
+    Private rk As RegistryKey = Registry.CurrentUser?.OpenSubKey("SOFTWARE\\Microsoft\\Windows\\CurrentVersion\\Run", True)
 
 #End Region
 

@@ -25,7 +25,8 @@ Partial Public Class ManagerViewModel
 
     Private Async Function ResetCashDrawer(saveDrawerCount As Boolean) As Task
         Try
-            Dim msgResult As Integer = 0
+            ' The reset button is the user's confirmation here (no message box on this screen).
+            Dim msgResult As Integer = 1
             If msgResult = 1 Then
                 If saveDrawerCount Then
                     ' The current drawer total is the one entered on the drawer count screen.
@@ -37,6 +38,19 @@ Partial Public Class ManagerViewModel
                     End If
                 End If
 
+                ' The reset is logged with the drawer's report, the count is kept against its id,
+                ' and the drawer's rows are tagged with it, so the drawer starts again from empty.
+                With ActiveCashDrawerInfo
+                    .UserId = CurrentUser.UserId
+                    .PosStationId = PosExtensions.Utilities.MiscUtilities.GetPosStationId()
+                    lastDrawerResetId = Await HttpClient.InsertDrawerResetLogEntry(ActiveCashDrawerInfo)
+                    .DrawerResetId = lastDrawerResetId
+                    If saveDrawerCount Then Await HttpClient.SaveDrawerCount(ActiveCashDrawerInfo)
+                    Await HttpClient.ResetCashDrawer(.CashDrawerId, lastDrawerResetId, .PosStationId)
+                End With
+                If printDrawerResetReport Then MiniReportFormat.PrintMiniReport(ActiveCashDrawerInfo.CashDrawerReport, "drawer reset report")
+                If openDrawerAfterDrawerReset Then Await OpenCashDrawer()
+                Await MainButtonClicked("CASHDRAWERSAFTERRESET")
 
             End If
         Catch ex As System.Exception

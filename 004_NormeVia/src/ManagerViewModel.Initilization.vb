@@ -9,7 +9,8 @@ Partial Public Class ManagerViewModel
   ''' <summary>
   ''' Loads the manager screen's lists: the mini reports (translated), the special events, the
   ''' employee banking list with its deposits, end-shift logs and cash drops, the event pricing,
-  ''' the drawer start amount settings and the payment methods. A failed load is logged and the
+  ''' the drawer start amount settings, the payment methods and the drawer count and assignment
+  ''' settings. A failed load is logged and the
   ''' lists loaded before it stay.
   ''' </summary>
   Public Async Function InitialSetup() As Task(Of Boolean)
@@ -24,6 +25,9 @@ Partial Public Class ManagerViewModel
       GetEventPricing()
       GetDrawerStartAmountSettings()
       GetPaymentMethods()
+      ' The drawer screens branch on these two location settings.
+      ShowDrawerCount = Await GetBooleanSetting("ShowDrawerCount")
+      AssignCashDrawers = Await GetBooleanSetting("AssignCashDrawers")
       Return True
     Catch ex As Exception
       SettingsHelpers.ErrorLog.WriteErrorLog(ex)

@@ -19,7 +19,14 @@ Partial Public Class ManagerViewModel : Inherits BaseViewModel
     Private suppressPrintEndOfDayReport As Boolean
     Private _windowsStartupEnabled As Boolean
     Private _activeScreen As eScreens
-    Private _numberPadInputLimit As Integer
+    ''' <summary>
+    ''' The number pads' input limit: the location setting that the base view model loads.
+    ''' </summary>
+    Private ReadOnly Property _numberPadInputLimit As Integer
+        Get
+            Return NumberPadInputLimit
+        End Get
+    End Property
 
     Private _endShiftServerAutoClockOut As Boolean
     Private _endShiftPrintServerReport As Boolean

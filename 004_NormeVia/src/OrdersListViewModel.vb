@@ -147,7 +147,7 @@ Partial Public Class OrdersListViewModel : Inherits BaseViewModel
     End Property
 
     ''' <summary>
-    ''' 0 lists the oldest order first, 1 the newest first.
+    ''' 0 lists the newest order (highest number) first, 1 the oldest first.
     ''' </summary>
     Public Property SortOrderButtonIndex As Integer
         Get
@@ -506,6 +506,7 @@ Partial Public Class OrdersListViewModel : Inherits BaseViewModel
                                                      orderTypeFilterId, SortOrderButtonIndex = 0, CurrentUser.CurrentPermission.DisplaySettledOrders,
                                                      False, VatTax, False)
             ordersList = If(orders Is Nothing, New List(Of OrderRecallList), orders.ToList)
+            FormatOrders(ordersList)
             MyOrdersButtonText = If(MyOrdersCommandIndex = 0, TT_MYORDERS, TT_ORDERS)
             OrdersOpenAllButtonText = If(OrdersOpenAllCommandIndex = 0, TT_OPENORDERS, TT_ORDERS)
             ControlHeaderCaption = If(orderTypeFilterId = 0, String.Empty,
@@ -562,6 +563,7 @@ Partial Public Class OrdersListViewModel : Inherits BaseViewModel
                 Return
             End If
             ordersList = orders.ToList
+            FormatOrders(ordersList)
             FilterMobile = String.Empty
             FilterOrders()
             ShowOrderActions(orderId)

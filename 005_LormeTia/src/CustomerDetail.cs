@@ -343,6 +343,12 @@ namespace LormeTia
             }
         }
 
+        /// <summary>
+        /// The title (Mr, Mrs, Dr ...) chosen on the customer fields; no column keeps it.
+        /// </summary>
+        [NotMapped]
+        public string PeopleTitle { get; set; }
+
         private string _Geocode;
         [StringLength(35)]
         public string Geocode

@@ -21,6 +21,7 @@ public partial class SeatingChartView : ContentPage
         try
         {
             InitializeComponent();
+            cvTableStatusKey.ItemTemplate = CreateTableStatusTemplate();
             BindingContext = CommunityToolkit.Mvvm.DependencyInjection.Ioc.Default
                 .GetRequiredService<SeatingChartXamarinViewModel>();
         }

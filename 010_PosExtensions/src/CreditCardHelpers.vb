@@ -18,8 +18,12 @@ Public Module CreditCardHelpers
         ''' </summary>
         Simulator = 2
         ProcessOnline = 3
-        Datacap = 4
-        Heartland = 5
+        ''' <summary>
+        ''' The card screen names the two stored methods by the processor that works that way:
+        ''' Datacap pre-authorises (PreAuthCapture), Heartland captures the sale (SaleAddGratuity).
+        ''' </summary>
+        Datacap = PreAuthCapture
+        Heartland = SaleAddGratuity
         DCDirect = 6
     End Enum
 
@@ -60,11 +64,14 @@ Public Module CreditCardHelpers
         DatacapP2PE = 13
         DatacapWebservice = 14
         DataCapPreAuthWithRA = 15
-        DcDirectModule = 16
+        ''' <summary>
+        ''' The DC Direct interface (ccDCDirect) as the credit card screen calls it.
+        ''' </summary>
+        DcDirectModule = ccDCDirect
         EMVDcPreAuthModule = 17
         Magensa = 18
         NewGenEPX = 19
-        cPOSDc = 20
+        cPOSDc = ccDCDirect
         cPOSDcISO = 21
     End Enum
 

@@ -59,6 +59,7 @@ Partial Public Class OrderEntry
                     .PrintLargeTicketIdAtBottom = IsBoolNullOrEmpty(rdr("PrintLargeTicketIdAtBottom"), False),
                     .PrintTicketItemCount = IsBoolNullOrEmpty(rdr("PrintTicketItemCount"), False),
                     .PrintLabels = IsBoolNullOrEmpty(rdr("PrintLabels"), False),
+                    .ShowMenuItems = IsBoolNullOrEmpty(rdr("ShowMenuItems"), True),
                     .ShowRooms = IsBoolNullOrEmpty(rdr("ShowRooms"), False),
                     .ShowGuestSelect = IsBoolNullOrEmpty(rdr("ShowGuestSelect"), False),
                     .ShowCustomerInfo = IsBoolNullOrEmpty(rdr("ShowCustomerInfo"), False),

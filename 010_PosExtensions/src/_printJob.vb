@@ -3,8 +3,8 @@ Imports SettingsHelpers
 
 ''' <summary>
 ''' Sends a print job as raw bytes to a Windows printer by name, ESC/POS commands included, through
-''' the spooler (winspool.drv). Where there is no Windows spooler the job fails, is logged and
-''' SendPrintJob returns False.
+''' the spooler (winspool.drv). Where there is no Windows spooler the printer stand-in
+''' (stubs/Printers) takes the job and writes it as text.
 ''' </summary>
 Public Class _printJob
 
@@ -50,6 +50,7 @@ Public Class _printJob
     Public Function SendPrintJob(printerName As String, printText As String, documentName As String, openCashDrawer As Boolean, printerId As Integer, commandsOnly As Boolean) As Boolean
         Dim printerHandle As IntPtr = IntPtr.Zero
         Try
+            If Not OperatingSystem.IsWindows() Then Return Printers.Spooler.Print(printerName, printerId, documentName, printText, commandsOnly)
             Dim bytes As Byte() = System.Text.Encoding.Latin1.GetBytes(If(printText, String.Empty))
             If Not OpenPrinter(printerName, printerHandle, IntPtr.Zero) Then Return False
 

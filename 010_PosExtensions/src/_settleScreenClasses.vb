@@ -26,7 +26,8 @@ Public Class _settleScreenClasses
     ''' <summary>
     ''' The order with its totals worked out as GetOrderTotalByBarTabId does: subtotal plus taxes,
     ''' less the discount, plus gratuity, delivery charge and surcharge. With VAT the taxes are
-    ''' already in the prices and are not added. Nothing when the order cannot be read.
+    ''' already in the prices and are not added. Total is that sum too, and the balance due is it less
+    ''' the payments not voided, to the cent. Nothing when the order cannot be read.
     ''' </summary>
     Public Shared Async Function LoadOrderToSettle(orderId As Integer, vatTax As Boolean) As Task(Of Ticket)
         Try
@@ -36,6 +37,9 @@ Public Class _settleScreenClasses
                 .TaxTotal = If(vatTax, 0, .Tax1.GetValueOrDefault + .Tax2.GetValueOrDefault + .Tax3.GetValueOrDefault)
                 .OrderTotal = .Subtotal.GetValueOrDefault + .TaxTotal.GetValueOrDefault - .Discount.GetValueOrDefault +
                     .GratuityAmount.GetValueOrDefault + .DeliveryCharge.GetValueOrDefault + .SurchargeAmount.GetValueOrDefault
+                .Total = .OrderTotal
+                .PaymentsReceived = Await SettleScreen.OrderTransactionsTotal(orderId)
+                .BalanceDue = Math.Round(.Total.Value - .PaymentsReceived.Value, 2, MidpointRounding.AwayFromZero)
             End With
             Return order
         Catch ex As Exception

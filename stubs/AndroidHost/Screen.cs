@@ -174,9 +174,10 @@ namespace AndroidHost
                 var text = TextsOf(view);
                 if (select != null) Add(sb, depth, "item", text, () => select(item, i), null);
                 else sb.Append(' ', depth * 2).AppendLine(text);
-                // Buttons inside an item row are touchable too.
                 var inner = new StringBuilder();
-                foreach (var child in ((IElementController)view).LogicalChildren) Walk(child, inner, depth + 1);
+                // Buttons inside an item row are touchable too (the row may be one button itself).
+                if (view is IButtonController) Walk(view, inner, depth + 1);
+                else foreach (var child in ((IElementController)view).LogicalChildren) Walk(child, inner, depth + 1);
                 if (Targets.Count > start + (select != null ? 1 : 0)) sb.Append(inner);
                 index++;
             }

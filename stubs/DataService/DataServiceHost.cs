@@ -43,6 +43,7 @@ namespace DataService
             foreach (var route in FunctionRoute.ReadTable(Path.Combine(AppContext.BaseDirectory, "routes.txt")))
                 api.MapMethods(route.Route, new[] { route.Verb }, route.Handle);
             OwnRoutes.Map(api);
+            PrintServer.Start(app);
             return app;
         }
     }

@@ -71,6 +71,7 @@ namespace DataService
                 var dto = JsonConvert.DeserializeObject<SaveTransactionDTO>(await reader.ReadToEndAsync());
                 await JsonReply.Write(context, await SaveTransaction(dto));
             });
+            RoutesSettle.Map(api);
         }
 
         static void Get(RouteGroupBuilder api, string route, Func<IQueryCollection, Task<object>> work) =>

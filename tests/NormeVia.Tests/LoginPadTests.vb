@@ -26,7 +26,7 @@ Public Class LoginPadTests
             For Each pair In {({"INVALID", "INVALIDE"}), ({"LOGIN ID", "IDENTIFIANT"}), ({"USERNAME", "UTILISATEUR"}), ({"LOGIN", "CONNEXION"})}
                 reference.Transations.Add(New EnglishForeignTranslation With {.EnglishText = pair(0), .ForeignText = pair(1)})
             Next
-            Dim repo As New Repository With {.Translations = New List(Of TranslationsReference) From {reference}}
+            Dim repo As New Repository(New HttpClientAPI.Repository("")) With {.Translations = New List(Of TranslationsReference) From {reference}}
             repo.UpdateTranslations(2, True).Wait()
             Ioc.Default.ConfigureServices(New Services With {.Repository = repo})
             Return repo

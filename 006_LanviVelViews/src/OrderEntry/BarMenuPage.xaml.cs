@@ -23,6 +23,8 @@ namespace LanviVel.Views.OrderEntry
         public BarMenuPage()
         {
             InitializeComponent();
+            // The page binds the order entry view model's bar menu, as its sibling pages do.
+            BindingContext = CommunityToolkit.Mvvm.DependencyInjection.Ioc.Default.GetRequiredService<OrderEntryViewModel>();
         }
 
         /// <summary>

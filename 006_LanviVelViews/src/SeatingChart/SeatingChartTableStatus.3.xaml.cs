@@ -10,22 +10,6 @@ namespace LanviVel.Views.SeatingChart
 {
     public partial class SeatingChartTableStatus : ContentView
     {
-        // Private members
-        private OrderAndTicketViewModel _viewModel;
-
-        //Constructor to initialize components and the view model
-        public SeatingChartTableStatus()
-        {
-            //initialize components
-            InitializeComponent();
-            //Assign the view model
-            _viewModel = new OrderAndTicketViewModel();
-            //assign the binding context
-            this.BindingContext = _viewModel;
-
-
-        }
-
         //Template showing an order of the table as a button with ticket number and total
         private DataTemplate CreateOrderTemplate()
         {

@@ -64,6 +64,7 @@ namespace LanviVel.Views.SeatingChart
 
             lvTableInUseOrders = new CollectionView { SelectionMode = SelectionMode.Single };
             lvTableInUseOrders.SetBinding(ItemsView.ItemsSourceProperty, "TableInUseOrders");
+            lvTableInUseOrders.ItemTemplate = CreateOrderTemplate();
             inUseOrders.Children.Add(lvTableInUseOrders);
 
             inUseOrders.Children.Add(CreateActionButton("TT_STARTNEWORDER", "startnew"));

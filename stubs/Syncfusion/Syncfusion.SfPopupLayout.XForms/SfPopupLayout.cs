@@ -104,7 +104,7 @@ namespace Syncfusion.XForms.PopupLayout
             var current = mainPage.Navigation.ModalStack.LastOrDefault()
                 ?? (mainPage as NavigationPage)?.CurrentPage ?? mainPage;
             if (BindingContext == null) BindingContext = current.BindingContext;
-            Children.Remove(popupView);
+            if (!Children.Contains(popupView)) Children.Add(popupView);
             _modalPage = new ContentPage { Content = this, BindingContext = BindingContext };
             mainPage.Navigation.PushModalAsync(_modalPage, false);
         }

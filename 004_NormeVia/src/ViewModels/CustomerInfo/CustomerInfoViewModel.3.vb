@@ -340,7 +340,7 @@ Namespace ViewModels.CustomerInfo
 
                                                                 End Sub)
                 CallerIdSelectedCommand = New RelayCommand(Of Object)(Async Sub(x)
-                                                                          Await CallerIdButtonClicked(CType(x, CallerIDLogInfo).CallerIdPhone)
+                                                                          Await CallerIdButtonClicked(CStr(x))
 
                                                                       End Sub)
                 CustomerAccountPaymentNumberPadButtonCommand = New RelayCommand(Of Object)(Async Sub(x)

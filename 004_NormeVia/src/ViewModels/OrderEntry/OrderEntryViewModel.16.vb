@@ -111,6 +111,7 @@ Namespace ViewModels.OrderEntry
                 WeakReferenceMessenger.Default.Send(New LazyLoadWindowMessage With {.LazyLoadWindowType = StandardMessages.LazyLoadWindowType.OrderEntry_SeatingChart})
                 Await ServiceReferences.SeatingChartXamarinRef().SetPermissionAndLoadRoom(1, True, SeatingChartCallingFunction.ChangeTable)
                 ServiceReferences.MainWindowRef().SeatingChartVisible = True
+                PushPage(XamarinPageType.SeatingChartView)
             Catch ex As Exception
                 WriteErrorLog(ex, "ChangeTable")
             End Try

@@ -28,7 +28,19 @@ Namespace ViewModels.OrderEntry
                         MiscVisible = True
                         PushPage(XamarinPageType.MiscItemView)
                     Case "ADDNOTE"
-                        If SelectedOrderItem IsNot Nothing Then Await AddItemNotes()
+                        ' With an ordered item selected the note is the item's, else the order's.
+                        If GuestCheckList.Any(Function(g) g.OrderItems.Contains(SelectedOrderItem)) Then
+                            Await AddItemNotes()
+                        Else
+                            WeakReferenceMessenger.Default.Send(New AddOrderNoteMessage)
+                        End If
+                    Case "CHANGETABLE"
+                        OrderInfoVisible = False
+                        Await ChangeTable()
+                    Case "EDITCUSTOMER"
+                        PushPage(XamarinPageType.CustomerSelectPage)
+                    Case "TRANSFER"
+                        Await TransferClicked()
                     Case "ADDGRATUITY"
                         HideAllPrompts()
                         GratuityVisible = True
@@ -47,6 +59,8 @@ Namespace ViewModels.OrderEntry
                         PushPage(XamarinPageType.LoyaltyCardPage)
                     Case "HOLDALL"
                         HoldAll()
+                    Case "HOLDITEM", "HOLDITEMUNDO"
+                        HoldItem(id.ToUpper = "HOLDITEM")
                     Case "COMPORDER"
                         HideAllPrompts()
                         CompOrderConfirmationVisible = True

@@ -83,6 +83,7 @@ Partial Public Class OrderEntryViewModel
     Public Async Function InitialSetup() As Task(Of Boolean)
         Try
             orderMenuItemsAlphabetically = Await GetBooleanSetting("OrderMenuItemsAlphabetically")
+            itemNameLength = CInt(Await GetNumericSetting("GuestCheckItemNameWidth"))
             Await GetMenuCategories()
             Await GetRegularMenu()
             GetRetailFavorites()

@@ -46,6 +46,7 @@ Partial Public Class OrderEntryViewModel
             SearchRegularMenuSelected = True
             OrderTotalVisible = False
             CurrentOrderInfo = New Ticket
+            ShowFunctionButtons()
 
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)

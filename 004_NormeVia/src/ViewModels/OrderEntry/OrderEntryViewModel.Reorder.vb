@@ -35,7 +35,7 @@ Partial Public Class OrderEntryViewModel
 
             ' Take runs before the time-range check, so fewer buttons than the limit can appear
             ' when items are outside their hours.
-            Dim regularMenuItemsSelectedToLoad = RegularMenuItems.Where(AddressOf RegularMenuWeekdayConverter).Take(menuItemButtonsToLoan)
+            Dim regularMenuItemsSelectedToLoad = RegularMenuItems.Where(Function(x) x.MenuCategoryId = SelectedMenuCategoryId AndAlso RegularMenuWeekdayConverter(x)).Take(menuItemButtonsToLoan)
             Dim finalListOfMenuItems = New List(Of RegularMenu)
             If MenuItemCountersEnabled Then
                 Await GetMenuItemCounters()

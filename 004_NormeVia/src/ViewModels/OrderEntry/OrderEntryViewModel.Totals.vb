@@ -40,7 +40,14 @@ Namespace ViewModels.OrderEntry
                 GetTotalFix(order, guestCheckList)
                 CalculateDiscounts(order)
                 GetTotalFix(order, guestCheckList)
+                ' What the totals view shows: the taxes together and the total to the cent.
+                order.TaxTotal = order.Tax1.GetValueOrDefault + order.Tax2.GetValueOrDefault + order.Tax3.GetValueOrDefault
+                order.OrderTotalRounded = Math.Round(order.OrderTotal.GetValueOrDefault, 2)
                 OnPropertyChanged(NameOf(CurrentOrderInfo))
+                ' The guest check shows the lines and totals just worked out, and the buttons
+                ' that need items follow them.
+                FormatSimpleGuestCheck()
+                EnableDisableUiControlsFromTotals(guestCheckList)
             Catch ex As Exception
                 ErrorLog.WriteErrorLog(ex, NameOf(GetTotals))
             End Try

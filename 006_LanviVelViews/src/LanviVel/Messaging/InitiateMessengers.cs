@@ -238,6 +238,8 @@ namespace LanviVel.Messaging
                         await PagesFactory.PushAsync<RefundConfirmationView>(true);
                         break;
                     case XamarinPageType.RegularMenuPage:
+                    // The regular menu's item list, as the category buttons name it.
+                    case XamarinPageType.itemListPage:
                         await PagesFactory.PushAsync<RegularMenuPage>(true);
                         break;
                     case XamarinPageType.RemovedItemReasonsPage:

@@ -148,6 +148,8 @@ public static class MainPageShared
             var vm1 = Ioc.Default.GetRequiredService<OrderEntryViewModel>();
             var vm2 = Ioc.Default.GetRequiredService<SeatingChartXamarinViewModel>();
             var vm3 = Ioc.Default.GetRequiredService<ProgramInfoViewModel>();
+            // The time clock reads its settings on the setup message too, so it must exist before it is sent
+            var vm4 = Ioc.Default.GetRequiredService<TimeClockViewModel>();
         }
         catch (Exception ex)
         {
