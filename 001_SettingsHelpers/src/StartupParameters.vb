@@ -15,8 +15,13 @@ Public Module StartupParameters
         Return System.OperatingSystem.IsAndroid() OrElse HasParameter("Android")
     End Function
 
+    ''' <summary>
+    ''' True when started with "/TabletPos", or when the start says so in its runtime configuration
+    ''' (switch TabletPos), as the host that stands in for the Android head does.
+    ''' </summary>
     Public Function IsTabletPos() As Boolean
-        Return HasParameter("TabletPos")
+        Dim tabletSwitch As Boolean
+        Return HasParameter("TabletPos") OrElse (AppContext.TryGetSwitch("TabletPos", tabletSwitch) AndAlso tabletSwitch)
     End Function
 
     Public Function AddItemToSeperateOrder() As Boolean

@@ -618,6 +618,9 @@ Partial Public Class CloudbedsViewModel
     Public Async Function InitialSetup() As Task(Of Boolean)
         Try
             token = Await GetStringSetting("CloudbedsApiToken")
+            ' The API's address may be set for the store (with its trailing slash); else Cloudbeds' own.
+            Dim apiUrl As String = Await GetStringSetting("CloudbedsApiUrl")
+            If apiUrl <> "" Then baseAddress = apiUrl
             _roomChargeAutoPrintPostSignatureSlip = Await GetBooleanSetting("RoomChargeAutoPrintPostSignatureSlip")
             PleaseWaitBackground = "Khaki"
             PleaseWaitText = TT_TRANSACTIONINPROGRESS

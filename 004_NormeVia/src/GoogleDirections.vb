@@ -7,7 +7,7 @@ Imports LormeTia
 
 
 Public Class GoogleDirections
-    Private _baseUrl As String = "https://maps.googleapis.com/maps/api/directions/json?origin={0}&destination={1}&mode={2}&language={3}&sensor=false"
+    Private _baseUrl As String = If(Environment.GetEnvironmentVariable("WELSANEX_GOOGLE_URL"), "https://maps.googleapis.com") & "/maps/api/directions/json?origin={0}&destination={1}&mode={2}&language={3}&sensor=false"
     Private WithEvents client As New WebClient()
     Private serializer As New JsonSerializer()
     Public Delegate Sub DirectionsCompleteHandler(ByVal result As GoogleDirectionsResult)

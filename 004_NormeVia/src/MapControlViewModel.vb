@@ -1104,7 +1104,7 @@ Partial Public Class MapControlViewModel
     Private Function GetMap(Optional resetLatLng As Boolean = False) As System.Drawing.Bitmap
         Try
             Dim inv = Globalization.CultureInfo.InvariantCulture
-            Dim url As String = "https://maps.googleapis.com/maps/api/staticmap?size=640x640" &
+            Dim url As String = If(Environment.GetEnvironmentVariable("WELSANEX_GOOGLE_URL"), "https://maps.googleapis.com") & "/maps/api/staticmap?size=640x640" &
                 "&center=" & CenterLat.ToString(inv) & "," & CenterLng.ToString(inv) & "&zoom=" & zoom & "&maptype=" & MapType &
                 BuildPolylineString() & BuildPathString(resetLatLng)
             For i As Integer = 0 To 8

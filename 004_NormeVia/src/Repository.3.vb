@@ -119,11 +119,12 @@ Partial Public Class Repository
 
 #Region "Methods"
     ''' <summary>
-    ''' Returns True when no exception occurs. False follows only an exception, which is logged
-    ''' first.
+    ''' Prints the formatted report as it is on receipt printer 1. Returns True when no exception
+    ''' occurs. False follows only an exception, which is logged first.
     ''' </summary>
     Public Function PrintReport(report As String) As Boolean Implements IRepository.PrintReport
         Try
+            Call New PosExtensions._printJob().SendPrintJob(PosExtensions.ReceiptPrinter.GetReceiptPrinterName(1), report, "report", False, 1, False)
             Return True
         Catch ex As Exception
             SettingsHelpers.ErrorLog.WriteErrorLog(ex)

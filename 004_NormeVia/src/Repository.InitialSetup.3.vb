@@ -65,8 +65,17 @@ Partial Public Class Repository
         End Try
     End Function
 
+    ''' <summary>
+    ''' Makes the cloud service client from the store's cloud service settings and signs it in,
+    ''' when gift or loyalty cards go through the cloud service and its address is set.
+    ''' </summary>
     Private Async Function SetCloudServiceClient() As Task
         Try
+            If CloudServiceSettings Is Nothing OrElse String.IsNullOrEmpty(CloudServiceSettings.url) Then Exit Function
+            If Not (CloudServiceSettings.GiftCardsEnabled OrElse CloudServiceSettings.LoyaltyCardsEnabled) Then Exit Function
+            Dim client As New CloudClient.ClientLibrary()
+            Await client.InitialSetup(CloudServiceSettings)
+            CloudServiceClient = client
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
         End Try

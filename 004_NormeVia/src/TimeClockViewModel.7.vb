@@ -73,6 +73,8 @@ Partial Public Class TimeClockViewModel
 
                             WeakReferenceMessenger.Default.Send(New UserClockedInOutMessage() With {.IsClockedIn = True})
                             Dim timeSheetId = Await PosExtensions.TimeClock.TimeClock.InsertDefaultUserPermissionMap(CurrentUser.UserId)
+                            ' The mapping just added is looked up in the loaded list, so that list is loaded again first.
+                            Await Dataservice.GetPermissionsMap()
 
                             Dim timeSheetPunchId = Await HttpClient.ClockIn(CurrentUser.UserId, Dataservice.PermissionMapListAll.Where(Function(x) x.PermissionMapId = timeSheetId).FirstOrDefault())
                             ' The punch id returned by ClockIn is the one passed to

@@ -21,8 +21,20 @@ Inherits ViewModels.Base.BaseViewModel
 
 #Region " Timer "
 
-    Private Sub SetTimer()
+    Private _ordersTimer As Threading.Timer
 
+    ''' <summary>
+    ''' While Uber Eats is on, the inbox asks for the pending order count and the orders every 30
+    ''' seconds.
+    ''' </summary>
+    Private Sub SetTimer()
+        Try
+            _ordersTimer = New Threading.Timer(Sub(state)
+                                                   If UberEatsSettings IsNot Nothing AndAlso UberEatsSettings.UberEatsEnabled Then OrdersTimerTimer_Tick(Me, EventArgs.Empty)
+                                               End Sub, Nothing, 30000, 30000)
+        Catch ex As Exception
+            ex.WriteErrorLog
+        End Try
     End Sub
 
     ''' <summary>

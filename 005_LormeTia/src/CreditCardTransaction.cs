@@ -46,7 +46,8 @@ namespace LormeTia
         public double? Gratuity { get; set; }
         [NotMapped]
         public string GratuityText { get; set; }
-        public bool? IsHideDelete { get; set; }
+        /// <summary>A transaction not read from the store is neither hidden nor void.</summary>
+        public bool? IsHideDelete { get; set; } = false;
         public string MPAcqRefData { get; set; }
         public string MPRecordNo { get; set; }
         public int? OrderId { get; set; }
@@ -81,7 +82,7 @@ namespace LormeTia
         public int? UserId { get; set; }
         [NotMapped]
         public string UserName { get; set; }
-        public bool? Void { get; set; }
+        public bool? Void { get; set; } = false;
         public string XMLRequest { get; set; }
         public string XMLResponse { get; set; }
         [NotMapped]

@@ -545,7 +545,7 @@ public static class Enums
         TimeBasedActive = 6,
         TimeBasedStopped = 7,
         Deleted = RemoveItem,
-        NotHeld = 8,
+        NotHeld = NewItem,
         OnHold = HoldItem,
         Voided = 9,
     }

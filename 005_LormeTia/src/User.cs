@@ -15,6 +15,7 @@ namespace LormeTia
         {
             RowGuid = Guid.NewGuid();
             IsSynced = false;
+            TipsDeclaration = new TipsDeclarationInfo();
         }
 
         [Key]

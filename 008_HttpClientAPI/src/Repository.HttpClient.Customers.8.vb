@@ -39,7 +39,7 @@ Partial Public Class Repository
         Return result
     End Function
 
-    Public Async Function SaveGeocodeDistanceDuration(ByVal customer As Customer) As Task(Of Boolean)
+    Public Async Function SaveGeocodeDistanceDuration(ByVal customer As CustomerDetail) As Task(Of Boolean)
         Dim value As Boolean
         Try
             Dim result As String = JsonConvert.SerializeObject(customer)

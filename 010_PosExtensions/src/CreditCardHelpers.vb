@@ -70,7 +70,7 @@ Public Module CreditCardHelpers
         DcDirectModule = ccDCDirect
         EMVDcPreAuthModule = 17
         Magensa = 18
-        NewGenEPX = 19
+        NewGenEPX = ccDCDirect
         cPOSDc = ccDCDirect
         cPOSDcISO = 21
     End Enum

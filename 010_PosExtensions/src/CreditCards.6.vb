@@ -58,6 +58,8 @@ Partial Public Class CreditCards
                             .CardIssuer = IsStringNullOrEmpty(reader("CardIssuer"), "UnK")
                             .TransactionId = IsIntNullOrEmpty(reader("TransactionId"), 0)
                             .TransactionIdText = "TRANS ID" & PadSpacesRowHeader("TRANS ID", 12) & .TransactionId.ToString
+                            ' The card screen finds a listed transaction by the id typed or tapped under this name.
+                            .TicketEntryId = .TransactionId
                             .TxAmount = IsDoubleNullOrEmpty(reader("TxAmount"), 0)
                             .TransactionTypeId = IsIntNullOrEmpty(reader("TransactionTypeId"), 0)
                             .TransactionTypeText = TransactionTypeNameFromID(.TransactionTypeId)

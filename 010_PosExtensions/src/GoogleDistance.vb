@@ -20,7 +20,7 @@ Public Class GoogleDistance
                 queryString("sensor") = "false"
                 queryString("units") = deliveryMapSettings.GoogleMapsUnits
                 queryString("key") = deliveryMapSettings.GoogleMapsGeocodingApiKey
-                Dim uriBuilder = New UriBuilder("https://maps.googleapis.com/maps/api/distancematrix/json")
+                Dim uriBuilder = New UriBuilder(If(Environment.GetEnvironmentVariable("WELSANEX_GOOGLE_URL"), "https://maps.googleapis.com") & "/maps/api/distancematrix/json")
                 ' The collection's ToString URL-encodes each value, including the raw destination
                 ' text.
                 uriBuilder.Query = queryString.ToString()

@@ -20,7 +20,7 @@ Public Class _googleGeocode
                 values("address") = customerAddress
                 values("sensor") = "false"
                 values("key") = deliveryMapSettings.GoogleMapsGeocodingApiKey
-                Dim url = New UriBuilder("https://maps.google.com/maps/api/geocode/json") With {
+                Dim url = New UriBuilder(If(Environment.GetEnvironmentVariable("WELSANEX_GOOGLE_URL"), "https://maps.google.com") & "/maps/api/geocode/json") With {
                     .Query = values.ToString()
                 }
                 Dim jsonData As Byte() = wc.DownloadData(url.ToString())

@@ -326,6 +326,8 @@ Public Class MiniReportFormat
             ' The RTF codes are stripped only after the printer commands are added, so the cleanup
             ' also runs over the command bytes.
             report = MiniReportFormat.CleanRtf(report)
+            ' The report goes to receipt printer 1 under its title.
+            p.SendPrintJob(ReceiptPrinter.GetReceiptPrinterName(1), report, title, False, 1, False)
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
         End Try

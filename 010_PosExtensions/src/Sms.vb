@@ -10,6 +10,9 @@ Public Class Sms
         Try
             ' Send SMS using Twilio
             TwilioClient.Init(accountSid, authToken)
+            ' WELSANEX_TWILIO_URL sends the client's requests to that address (the stand-in) instead.
+            Dim twilioApiUrl = Environment.GetEnvironmentVariable("WELSANEX_TWILIO_URL")
+            If twilioApiUrl <> "" Then TwilioClient.SetRestClient(New Twilio.Clients.TwilioRestClient(accountSid, authToken, httpClient:=New Twilio.Http.SystemNetHttpClient(New System.Net.Http.HttpClient(New ApiAddressHandler(twilioApiUrl)))))
             Dim x = Twilio.Rest.Api.V2010.Account.MessageResource.CreateAsync(
                 to:=New Twilio.Types.PhoneNumber(toNumber),
                 from:=New Twilio.Types.PhoneNumber(fromNumber.ToString()),

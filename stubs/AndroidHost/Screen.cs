@@ -151,12 +151,23 @@ namespace AndroidHost
             }
             if (taps?.Count > 0)
             {
-                Add(sb, depth, "tap", TextsOf(e), () => taps.ForEach(g => g.SendTapped((View)e)), null);
+                // A tappable view that one button covers (a list row holding a button) passes the
+                // touch to that button too, as on the device.
+                var covering = ButtonsIn(e).ToList();
+                Add(sb, depth, "tap", TextsOf(e), () =>
+                {
+                    taps.ForEach(g => g.SendTapped((View)e));
+                    if (covering.Count == 1) covering[0].SendClicked();
+                }, null);
                 return;
             }
             foreach (var child in ((IElementController)e).LogicalChildren)
                 Walk(child, sb, depth + (e is Page ? 0 : 1));
         }
+
+        private static IEnumerable<IButtonController> ButtonsIn(Element e) =>
+            ((IElementController)e).LogicalChildren.Where(c => c is not VisualElement v || (v.IsVisible && v.IsEnabled))
+                .SelectMany(c => c is IButtonController b ? new[] { b } : ButtonsIn(c));
 
         private static List<string> ItemsOf(Picker p) =>
             p.ItemsSource != null ? p.ItemsSource.Cast<object>().Select(i => p.ItemDisplayBinding == null ? i?.ToString() : i?.ToString()).ToList() : p.Items.ToList();
@@ -175,8 +186,8 @@ namespace AndroidHost
                 if (select != null) Add(sb, depth, "item", text, () => select(item, i), null);
                 else sb.Append(' ', depth * 2).AppendLine(text);
                 var inner = new StringBuilder();
-                // Buttons inside an item row are touchable too (the row may be one button itself).
-                if (view is IButtonController) Walk(view, inner, depth + 1);
+                // Buttons inside an item row are touchable too (the row may be one button or tappable itself).
+                if (view is IButtonController || view.GestureRecognizers.OfType<TapGestureRecognizer>().Any()) Walk(view, inner, depth + 1);
                 else foreach (var child in ((IElementController)view).LogicalChildren) Walk(child, inner, depth + 1);
                 if (Targets.Count > start + (select != null ? 1 : 0)) sb.Append(inner);
                 index++;

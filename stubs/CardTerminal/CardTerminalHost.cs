@@ -8,6 +8,7 @@ using Microsoft.AspNetCore.Builder;
 using Microsoft.AspNetCore.Hosting;
 using Microsoft.AspNetCore.Http;
 using Microsoft.Extensions.Configuration;
+using Microsoft.Extensions.DependencyInjection;
 
 namespace CardTerminal
 {
@@ -27,6 +28,7 @@ namespace CardTerminal
             var port = config["CardTerminal:Port"] ?? Environment.GetEnvironmentVariable("WELSANEX_CARDTERMINAL_PORT") ?? "8080";
             builder.WebHost.UseUrls("http://" + address + ":" + port);
             var terminal = new Terminal(config.GetValue("CardTerminal:DeclineAbove", 1000.00m), config["CardTerminal:Card"] ?? "4111111111111111");
+            builder.Services.AddSingleton(terminal);
             var app = builder.Build();
             app.MapPost("/ProcessEMVTransaction", async context =>
             {

@@ -36,6 +36,9 @@ namespace CardTerminal
             this.card = card;
         }
 
+        /// <summary>What it has answered, one line a request: its TranCode, CmdStatus and TextResponse.</summary>
+        public List<string> Answered { get; } = new List<string>();
+
         /// <summary>The reply to one request, as the terminal sends it back.</summary>
         public string Answer(string request)
         {
@@ -80,6 +83,7 @@ namespace CardTerminal
                     default:
                         Status(reply, "Error", "INVALID TRANSACTION"); break;
                 }
+                Answered.Add(tranCode + " " + reply["CmdStatus"] + " " + reply["TextResponse"]);
                 var xml = new StringBuilder("<?xml version=\"1.0\"?>\r\n<RStream>\r\n");
                 foreach (var field in reply)
                     xml.Append('<').Append(field.Key).Append('>').Append(SecurityElement.Escape(field.Value)).Append("</").Append(field.Key).Append(">\r\n");

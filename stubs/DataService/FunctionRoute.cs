@@ -100,7 +100,21 @@ namespace DataService
                 return value.ToObject(parameter.ParameterType, JsonSerializer.CreateDefault());
             if (parameter.HasDefaultValue && parameter.DefaultValue != null && parameter.DefaultValue != DBNull.Value)
                 return parameter.DefaultValue;
+            // A report's header that the client doesn't send is the store's own, from its settings.
+            if (parameter.ParameterType == typeof(LormeTia.MiniReportHeaderText))
+                return StoreHeader();
             return parameter.ParameterType.IsValueType ? Activator.CreateInstance(parameter.ParameterType) : null;
+        }
+
+        static LormeTia.MiniReportHeaderText StoreHeader()
+        {
+            string Setting(string key) => PosExtensions.Utilities.MiscUtilities.GetString(key, "").GetAwaiter().GetResult();
+            return new LormeTia.MiniReportHeaderText
+            {
+                BusinessName = Setting("BusinessName"), BusinessAddress = Setting("BusinessAddress"), BusinessAddressLine2 = Setting("BusinessAddressLine2"),
+                BusinessCity = Setting("BusinessCity"), BusinessRegion = Setting("BusinessRegion"), BusinessPostalCode = Setting("BusinessPostalCode"),
+                BusinessTelephone = Setting("BusinessTelephone")
+            };
         }
 
         /// <summary>

@@ -39,6 +39,11 @@ namespace DataService
                 using var db = new AppDBContext();
                 return await db.NoSaleReasons.OrderBy(x => x.NoSaleReason1).ToListAsync();
             });
+            Get(api, "settle/foreigncurrencylist", async q =>
+            {
+                using var db = new AppDBContext();
+                return await db.ForeignCurrencies.OrderBy(x => x.CurrencyName).ToListAsync();
+            });
             Get(api, "seatingcharts/seatingcharts", async q =>
             {
                 using var db = new AppDBContext();
@@ -72,6 +77,8 @@ namespace DataService
                 await JsonReply.Write(context, await SaveTransaction(dto));
             });
             RoutesSettle.Map(api);
+            RoutesOrderEntry.Map(api);
+            RoutesDesktop.Map(api);
         }
 
         static void Get(RouteGroupBuilder api, string route, Func<IQueryCollection, Task<object>> work) =>
@@ -109,7 +116,7 @@ namespace DataService
         /// Records a payment on the order, then sets the order's status by PosExtensions' own rules
         /// (MiscUtilities.SetOrderStatus: settled when its transactions cover its total).
         /// </summary>
-        static async Task<TransactionStatus> SaveTransaction(SaveTransactionDTO dto)
+        internal static async Task<TransactionStatus> SaveTransaction(SaveTransactionDTO dto)
         {
             var order = dto.currentOrder;
             var transaction = new Transaction
@@ -130,6 +137,7 @@ namespace DataService
                 Void = false,
                 Archived = false,
                 DrawerReset = false,
+                DrawerResetId = 0,
                 RowGuid = Guid.NewGuid()
             };
             using (var db = new AppDBContext())

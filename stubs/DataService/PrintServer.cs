@@ -4,7 +4,7 @@
 // customer receipts (TabletServerCustomerReceipts, handed out by PrintTabletServerCustomerReceipts).
 // Every second it takes them and prints each through PosExtensions' _printJob (stubs/Printers
 // here). The print server's own receipt layout is not in the code: a receipt is the order's lines
-// and totals in PosExtensions' receipt printer format (ReceiptPrinter).
+// and totals (as the settle screen works them out) in PosExtensions' receipt printer format.
 using System;
 using System.Linq;
 using System.Threading;
@@ -51,8 +51,8 @@ namespace DataService
 
         static async Task<string> Receipt(int orderId)
         {
-            var order = await OrderEntry.GetOrder(orderId);
-            var info = new CustomerReceiptInfo { SplitEvenCount = 1 };
+            var order = await _settleScreenClasses.LoadOrderToSettle(orderId, false);
+            var info = new CustomerReceiptInfo { SplitEvenCount = order.Split.GetValueOrDefault() };
             var text = ReceiptPrinter.PrintStoreInfo(await PosExtensions.Utilities.MiscUtilities.GetString("BusinessName")) + "Order #" + orderId + "\n";
             foreach (var item in await OrderEntry.GetOrderDetails(orderId, 30))
             {

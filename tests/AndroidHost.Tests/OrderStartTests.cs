@@ -1,6 +1,7 @@
 using System;
 using System.Diagnostics;
 using System.IO;
+using System.Linq;
 using DataService.Tests;
 using Xunit;
 
@@ -19,11 +20,11 @@ namespace AndroidHost.Tests
 
         string Run(string script) => RunAt(port, script);
 
-        /// <summary>Runs the host on the script after logging in; returns what it printed from the first New Order tap on.</summary>
-        internal static string RunAt(int port, string script)
+        /// <summary>Runs the host on the script after logging in (with more saved preferences, as JSON members, if given); returns what it printed from the first New Order tap on.</summary>
+        internal static string RunAt(int port, string script, string morePreferences = "")
         {
             var preferences = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".json");
-            File.WriteAllText(preferences, $"{{\"DataServiceIp\":\"127.0.0.1\",\"DataServicePort\":\"{port}\"}}");
+            File.WriteAllText(preferences, $"{{\"DataServiceIp\":\"127.0.0.1\",\"DataServicePort\":\"{port}\"{morePreferences}}}");
             var start = new ProcessStartInfo("dotnet", Path.Combine(AppContext.BaseDirectory, "AndroidHost.dll"))
             {
                 RedirectStandardInput = true, RedirectStandardOutput = true, UseShellExecute = false
@@ -95,6 +96,52 @@ namespace AndroidHost.Tests
             foreach (var action in new[] { "START NEW", "RECALL", "TRANSFER", "SPLIT", "COMBINE", "VOID" })
                 Assert.Contains("button: " + action, screen);
             Assert.Contains("Dine In ORDER ", screen.Substring(screen.IndexOf("=== OrderEntryPage ===")));
+        }
+    }
+
+    /// <summary>B3 on its own database, where every table of the seeded room has one open order.</summary>
+    public class TableStatusTests : IClassFixture<RunningDataService>
+    {
+        readonly RunningDataService service;
+
+        public TableStatusTests(RunningDataService service) => this.service = service;
+
+        [Fact]
+        public void B3_AnOccupiedTableOffersTheStatusesAndTheOneTappedIsSaved()
+        {
+            for (var table = 1; table <= 6; table++)
+                service.Client.SQLExecute("INSERT INTO Tickets (UserId, OrderTypeId, SeatingChartId, Subtotal, Settled, Void, Archived, CheckIn, TimeDateStamp) VALUES (1, 1, " + table + ", 12.5, 0, 0, 0, 0, GETDATE())").Wait();
+            // Tables 1-6, the order, six actions, then each status as an item and its button: Dirty's button is #21.
+            var screen = OrderStartTests.RunAt(new Uri(service.BaseAddress).Port, "tap NEW ORDER\ntap #2\nwait 1000\ntap #1\nwait 1500\nshow\ntap #21\nwait 1500\n");
+            foreach (var status in new[] { "Available", "Seated", "Check Presented", "Dirty", "Reserved" })
+                Assert.Contains("button: " + status, screen);
+            Assert.Contains("[21] button: Dirty", screen);
+            Assert.Single(Enumerable.Range(1, 6), table => service.Client.GetTableStatus(table).Result == 7);
+        }
+    }
+
+    /// <summary>B4 on its own database, where every table of the seeded room has two open orders.</summary>
+    public class TableOrdersTests : IClassFixture<RunningDataService>
+    {
+        readonly RunningDataService service;
+
+        public TableOrdersTests(RunningDataService service) => this.service = service;
+
+        [Fact]
+        public void B4_ATablesOrdersAreListedAndTheChosenOneIsTransferredSplitCombinedOrVoided()
+        {
+            for (var table = 1; table <= 6; table++)
+                for (var user = 1; user <= 2; user++)
+                    service.Client.SQLExecute("INSERT INTO Tickets (UserId, OrderTypeId, SeatingChartId, Subtotal, Settled, Void, Archived, CheckIn, TimeDateStamp) VALUES (" + user + ", 1, " + table + ", 12.5, 0, 0, 0, 0, GETDATE())").Wait();
+            const string table1 = "tap #2\nwait 1000\ntap #1\nwait 1500\n";
+            var screen = OrderStartTests.RunAt(new Uri(service.BaseAddress).Port, "tap NEW ORDER\n" + table1 + "show\ntap #17\nwait 500\ntap TRANSFER\nwait 2000\nback\nwait 1000\n"
+                + table1 + "tap SPLIT\nwait 1500\nback\nwait 1000\n" + table1 + "tap COMBINE\nwait 1500\nback\nwait 1000\n" + table1 + "tap VOID\nwait 1500\n");
+            var second = System.Text.RegularExpressions.Regex.Match(screen, @"\[17\] button: ORDER  # (\d+)").Groups[1].Value;
+            Assert.Contains("2 ORDERS - 0 GUESTS", screen);
+            Assert.Matches(@"TRANSFER ?THE ?ORDER " + second, screen);
+            Assert.Contains("=== SELECT THE SPLIT METHOD ===", screen);
+            Assert.Contains("=== SELECT THE ORDERS TO COMBINE WITH ORDER #", screen);
+            Assert.Contains("item: CUSTOMER CHANGED MIND", screen);
         }
     }
 }

@@ -25,10 +25,9 @@ namespace AndroidHost.Tests
         }
 
         /// <summary>
-        /// Not yet whole (README, "Parts not whole yet"): CustomerInfoFields binds a people-title list
-        /// and CreditCardsOrderSummaryView a tip view model that no view model or entity holds.
+        /// Pages and views not yet whole (README, "Parts not whole yet"), left out of this test: none now.
         /// </summary>
-        private static readonly string[] NotWhole = { "CustomerInfoFields", "CustomerInfoFieldsPage", "CreditCardsOrderSummaryView", "CreditCardsPage" };
+        private static readonly string[] NotWhole = { };
 
         public static IEnumerable<object[]> Screens() =>
             typeof(LanviVel.App).Assembly.GetTypes()

@@ -30,6 +30,7 @@ Public MustInherit Class DesktopStore
     Private ReadOnly _taxesBefore As List(Of Tax)
     Private ReadOnly _orderTypesBefore As List(Of OrderType)
     Private ReadOnly _themeBefore As AppTheme
+    Private ReadOnly _usersBefore As List(Of User)
 
     Protected Sub New(service As RunningDataService)
         Me.Service = service
@@ -40,8 +41,13 @@ Public MustInherit Class DesktopStore
         _taxesBefore = Store.Taxes
         _orderTypesBefore = Store.OrderTypes
         _themeBefore = Store.AppTheme
+        _usersBefore = Store.Users
         ' The lists the start loads from the service (taxes, payment types, report header ...).
         Store.InitialSetup(True).Wait()
+        Store.Users = Service.Client.GetUsers().Result.ToList()
+        Store.DeliveryMapSettings = Service.Client.GetDeliveryMapSettings().Result
+        Store.OrderTypes = Service.Client.OrderTypes().Result.ToList()
+        Store.AppTheme = Service.Client.GetAppTheme().Result
         Store.CurrentUser = New User With {.UserId = 1, .CurrentPermission = New Permission With {.AllowViewManagerScreenTotals = True}}
     End Sub
 
@@ -65,11 +71,40 @@ Public MustInherit Class DesktopStore
         Assert.True(condition(), "not reached in 20 s")
     End Function
 
+    ''' <summary>The cash that drawer 1 of this station should hold, as the service counts it.</summary>
+    Protected Async Function CashInDrawerOne() As Task(Of Double)
+        Dim drawer = Await Service.Client.CashDrawerResetSummary(1, False, "", "", "", "", "", Store.MiniReportHeaderText,
+            PosExtensions.Utilities.MiscUtilities.GetPosStationId(), 0, False, False, False)
+        Return drawer.CashInDrawer
+    End Function
+
+    ''' <summary>The first value that the query finds in the store database (its values as parameters).</summary>
+    Protected Shared Function Scalar(sql As String, ParamArray values As Object()) As Object
+        Using connection As New System.Data.SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+            connection.Open()
+            Using command As New System.Data.SqlClient.SqlCommand(sql, connection)
+                For i = 0 To values.Length - 1
+                    command.Parameters.AddWithValue("@p" & i, values(i))
+                Next
+                Return command.ExecuteScalar()
+            End Using
+        End Using
+    End Function
+
+    ''' <summary>The text of the one document that the printer stand-in printed under this name (waits 10 s).</summary>
+    Protected Async Function Printed(documentName As String) As Task(Of String)
+        Dim folder = IO.Path.Combine(Service.Folder, "Printers")
+        Dim pattern = "*_" & documentName.Replace(" ", "-") & "_*"
+        Await Until(Function() IO.Directory.Exists(folder) AndAlso IO.Directory.GetFiles(folder, pattern).Length > 0)
+        Return IO.File.ReadAllText(IO.Directory.GetFiles(folder, pattern).Single())
+    End Function
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Store.CurrentUser = _userBefore
         Store.Taxes = _taxesBefore
         Store.OrderTypes = _orderTypesBefore
         Store.AppTheme = _themeBefore
+        Store.Users = _usersBefore
     End Sub
 
 End Class

@@ -12,8 +12,12 @@ Public Class LoginPadTests
     Private Class Services
         Implements IServiceProvider
         Public Repository As IRepository
+        ' The screens that the view models reach through ServiceReferences, made once each when asked.
+        Private ReadOnly Screens As New Collections.Concurrent.ConcurrentDictionary(Of Type, Object)
         Public Function GetService(serviceType As Type) As Object Implements IServiceProvider.GetService
-            Return If(serviceType Is GetType(IRepository), Repository, Nothing)
+            If serviceType Is GetType(IRepository) Then Return Repository
+            If Not GetType(ViewModels.Base.BaseViewModel).IsAssignableFrom(serviceType) Then Return Nothing
+            Return Screens.GetOrAdd(serviceType, Function(t) Activator.CreateInstance(t))
         End Function
     End Class
 

@@ -59,4 +59,81 @@ Public Class ManagerViewModelTests
         Assert.Contains(logs, Function(x) x.TextReport.Contains("DRAWER RESET ID"))
     End Function
 
+    <Fact>
+    Public Async Function EndOfDay_ClosesTheBusinessDay() As Task
+        Dim order As New Ticket With {.UserId = 2, .TerminalId = 1, .OrderTypeId = 1, .SeatingChartId = 1, .Guests = 1, .Subtotal = 10, .Tax1 = 0.8, .CustomerName = "", .Notes = ""}
+        Dim item As New TicketDetail With {.Qty = 1, .ItemName = "Burger", .PriceEach = 10, .TaxRateId = 1, .ItemType = Enums.eItemTypeId.RegularItem, .ItemId = 3, .GuestId = 1}
+        Dim orderId = Await Service.Client.SaveOrder(New SubmitOrderDTO With {.Order = order, .OrderDetails = New List(Of TicketDetail) From {item}, .UserId = 2})
+        Dim toSettle = Await Service.Client.LoadOrderToSettle(orderId, False)
+        Await Service.Client.SaveTransaction(1, 10.8, 20, 0, 0, toSettle, 1, False, False, 0, 0, 0)
+        Dim manager = Await Open(Function() New ManagerViewModel())
+
+        manager.MainButtonClickedCommand.Execute("ENDOFDAY")
+        Await Until(Function() manager.EndOfDayVisible)
+        Dim day = manager.EndOfDayInfo
+        Assert.True(day.OrdersSettledCount >= 1)
+        Assert.True(day.EndOfDayButtonVisible)
+
+        manager.MainButtonClickedCommand.Execute("RUNENDOFDAY")
+        Await Until(Function() day.EndOfDayID > 0 AndAlso manager.EndOfDayInfo IsNot day)
+        Assert.Equal(0, manager.EndOfDayInfo.OrdersSettledCount)
+    End Function
+
+    ''' <summary>An order of the seeded server (user 2) that no payment covers yet: what the server owes.</summary>
+    Private Async Function ServerOrders(price As Double) As Task
+        Dim order As New Ticket With {.UserId = 2, .TerminalId = 1, .OrderTypeId = 1, .SeatingChartId = 1, .Guests = 1, .Subtotal = price, .Tax1 = 0, .CustomerName = "", .Notes = ""}
+        Dim item As New TicketDetail With {.Qty = 1, .ItemName = "Burger", .PriceEach = price, .TaxRateId = 0, .ItemType = Enums.eItemTypeId.RegularItem, .ItemId = 3, .GuestId = 1}
+        Await Service.Client.SaveOrder(New SubmitOrderDTO With {.Order = order, .OrderDetails = New List(Of TicketDetail) From {item}, .UserId = 2})
+    End Function
+
+    <Fact>
+    Public Async Function EmployeeBanking_DepositThenEndShift() As Task
+        Await ServerOrders(30)
+        Dim manager = Await Open(Function() New ManagerViewModel())
+        manager.MainButtonClickedCommand.Execute("EMPLOYEEBANKING")
+        Await Until(Function() manager.EmployeeBankingVisible)
+        Dim server = manager.EmployeeBankingList.Single(Function(x) x.User.UserId = 2)
+        Assert.True(server.LiabilityReport.Liability >= 30)
+
+        manager.EmployeeBankingDepositCommand.Execute(server.UserGuid)
+        For Each key In {"2", "0", "0", "0", "100"}
+            manager.EmployeeBankDepositNumberPadCommand.Execute(key)
+        Next
+        Await Until(Function() manager.EmployeeBankDepositsList.Any(Function(x) x.UserId = 2 AndAlso x.Amount = 20))
+
+        manager.EmployeeBankingEndShiftCommand.Execute(manager.EmployeeBankingList.Single(Function(x) x.User.UserId = 2).UserGuid)
+        Assert.True(manager.EndShiftVisible)
+        manager.MainButtonClickedCommand.Execute("ENDSHIFTCONFIRM")
+        Await Until(Function() Not manager.EndShiftVisible AndAlso manager.EmployeeBankingVisible)
+        Assert.Contains(Await Service.Client.EndShiftLogsList(), Function(x) x.UserId = 2 AndAlso x.ManagerID = 1)
+    End Function
+
+    <Fact>
+    Public Async Function MiniReport_IsShownAndPrinted() As Task
+        Dim manager = Await Open(Function() New ManagerViewModel())
+        Assert.NotEmpty(manager.ManagerReportsList)
+        manager.MainButtonClickedCommand.Execute("REPORTS")
+        Await Until(Function() manager.ReportsVisible)
+        Assert.False(String.IsNullOrEmpty(manager.SelectedMiniReport.ReportText))
+
+        manager.MainButtonClickedCommand.Execute("PRINTMINIREPORT")
+        Dim paper = Await Printed("manager report")
+        Dim lastLine = manager.SelectedMiniReport.ReportText.Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries).Last(Function(x) x.Trim() <> "").Trim()
+        Assert.Contains(lastLine, paper)
+        Assert.Contains("Sample Store", paper)
+    End Function
+
+    <Fact>
+    Public Async Function EventPricing_ManualEventIsSwitchedOn() As Task
+        Scalar("Insert Into EventPricing (EventName, Disable, SpecialType, ShowOnManagerScreen, AddAmount) Values (@p0, 1, 0, 1, 1.5)", "HAPPY HOUR")
+        Dim manager = Await Open(Function() New ManagerViewModel())
+        manager.MainButtonClickedCommand.Execute("SHOWEVENTPRICING")
+        Await Until(Function() manager.EventPricingVisible)
+        Dim happyHour = manager.EventPricingManual.Single(Function(x) x.EventName = "HAPPY HOUR")
+
+        manager.EventPriceManualCommand.Execute(happyHour)
+        Await Until(Function() manager.EventPricingSelectedText = "HAPPY HOUR")
+        Assert.Equal(0, CInt(Scalar("Select Count(*) From EventPricing Where EventName = @p0 And Disable = 1", "HAPPY HOUR")))
+    End Function
+
 End Class

@@ -34,6 +34,7 @@ End Class
 ''' 010's own functions against the new database: login, an order saved and read back, an entity
 ''' query and the schema-update check.
 ''' </summary>
+<Collection("Store database")>
 Public Class StoreDatabaseTests
     Implements IClassFixture(Of StoreDatabase)
 
@@ -97,7 +98,7 @@ Public Class StoreDatabaseTests
     <Fact>
     Public Async Function EntityQueryReadsTheSeededMenuAndUsers() As Task
         Using db As New AppDBContext()
-            Assert.Equal(6, db.RegularMenuItems.Where(Function(x) x.Visibility <> 0).Count())
+            Assert.Equal(7, db.RegularMenuItems.Where(Function(x) x.Visibility <> 0).Count())
         End Using
         Dim manager = Await _userAndPermissionsClasses.UserById(1)
         Assert.Equal("Mary Manager", manager.FullNameFirstLast)

@@ -7,6 +7,9 @@ namespace LanviVel.Views.CreditCards
     [XamlCompilation(XamlCompilationOptions.Compile)]
     public partial class CreditCardsTransactionButtonsView : ContentView
     {
-        
+        public CreditCardsTransactionButtonsView()
+        {
+            InitializeComponent();
+        }
     }
 }

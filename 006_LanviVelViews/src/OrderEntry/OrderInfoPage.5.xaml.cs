@@ -29,7 +29,7 @@ namespace LanviVel.Views.OrderEntry
             /// </summary>
             internal object LoadDataTemplate()
             {
-                var orderInfoView = FindByName("orderInfoView");
+                var orderInfoView = FindByName("orderInfoView") ?? root;
 
                 var button = new SfButton();
                 button.SetValue(View.MarginProperty, new Thickness(5d, 10d));
@@ -37,8 +37,7 @@ namespace LanviVel.Views.OrderEntry
                 button.SetValue(SfButton.BorderColorProperty, Color.White);
                 button.SetValue(SfButton.BorderWidthProperty, 1d);
                 // The command lives on the page's view model, not on the item, so the source is
-                // the named page element; if it is not found, the binding has no page source and
-                // the command is not resolved.
+                // the named page element, else the page the template was made for.
                 button.SetBinding(SfButton.CommandProperty,
                     new Binding("BindingContext.ChangeOrderTypeCommand", source: orderInfoView));
                 button.SetBinding(SfButton.CommandParameterProperty, new Binding("OrderTypeId"));

@@ -46,7 +46,8 @@ namespace LanviVel.Views.OrderEntry
         /// </summary>
         private void QtyUpDown_ValueChanged(object sender, ValueEventArgs e)
         {
-            
+            // The line and its modifiers are priced at the new quantity and the totals follow.
+            vm()?.UpdateQuantity();
         }
 
 

@@ -62,7 +62,10 @@ INSERT INTO [dbo].[RegularMenu] ([RegularItemId], [ItemName], [PrepText], [MenuC
 INSERT INTO [dbo].[RegularMenu] ([RegularItemId], [ItemName], [PrepText], [MenuCategoryId], [ButtonPosition], [Visibility], [Availability], [Price], [TaxRateId], [Prep1], [OrderTypeId], [RestrictDays], [TimeOn], [TimeOff], [Day1], [Day2], [Day3], [Day4], [Day5], [Day6], [Day7], [RevenueCenterId], [ButtonImageId], [RecipeImageId], [WebImageId], [dnImageType], [dnImagePathId]) VALUES (4, N'Chicken Sandwich', N'Chicken Sandwich', 2, 4, 2, 0, 10.49, 1, 1, 0, 0, N'1900-01-01 00:00:00', N'1900-01-01 23:59:00', 1, 1, 1, 1, 1, 1, 1, 0, 0, 0, 0, 0, 0)
 INSERT INTO [dbo].[RegularMenu] ([RegularItemId], [ItemName], [PrepText], [MenuCategoryId], [ButtonPosition], [Visibility], [Availability], [Price], [TaxRateId], [Prep1], [OrderTypeId], [RestrictDays], [TimeOn], [TimeOff], [Day1], [Day2], [Day3], [Day4], [Day5], [Day6], [Day7], [RevenueCenterId], [ButtonImageId], [RecipeImageId], [WebImageId], [dnImageType], [dnImagePathId]) VALUES (5, N'Soda', N'Soda', 3, 5, 2, 0, 1.99, 1, 0, 0, 0, N'1900-01-01 00:00:00', N'1900-01-01 23:59:00', 1, 1, 1, 1, 1, 1, 1, 0, 0, 0, 0, 0, 0)
 INSERT INTO [dbo].[RegularMenu] ([RegularItemId], [ItemName], [PrepText], [MenuCategoryId], [ButtonPosition], [Visibility], [Availability], [Price], [TaxRateId], [Prep1], [OrderTypeId], [RestrictDays], [TimeOn], [TimeOff], [Day1], [Day2], [Day3], [Day4], [Day5], [Day6], [Day7], [RevenueCenterId], [ButtonImageId], [RecipeImageId], [WebImageId], [dnImageType], [dnImagePathId]) VALUES (6, N'Iced Tea', N'Iced Tea', 3, 6, 2, 0, 1.99, 1, 0, 0, 0, N'1900-01-01 00:00:00', N'1900-01-01 23:59:00', 1, 1, 1, 1, 1, 1, 1, 0, 0, 0, 0, 0, 0)
+INSERT INTO [dbo].[RegularMenu] ([RegularItemId], [ItemName], [PrepText], [MenuCategoryId], [ButtonPosition], [Visibility], [Availability], [Price], [TaxRateId], [Prep1], [OrderTypeId], [RestrictDays], [TimeOn], [TimeOff], [Day1], [Day2], [Day3], [Day4], [Day5], [Day6], [Day7], [RevenueCenterId], [ButtonImageId], [RecipeImageId], [WebImageId], [dnImageType], [dnImagePathId], [PriceByWeight], [PriceByWeightMultiplier], [PriceByWeightSuffix]) VALUES (7, N'Shrimp', N'Shrimp', 2, 7, 2, 0, 12.0, 1, 1, 0, 0, N'1900-01-01 00:00:00', N'1900-01-01 23:59:00', 1, 1, 1, 1, 1, 1, 1, 0, 0, 0, 0, 0, 0, 1, 1.0, N'lb')
 SET IDENTITY_INSERT [dbo].[RegularMenu] OFF
+GO
+INSERT INTO [dbo].[PrepPrinterDeviceSettings] ([PrepPrinterId], [IsEnabled], [PrinterName], [FriendlyName], [PrinterType], [FontSize], [CodePage]) VALUES (1, 1, N'Kitchen', N'Kitchen', 0, 0, 0)
 GO
 SET IDENTITY_INSERT [dbo].[OptionalLevels] ON
 INSERT INTO [dbo].[OptionalLevels] ([OptionalLevelId], [ButtonCaption], [PrepText], [QuantityMultiplier], [Visibility], [ButtonImageId], [RecipeImageId], [dnImageType], [dnImagePathId]) VALUES (1, N'ADD', N'ADD', 1.0, 2, 0, 0, 0, 0)
@@ -89,6 +92,32 @@ INSERT INTO [dbo].[MenuOptionalAssignments] ([MenuOptionalMapId], [RegularItemId
 INSERT INTO [dbo].[MenuOptionalAssignments] ([MenuOptionalMapId], [RegularItemId], [OptionalGroupId], [SortOrder], [Mandatory]) VALUES (2, 3, 2, 2, 0)
 INSERT INTO [dbo].[MenuOptionalAssignments] ([MenuOptionalMapId], [RegularItemId], [OptionalGroupId], [SortOrder], [Mandatory]) VALUES (3, 4, 2, 1, 0)
 SET IDENTITY_INSERT [dbo].[MenuOptionalAssignments] OFF
+GO
+-- Inventory: two stock items with their SKUs, the lists they are filed under, what is on hand
+-- (the received quantities remaining) and the reasons for shrinkage
+SET IDENTITY_INSERT [dbo].[InventoryCategories] ON
+INSERT INTO [dbo].[InventoryCategories] ([InventoryCategoryId], [InventoryCategory], [Markup], [Disable]) VALUES (1, N'Produce', 0.0, 0)
+INSERT INTO [dbo].[InventoryCategories] ([InventoryCategoryId], [InventoryCategory], [Markup], [Disable]) VALUES (2, N'Beverages', 0.0, 0)
+SET IDENTITY_INSERT [dbo].[InventoryCategories] OFF
+SET IDENTITY_INSERT [dbo].[InventoryUnits] ON
+INSERT INTO [dbo].[InventoryUnits] ([InventoryUnitId], [InventoryUnit], [InventoryUnitAbbreviation], [PackDescription], [CaseDescription]) VALUES (1, N'Each', N'ea', N'Pack', N'Case')
+SET IDENTITY_INSERT [dbo].[InventoryUnits] OFF
+SET IDENTITY_INSERT [dbo].[InventoryAisles] ON
+INSERT INTO [dbo].[InventoryAisles] ([AisleId], [AisleName], [Disable], [BackRoom], [SortOrder]) VALUES (1, N'Walk-in Cooler', 0, 1, 1)
+SET IDENTITY_INSERT [dbo].[InventoryAisles] OFF
+SET IDENTITY_INSERT [dbo].[Suppliers] ON
+INSERT INTO [dbo].[Suppliers] ([SupplierId], [Supplier], [Disable], [IsPreferred]) VALUES (1, N'Fresh Foods Co', 0, 1)
+SET IDENTITY_INSERT [dbo].[Suppliers] OFF
+SET IDENTITY_INSERT [dbo].[Inventory] ON
+INSERT INTO [dbo].[Inventory] ([InventoryId], [ItemName], [UnitSKU], [InventoryCategoryId], [InventoryUnitId], [AisleId], [SupplierId], [ItemsPerPack], [PacksPerCase], [ReorderLevel], [MaximumQuantity], [Disable]) VALUES (1, N'Tomatoes', N'0123456789012', 1, 1, 1, 1, 1, 1, 10.0, 100.0, 0)
+INSERT INTO [dbo].[Inventory] ([InventoryId], [ItemName], [UnitSKU], [InventoryCategoryId], [InventoryUnitId], [AisleId], [SupplierId], [ItemsPerPack], [PacksPerCase], [ReorderLevel], [MaximumQuantity], [Disable]) VALUES (2, N'Cola Syrup', N'0987654321098', 2, 1, 1, 1, 1, 1, 2.0, 20.0, 0)
+SET IDENTITY_INSERT [dbo].[Inventory] OFF
+INSERT INTO [dbo].[InventoryReceived] ([InventoryItemId], [QtyReceived], [QtyRemaining], [UnitCost], [TotalCost], [UserId], [SupplierId], [InvoiceNumber]) VALUES (1, 40.0, 40.0, 0.5, 20.0, 1, 1, N'1001')
+INSERT INTO [dbo].[InventoryReceived] ([InventoryItemId], [QtyReceived], [QtyRemaining], [UnitCost], [TotalCost], [UserId], [SupplierId], [InvoiceNumber]) VALUES (2, 12.0, 12.0, 8.0, 96.0, 1, 1, N'1001')
+SET IDENTITY_INSERT [dbo].[InventoryAdjustReasons] ON
+INSERT INTO [dbo].[InventoryAdjustReasons] ([InventoryAdjustReasonId], [InventoryAdjustReason]) VALUES (1, N'Spoiled')
+INSERT INTO [dbo].[InventoryAdjustReasons] ([InventoryAdjustReasonId], [InventoryAdjustReason]) VALUES (2, N'Damaged')
+SET IDENTITY_INSERT [dbo].[InventoryAdjustReasons] OFF
 GO
 SET IDENTITY_INSERT [dbo].[BarMenu] ON
 INSERT INTO [dbo].[BarMenu] ([BarItemId], [BarMenuItem], [MenuCategoryId], [ButtonPosition], [Visibility], [Availability], [Price], [TimeOn], [TimeOff], [ButtonImageId], [dnImagePathId], [dnImageType], [RevenueCenterId], [WebImageId]) VALUES (1, N'Draft Beer', 4, 1, 2, 0, 5.0, N'1900-01-01 00:00:00', N'1900-01-01 23:59:00', 0, 0, 0, 0, 0)
@@ -258,6 +287,7 @@ INSERT INTO [dbo].[ForeignLanguages] ([EnglishText], [ScreenID]) VALUES (N'MINIM
 INSERT INTO [dbo].[ForeignLanguages] ([EnglishText], [ScreenID]) VALUES (N'MINIMUM TIPS DECLARATION', 0)
 INSERT INTO [dbo].[ForeignLanguages] ([EnglishText], [ScreenID]) VALUES (N'MISC', 0)
 INSERT INTO [dbo].[ForeignLanguages] ([EnglishText], [ScreenID]) VALUES (N'MISC ITEM', 0)
+INSERT INTO [dbo].[ForeignLanguages] ([EnglishText], [ScreenID]) VALUES (N'MY ORDERS', 0)
 INSERT INTO [dbo].[ForeignLanguages] ([EnglishText], [ScreenID]) VALUES (N'NEW CUSTOMER', 0)
 INSERT INTO [dbo].[ForeignLanguages] ([EnglishText], [ScreenID]) VALUES (N'NEW ORDER', 0)
 INSERT INTO [dbo].[ForeignLanguages] ([EnglishText], [ScreenID]) VALUES (N'NO', 0)
@@ -266,12 +296,14 @@ INSERT INTO [dbo].[ForeignLanguages] ([EnglishText], [ScreenID]) VALUES (N'NON C
 INSERT INTO [dbo].[ForeignLanguages] ([EnglishText], [ScreenID]) VALUES (N'NOTES', 0)
 INSERT INTO [dbo].[ForeignLanguages] ([EnglishText], [ScreenID]) VALUES (N'NOT VOID SALE, PRESS ADD BUTTON', 0)
 INSERT INTO [dbo].[ForeignLanguages] ([EnglishText], [ScreenID]) VALUES (N'ONE TIME DISCOUNT', 0)
+INSERT INTO [dbo].[ForeignLanguages] ([EnglishText], [ScreenID]) VALUES (N'OPEN ORDERS', 0)
 INSERT INTO [dbo].[ForeignLanguages] ([EnglishText], [ScreenID]) VALUES (N'ORDER', 0)
 INSERT INTO [dbo].[ForeignLanguages] ([EnglishText], [ScreenID]) VALUES (N'ORDER DETAILS', 0)
 INSERT INTO [dbo].[ForeignLanguages] ([EnglishText], [ScreenID]) VALUES (N'ORDER ID', 0)
 INSERT INTO [dbo].[ForeignLanguages] ([EnglishText], [ScreenID]) VALUES (N'ORDER NAME', 0)
 INSERT INTO [dbo].[ForeignLanguages] ([EnglishText], [ScreenID]) VALUES (N'ORDER NOTES', 0)
 INSERT INTO [dbo].[ForeignLanguages] ([EnglishText], [ScreenID]) VALUES (N'ORDER OPTIONS', 0)
+INSERT INTO [dbo].[ForeignLanguages] ([EnglishText], [ScreenID]) VALUES (N'ORDER TRANSFERRED', 0)
 INSERT INTO [dbo].[ForeignLanguages] ([EnglishText], [ScreenID]) VALUES (N'ORDERS', 0)
 INSERT INTO [dbo].[ForeignLanguages] ([EnglishText], [ScreenID]) VALUES (N'ORDER SUMMARY', 0)
 INSERT INTO [dbo].[ForeignLanguages] ([EnglishText], [ScreenID]) VALUES (N'ORDER TYPE', 0)
@@ -320,8 +352,10 @@ INSERT INTO [dbo].[ForeignLanguages] ([EnglishText], [ScreenID]) VALUES (N'SELEC
 INSERT INTO [dbo].[ForeignLanguages] ([EnglishText], [ScreenID]) VALUES (N'SELECT THE ORDER TYPE', 0)
 INSERT INTO [dbo].[ForeignLanguages] ([EnglishText], [ScreenID]) VALUES (N'SELECT THE PAYMENT METHOD', 0)
 INSERT INTO [dbo].[ForeignLanguages] ([EnglishText], [ScreenID]) VALUES (N'SELECT THE REASON', 0)
+INSERT INTO [dbo].[ForeignLanguages] ([EnglishText], [ScreenID]) VALUES (N'SELECT THE SERVER TO TRANSFER THE ORDER', 0)
 INSERT INTO [dbo].[ForeignLanguages] ([EnglishText], [ScreenID]) VALUES (N'SELECT THE SPLIT METHOD', 0)
 INSERT INTO [dbo].[ForeignLanguages] ([EnglishText], [ScreenID]) VALUES (N'SELECT THE TABLE', 0)
+INSERT INTO [dbo].[ForeignLanguages] ([EnglishText], [ScreenID]) VALUES (N'SELECT THE VOID REASON', 0)
 INSERT INTO [dbo].[ForeignLanguages] ([EnglishText], [ScreenID]) VALUES (N'SEND TO PREP', 0)
 INSERT INTO [dbo].[ForeignLanguages] ([EnglishText], [ScreenID]) VALUES (N'SERVER', 0)
 INSERT INTO [dbo].[ForeignLanguages] ([EnglishText], [ScreenID]) VALUES (N'SETTINGS', 0)
@@ -523,6 +557,7 @@ INSERT INTO [dbo].[LocationSettingsStrings] ([SettingKey], [SettingValue], [Loca
 INSERT INTO [dbo].[LocationSettingsStrings] ([SettingKey], [SettingValue], [LocationSettingsTypeId], [Description], [HelpID]) VALUES (N'BusinessRegion', N'IL', 13, N'Business Region', 0)
 INSERT INTO [dbo].[LocationSettingsStrings] ([SettingKey], [SettingValue], [LocationSettingsTypeId], [Description], [HelpID]) VALUES (N'BusinessTelephone', N'5555550100', 13, N'Business Telephone', 0)
 INSERT INTO [dbo].[LocationSettingsStrings] ([SettingKey], [SettingValue], [LocationSettingsTypeId], [Description], [HelpID]) VALUES (N'CloudbedsApiToken', N'', 50, N'Cloudbeds Api Token', 0)
+INSERT INTO [dbo].[LocationSettingsStrings] ([SettingKey], [SettingValue], [LocationSettingsTypeId], [Description], [HelpID]) VALUES (N'CloudbedsApiUrl', N'', 50, N'Cloudbeds Api Url (empty: Cloudbeds itself)', 0)
 INSERT INTO [dbo].[LocationSettingsStrings] ([SettingKey], [SettingValue], [LocationSettingsTypeId], [Description], [HelpID]) VALUES (N'CreditCardButton1', N'VISA', 44, N'Credit Card Button1', 0)
 INSERT INTO [dbo].[LocationSettingsStrings] ([SettingKey], [SettingValue], [LocationSettingsTypeId], [Description], [HelpID]) VALUES (N'CreditCardButton2', N'MASTERCARD', 44, N'Credit Card Button2', 0)
 INSERT INTO [dbo].[LocationSettingsStrings] ([SettingKey], [SettingValue], [LocationSettingsTypeId], [Description], [HelpID]) VALUES (N'CreditCardButton3', N'AMEX', 44, N'Credit Card Button3', 0)
@@ -549,7 +584,7 @@ INSERT INTO [dbo].[LocationSettingsStrings] ([SettingKey], [SettingValue], [Loca
 INSERT INTO [dbo].[LocationSettingsStrings] ([SettingKey], [SettingValue], [LocationSettingsTypeId], [Description], [HelpID]) VALUES (N'TransactorTransactionType', N'', 44, N'Transactor Transaction Type', 0)
 INSERT INTO [dbo].[LocationSettingsStrings] ([SettingKey], [SettingValue], [LocationSettingsTypeId], [Description], [HelpID]) VALUES (N'TwilioAccountSid', N'', 1, N'Twilio Account Sid', 0)
 INSERT INTO [dbo].[LocationSettingsStrings] ([SettingKey], [SettingValue], [LocationSettingsTypeId], [Description], [HelpID]) VALUES (N'TwilioAuthToken', N'', 1, N'Twilio Auth Token', 0)
-INSERT INTO [dbo].[LocationSettingsStrings] ([SettingKey], [SettingValue], [LocationSettingsTypeId], [Description], [HelpID]) VALUES (N'TwilioCountryCode', N'+1', 1, N'Twilio Country Code', 0)
+INSERT INTO [dbo].[LocationSettingsStrings] ([SettingKey], [SettingValue], [LocationSettingsTypeId], [Description], [HelpID]) VALUES (N'TwilioCountryCode', N'1', 1, N'Twilio Country Code', 0)
 INSERT INTO [dbo].[LocationSettingsStrings] ([SettingKey], [SettingValue], [LocationSettingsTypeId], [Description], [HelpID]) VALUES (N'TwilioPhoneNumber', N'', 1, N'Twilio Phone Number', 0)
 INSERT INTO [dbo].[LocationSettingsStrings] ([SettingKey], [SettingValue], [LocationSettingsTypeId], [Description], [HelpID]) VALUES (N'WedgeScannerTerminator', N'', 43, N'Wedge Scanner Terminator', 0)
 GO
@@ -592,6 +627,11 @@ INSERT INTO [dbo].[RefundReasons] ([RefundReason], [ButtonPosition], [Disabled])
 INSERT INTO [dbo].[RefundReasons] ([RefundReason], [ButtonPosition], [Disabled]) VALUES (N'WRONG ITEM', 2, 0)
 INSERT INTO [dbo].[NoSaleReasons] ([NoSaleReason]) VALUES (N'Change Drawer')
 INSERT INTO [dbo].[NoSaleReasons] ([NoSaleReason]) VALUES (N'Customer Change')
+INSERT INTO [dbo].[PaidOutReasons] ([PaidOutReason], [ButtonPosition]) VALUES (N'Supplies', 1)
+INSERT INTO [dbo].[PaidOutReasons] ([PaidOutReason], [ButtonPosition]) VALUES (N'Repairs', 2)
+INSERT INTO [dbo].[PaidOutVendors] ([PaidOutVendor], [ButtonPosition]) VALUES (N'Local Market', 1)
+INSERT INTO [dbo].[EndOfDayReports] ([ReportId], [ReportName], [ButtonPosition], [AutoPrintEndOfDay], [Disable]) VALUES (5, N'Current Business Day', 1, 0, 0)
+INSERT INTO [dbo].[EndOfDayReports] ([ReportId], [ReportName], [ButtonPosition], [AutoPrintEndOfDay], [Disable]) VALUES (6, N'Item Sales', 2, 0, 0)
 GO
 INSERT INTO [dbo].[CreditCardTransactionTypes] ([CCTransactionTypeId], [CCTransactionTypeAbb], [CCTransactionType]) VALUES (1, N'SALE', 1)
 INSERT INTO [dbo].[CreditCardTransactionTypes] ([CCTransactionTypeId], [CCTransactionTypeAbb], [CCTransactionType]) VALUES (2, N'REFUND', 2)

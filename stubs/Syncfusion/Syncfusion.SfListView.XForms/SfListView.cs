@@ -53,6 +53,8 @@ namespace Syncfusion.ListView.XForms
         {
             _scroll.Content = _itemsGrid;
             Content = _scroll;
+            // Items stand in one line unless a layout is given.
+            LayoutManager = new LinearLayout();
         }
 
         public IEnumerable ItemsSource { get => (IEnumerable)GetValue(ItemsSourceProperty); set => SetValue(ItemsSourceProperty, value); }

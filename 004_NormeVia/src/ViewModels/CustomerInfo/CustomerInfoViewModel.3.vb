@@ -500,7 +500,7 @@ Namespace ViewModels.CustomerInfo
                 geo = Nothing
 
                 'Save in DB
-                Dataservice.HttpClient.SaveGeocodeDistanceDuration(SelectedCustomer)
+                Dataservice.HttpClient.SaveGeocodeDistanceDuration(SelectedCustomerDetail)
 
             Catch ex As Exception
                 ErrorLog.WriteErrorLog(ex)

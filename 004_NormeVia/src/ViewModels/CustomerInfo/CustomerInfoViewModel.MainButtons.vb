@@ -31,7 +31,7 @@ Namespace ViewModels.CustomerInfo
                     Case "hidekeyboard"
                         KeyboardVisible = False
                     Case "block"
-                        ShowKeyboard(eOnScreenKeyboardType.Alpha, "ENTER THE REASON TO BLOCK THE CUSTOMER", 50, "", "", SelectedCustomer.CustomerId, False)
+                        ShowKeyboard(eOnScreenKeyboardType.BlockCustomer, "ENTER THE REASON TO BLOCK THE CUSTOMER", 50, "", "", SelectedCustomer.CustomerId, False)
                     Case "unblock"
                         Await UnblockCustomer()
                     Case "refreshdistanceduration"
@@ -93,7 +93,7 @@ Namespace ViewModels.CustomerInfo
                         showMapMessage.FinishedText = TT_FINISHED
 
                         WeakReferenceMessenger.Default.Send(showMapMessage)
-                    Case "smsprimary"
+                    Case "smsprimary", "sms"
                         ' An invalid number stops here with True, before the word filter, the save
                         ' and the SMS editor run.
                         If PhoneNumberIsValid() = False Then

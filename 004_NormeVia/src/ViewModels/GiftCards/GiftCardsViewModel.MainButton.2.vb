@@ -190,11 +190,69 @@ Partial Public Class GiftCardsViewModel
     End Function
 #End Region
 
+    ''' <summary>
+    ''' Sends the card on screen to the cloud service for the given work (activate, verify or print
+    ''' its status, deactivate, or a gift transaction of the amount on screen), then shows the card
+    ''' that the service answers with, or its error. The order that sold the value goes with it.
+    ''' </summary>
     Private Async Function ProcessCloudService(functionType As CloudServiceTransactionType) As Task
         Try
+            PleaseWaitVisible = True
+            Dim card As New Card With {
+                .TrackData = CardNumberText,
+                .MerchantId = Dataservice.MerchantId,
+                .StoreId = Dataservice.StoreId,
+                .PosStationId = Utilities.MiscUtilities.GetPosStationId(),
+                .CashierName = CurrentUser.FullNameFirstLast,
+                .PosUserName = CurrentUser.FullNameFirstLast,
+                .InitialAmount = If(IsNumeric(AmountText), CDbl(AmountText), 0),
+                .Expires = If(_giftCardsNeverExpire, DateAdd(DateInterval.Day, 5000, Now), DateAdd(DateInterval.Day, _giftCardValidDays, Now)),
+                .LastPosOrderId = If(_activeCard Is Nothing, 0, _activeCard.LastPosOrderId)}
+            Dim path As String
+            Dim request As Object = card
+            Select Case functionType
+                Case CloudServiceTransactionType.ActivateGiftCard
+                    path = "api/giftcardactivate"
+                Case CloudServiceTransactionType.DeactivateCard
+                    path = "api/giftcarddeactivate"
+                Case CloudServiceTransactionType.GiftTransaction
+                    path = "api/gifttransaction"
+                    request = New CloudClient.GiftCardTransaction With {.TrackData = card.TrackData, .MerchantId = card.MerchantId, .StoreId = card.StoreId,
+                        .PosStationId = card.PosStationId, .CashierName = card.CashierName, .Amount = card.InitialAmount.GetValueOrDefault(),
+                        .TransactionType = 1, .OrderId = card.LastPosOrderId.GetValueOrDefault(), .DateTimeStamp = Now, .RowGuid = Guid.NewGuid(), .Card = card}
+                Case Else ' VerifyCard, PrintStatus
+                    path = "api/giftcardverify"
+            End Select
 
+            ' The client hands the service's card to whoever listens for its results message, and
+            ' returns only a status line.
+            Dim answer As Card = Nothing
+            Dim listener As New Object
+            WeakReferenceMessenger.Default.Register(Of CloudClient.Messaging.CloudClientShowResultsMessage)(listener, Sub(r, m) If m.TransactionType = functionType Then answer = m.Card)
+            Dim status As String
+            Try
+                status = Await Dataservice.CloudServiceClient.PostRequest(functionType, path, Newtonsoft.Json.JsonConvert.SerializeObject(request))
+            Finally
+                WeakReferenceMessenger.Default.UnregisterAll(listener)
+            End Try
+            If answer Is Nothing OrElse Not answer.IsSuccessful.GetValueOrDefault() Then
+                ShowError(If(answer?.ErrorMessage, status))
+                Exit Function
+            End If
+
+            answer.LastPosOrderId = card.LastPosOrderId
+            _activeCard = answer
+            Await CloudGiftCardInfoToLocalGiftCardInfo()
+            ActiveGiftCardInfo.SettleOrderId = answer.LastPosOrderId
+            GiftCardStatusVisible = True
+            If functionType = CloudServiceTransactionType.PrintStatus Then
+                PosExtensions.MiniReportFormat.PrintMiniReport(
+                    TT_GIFTCARD & " " & answer.TrackData & vbCr & FormatCurrency(answer.GiftCardAvailableBalance.GetValueOrDefault()), "gift card status")
+            End If
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
+        Finally
+            PleaseWaitVisible = False
         End Try
     End Function
 

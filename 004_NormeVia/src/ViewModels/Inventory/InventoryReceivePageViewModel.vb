@@ -512,7 +512,7 @@ Public Class InventoryReceivePageViewModel
                         .UserId = CurrentUser.UserId,
                         .InventoryItemId = SelectedItem.InventoryId
                     }
-                    Call WeakReferenceMessenger.Default.Send(Of XamarinPushMessage)(New XamarinPushMessage With {.PageType = XamarinPageType.InventoryReceivePage})
+                    Call WeakReferenceMessenger.Default.Send(Of XamarinPushMessage)(New XamarinPushMessage With {.PageType = XamarinPageType.InventoryReceiveEditorPage})
                 End If
             End If
 

@@ -91,8 +91,9 @@ Namespace ViewModels.Inventory
 
         ''' <summary>
         ''' Records the quantity lost (shrinkage) with its reason: an adjust log entry, the usage of
-        ''' that quantity at the average cost, and an audit log line for each; then closes the editor
-        ''' and reloads the shrinkage list. Reset to zero takes all that remains.
+        ''' that quantity at the average cost, the remaining quantity received again less that quantity,
+        ''' and an audit log line for each; then closes the editor and reloads the shrinkage list. Reset
+        ''' to zero takes all that remains.
         ''' </summary>
         Private Async Function Save() As Task
             Try
@@ -108,6 +109,10 @@ Namespace ViewModels.Inventory
                 Await HttpClient.SaveInventoryAuditLogInfo(PosExtensions.InventoryModule.InventoryHelpers.FormatAuditLogInfo(SelectedItem.InventoryId, -quantity, "InventoryAdjustLog", "AndroidApp", "SaveInventoryShrinkage", CurrentUser.UserId, reasonText))
                 Await HttpClient.AddInventoryUsageEntry(0, SelectedItem.InventoryId, quantity, quantity * averageCost, CurrentUser.UserId)
                 Await HttpClient.SaveInventoryAuditLogInfo(PosExtensions.InventoryModule.InventoryHelpers.FormatAuditLogInfo(SelectedItem.InventoryId, quantity, "InventoryUsage", "AndroidApp", "SaveInventoryShrinkage", CurrentUser.UserId, reasonText))
+                ' As the count does for an under count: what remains is received again at the average cost.
+                Await HttpClient.InventoryReceivedClearQuantityRemaining(SelectedItem.InventoryId)
+                Await HttpClient.AddInventoryReceivedEntry(SelectedItem.InventoryId, 0, SelectedItem.QuantityRemaining - quantity, averageCost, CurrentUser.UserId, 0, reasonText)
+                Await HttpClient.SaveInventoryAuditLogInfo(PosExtensions.InventoryModule.InventoryHelpers.FormatAuditLogInfo(SelectedItem.InventoryId, SelectedItem.QuantityRemaining - quantity, "InventoryReceived", "AndroidApp", "SaveInventoryShrinkage", CurrentUser.UserId, reasonText))
                 CommunityToolkit.Mvvm.Messaging.IMessengerExtensions.Send(CommunityToolkit.Mvvm.Messaging.WeakReferenceMessenger.Default, New LormeTia.StandardMessages.XamarinPopAsyncMessage)
                 Await CommunityToolkit.Mvvm.DependencyInjection.Ioc.Default.GetRequiredService(Of InventoryShrinkagePageViewModel).InitialSetup()
             Catch ex As Exception

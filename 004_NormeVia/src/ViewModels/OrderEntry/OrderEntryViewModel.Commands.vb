@@ -281,11 +281,11 @@ Partial Public Class OrderEntryViewModel
                                                                   End Sub)
 
             RegularMenuItemsCommand = New RelayCommand(Of Object)(Async Sub(x)
-                                                                      AddRegularMenuItem(x)
+                                                                      Await RegularItemClicked(x)
                                                                   End Sub)
 
             BarMenuItemsCommand = New RelayCommand(Of Object)(Async Sub(x)
-                                                                  AddBarMenuItem(x)
+                                                                  Await BarItemClicked(x)
                                                               End Sub)
 
             MenuCategoriesCommand = New RelayCommand(Of Object)(Async Sub(x)

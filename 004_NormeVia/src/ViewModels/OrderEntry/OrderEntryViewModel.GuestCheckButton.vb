@@ -25,8 +25,19 @@ Namespace ViewModels.OrderEntry
                     Case "MISC"
                         HideAllPrompts()
                         ResetMiscFields()
+                        ' A misc item is a new line of its own, not a modifier of the selected one.
+                        IsMiscModifier = False
+                        SelectedOrderItem = New TicketDetail
+                        Await SetMiscTaxRates()
+                        Await SetMiscPrepPrinters()
                         MiscVisible = True
                         PushPage(XamarinPageType.MiscItemView)
+                    Case "ADDMISC"
+                        Await AddMiscItemMobile()
+                    Case "REMOVEITEM"
+                        RemoveItemClicked()
+                    Case "REMOVEITEMUNDO"
+                        RemoveItemUndoClicked()
                     Case "ADDNOTE"
                         ' With an ordered item selected the note is the item's, else the order's.
                         If GuestCheckList.Any(Function(g) g.OrderItems.Contains(SelectedOrderItem)) Then
@@ -70,9 +81,9 @@ Namespace ViewModels.OrderEntry
                         Await CompOrder()
                         WeakReferenceMessenger.Default.Send(New XamarinPopToRootMessage)
                     Case "RECEIPT"
-                        ' The receipt prints what is saved, so the order is saved first.
-                        Await SubmitOrder(False, False, True, False)
-                        Await PrintCustomerReceipt(LastOrderIdSubmitted, False, False, False, False, False, "", True)
+                        ' The receipt button turns printing on or off (PRINT / NO RECEIPT); the
+                        ' submit, split or combine then prints the customer receipt when it is on.
+                        PrintReceiptButtonValue = Not PrintReceiptButtonValue
 
                     ' Submit
                     Case "SUBMIT", "SUBMITCONFIRM", "SETTLEORDERCONFIRMATIONSUBMITONLY"
@@ -92,12 +103,15 @@ Namespace ViewModels.OrderEntry
                         HideAllPrompts()
                         SettleOrderCashBankVisible = True
                         PushPage(XamarinPageType.SettleOrderBankPage)
-                    Case "CASHBANKTABLETCONFIRM", "SERVERBANKCONFIRM", "CASHCONFIRM"
+                    Case "CASHBANKTABLETCONFIRM", "SERVERBANKCONFIRM"
                         SettleOrderCashBankVisible = False
-                        Await CashBankTransactionProcess()
+                        Await CashBankTransactionProcess(10)
+                    Case "CASHCONFIRM"
+                        Await CashBankTransactionProcess(1)
                     Case "MANUALCREDITTABLET"
                         HideAllPrompts()
                         SettleOrderManualCreditVisible = True
+                        Await LoadManualCreditPresets()
                         PushPage(XamarinPageType.SettleOrderManualCreditPage)
                     Case "CREDIT", "CREDITCONFIRM"
                         ' The card screen settles what is saved, so the order is saved first.
@@ -250,13 +264,13 @@ Namespace ViewModels.OrderEntry
         ''' Settles the whole balance in cash, to the drawer or to the server's bank: the order is
         ''' saved first, then the payment is recorded on it, like a manual card payment.
         ''' </summary>
-        Private Async Function CashBankTransactionProcess() As Task
+        Private Async Function CashBankTransactionProcess(transactionTypeId As Integer) As Task
             Try
                 Await SubmitOrder(False, False, True, False)
                 Dim orderTicket As Ticket = Await HttpClient.LoadOrderToSettle(LastOrderIdSubmitted, VatTax)
                 Dim amount As Double = orderTicket.BalanceDue.GetValueOrDefault
-                ' Transaction type 1 is cash.
-                Dim status = Await HttpClient.SaveTransaction(1, amount, amount, 0, 0.0, orderTicket, CurrentUser.CashDrawerAssignment,
+                ' Transaction type 1 is cash (the drawer), 10 the cash bank (the server keeps it).
+                Dim status = Await HttpClient.SaveTransaction(transactionTypeId, amount, amount, 0, 0.0, orderTicket, CurrentUser.CashDrawerAssignment,
                                                               AutoSettleFractionalBalance, AutoSettleOrdersWithNoTransactions, 0, 0.0, 0.0)
                 If status.IsSettled Then PosExtensions.Utilities.MiscUtilities.ExternalTriggerCustomerReceipt(LastOrderIdSubmitted)
                 PoleDisplayOutput(TT_CASHBANK, FormatCurrency(amount), False)

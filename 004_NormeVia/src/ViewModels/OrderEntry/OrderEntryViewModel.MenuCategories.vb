@@ -104,6 +104,8 @@ Partial Public Class OrderEntryViewModel
 			For Each tax In Me.MiscTaxRates
 				tax.IsSelected = (tax.TaxRateId = taxRateId)
 			Next
+			' The misc item is added at the rate chosen here.
+			Me.MiscItem.TaxRateId = taxRateId
 		Catch ex As Exception
 			ex.WriteErrorLog
 		End Try
@@ -189,6 +191,7 @@ Partial Public Class OrderEntryViewModel
 			Next
 
 			Me.ModifierGroupHeaders = New ObservableCollection(Of OptionalGroup)(groups)
+			RegularMenuItemModifierGroupsSelected = ModifierGroupsOfItem(groups)
 			groups = Nothing
 			' Columns are capped at 2, so 1 group gives 1 column and 5 give 2.
 			ModifierHeadersGridColumns = If(ModifierGroupHeaders.Count > 2, 2, ModifierGroupHeaders.Count)

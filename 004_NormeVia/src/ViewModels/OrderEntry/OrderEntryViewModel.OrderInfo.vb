@@ -1,7 +1,5 @@
-Imports LormeTia
 Imports LormeTia.StandardMessages
 Imports NormeVia.ViewModels.Base
-Imports CommunityToolkit.Mvvm.Messaging
 Imports SettingsHelpers
 
 Namespace ViewModels.OrderEntry

@@ -19,16 +19,23 @@ Namespace ViewModels.OrderEntry
 #Region "Split By Guest"
 
         ''' <summary>
-        ''' Splits the order into one order per guest: each guest check is sent as an order of its
-        ''' own (the data service voids the original), each new order gets its receipt when the
-        ''' print toggle is on, and order entry closes.
+        ''' Splits the order into one order per guest: each guest check is sent as a new order of
+        ''' its own with its totals (the data service moves the guest's lines to it and voids the
+        ''' original), each new order gets its receipt when the print toggle is on, and order entry
+        ''' closes.
         ''' </summary>
         Public Async Function SplitByGuest() As Task
             Try
                 SplitByGuestVisible = False
                 Dim orders As New List(Of SubmitOrderDTO)
                 For Each guestCheck In GuestCheckList.Where(Function(x) x.OrderItems.Count > 0).ToList
-                    orders.Add(Await SaveOrderDTO(CurrentOrderInfo, New System.Collections.ObjectModel.ObservableCollection(Of GuestCheck) From {guestCheck}))
+                    Dim guestChecks As New System.Collections.ObjectModel.ObservableCollection(Of GuestCheck) From {guestCheck}
+                    Dim guestOrder = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Ticket)(Newtonsoft.Json.JsonConvert.SerializeObject(CurrentOrderInfo))
+                    guestOrder.OrderId = 0 : guestOrder.Guests = 1 : guestOrder.SplitUserId = CurrentUser.UserId
+                    GetTotalFix(guestOrder, guestChecks)
+                    Dim dto = Await SaveOrderDTO(guestOrder, guestChecks)
+                    dto.OriginalOrderId = CurrentOrderInfo.OrderId.GetValueOrDefault : dto.GuestId = guestCheck.GuestID : dto.UserId = CurrentUser.UserId
+                    orders.Add(dto)
                 Next
                 Dim orderIds = Await HttpClient.SplitByGuest(orders)
                 If orderIds Is Nothing Then Return

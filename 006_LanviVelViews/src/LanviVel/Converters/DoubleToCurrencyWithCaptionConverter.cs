@@ -501,7 +501,7 @@ namespace LanviVel.Converters
         {
             try
             {
-                return (value != null ? (int)value : 0) > 0;
+                return (value != null ? System.Convert.ToDouble(value) : 0) > 0;
             }
             catch (Exception ex)
             {

@@ -71,6 +71,8 @@ namespace LanviVel.Messaging
                         await PagesFactory.PushAsync<BarMenuPage>(true);
                         break;
                     case XamarinPageType.BarModifiersView:
+                    // The selected drink's bar modifiers, as the guest check names them.
+                    case XamarinPageType.AsyncBarGunModal:
                         await PagesFactory.PushAsync<BarModifiersView>(true);
                         break;
                     case XamarinPageType.BarRecipesView:
@@ -190,6 +192,8 @@ namespace LanviVel.Messaging
                         await PagesFactory.PushAsync<MiscItemView>(true);
                         break;
                     case XamarinPageType.ModifiersPage:
+                    // The selected item's modifiers, as the guest check names them.
+                    case XamarinPageType.AsyncModifyModifiersPage:
                         if (IsPhone())
                             await PagesFactory.PushAsync<ModifiersPage_Phone>(true);
                         else
@@ -217,6 +221,8 @@ namespace LanviVel.Messaging
                             await PagesFactory.PushAsync<OrderInfoPage>(true);
                         break;
                     case XamarinPageType.OrderItemView:
+                    // A tapped guest check line, as the guest check names it.
+                    case XamarinPageType.GuestCheckItemDetail:
                         await PagesFactory.PushAsync<OrderItemView>(true);
                         break;
                     case XamarinPageType.OrdersListPage:
@@ -243,6 +249,8 @@ namespace LanviVel.Messaging
                         await PagesFactory.PushAsync<RegularMenuPage>(true);
                         break;
                     case XamarinPageType.RemovedItemReasonsPage:
+                    // The reasons for removing the selected line, as the guest check names them.
+                    case XamarinPageType.AsyncRemoveItemReasonPage:
                         await PagesFactory.PushAsync<RemovedItemReasonsPage>(true);
                         break;
                     case XamarinPageType.RetailView:
@@ -359,6 +367,7 @@ namespace LanviVel.Messaging
                         PagesFactory.RemoveAsync<LanviVel.Views.CustomerInfo.CustomerInfoFieldsPage>();
                         break;
                     case XamarinPageType.ModifiersPage:
+                    case XamarinPageType.AsyncModifyModifiersPage:
                         // The phone or tablet type is picked the same way as when the page was
                         // pushed.
                         if (IsPhone())

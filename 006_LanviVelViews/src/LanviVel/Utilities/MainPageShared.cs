@@ -61,6 +61,8 @@ public static class MainPageShared
 
             WeakReferenceMessenger.Default.Register<AddOrderNoteMessage>(page, async (r, x) => { await AddOrderNote(page); });
 
+            KeyboardPrompt.Register(page);
+
             WeakReferenceMessenger.Default.Register<HideCustomerInfoScreen>(page, (r, x) => { vm().CustomerInfoVisible = false; });
 
             WeakReferenceMessenger.Default.Register<XamarinPushMessage>(page, async (r, x) =>

@@ -1,0 +1,77 @@
+Imports DataService.Tests
+Imports NormeVia.ViewModels.GiftCards
+
+''' <summary>
+''' Gift cards through the gift card screen's buttons, kept in the store's own database (a card is
+''' sold, activated with its amount on an order to settle, and value is added to it) or at the
+''' cloud service (its stand-in, stubs/CloudService).
+''' </summary>
+<Collection("Desktop")>
+Public Class GiftCardsViewModelTests
+    Inherits DesktopStore
+
+    Public Sub New(service As RunningDataService)
+        MyBase.New(service)
+    End Sub
+
+    ''' <summary>Presses the buttons in order, as the screen's buttons and number pad send them.</summary>
+    Private Shared Sub Press(cards As GiftCardsViewModel, ParamArray buttons As String())
+        For Each button In buttons
+            cards.MainButtonCommand.Execute(button)
+        Next
+    End Sub
+
+    <Fact>
+    Public Async Function ActivateThenAddValue_KeepsTheBalanceAndSellsEachAmountOnAnOrder() As Task
+        Dim cards = Await Open(Function() New GiftCardsViewModel())
+        Await cards.InitialSetup()
+
+        Press(cards, "giftcardactivate", "giftcardnumber", "7", "7", "0", "1", "100", "giftcardamount", "2", "5", "0", "0", "100", "continue")
+        Await Until(Function() cards.SettleButtonVisible)
+        Dim soldOn = cards.ActiveGiftCardInfo.SettleOrderId.Value
+        Assert.Equal(25, cards.ActiveGiftCardInfo.RemainingAmount.Value, 2)
+        Assert.Equal(25, (Await Service.Client.LoadOrderToSettle(soldOn, False)).OrderTotal.Value, 2)
+
+        Press(cards, "giftcardaddvalue", "giftcardnumber", "7", "7", "0", "1", "100", "giftcardamount", "1", "0", "0", "0", "100", "continue")
+        Await Until(Function() cards.SettleButtonVisible AndAlso cards.ActiveGiftCardInfo.SettleOrderId <> soldOn)
+        Assert.Equal(35, cards.ActiveGiftCardInfo.RemainingAmount.Value, 2)
+        Assert.Equal(10, (Await Service.Client.LoadOrderToSettle(cards.ActiveGiftCardInfo.SettleOrderId.Value, False)).OrderTotal.Value, 2)
+    End Function
+
+    <Fact>
+    Public Async Function CloudCard_IsActivatedAndTakesValueAtTheCloudService() As Task
+        Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        probe.Start()
+        Dim port = CType(probe.LocalEndpoint, Net.IPEndPoint).Port
+        probe.Stop()
+        Dim cloud = Global.CloudService.CloudGiftCardService.Build({"--CloudService:Port=" & port, "--CloudService:UserName=store@example.org"})
+        Await cloud.StartAsync()
+        ' Gift cards go through the cloud service: the store's settings and this station's choice.
+        Scalar("Insert Into LocationSettingsStrings (SettingKey, SettingValue) Values (@p0, @p1)", "CloudServiceURL", "http://127.0.0.1:" & port & "/cloudservice2")
+        Scalar("Insert Into LocationSettingsStrings (SettingKey, SettingValue) Values (@p0, @p1)", "CloudServiceUserName", "store@example.org")
+        Scalar("Insert Into LocationSettingsNumeric (SettingKey, SettingValue) Values (@p0, @p1)", "GiftCardService", 1)
+        Dim preferencesBefore = Environment.GetEnvironmentVariable("WELSANEX_PREFERENCES")
+        Environment.SetEnvironmentVariable("WELSANEX_PREFERENCES", IO.Path.Combine(Service.Folder, "preferences.json"))
+        Xamarin.Essentials.Preferences.Set("GiftCardService", "1")
+        Try
+            Await Store.InitialSetup(True)
+            Assert.NotNull(Store.CloudServiceClient)
+            Dim cards = Await Open(Function() New GiftCardsViewModel())
+            Await cards.InitialSetup()
+
+            Press(cards, "giftcardactivate", "giftcardnumber", "8", "8", "0", "2", "100", "giftcardamount", "3", "0", "0", "0", "100", "continue")
+            Await Until(Function() cards.ActiveGiftCardInfo.GiftCardStripe = "8802" AndAlso cards.ActiveGiftCardInfo.RemainingAmount = 30)
+
+            Press(cards, "giftcardaddvalue", "giftcardnumber", "8", "8", "0", "2", "100", "giftcardamount", "1", "0", "0", "0", "100", "continue")
+            Await Until(Function() cards.ActiveGiftCardInfo.GiftCardStripe = "8802" AndAlso cards.ActiveGiftCardInfo.RemainingAmount = 40)
+            Assert.True(cards.GiftCardStatusVisible)
+        Finally
+            Xamarin.Essentials.Preferences.Remove("GiftCardService")
+            Environment.SetEnvironmentVariable("WELSANEX_PREFERENCES", preferencesBefore)
+            Scalar("Delete From LocationSettingsNumeric Where SettingKey = @p0", "GiftCardService")
+            Store.CloudServiceClient = Nothing
+            cloud.StopAsync().Wait()
+        End Try
+    End Function
+
+End Class
