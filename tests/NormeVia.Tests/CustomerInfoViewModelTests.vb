@@ -7,7 +7,7 @@ Imports NormeVia
 Imports NormeVia.ViewModels.CustomerInfo
 
 ''' <summary>
-''' The customer screen's panels that only the desktop shows (jobs C4, C6, C7, C8), driven through
+''' The customer screen's panels that only the desktop shows (jobs C4, C5's unblock, C6, C7, C8), driven through
 ''' CustomerInfoViewModel's commands against the data service: order history and re-order, the
 ''' house account, an e-mail to the customer, and the distance from the store (Google's stand-in).
 ''' </summary>
@@ -55,6 +55,19 @@ Public Class CustomerInfoViewModelTests
         Dim items = entry.GuestCheckList.SelectMany(Function(x) x.OrderItems).ToList()
         Assert.Contains(items, Function(x) x.ItemName = "Burger" AndAlso x.TicketDetailsId = 0)
         Assert.DoesNotContain(items, Function(x) x.ItemName = "Fries")
+    End Function
+
+    <Fact>
+    Public Async Function C5_ABlockedCustomerIsUnblocked() As Task
+        Dim screen = Await Customer("Stone", "5552223333", "7 Oak Rd")
+        Dim id = screen.SelectedCustomer.CustomerId
+        Await screen.BlockCustomer("no show")
+        Assert.True(CBool(Scalar("Select IsBlocked From Customers Where CustomerId = @p0", id)))
+
+        screen.MainButtonCommand.Execute("unblock")
+
+        Await Until(Function() Not CBool(Scalar("Select IsNull(IsBlocked, 0) From Customers Where CustomerId = @p0", id)))
+        Await Until(Function() screen.SelectedCustomer.IsBlocked = False)
     End Function
 
     <Fact>
