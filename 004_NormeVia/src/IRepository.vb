@@ -230,6 +230,10 @@ Public Interface IRepository
     ''' </summary>
     Function SqlExecute(sql As String) As Task(Of Integer)
     ''' <summary>
+    ''' The statement with its values as parameters, each property of parameters named as its @ name.
+    ''' </summary>
+    Function SqlExecute(sql As String, parameters As Object) As Task(Of Integer)
+    ''' <summary>
     ''' Setting keys are plain strings, so a misspelled key still compiles. The three getters differ
     ''' only in the type they return for a key.
     ''' </summary>

@@ -14,9 +14,7 @@ Partial Public Class ManagerViewModel
       If EventPricingSelectedID = eventId Then
         EventPricingSelectedID = 0
       Else
-        Dim selectedEvent As EventPricing = EventPricingManual.First(Function(x) x.EventId = eventId)
-        selectedEvent.Disable = False
-        Await HttpClient.UpdateEventPricing(selectedEvent)
+        Await Dataservice.SqlExecute("Update EventPricing Set Disable = 0 Where EventId = @key", New With {.key = eventId})
         EventPricingSelectedID = eventId
       End If
       GetEventPricing()

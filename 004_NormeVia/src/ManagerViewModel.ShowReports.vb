@@ -24,11 +24,14 @@ Partial Public Class ManagerViewModel
 
         'Archives the order's delivery, so a second close out finds it done
         Await HttpClient.EndShiftUpdateDeliveries(openOrderInfo.OrderId)
+        'Must reset the order Status to 2 in case the close out is done multiple times
+        Await Dataservice.SqlExecute("Update Tickets Set OrderType = 2  Where TicketId = @key", New With {.key = openOrderInfo.OrderId})
       End While
 
-      ' The shift log and the report run only when the deposits were closed; otherwise nothing
-      ' further changes.
+      ' The permanent flag, the shift log and the report run only when the deposits were closed;
+      ' otherwise nothing further changes.
       If Await HttpClient.EndShiftUpdateDeposits(employee.User.UserId, employee.IsDriver) Then
+        Await Dataservice.SqlExecute("Update Tickets Set Permanant = @key  Where OrderType = 2", New With {.key = True})
         Await HttpClient.SaveEndShift(New LormeTia.EndShiftLogInfo With {.UserId = employee.User.UserId, .IsDriver = employee.IsDriver,
                                       .ManagerID = CurrentUser.UserId, .PosStationId = PosExtensions.Utilities.MiscUtilities.GetPosStationId(),
                                       .TextReport = employee.LiabilityReport.Report, .TimeDateStamp = Date.Now})

@@ -185,7 +185,7 @@ Public Class NewOrderViewModel
             'Check to see if the QS Namer is turned on so the we can open the keyboard
             If orderType.QSCustomerNamePrompt = True Then
                 'Open the Keyboard so that we can enter the customer name
-                ShowKeyboard(eOnScreenKeyboardType.OrderQSName, "ENTER THE CUSTOMER NAME", 20, "", "", 0, False)
+                ShowKeyboard(eOnScreenKeyboardType.CustomerNamePrompt, "ENTER THE CUSTOMER NAME", 20, "", "", 0, False)
             End If
 
             WeakReferenceMessenger.Default.Send(Of StandardMessages.OrderTypeSelected)(New StandardMessages.OrderTypeSelected With {.OrderType = orderType})

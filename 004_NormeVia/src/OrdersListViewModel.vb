@@ -716,7 +716,7 @@ Partial Public Class OrdersListViewModel : Inherits BaseViewModel
         Try
             If ActiveOrderId = 0 OrElse userId = 0 Then Return
             Dim orderId As Integer = ActiveOrderId
-            Await Dataservice.SqlExecute("Update Tickets Set UserId = " & CInt(userId) & " Where TicketId = " & CInt(orderId))
+            Await Dataservice.SqlExecute("Update Tickets Set UserId = @userId Where TicketId = @orderId", New With {.userId = userId, .orderId = orderId})
             Await HttpClient.LogUserAction(CurrentUser.UserId, orderId, Enums.eUserAction.TransferOrder, PosExtensions.Utilities.MiscUtilities.GetPosStationId())
             TransferConfirmationVisible = False
             Await GetOrders()
@@ -761,7 +761,7 @@ Partial Public Class OrdersListViewModel : Inherits BaseViewModel
             If ActiveOrderId = 0 OrElse SelectedVoidReasonId = 0 Then Return
             Dim orderId As Integer = ActiveOrderId
             If Not Await HttpClient.VoidOrder(orderId, CurrentUser.UserId) Then Return
-            Await Dataservice.SqlExecute("Update Tickets Set VoidReasonId = " & CInt(SelectedVoidReasonId) & " Where TicketId = " & CInt(orderId))
+            Await Dataservice.SqlExecute("Update Tickets Set VoidReasonId = @voidReasonId Where TicketId = @orderId", New With {.voidReasonId = SelectedVoidReasonId, .orderId = orderId})
             If ReturnToInventoryButtonState = 2 Then Await HttpClient.ReturnToInventory(orderId)
             Await HttpClient.LogUserAction(CurrentUser.UserId, orderId, Enums.eUserAction.VoidOrder, PosExtensions.Utilities.MiscUtilities.GetPosStationId())
             Await PrintCustomerReceipt(orderId, False, False, False, False, False, "", True)

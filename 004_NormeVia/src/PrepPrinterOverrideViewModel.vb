@@ -110,6 +110,7 @@ Partial Public Class PrepPrinterOverrideViewModel
                 y.PrepPrinterId = i
                 y.PrepPrinterText = "PREP " + CStr(i)
                 y.DestinationPrinterId = MiscUtilities.GetTabletPrepPrinterMap(i)
+                y.PrepPrinterType = CInt(Xamarin.Essentials.Preferences.Get("PREPPRINTERTYPE" + CStr(i), "0"))
                 PrepPrinterMapping.Add(y)
             Next
 

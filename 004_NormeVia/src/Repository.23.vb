@@ -26,6 +26,19 @@ Partial Public Class Repository
     End Function
 
     ''' <summary>
+    ''' The statement with its values as parameters: each property of parameters is the value of
+    ''' the @ name of its own name (New With {.key = 5} gives @key). Any exception yields 0.
+    ''' </summary>
+    Public Async Function SqlExecute(sql As String, parameters As Object) As Task(Of Integer) Implements IRepository.SqlExecute
+        Try
+            Return Await HttpClient.SQLExecute(sql, parameters)
+        Catch ex As Exception
+            ErrorLog.WriteErrorLog(ex)
+            Return 0
+        End Try
+    End Function
+
+    ''' <summary>
     ''' On exception this returns 0, the same as a setting whose value is 0.
     ''' </summary>
     Public Async Function GetNumericSetting(settingKey As String) As Task(Of Double) Implements IRepository.GetNumericSetting

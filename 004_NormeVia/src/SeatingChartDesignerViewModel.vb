@@ -478,6 +478,14 @@ Partial Public Class SeatingChartDesignerViewModel
 
     Public Async Function SetPermissionAndLoadRoom(orderTypeId As Integer, fromOrderEntryScreen As Boolean, seatingChartCallingFunction As SeatingChartCallingFunction) As Task
         Try
+            ' The caller decides what a tapped table does; open panels close and the room shown
+            ' is reloaded.
+            CallingFunction = seatingChartCallingFunction
+            TableStatusVisible = False
+            Me.OrderTypeId = orderTypeId
+            CalledFromOrderEntryScreen = fromOrderEntryScreen
+            TableInUseVisible = False
+            Await SeatingChartSelected(2000)
         Catch ex As Exception
             Call WriteErrorLog(ex)
         End Try
@@ -671,6 +679,11 @@ Partial Public Class SeatingChartDesignerViewModel
     End Function
     Private Async Function StartNewOrder() As Task
         Try
+            ' A new order of the chart's order type at the selected table, then order entry in
+            ' place of the chart.
+            Await ServiceReferences.OrderEntryRef.StartOrder(OrderTypeId, 0, 0, 0, SelectedTableId, 0, False, False, 0, "0")
+            ServiceReferences.MainWindowRef.OrderEntryVisible = True
+            ServiceReferences.MainWindowRef.SeatingChartVisible = False
         Catch ex As Exception
             Call WriteErrorLog(ex) 'OK
         End Try

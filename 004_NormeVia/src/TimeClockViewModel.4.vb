@@ -67,6 +67,9 @@ Partial Public Class TimeClockViewModel : Inherits ViewModels.Base.BaseViewModel
             PermissionSelectVisible = False
 
             ShowCashDrawerSelect(permissionMapId)
+            If printClockInConfirmation Then
+                PrintClockIn()
+            End If
             WeakReferenceMessenger.Default.Send(Of StandardMessages.XamarinPopAsyncMessage)(New StandardMessages.XamarinPopAsyncMessage)
 
             ' Runs after the screen is popped; if it fails, the clock-in has already been recorded

@@ -81,7 +81,9 @@ Partial Public Class TimeClockViewModel : Inherits ViewModels.Base.BaseViewModel
             WeakReferenceMessenger.Default.Send(message)
             Dim timeSheetId As Integer = Await HttpClient.ClockOut(CurrentUser.UserId, 0)
             Await HttpClient.UpdateTimeSheetLaborCost(timeSheetId, overtimeHours1, overtimeHoursRate1, overtimeHours2, overtimeHoursRate2)
-            Dim conformationSheet = printClockOutConfirmation
+            If printClockOutConfirmation Then
+                Await PrintClockOut()
+            End If
             ' Server reports also need serverBanking; driver reports need only
             ' printClockOutBankReport.
             If serverBanking AndAlso printClockOutBankReport AndAlso

@@ -121,7 +121,7 @@ public static class Enums
         CardSwipe = Card,
         LoginId = NumberPad,
         Number = NumberPad,
-        PosMakeMember = 6,
+        PosMakeMember = Fingerprint,
         UsernamePassword = Keyboard,
         iButtonSN = Ibutton,
         iDevice = Ibutton,
@@ -157,7 +157,7 @@ public static class Enums
     public enum OnScreenNumberPadType : int
     {
         OrdersListUberEatsAdjustPrice = 0,
-        AdjustOrderAmount = 1,
+        AdjustOrderAmount = OrdersListUberEatsAdjustPrice,
         AdjustUberEatsPrice = OrdersListUberEatsAdjustPrice,
     }
 
@@ -240,7 +240,7 @@ public static class Enums
         WaitingList = 1,
         Regular = Reservation,
         WaitList = WaitingList,
-        Walkin = 2,
+        Walkin = WaitingList,
     }
 
     /// <summary>
@@ -865,8 +865,8 @@ public static class Enums
         OSKB_PASSWORD = loginPassword,
         OSKB_USERNAME = loginUsername,
         Occasion = reservationsOccasion,
-        OnlineOrderAdjustPriceReason = 50,
-        OnlineOrderStoreRejectedReason = 51,
+        OnlineOrderAdjustPriceReason = orderListUberEatsAdjustPriceReason,
+        OnlineOrderStoreRejectedReason = orderListUberEatsDenyOrderReason,
         OrderItemNote = orderItemNotes,
         OrderQSName = 52,
         Password = loginPassword,

@@ -23,7 +23,16 @@ namespace LanviVel.Views
             try
             {
                 InitializeComponent();
-                BindingContext = Ioc.Default.GetRequiredService<OrderEntryViewModel>();
+                var viewModel = Ioc.Default.GetRequiredService<OrderEntryViewModel>();
+                BindingContext = viewModel;
+
+                // The return to inventory question, which the view model shows by
+                // ReturnToInventoryVisible, is a page of its own on the tablet.
+                viewModel.PropertyChanged += (s, e) =>
+                {
+                    if (e.PropertyName == nameof(OrderEntryViewModel.ReturnToInventoryVisible) && viewModel.ReturnToInventoryVisible)
+                        WeakReferenceMessenger.Default.Send(new XamarinPushMessage { PageType = XamarinPageType.ReturnToInventoryView });
+                };
 
                 // A hide-order-entry message from any sender returns the navigation stack to its
                 // root page.

@@ -23,6 +23,8 @@ namespace LanviVel.Views
             {
                 InitializeComponent();
                 BindingContext = Ioc.Default.GetRequiredService<OrderEntryViewModel>();
+                // The guest check shows its phone button row (menu, submit) by this flag.
+                vm().XamarinIsPhone = true;
 
                 // A hide-order-entry message pops navigation back to the root page.
                 WeakReferenceMessenger.Default.Register<XamarinHideOrderEntryMessage>(this, async (r, x) =>

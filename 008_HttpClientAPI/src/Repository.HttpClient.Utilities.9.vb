@@ -28,6 +28,33 @@ Partial Public Class Repository
 
     End Function
 
+    ''' <summary>
+    ''' The statement and its parameters (an object whose properties are the @ names) as the body of
+    ''' a POST; the rows affected, or 0 on failure.
+    ''' </summary>
+    Public Async Function SQLExecute(sql As String, parameters As Object) As Task(Of Integer)
+
+        Try
+
+            Dim body As New StringContent(JsonConvert.SerializeObject(New With {.sql = sql, .parameters = parameters}), Text.Encoding.UTF8, "application/json")
+            Dim streamResponse = Await HttpClient.PostAsync(BaseAddress & "utilities/sqlexecute", body)
+
+            streamResponse.EnsureSuccessStatusCode()
+            Using responseStream = Await streamResponse.Content.ReadAsStreamAsync()
+                Using reader = New StreamReader(responseStream)
+                    Using jsonRreader = New JsonTextReader(reader)
+                        Return serializer.Deserialize(Of Integer)(jsonRreader)
+                    End Using
+                End Using
+            End Using
+
+        Catch ex As Exception
+            WriteErrorLog(ex)
+            Return 0
+        End Try
+
+    End Function
+
     Public Async Function GetLanguageList() As Task(Of IEnumerable(Of Language))
         Try
             Dim streamResponse = Await HttpClient.GetAsync(BaseAddress & "utilities/languagelist")

@@ -40,7 +40,7 @@ namespace AndroidHost
         };
         public Color GetNamedColor(string name) => Color.Default;
         public Task<Stream> GetStreamAsync(Uri uri, CancellationToken cancellationToken) => new HttpClient().GetStreamAsync(uri, cancellationToken);
-        public IIsolatedStorageFile GetUserStoreForApplication() => throw new NotSupportedException("no isolated storage on the host");
+        public IIsolatedStorageFile GetUserStoreForApplication() => new HostStorage();
         public void OpenUriAction(Uri uri) => Console.WriteLine($"[open uri] {uri}");
         public void QuitApplication() => quit();
         public SizeRequest GetNativeSize(VisualElement view, double widthConstraint, double heightConstraint) => new SizeRequest(new Size(100, 40));
@@ -74,6 +74,19 @@ namespace AndroidHost
         public override Size PixelScreenSize => new Size(1280, 800);
         public override Size ScaledScreenSize => new Size(1280, 800);
         public override double ScalingFactor => 1;
+    }
+
+    /// <summary>The app's own storage (Xamarin.Forms keeps its image cache there): a folder under the temp folder.</summary>
+    internal sealed class HostStorage : IIsolatedStorageFile
+    {
+        private static readonly string Root = Path.Combine(Path.GetTempPath(), "AndroidHostStorage");
+        private static string At(string path) => Path.Combine(Root, path);
+        public Task CreateDirectoryAsync(string path) { Directory.CreateDirectory(At(path)); return Task.CompletedTask; }
+        public Task<bool> GetDirectoryExistsAsync(string path) => Task.FromResult(Directory.Exists(At(path)));
+        public Task<bool> GetFileExistsAsync(string path) => Task.FromResult(File.Exists(At(path)));
+        public Task<DateTimeOffset> GetLastWriteTimeAsync(string path) => Task.FromResult(new DateTimeOffset(File.GetLastWriteTimeUtc(At(path))));
+        public Task<Stream> OpenFileAsync(string path, FileMode mode, FileAccess access) => Task.FromResult<Stream>(new FileStream(At(path), mode, access));
+        public Task<Stream> OpenFileAsync(string path, FileMode mode, FileAccess access, FileShare share) => Task.FromResult<Stream>(new FileStream(At(path), mode, access, share));
     }
 
     internal sealed class HostSystemResources : ISystemResourcesProvider

@@ -115,11 +115,8 @@ namespace AndroidHost
                     Add(sb, depth, "checkbox", cb.IsChecked ? "checked" : "unchecked", () => cb.IsChecked = !cb.IsChecked, null);
                     return;
                 case Picker p:
-                    Add(sb, depth, "picker", $"{p.SelectedItem} (items: {string.Join(", ", ItemsOf(p))})", null, s =>
-                    {
-                        var items = ItemsOf(p);
-                        p.SelectedIndex = items.FindIndex(i => string.Equals(i, s, StringComparison.OrdinalIgnoreCase));
-                    });
+                    Add(sb, depth, "picker", $"{(p.SelectedIndex >= 0 ? p.Items[p.SelectedIndex] : "")} (items: {string.Join(", ", p.Items)})", null, s =>
+                        p.SelectedIndex = p.Items.ToList().FindIndex(i => string.Equals(i, s, StringComparison.OrdinalIgnoreCase)));
                     return;
                 case Button b:
                     if (b.IsEnabled) Add(sb, depth, "button", string.IsNullOrWhiteSpace(b.Text) ? b.ImageSource?.ToString() ?? b.StyleId ?? "(icon)" : b.Text, () => ((IButtonController)b).SendClicked(), null);
@@ -168,9 +165,6 @@ namespace AndroidHost
         private static IEnumerable<IButtonController> ButtonsIn(Element e) =>
             ((IElementController)e).LogicalChildren.Where(c => c is not VisualElement v || (v.IsVisible && v.IsEnabled))
                 .SelectMany(c => c is IButtonController b ? new[] { b } : ButtonsIn(c));
-
-        private static List<string> ItemsOf(Picker p) =>
-            p.ItemsSource != null ? p.ItemsSource.Cast<object>().Select(i => p.ItemDisplayBinding == null ? i?.ToString() : i?.ToString()).ToList() : p.Items.ToList();
 
         private void WalkList(object list, IEnumerable source, StringBuilder sb, int depth, Func<object, int, View> make, Action<object, int> select)
         {

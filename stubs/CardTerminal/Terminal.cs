@@ -3,6 +3,8 @@
 // before. Its pad "reads" one card (CardTerminal:Card). Rules of this stand-in:
 // - EMVSale / EMVPreAuth: approved with an authorisation code and a new record number, unless the
 //   amount is above CardTerminal:DeclineAbove (then "Declined", text DECLINED); EMVZeroAuth approves 0.
+//   These and EMVReturn carry the receipt's lines in PrintData (<Line1>.SALE</Line1>, one a line):
+//   the kind, the card, amount and total, the result and, when approved, the authorisation code.
 // - AdjustByRecordNo (tip) and PreAuthCaptureByRecordNo: the record's gratuity becomes the request's
 //   Gratuity and its authorised amount purchase + gratuity; an unknown or voided record is an Error.
 // - VoidSaleByRecordNo / VoidReturnByRecordNo: voids a record of the open batch; an unknown, voided
@@ -29,6 +31,7 @@ namespace CardTerminal
         readonly List<TerminalRecord> journal = new List<TerminalRecord>();
         int batchNo = 1;
         int counter;
+        List<string> printLines;
 
         public Terminal(decimal declineAbove, string card)
         {
@@ -45,6 +48,7 @@ namespace CardTerminal
             lock (journal)
             {
                 counter++;
+                printLines = new List<string>();
                 var tranCode = Tag(request, "TranCode");
                 var reply = new Dictionary<string, string>
                 {
@@ -87,6 +91,13 @@ namespace CardTerminal
                 var xml = new StringBuilder("<?xml version=\"1.0\"?>\r\n<RStream>\r\n");
                 foreach (var field in reply)
                     xml.Append('<').Append(field.Key).Append('>').Append(SecurityElement.Escape(field.Value)).Append("</").Append(field.Key).Append(">\r\n");
+                if (printLines.Count > 0)
+                {
+                    xml.Append("<PrintData>\r\n");
+                    for (var i = 0; i < printLines.Count; i++)
+                        xml.Append("<Line").Append(i + 1).Append(">.").Append(SecurityElement.Escape(printLines[i])).Append("</Line").Append(i + 1).Append(">\r\n");
+                    xml.Append("</PrintData>\r\n");
+                }
                 return xml.Append("</RStream>\r\n").ToString();
             }
         }
@@ -107,16 +118,20 @@ namespace CardTerminal
             };
             record.Authorize = record.Purchase;
             Card(reply);
+            printLines.AddRange(new[] { record.Kind.ToUpperInvariant(), reply["CardType"] + " " + reply["AcctNo"], "AMOUNT: " + Money(record.Purchase), "TOTAL: " + Money(record.Purchase) });
             if (record.Purchase > declineAbove)
             {
                 Status(reply, "Declined", "DECLINED");
                 reply["Purchase"] = Money(record.Purchase);
                 reply["Authorize"] = Money(0);
+                printLines.Add("DECLINED");
                 return;
             }
             journal.Add(record);
             Status(reply, "Approved", "APPROVED");
             Record(record, reply);
+            printLines.Add("APPROVED");
+            printLines.Add("AUTH CODE: " + record.AuthCode);
         }
 
         void Adjust(string request, Dictionary<string, string> reply)

@@ -2,7 +2,8 @@
 // generic handler that hands the call on to its PosExtensions function, found by reflection.
 // Query values bind to parameters by name (without regard to case), the JSON body to the complex
 // parameter or, property by property, to the parameters of its name; the rest take their
-// defaults. The result is written as JSON (Newtonsoft), as the client reads it.
+// defaults; a name that the table renames is read under its new name. The result is written as
+// JSON (Newtonsoft), as the client reads it.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -26,7 +27,7 @@ namespace DataService
         public string Verb { get; private set; }
         public string Route { get; private set; }
         public string Function { get; private set; }
-        /// <summary>Query name → parameter name, where the client names a value otherwise.</summary>
+        /// <summary>Query or body name → parameter name, where the client names a value otherwise.</summary>
         public Dictionary<string, string> QueryNames { get; } = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase);
         public MethodInfo[] Methods { get; private set; }
 
@@ -62,6 +63,9 @@ namespace DataService
                 var text = await reader.ReadToEndAsync();
                 if (!string.IsNullOrWhiteSpace(text)) body = JToken.Parse(text);
             }
+            if (body is JObject named)
+                foreach (var property in named.Properties().Where(p => QueryNames.ContainsKey(p.Name)).ToList())
+                    property.Replace(new JProperty(QueryNames[property.Name], property.Value));
             var query = context.Request.Query.ToDictionary(q => QueryNames.TryGetValue(q.Key, out var name) ? name : q.Key, q => q.Value.ToString(), StringComparer.OrdinalIgnoreCase);
 
             // The overload that takes most of what the client sent, then the one with fewest parameters.

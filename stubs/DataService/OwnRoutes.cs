@@ -68,13 +68,37 @@ namespace DataService
                 return await db.GiftCards.FirstOrDefaultAsync(x => x.GiftCardStripe == trackData);
             });
             Get(api, "employeemessages/UnreadMessagesCount", async q => (await _employeeMessages.EmployeeMessagesList(Int(q, "userId"), true)).Count());
-            Get(api, "inventory/VerifyRetailInventory", async q => await VerifyInventory(Int(q, "itemId"), Double(q, "quantity")));
-            Get(api, "inventory/VerifyRetailItemRecipeInventory", async q => await VerifyInventory(Int(q, "itemId"), Double(q, "quantity")));
+            Get(api, "inventory/VerifyRetailInventory", async q => await VerifyRetailInventory(Int(q, "itemId"), Double(q, "quantity")));
+            Get(api, "inventory/VerifyRetailItemRecipeInventory", async q => await VerifyRetailItemRecipeInventory(Int(q, "itemId"), Double(q, "quantity")));
             api.MapPost("settle/savetransaction", async context =>
             {
                 using var reader = new System.IO.StreamReader(context.Request.Body);
                 var dto = JsonConvert.DeserializeObject<SaveTransactionDTO>(await reader.ReadToEndAsync());
                 await JsonReply.Write(context, await SaveTransaction(dto));
+            });
+            // SQL with its values as parameters (the client's SqlExecute(sql, parameters)): the body's
+            // sql, and its parameters object, each property the value of the @ name of its name.
+            api.MapPost("utilities/sqlexecute", async context =>
+            {
+                using var reader = new System.IO.StreamReader(context.Request.Body);
+                var body = Newtonsoft.Json.Linq.JObject.Parse(await reader.ReadToEndAsync());
+                var sql = (string)body["sql"];
+                int rows;
+                try
+                {
+                    using var connection = new System.Data.SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(false));
+                    connection.Open();
+                    using var command = new System.Data.SqlClient.SqlCommand(sql, connection);
+                    foreach (var parameter in (body["parameters"] as Newtonsoft.Json.Linq.JObject)?.Properties() ?? Enumerable.Empty<Newtonsoft.Json.Linq.JProperty>())
+                        command.Parameters.AddWithValue("@" + parameter.Name, (parameter.Value as Newtonsoft.Json.Linq.JValue)?.Value ?? DBNull.Value);
+                    rows = await command.ExecuteNonQueryAsync();
+                }
+                catch (Exception ex)
+                {
+                    SettingsHelpers.ErrorLog.WriteErrorLogSql(ex, sql);
+                    rows = -1;
+                }
+                await JsonReply.Write(context, rows);
             });
             RoutesSettle.Map(api);
             RoutesOrderEntry.Map(api);
@@ -88,28 +112,72 @@ namespace DataService
         static double Double(IQueryCollection query, string name) => (double)FunctionRoute.FromText(query[name], typeof(double));
 
         /// <summary>
-        /// Whether the stock on hand covers quantity of the menu item's recipe, as the order entry's
-        /// own check does: the first ingredient that falls short, else the last one's figures.
+        /// The retail item check as the order entry's own (RetailInventoryVerification): an item with
+        /// no recipe passes; else each ingredient's stock on hand, less what is already on order,
+        /// must cover the quantity asked; the first that falls short fails with the item's
+        /// figures, else the last ingredient's figures come back.
         /// </summary>
-        static async Task<VerifyRetailInventoryResult> VerifyInventory(int itemId, double quantity)
+        static async Task<VerifyRetailInventoryResult> VerifyRetailInventory(int itemId, double quantity)
         {
             var result = new VerifyRetailInventoryResult { IsSuccessful = true };
-            var recipe = (await InventoryHelpers.GetMenuItemRecipe((int)Enums.eItemTypeId.RegularItem, itemId)).ToList();
-            result.RetailCount = recipe.Count;
+            string itemName;
             using (var db = new AppDBContext())
-                result.ItemName = await db.RegularMenuItems.Where(x => x.RegularItemId == itemId).Select(x => x.ItemName).FirstOrDefaultAsync();
-            foreach (var ingredient in recipe)
+                itemName = await db.RegularMenuItems.Where(x => x.RegularItemId == itemId).Select(x => x.ItemName).FirstOrDefaultAsync();
+            foreach (var ingredient in await InventoryHelpers.GetMenuItemRecipe((int)Enums.eItemTypeId.RegularItem, itemId))
             {
+                result.ItemName = itemName;
                 result.QuantityOnHand = await InventoryHelpers.GetInventoryItemQuantityRemaining(ingredient.InventoryId.GetValueOrDefault());
+                result.QuantityAlreadyOnOrder = await QuantityOnOrder(ingredient.InventoryId.GetValueOrDefault());
                 result.QuantityRequested = ingredient.Quantity.GetValueOrDefault() * quantity;
-                if (result.QuantityRequested > result.QuantityOnHand)
+                if (result.QuantityRequested > result.QuantityOnHand - result.QuantityAlreadyOnOrder)
                 {
                     result.IsSuccessful = false;
-                    result.NotValidMessage = $"{result.ItemName}: {result.QuantityOnHand} on hand, {result.QuantityRequested} requested";
+                    result.NotValidMessage = $"{itemName}: {result.QuantityOnHand} on hand, {result.QuantityAlreadyOnOrder} on order, {result.QuantityRequested} requested";
                     break;
                 }
             }
             return result;
+        }
+
+        /// <summary>
+        /// The recipe check that order entry makes of every item when inventory is tracked: the
+        /// same measure, ingredient by ingredient; its message names the ingredient that falls short.
+        /// </summary>
+        static async Task<VerifyRetailInventoryResult> VerifyRetailItemRecipeInventory(int itemId, double quantity)
+        {
+            var result = new VerifyRetailInventoryResult { IsSuccessful = true };
+            using var db = new AppDBContext();
+            result.ItemName = await db.RegularMenuItems.Where(x => x.RegularItemId == itemId).Select(x => x.ItemName).FirstOrDefaultAsync();
+            foreach (var ingredient in await InventoryHelpers.GetMenuItemRecipe((int)Enums.eItemTypeId.RegularItem, itemId))
+            {
+                var inventoryId = ingredient.InventoryId.GetValueOrDefault();
+                var onHand = await InventoryHelpers.GetInventoryItemQuantityRemaining(inventoryId);
+                var onOrder = await QuantityOnOrder(inventoryId);
+                var requested = ingredient.Quantity.GetValueOrDefault() * quantity;
+                if (requested > onHand - onOrder)
+                {
+                    var name = await db.InventoryItems.Where(x => x.InventoryId == inventoryId).Select(x => x.ItemName).FirstOrDefaultAsync();
+                    result.IsSuccessful = false;
+                    result.NotValidMessage = $"{result.ItemName}: {name} {onHand} on hand, {onOrder} on order, {requested} requested";
+                    break;
+                }
+            }
+            return result;
+        }
+
+        /// <summary>
+        /// What the open orders' lines will still take of an inventory item: the recipe quantity of
+        /// each line not yet taken from stock (InventoryUpdateUsage's selection).
+        /// </summary>
+        static async Task<double> QuantityOnOrder(int inventoryId)
+        {
+            using var db = new AppDBContext();
+            return await db.Database.SqlQuery<double?>(
+                "Select Sum((TicketDetails.Quantity - IsNull(TicketDetails.InventoryAddedQty, 0)) * InventoryItemAssignments.Quantity) From TicketDetails " +
+                "Inner Join InventoryItemAssignments On TicketDetails.ItemTypeId = InventoryItemAssignments.ItemTypeId And TicketDetails.ItemId = InventoryItemAssignments.ItemId " +
+                "Inner Join Tickets On Tickets.TicketId = TicketDetails.TicketId Where InventoryItemAssignments.InventoryId = @p0 " +
+                "And Tickets.Archived = 0 And Tickets.DrawerReset = 0 And Tickets.Void = 0 And IsNull(TicketDetails.InventoryAddedQty, 0) < TicketDetails.Quantity",
+                new System.Data.SqlClient.SqlParameter("@p0", inventoryId)).SingleAsync() ?? 0;
         }
 
         /// <summary>

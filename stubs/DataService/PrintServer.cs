@@ -5,6 +5,8 @@
 // Every second it takes them and prints each through PosExtensions' _printJob (stubs/Printers
 // here). The print server's own receipt layout is not in the code: a receipt is the order's lines
 // and totals (as the settle screen works them out) in PosExtensions' receipt printer format.
+// Beside it, every second, runs the data service's inventory run (InventoryUpdateUsage.UpdateUsage,
+// 20 order lines a round): what the orders' lines use of their inventory items comes off stock.
 using System;
 using System.Linq;
 using System.Threading;
@@ -21,11 +23,13 @@ namespace DataService
         public static void Start(WebApplication app)
         {
             var stopping = app.Lifetime.ApplicationStopping;
+            var inventory = new PosExtensions.InventoryModule.InventoryUpdateUsage();
             app.Lifetime.ApplicationStarted.Register(() => Task.Run(async () =>
             {
                 while (!stopping.IsCancellationRequested)
                 {
                     try { await PrintQueued(); } catch (Exception ex) { SettingsHelpers.ErrorLog.WriteErrorLog(ex); }
+                    if (!inventory.InProgress) await inventory.UpdateUsage();
                     try { await Task.Delay(1000, stopping); } catch (TaskCanceledException) { }
                 }
             }));

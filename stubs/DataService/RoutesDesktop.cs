@@ -10,6 +10,7 @@ using System.Data.Entity;
 using System.IO;
 using System.Linq;
 using System.Net.Http;
+using System.Reflection;
 using System.Threading.Tasks;
 using LormeTia;
 using Microsoft.AspNetCore.Builder;
@@ -86,7 +87,7 @@ namespace DataService
                 using var db = new AppDBContext();
                 var orders = await db.Tickets.Where(x => x.OrderTypeId == 3 && x.Void != true && x.Archived != true && (x.DeliveryStatus ?? 0) == 0)
                     .OrderBy(x => x.TicketId).ToListAsync();
-                return await OpenDeliveries(db, orders, q["dueText"], false, false);
+                return await OpenDeliveries(db, orders, Value<bool>(q, "vatTax"), q["dueText"], false, false);
             });
             Get(api, "deliveries/checkindeliverieslist", async q =>
             {
@@ -95,7 +96,7 @@ namespace DataService
                 using var db = new AppDBContext();
                 var ids = await db.Deliveries.Where(x => x.UserId == driverId && (closed ? x.TimeIn != null : x.TimeIn == null)).Select(x => x.TicketId).ToListAsync();
                 var orders = await db.Tickets.Where(x => ids.Contains(x.TicketId) && x.Void != true && x.Archived != true).OrderBy(x => x.TicketId).ToListAsync();
-                return await OpenDeliveries(db, orders, q["balanceDueText"], Value<bool>(q, "deliveryCheckInSettleButton"), Value<bool>(q, "deliveryCheckInSettleCashButton"));
+                return await OpenDeliveries(db, orders, Value<bool>(q, "vatTax"), q["balanceDueText"], Value<bool>(q, "deliveryCheckInSettleButton"), Value<bool>(q, "deliveryCheckInSettleCashButton"));
             });
             Get(api, "deliveries/driverslist", async q =>
             {
@@ -142,22 +143,20 @@ namespace DataService
                 return await db.SaveChangesAsync() > 0;
             });
             Get(api, "deliveries/checkindelivery", async q => await Delivered(Value<int>(q, "orderId"), true));
-            // The driver is back and hands in the cash: what is due is paid in cash, less the cash discount (a percentage).
+            // The driver is back and hands in the cash: what is due is paid in cash into the driver's cash
+            // drawer (as the other settle paths take the user's), less the cash discount (a percentage).
             Get(api, "deliveries/checkinandsettledeliverycash", async q =>
             {
                 var orderId = Value<int>(q, "orderId");
                 if (!await Delivered(orderId, true)) return false;
                 var order = await PosExtensions._settleScreenClasses.LoadOrderToSettle(orderId, Value<bool>(q, "vatTax"));
-                double paid;
-                using (var db = new AppDBContext())
-                    paid = await db.Transactions.Where(x => x.TicketId == orderId && x.Void != true).SumAsync(x => x.Amount) ?? 0;
-                var due = Math.Round((order.OrderTotal ?? 0) - paid, 2);
+                var due = order.BalanceDue ?? 0;
                 if (due <= 0) return true;
                 var discount = Math.Round(due * Value<double>(q, "cashDiscountRate") / 100, 2);
                 var status = await OwnRoutes.SaveTransaction(new SaveTransactionDTO
                 {
                     transactionTypeId = 1, txAmount = due - discount, txAmountTendered = due - discount, CashDiscount = discount, currentOrder = order,
-                    currentUserCashDrawerId = 1, PosStationId = Value<int>(q, "posStationId"),
+                    currentUserCashDrawerId = await PosExtensions._userAndPermissionsClasses.UserCashDrawerAssignment(Value<int>(q, "userId")), PosStationId = Value<int>(q, "posStationId"),
                     autoSettleFractionalBalance = Value<bool>(q, "autoSettleFractionalBalance"), autoSettleOrdersWithNoTransactions = Value<bool>(q, "autoSettleOrdersWithNoTransactions")
                 });
                 return status.TransactionId > 0;
@@ -208,6 +207,9 @@ namespace DataService
             Get(api, "ubereats/ubereatsupdateorderreadytime", async q => await UberEatsAction(q["orderId"], "readytime", new JObject { ["minutes"] = Value<int>(q, "minutes") }));
             Get(api, "ubereats/ubereatsadjustorderprice", async q => await UberEatsAction(q["orderId"], "adjustprice",
                 new JObject { ["amount"] = Value<double>(q, "amount"), ["tax_rate"] = Value<double>(q, "taxRate"), ["reason"] = (string)q["reasonCode"], ["description"] = (string)q["reasonDescription"] }));
+            // Items out of stock: the fulfilment issues go to the order's own (its orderId names it).
+            Post<JObject>(api, "ubereats/resolvefulfillmentissues", async request =>
+                await UberEatsAction((string)request["orderId"], "fulfillmentissues", new JObject { ["fulfillment_issues"] = request["fulfillment_issues"] }));
             Get(api, "ubereats/ubereatsaccesstokenfromclientcredentials", async q =>
             {
                 var answer = await UberEats(HttpMethod.Post, "token", new JObject { ["client_id"] = (string)q["clientId"], ["client_secret"] = (string)q["clientSecret"] });
@@ -244,17 +246,22 @@ namespace DataService
                 transaction.OrderId = transaction.TicketId;
             card.AddValueTotal = valid.Sum(x => x.AddValueAmount ?? 0);
             card.SalesTotal = valid.Sum(x => x.SaleAmount ?? 0);
-            card.StartAmount = valid.Where(x => x.AddValueAmount > 0).Select(x => x.AddValueAmount).FirstOrDefault() ?? 0;
-            card.RemainingAmount = card.AddValueTotal - card.SalesTotal;
+            // The start amount, the balance and the expiry as 010's gift card status slip reads them.
+            card.StartAmount = await GiftCardStatus<double>("GetGiftCardStartValueLocal", track);
+            card.RemainingAmount = await GiftCardStatus<double>("GetGiftCardCurrentValueLocal", track);
             card.AddValueTotalText = string.Format("{0:C}", card.AddValueTotal);
             card.SalesTotalText = string.Format("{0:C}", card.SalesTotal);
             card.StartAmountText = string.Format("{0:C}", card.StartAmount);
             card.RemainingAmountText = string.Format("{0:C}", card.RemainingAmount);
             card.GiftCardStripeText = card.GiftCardStripe;
             card.CardIDText = card.GiftCardID.ToString();
-            card.ExpiresText = neverExpires ? "NEVER" : string.Format("{0:d}", card.Expires);
+            card.ExpiresText = await GiftCardStatus<string>("GetGiftCardDateExpires", track, neverExpires);
             return card;
         }
+
+        /// <summary>A figure of 010's gift card status slip (_giftCardStatus's private functions).</summary>
+        static Task<T> GiftCardStatus<T>(string function, params object[] arguments) =>
+            (Task<T>)typeof(PosExtensions._giftCardStatus).GetMethod(function, BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, arguments);
 
         /// <summary>
         /// Value added to a card is sold on an order of its own (one gift card line at the amount,
@@ -280,21 +287,22 @@ namespace DataService
             return orderId;
         }
 
-        /// <summary>The delivery orders as the dispatch screen lists them: customer, address, lines and what is still due.</summary>
-        static async Task<List<OpenDelivery>> OpenDeliveries(AppDBContext db, List<Ticket> orders, string dueText, bool settleButton, bool settleCashButton)
+        /// <summary>
+        /// The delivery orders as the dispatch screen lists them: customer, address, lines and what
+        /// is still due (010's balance due of the order to settle).
+        /// </summary>
+        static async Task<List<OpenDelivery>> OpenDeliveries(AppDBContext db, List<Ticket> orders, bool vatTax, string dueText, bool settleButton, bool settleCashButton)
         {
             var list = new List<OpenDelivery>();
             foreach (var order in orders)
             {
-                var paid = await db.Transactions.Where(x => x.TicketId == order.TicketId && x.Void != true).SumAsync(x => x.Amount) ?? 0;
-                var total = (order.Subtotal ?? 0) + (order.Tax1 ?? 0) + (order.Tax2 ?? 0) + (order.Tax3 ?? 0) + (order.DeliveryCharge ?? 0);
                 var detail = await db.CustomerDetails.FirstOrDefaultAsync(x => x.CustomerDetailsId == order.CustomerDetailsId) ?? new CustomerDetail();
                 var customer = await db.Customers.FirstOrDefaultAsync(x => x.CustomerId == detail.CustomerId) ?? new Customer();
                 customer.FullNameText = (customer.FirstName + " " + customer.LastName).Trim();
                 customer.PhoneNumberText = customer.PhoneNumber;
                 customer.PhoneNumberFormatted = customer.PhoneNumber;
                 customer.StreetNumberAndAddress = (detail.StreetNumber + " " + detail.Street).Trim();
-                var due = Math.Round(total - paid, 2);
+                var due = (await PosExtensions._settleScreenClasses.LoadOrderToSettle(order.TicketId, vatTax)).BalanceDue ?? 0;
                 list.Add(new OpenDelivery
                 {
                     OrderId = order.TicketId, CallCenterTicketId = order.CallCenterTicketId ?? 0, Customer = customer, CustomerDetails = detail,
@@ -361,8 +369,10 @@ namespace DataService
 
         /// <summary>
         /// An accepted Uber Eats order as a POS order: the Uber Eats user's order of the order type
-        /// that the settings give its fulfilment (else the first order type), its cart lines as
-        /// items at their price, the customer's name and the Uber Eats order number.
+        /// that the settings give its fulfilment (else the first order type), its cart lines at
+        /// their price (a line that names a menu item is that item with its tax rate, else a misc
+        /// item), its taxes as the order entry's totals work them out, the customer's name and the
+        /// Uber Eats order number.
         /// </summary>
         static async Task<int> UberEatsOrderToPos(JObject order)
         {
@@ -380,15 +390,43 @@ namespace DataService
             var userId = (int)await PosExtensions.Utilities.MiscUtilities.GetNumeric("UberEatsPosUserId", 0);
             if (userId == 0) userId = 1;
             var lines = new List<TicketDetail>();
+            List<RegularMenu> menu;
+            List<Tax> taxes;
+            using (var db = new AppDBContext())
+            {
+                menu = await db.RegularMenuItems.ToListAsync();
+                taxes = await db.Taxes.ToListAsync();
+            }
             foreach (var item in order["carts"]?.SelectMany(c => c["items"] ?? new JArray()) ?? Enumerable.Empty<JToken>())
             {
                 var quantity = Math.Max(1, (int?)item["quantity"]?["amount"] ?? 1);
                 var total = ((double?)item["gross_amount"]?["amount_e5"] ?? 0) / 100000;
-                lines.Add(new TicketDetail { Qty = quantity, ItemName = (string)item["title"], PriceEach = Math.Round(total / quantity, 2), TaxRateId = 0, ItemType = Enums.eItemTypeId.MiscItem, GuestId = 1 });
+                var named = menu.FirstOrDefault(x => x.ItemName == (string)item["title"]);
+                lines.Add(new TicketDetail
+                {
+                    Qty = quantity, ItemName = (string)item["title"], PriceEach = Math.Round(total / quantity, 2), GuestId = 1, TaxRateId = (short)(named?.TaxRateId ?? 0),
+                    ItemType = named == null ? Enums.eItemTypeId.MiscItem : Enums.eItemTypeId.RegularItem, ItemId = named?.RegularItemId ?? 0
+                });
+            }
+            // Each part of each rate on its lines from the rate's minimum on, added on top (VAT: taken out of the prices).
+            var vat = await PosExtensions.Utilities.MiscUtilities.GetBool("VatTax", false);
+            var tax = new double[4];
+            foreach (var rate in lines.GroupBy(x => x.TaxRateId))
+            {
+                var rateTax = taxes.FirstOrDefault(x => x.TaxRateId == rate.Key);
+                var taxable = rate.Sum(x => x.Qty * x.PriceEach) ?? 0;
+                if (rateTax == null || taxable <= 0) continue;
+                var parts = new[] { (rateTax.Tax1Value, rateTax.Tax1Minimum), (rateTax.Tax2Value, rateTax.Tax2Minimum), (rateTax.Tax3Value, rateTax.Tax3Minimum) };
+                for (var part = 1; part <= 3; part++)
+                {
+                    var (value, minimum) = (parts[part - 1].Item1 ?? 0, parts[part - 1].Item2 ?? 0);
+                    if (vat && part > 1 ? taxable > minimum : taxable >= minimum)
+                        tax[part] += vat ? taxable / (value + 1) * value : value * taxable;
+                }
             }
             var ticket = new Ticket
             {
-                UserId = userId, TerminalId = 0, OrderTypeId = orderTypeId, Guests = 1, Subtotal = lines.Sum(x => x.Qty * x.PriceEach), Tax1 = 0,
+                UserId = userId, TerminalId = 0, OrderTypeId = orderTypeId, Guests = 1, Subtotal = lines.Sum(x => x.Qty * x.PriceEach), Tax1 = tax[1], Tax2 = tax[2], Tax3 = tax[3],
                 CustomerName = (string)order["customers"]?[0]?["name"]?["display_name"] ?? "", Notes = "UBER EATS " + (string)order["display_id"]
             };
             return await PosExtensions.OrderEntry.SaveOrder(new SubmitOrderDTO { Order = ticket, OrderDetails = lines, UserId = userId });

@@ -70,12 +70,13 @@ namespace System.Data.SqlClient
             catch (SqliteException ex) { throw SqlException.From(ex, _command?.CommandText); }
         }
 
-        public override string GetName(int ordinal) => _inner.GetName(ordinal);
+        /// <summary>The column's name as SQL Server gives it: SQLite marks a repeated name of nested joins "Name:1".</summary>
+        public override string GetName(int ordinal) => System.Text.RegularExpressions.Regex.Replace(_inner.GetName(ordinal), @":\d+$", "");
 
         public override int GetOrdinal(string name)
         {
-            for (int i = 0; i < FieldCount; i++) if (_inner.GetName(i) == name) return i;
-            for (int i = 0; i < FieldCount; i++) if (string.Equals(_inner.GetName(i), name, StringComparison.OrdinalIgnoreCase)) return i;
+            for (int i = 0; i < FieldCount; i++) if (GetName(i) == name) return i;
+            for (int i = 0; i < FieldCount; i++) if (string.Equals(GetName(i), name, StringComparison.OrdinalIgnoreCase)) return i;
             throw new IndexOutOfRangeException(name);
         }
 

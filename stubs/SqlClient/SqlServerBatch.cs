@@ -1,6 +1,6 @@
 // Stands in for SQL Server running a T-SQL batch: walks the batch's statements (TSqlBatch), does
 // itself what SQLite has no statement for (CREATE/DROP DATABASE, USE, IF, sp_rename, DBCC, SET,
-// table options that SQLite can't alter), and rewrites the rest for SQLite (TSqlRewriter).
+// table options that SQLite can't alter, BIT columns' 0 or 1), and rewrites the rest for SQLite (TSqlRewriter).
 // Statements up to the last IF or database change run at once; the remainder is returned for the
 // command to run as a reader, scalar or non-query.
 using System.Collections.Generic;
@@ -112,6 +112,22 @@ namespace System.Data.SqlClient
             var sql = TSqlRewriter.Rewrite(t);
             if (sql.Contains("sysdatabases")) { Flush(); SqlServerCatalog.Ensure(_command.Connection, sql); SqlServerCatalog.RefreshDatabases(_command.Connection); }
             _pending.Add(sql);
+            if (first == "CREATE" && second == "TABLE")
+                foreach (var (start, end) in Args(t, t.FindIndex(x => x.IsSymbol("("))))
+                    _pending.AddRange(BitTriggers(words[2].Name, t.GetRange(start, end - start)));
+        }
+
+        /// <summary>SQL Server keeps any non-zero value of a BIT column as 1 (the text 'FALSE' as 0);
+        /// SQLite keeps what it is given, so triggers put that right after each insert or update of the column.</summary>
+        static IEnumerable<string> BitTriggers(string table, List<Token> def)
+        {
+            var words = def.Where(x => !x.IsBlank).ToList();
+            if (words.Count < 2 || !words[1].Name.Equals("bit", StringComparison.OrdinalIgnoreCase)) yield break;
+            string column = "[" + words[0].Name + "]", name = "[" + table + "_" + words[0].Name + "_bit_";
+            string body = " ON [" + table + "] WHEN NEW." + column + " NOT IN (0, 1) BEGIN UPDATE [" + table + "] SET " + column
+                + " = CASE WHEN upper(" + column + ") = 'FALSE' THEN 0 ELSE 1 END WHERE rowid = NEW.rowid; END";
+            yield return "CREATE TRIGGER " + name + "insert] AFTER INSERT" + body;
+            yield return "CREATE TRIGGER " + name + "update] AFTER UPDATE OF " + column + body;
         }
 
         /// <summary>ADD columns (one ALTER each), DROP COLUMN; constraints, defaults and column type

@@ -4,7 +4,7 @@
 //   send asks (010 Sms.SendTwilioSMS; setting WELSANEX_TWILIO_URL points it here). Each message
 //   sent is written to the sent folder as Sms_<sid>.txt.
 // - Google Maps web services: /maps/api/geocode/json, /maps/api/distancematrix/json,
-//   /maps/api/directions/json and /maps/api/staticmap (a PNG picture with the markers) (010
+//   /maps/api/directions/json and /maps/api/staticmap (a blank PNG picture of its size) (010
 //   _googleGeocode, GoogleDistance; 004 GoogleDirections, MapControlViewModel.GetMap; setting
 //   WELSANEX_GOOGLE_URL points them here). Addresses are placed from a small table of streets
 //   ("<number> <street>", each house about 10 m along its street) or taken as "lat,lng"; distances are
@@ -122,18 +122,12 @@ namespace TwilioGoogle
                 });
             });
 
-            // The static map: a plain picture of the requested size with a red square on each
-            // marker, placed by the map's centre and zoom as Google's tiles place it.
+            // The static map: a plain blank picture of the requested size (at most 640 a side).
             app.MapGet("/maps/api/staticmap", async context =>
             {
-                var q = context.Request.Query;
-                var size = ((string)q["size"] ?? "640x640").Split('x').Select(v => Math.Clamp(int.TryParse(v, out var n) ? n : 640, 1, 640)).ToArray();
-                var center = Place(q["center"]) ?? (0, 0);
-                var zoom = int.TryParse(q["zoom"], out var z) ? z : 12;
-                var marks = q["markers"].Select(m => Place(((string)m).Split('|').Last())).Where(p => p != null).Select(p => p.Value);
+                var size = ((string)context.Request.Query["size"] ?? "640x640").Split('x').Select(v => Math.Clamp(int.TryParse(v, out var n) ? n : 640, 1, 640)).ToArray();
                 context.Response.ContentType = "image/png";
-                var png = Png(size[0], size.Length > 1 ? size[1] : size[0], center, zoom, marks);
-                await context.Response.Body.WriteAsync(png);
+                await context.Response.Body.WriteAsync(BlankPng(size[0], size.Length > 1 ? size[1] : size[0]));
             });
 
             app.MapGet("/maps/api/directions/json", async context =>
@@ -244,30 +238,11 @@ namespace TwilioGoogle
             };
         }
 
-        /// <summary>A grey PNG picture of the map with a red square (9 pixels wide) on each marker.</summary>
-        static byte[] Png(int width, int height, (double Lat, double Lng) center, int zoom, IEnumerable<(double Lat, double Lng)> marks)
+        /// <summary>A blank (light grey) PNG picture of this size.</summary>
+        static byte[] BlankPng(int width, int height)
         {
             var pixels = new byte[height * (width * 3 + 1)];
             for (var i = 0; i < pixels.Length; i++) pixels[i] = (byte)(i % (width * 3 + 1) == 0 ? 0 : 0xE0);
-            // Web Mercator pixel position at this zoom (256 pixels a world at zoom 0).
-            (double X, double Y) world((double Lat, double Lng) p)
-            {
-                var scale = 256 * Math.Pow(2, zoom);
-                var s = Math.Sin(p.Lat * Math.PI / 180);
-                return ((p.Lng + 180) / 360 * scale, (0.5 - Math.Log((1 + s) / (1 - s)) / (4 * Math.PI)) * scale);
-            }
-            var c = world(center);
-            foreach (var m in marks)
-            {
-                var w = world(m);
-                int mx = (int)Math.Round(w.X - c.X + width / 2.0), my = (int)Math.Round(w.Y - c.Y + height / 2.0);
-                for (var y = Math.Max(0, my - 4); y <= Math.Min(height - 1, my + 4); y++)
-                    for (var x = Math.Max(0, mx - 4); x <= Math.Min(width - 1, mx + 4); x++)
-                    {
-                        var at = y * (width * 3 + 1) + 1 + x * 3;
-                        pixels[at] = 0xFF; pixels[at + 1] = 0; pixels[at + 2] = 0;
-                    }
-            }
             var png = new MemoryStream();
             png.Write(new byte[] { 0x89, 0x50, 0x4E, 0x47, 0x0D, 0x0A, 0x1A, 0x0A });
             var header = new byte[13];

@@ -1,8 +1,9 @@
 // Stands in for the Uber Eats order service that the store's data service calls (its ubereats/*
 // routes): the store's orders from the Uber Eats app, held in memory. A customer's order comes in
 // by POST /orders (the order as the order details show it); the store lists its orders, reads
-// one, accepts it with a ready time, marks it ready, cancels or denies it, moves its ready time
-// and adjusts its price; an access token is handed out for the store's client id and secret.
+// one, accepts it with a ready time, marks it ready, cancels or denies it, moves its ready time,
+// adjusts its price and takes its items out of stock (fulfilment issues that ask the customer);
+// an access token is handed out for the store's client id and secret.
 // Setting: UberEats:Port (environment WELSANEX_UBEREATS_PORT, default 7766), 127.0.0.1 only.
 using System;
 using System.Collections.Concurrent;
@@ -87,6 +88,9 @@ namespace UberEats
                         break;
                     case "readytime" when state == "ACCEPTED":
                         order["ready_for_pickup_time_minutes"] = request["minutes"];
+                        break;
+                    case "fulfillmentissues" when state == "OFFERED" || state == "ACCEPTED":
+                        order["fulfillment_issues"] = request["fulfillment_issues"];
                         break;
                     case "adjustprice" when state != "FAILED":
                         var adjustments = order["price_adjustments"] as JArray ?? new JArray();

@@ -61,5 +61,15 @@ namespace AndroidHost.Tests
             Assert.Contains("Cola Syrup", editor);
             Assert.Contains("SAVE CHANGES", editor);
         }
+
+        [Fact]
+        public void K4_AScanOnTheShrinkagePageOpensTheItemsShrinkageEditor()
+        {
+            var screen = TimeClockTests.RunAs(port, "1234", "tap INVENTORY\nwait 1500\ntap INVENTORY SHRINKAGE\nwait 2500\ntap #7\nwait 1500\ntype 1 0987654321098\nwait 2500\n");
+            var editor = screen.Substring(screen.IndexOf("> type 1 0987654321098"));
+            Assert.Contains("=== INVENTORY SHRINKAGE ===", editor);
+            Assert.Contains("Cola Syrup", editor);
+            Assert.Contains("Enter the waste/loss quantity", editor);
+        }
     }
 }

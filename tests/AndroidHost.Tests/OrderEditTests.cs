@@ -10,7 +10,7 @@ namespace AndroidHost.Tests
     /// </summary>
     public class OrderEditTests : IClassFixture<RunningDataService>
     {
-        const string TakeOutWithWings = "tap NEW ORDER\ntap #4\nwait 2000\ntap #12\nwait 800\ntap Wings\nwait 500\nback\n";
+        const string TakeOutWithWings = "tap NEW ORDER\ntap #4\nwait 2000\ntap #13\nwait 800\ntap Wings\nwait 500\nback\n";
         const string SubmitIt = "tap SUBMIT\ntap CONTINUE\nwait 2500\n";
         readonly RunningDataService service;
 
@@ -64,6 +64,36 @@ namespace AndroidHost.Tests
         }
 
         [Fact]
+        public void D14_ATypedGratuityAndAFixedRateButtonGoIntoTheTotalAndTheTypedOneIsSaved()
+        {
+            // The page: the fixed-rate buttons #1 and #3 (no rate is set: 0), the pad's keys #5-#16 and its enter key #17.
+            const string Gratuity = "tap GRATUITY\nwait 800\n";
+            var screen = Run(TakeOutWithWings + Gratuity + "tap 5\ntap #15\ntap #15\ntap #17\nback\nshow\n" + Gratuity + "tap #1\nback\nshow\n" + Gratuity + "tap #17\nback\n" + SubmitIt);
+            var typed = screen.Substring(screen.IndexOf("> show"));
+            Assert.Contains("GRATUITY ¤5.00", typed);
+            Assert.Contains("¤14.71", typed);
+            var fixedRate = screen.Substring(screen.LastIndexOf("> show"), screen.LastIndexOf("> tap GRATUITY") - screen.LastIndexOf("> show"));
+            Assert.Contains("¤9.71", fixedRate);
+            Assert.DoesNotContain("GRATUITY ¤", fixedRate);
+            Assert.Equal(1, Count("Tickets", "GratuityAmount", "GratuityAmount = 5 AND GratuityTypeID = 5"));
+        }
+
+        [Fact]
+        public void D14_AnOrderTypesSurchargeAndMandatoryGratuityGoIntoTheTotalAndAreSaved()
+        {
+            // Dine In: a 2.00 surcharge taxed at rate 1 (8%), and 10% gratuity from two guests on.
+            Assert.Equal(1, service.Client.SQLExecute("UPDATE OrderTypes SET SurchargeType = 1, SurchargeAmount = 2, SurchargeTaxRateId = 1, MandatoryGratuity = 1, MinimumGuestsForGratuity = 2, GratuityAmount = 0.1 WHERE OrderTypeId = 1").Result);
+            // Table 5; + (#8) makes two guests, and Appetizers is then #14.
+            var screen = Run("tap NEW ORDER\ntap #2\nwait 1000\ntap #2\nwait 1500\ntap #8\ntap #14\nwait 800\ntap Wings\nwait 500\nback\nshow\n" + SubmitIt);
+            var check = screen.Substring(screen.LastIndexOf("> show"));
+            Assert.Contains("SURCHARGE ¤2.00", check);
+            Assert.Contains("GRATUITY ¤0.90", check);
+            Assert.Contains("TAX ¤0.88", check);
+            Assert.Contains("¤12.77", check);
+            Assert.Equal(1, Count("Tickets", "SurchargeAmount", "SurchargeAmount = 2 AND Guests = 2 AND GratuityAmount BETWEEN 0.89 AND 0.9 AND Tax1 BETWEEN 0.87 AND 0.88"));
+        }
+
+        [Fact]
         public void D15_ANewLoyaltyCardIsSavedAndTheOrderCarriesIt()
         {
             var screen = Run(TakeOutWithWings + "tap #6\ntap LOYALTY\nwait 500\ntype 2 12345\ntap #3\nwait 800\nshow\ntap SAVE\nwait 800\nback\nshow\nback\n" + SubmitIt);
@@ -88,7 +118,7 @@ namespace AndroidHost.Tests
         {
             // A saved order is moved: a dine-in order is sent, then recalled from its table.
             const string Table = "tap NEW ORDER\ntap #2\nwait 1000\ntap #1\nwait 1500\n";
-            var screen = Run(Table + "tap #12\nwait 800\ntap Wings\nwait 500\nback\n" + SubmitIt +
+            var screen = Run(Table + "tap #13\nwait 800\ntap Wings\nwait 500\nback\n" + SubmitIt +
                 Table + "tap RECALL\nwait 2500\ntap #6\ntap TRANSFER SERVER\nwait 800\ntap #4\nback\nback\nshow\n");
             // The first server that the list offers takes the order.
             Assert.Contains("TRANSFER SERVER: ", screen.Substring(screen.LastIndexOf("> show")));

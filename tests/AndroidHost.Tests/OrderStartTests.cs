@@ -2,6 +2,7 @@ using System;
 using System.Diagnostics;
 using System.IO;
 using System.Linq;
+using System.Threading.Tasks;
 using DataService.Tests;
 using Xunit;
 
@@ -20,8 +21,8 @@ namespace AndroidHost.Tests
 
         string Run(string script) => RunAt(port, script);
 
-        /// <summary>Runs the host on the script after logging in (with more saved preferences, as JSON members, if given); returns what it printed from the first New Order tap on.</summary>
-        internal static string RunAt(int port, string script, string morePreferences = "")
+        /// <summary>Runs the host on the script after logging in (with more saved preferences, as JSON members, and variables of the host's environment, if given); returns what it printed from the first New Order tap on.</summary>
+        internal static string RunAt(int port, string script, string morePreferences = "", System.Collections.Generic.IDictionary<string, string> environment = null)
         {
             var preferences = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".json");
             File.WriteAllText(preferences, $"{{\"DataServiceIp\":\"127.0.0.1\",\"DataServicePort\":\"{port}\"{morePreferences}}}");
@@ -30,6 +31,8 @@ namespace AndroidHost.Tests
                 RedirectStandardInput = true, RedirectStandardOutput = true, UseShellExecute = false
             };
             start.Environment["WELSANEX_PREFERENCES"] = preferences;
+            foreach (var variable in environment ?? new System.Collections.Generic.Dictionary<string, string>())
+                start.Environment[variable.Key] = variable.Value;
             using var host = Process.Start(start);
             var screen = host.StandardOutput.ReadToEndAsync();
             host.StandardInput.Write(Login + script + "quit\n");
@@ -40,14 +43,20 @@ namespace AndroidHost.Tests
         }
 
         [Fact]
-        public void B1_NewOrderListsTheOrderTypesAndTakeOutOpensOrderEntry()
+        public async Task B1_NewOrderListsTheOrderTypesAndTakeOutOpensOrderEntryWithTheNameTyped()
         {
-            var screen = Run("tap NEW ORDER\nshow\ntap #4\nwait 2000\n");
+            // The host is an Android device to the app: a Shopify type shows the glyph that the code gives it on Android.
+            await new HttpClientAPI.Repository($"http://127.0.0.1:{port}/api/").SQLExecute("INSERT INTO OrderTypes (OrderTypeId, OrderType, ButtonPosition, Disable, QSCustomerNamePrompt) VALUES (4, 'Shopify', 4, 0, 0)");
+            // The settle button shows without the settings page having been opened; the name prompt is then #22.
+            var screen = Run("tap NEW ORDER\nshow\ntap #4\nwait 2000\ntype 22 Bob\ntap OK\nwait 500\n");
             Assert.Contains("=== SELECT THE ORDER TYPE ===", screen);
             Assert.Contains("| Dine In", screen);
             Assert.Contains("| Take Out", screen);
             Assert.Contains("| Delivery", screen);
-            Assert.Contains("NEW Take Out ORDER", screen.Substring(screen.IndexOf("=== OrderEntryPage ===")));
+            Assert.Contains("\uF290 | Shopify", screen);
+            var order = screen.Substring(screen.LastIndexOf("=== OrderEntryPage ==="));
+            Assert.Matches(@"NEW Take Out ORDER\s+Bob\s", order);
+            Assert.Contains("button: SETTLE", order);
         }
 
         [Fact]
@@ -56,6 +65,7 @@ namespace AndroidHost.Tests
             var screen = Run("tap NEW ORDER\ntap #2\nwait 2000\nshow\ntap #1\nwait 2000\n");
             Assert.Contains("=== SELECT THE TABLE ===", screen);
             Assert.Contains("button: Main Room", screen);
+            Assert.Matches(@"\] button: 1\r?\n", screen);
             Assert.Contains("NEW Dine In ORDER", screen.Substring(screen.IndexOf("=== OrderEntryPage ===")));
         }
 

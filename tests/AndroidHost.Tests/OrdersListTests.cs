@@ -12,8 +12,8 @@ namespace AndroidHost.Tests
     /// against one data service (and one card terminal) whose database holds these open orders: 1
     /// the manager's Take Out for Alice (Wings, Soda; sent to the kitchen, paid by card), 2 and 5 the
     /// server's Dine Ins for Bob and Eve (Burger), 3 and 4 the manager's Take Outs for Carol and Dana
-    /// (Nachos), and from 6 on one of the manager's Dine In orders at each table; a server Abe, first
-    /// of the users by name, takes transfers.
+    /// (Nachos; Carol's takes 2 of the 40 Tomatoes in stock), and from 6 on one of the manager's Dine
+    /// In orders at each table; a server Abe, first of the users by name, takes transfers.
     /// </summary>
     public class OrdersListTests : IClassFixture<RunningDataService>
     {
@@ -28,7 +28,8 @@ namespace AndroidHost.Tests
             "INSERT INTO TicketDetails (TicketId, ItemTypeId, ItemId, ItemName, Price, Quantity, TaxRateId, Tax, TaxTotal, GuestId, UserId, ItemStatusID) VALUES (1, 1, 1, 'Wings', 8.99, 1, 1, 0.72, 0.72, 1, 1, 1)",
             "INSERT INTO TicketDetails (TicketId, ItemTypeId, ItemId, ItemName, Price, Quantity, TaxRateId, Tax, TaxTotal, GuestId, UserId, ItemStatusID) VALUES (1, 1, 5, 'Soda', 1.99, 1, 1, 0.16, 0.16, 1, 1, 1)",
             "INSERT INTO TicketDetails (TicketId, ItemTypeId, ItemId, ItemName, Price, Quantity, TaxRateId, Tax, TaxTotal, GuestId, UserId, ItemStatusID) VALUES (2, 1, 3, 'Burger', 11.99, 1, 1, 0.96, 0.96, 1, 2, 1)",
-            "INSERT INTO TicketDetails (TicketId, ItemTypeId, ItemId, ItemName, Price, Quantity, TaxRateId, Tax, TaxTotal, GuestId, UserId, ItemStatusID) VALUES (3, 1, 2, 'Nachos', 7.49, 1, 1, 0.6, 0.6, 1, 1, 1)",
+            "INSERT INTO TicketDetails (TicketId, ItemTypeId, ItemId, ItemName, Price, Quantity, TaxRateId, Tax, TaxTotal, GuestId, UserId, ItemStatusID, InventoryAdjust) VALUES (3, 1, 2, 'Nachos', 7.49, 1, 1, 0.6, 0.6, 1, 1, 1, 1)",
+            "INSERT INTO InventoryItemAssignments (InventoryId, ItemId, ItemTypeId, Quantity) VALUES (1, 2, 1, 2)",
             "INSERT INTO Tickets (UserId, OrderTypeId, CustomerName, Guests, Subtotal, Tax1, Settled, Void, Archived, CheckIn, TimeDateStamp, OrderStarted) VALUES (1, 2, 'Dana', 1, 7.49, 0.6, 0, 0, 0, 0, GETDATE(), GETDATE())",
             "INSERT INTO TicketDetails (TicketId, ItemTypeId, ItemId, ItemName, Price, Quantity, TaxRateId, Tax, TaxTotal, GuestId, UserId, ItemStatusID) VALUES (4, 1, 2, 'Nachos', 7.49, 1, 1, 0.6, 0.6, 1, 1, 1)",
             "INSERT INTO Tickets (UserId, OrderTypeId, CustomerName, Guests, Subtotal, Tax1, Settled, Void, Archived, CheckIn, TimeDateStamp, OrderStarted) VALUES (2, 1, 'Eve', 1, 11.99, 0.96, 0, 0, 0, 0, GETDATE(), GETDATE())",
@@ -131,7 +132,7 @@ namespace AndroidHost.Tests
         }
 
         [Fact]
-        public void I4_VoidWithAReasonVoidsTheOrderPrintsItAndTakesItOffTheList()
+        public void I4_VoidWithAReasonVoidsTheOrderPrintsItGivesItsStockBackAndTakesItOffTheList()
         {
             var screen = RunOrders("type 6 carol\ntap #8\ntap VOID\nwait 1500\nshow\ntap #17\ntap YES\ntap VOID ORDER\nwait 2500\nshow\n");
             Assert.Contains("ORDER 3", After(screen, "show"));
@@ -143,6 +144,9 @@ namespace AndroidHost.Tests
             Assert.Equal(1, ticket.VoidUserId);
             // The voided order's receipt is printed.
             Assert.Contains("Nachos", Printed("Customer-Receipt-3"));
+            // The data service's inventory run took the 2 Tomatoes, and YES gave them back.
+            Assert.Equal(1, service.Client.SQLExecute("UPDATE InventoryUsage SET Archived = 0 WHERE QtyUsed = 2 AND TicketDetailsId IN (SELECT TicketDetailsId FROM TicketDetails WHERE TicketId = 3)").Result);
+            Assert.Equal(40, service.Client.GetInventoryItemQuantityRemaining(1).Result);
         }
 
         [Fact]

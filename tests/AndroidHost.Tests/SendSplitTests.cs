@@ -100,10 +100,13 @@ namespace AndroidHost.Tests
         }
 
         [Fact]
-        public void F4_SplitByGuestSavesAnOrderForEachGuestAndVoidsTheOriginal()
+        public void F4_SplitByGuestSavesAnOrderForEachGuestVoidsTheOriginalAndReturnsToTheMainPage()
         {
             var id = SeedOrder(service, 5);
-            Run(service, 5, "tap SPLIT\nwait 2500\ntap SPLIT BY GUEST\nwait 1000\ntap SUBMIT\nwait 3000\n");
+            var screen = Run(service, 5, "tap SPLIT\nwait 2500\ntap SPLIT BY GUEST\nwait 1000\ntap SUBMIT\nwait 3000\n");
+            var submitted = screen.Substring(screen.IndexOf("> tap SUBMIT"));
+            Assert.Contains("[snackbar] SPLIT ORDER STATUS: OK", submitted);
+            Assert.Contains("=== MainPage ===", submitted);
             var original = service.Client.GetOrder(id).Result;
             Assert.True(original.Void);
             Assert.Equal(1, original.Split.GetValueOrDefault());

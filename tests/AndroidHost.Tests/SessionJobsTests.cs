@@ -92,10 +92,14 @@ namespace AndroidHost.Tests
         }
 
         [Fact]
-        public async Task A4_CardSwipeReachesTheDeviceLogin()
+        public async Task A4_FingerprintAndCardSwipeReachTheDeviceLogin()
         {
             await service.Client.SQLExecute("UPDATE Users SET CardTrackData = 'SERVERCARD' WHERE UserId = 2");
-            var run = Run(null, "tap CARDSWIPE\ntype 9 SERVERCARD\nwait 2500\n");
+            // The fingerprint reader gives a user id: an unknown one is refused, Mary's (1) logs her in; after logout, Sam's card.
+            var run = Run(null, "tap FINGERPRINT\ntype 9 99\nwait 1500\ntype 9 1\nwait 2500\ntap #1\nwait 1000\ntap CARDSWIPE\ntype 10 SERVERCARD\nwait 2500\n");
+            var unknown = run.Screen.Substring(run.Screen.IndexOf("> type 9 99"));
+            Assert.Contains("INVALID USER", unknown.Substring(0, unknown.IndexOf("> type 9 1")));
+            Assert.Contains("WELCOME MARY MANAGER", unknown.Substring(unknown.IndexOf("> type 9 1")));
             Assert.Contains("WELCOME SAM SERVER", run.Screen);
         }
 
@@ -145,10 +149,14 @@ namespace AndroidHost.Tests
         {
             var preferences = Path.Combine(service.Folder, Guid.NewGuid() + ".json");
             File.WriteAllText(preferences, $"{{\"DataServiceIp\":\"127.0.0.1\",\"DataServicePort\":\"{port}\"}}");
-            Run(preferences, Pin1234 + "tap SETTINGS\nwait 2000\ntype 4 3\nwait 500\ntap Close\nwait 500\n");
+            var first = Run(preferences, Pin1234 + "tap SETTINGS\nwait 2000\ntype 4 3\ntype 6 DC Direct\nwait 500\ntap Close\nwait 500\n");
             Assert.Contains("\"TabletId\":\"53\"", File.ReadAllText(preferences));
+            Assert.Contains("=== MainPage ===", first.Screen.Substring(first.Screen.IndexOf("> tap Close")));
+            // After a restart the saved card interface shows the CREDIT CARDS tile before the settings page opens.
             var run = Run(preferences, Pin1234 + "tap SETTINGS\nwait 2000\n");
+            Assert.Contains("| CREDIT CARDS", run.Screen.Substring(0, run.Screen.IndexOf("> tap SETTINGS")));
             Assert.Contains("[4] picker: 3 (items:", run.Screen);
+            Assert.Contains("[6] picker: DC Direct (items: Enter Manually, DC Direct)", run.Screen);
         }
     }
 }

@@ -26,7 +26,7 @@ namespace AndroidHost.Tests
         const string WingsOrder = "tap SETTINGS\nwait 1500\nback\nwait 500\ntap NEW ORDER\ntap #4\nwait 2000\ntap #13\nwait 1000\ntap Wings\nwait 1000\nback\nwait 500\n";
         const string Settle = "tap SETTLE\nwait 1000\ntap SUBMIT AND SETTLE\nwait 1000\n";
         const string CardSale = WingsOrder + Settle + "tap CREDIT\nwait 1500\ntap SWIPE CARD\nwait 8000\n";
-        const string Manager = "back\nwait 500\ntap CREDIT CARDS\nwait 1500\ntap SETTINGS\nwait 2000\n";
+        const string Manager = "back\nwait 500\ntap CREDIT CARDS\nwait 2000\n";
 
         readonly RunningDataService service;
 
@@ -63,10 +63,13 @@ namespace AndroidHost.Tests
 
         /// <summary>
         /// Leaves the earlier tests' card transactions out of the card manager's list (as a closed
-        /// day does), so that its rows (two entries each, from #9 on, the amount entry after them)
+        /// day does), so that its rows (two entries each, from #10 on, the amount entry after them)
         /// are this run's sales, newest first.
         /// </summary>
         void ArchiveEarlierCardTransactions() => service.Client.SQLExecute("UPDATE CreditCardTransactions SET Archived = 1").Wait();
+
+        /// <summary>The signature slips printed so far, each as the printer stand-in wrote it.</summary>
+        string[] Slips() => Directory.GetFiles(Path.Combine(service.Folder, "Printers"), "*Signature-Slip_*").Select(File.ReadAllText).ToArray();
 
         static string After(string screen, string command) => screen.Substring(screen.LastIndexOf("> " + command));
 
@@ -109,20 +112,22 @@ namespace AndroidHost.Tests
         [Fact]
         public void G4_TheTerminalApprovesASaleThatSettlesTheOrderAndDeclinesOneAboveItsLimit()
         {
-            var screen = Run(CardSale + "back\nwait 500\n" + WingsOrder.Replace("tap Wings\n", "tap Wings\nwait 500\ntap Wings\n") + Settle + "tap CREDIT\nwait 1500\ntap SWIPE CARD\nwait 8000\n");
+            var screen = Run(CardSale + "tap SIGNATURE SLIP\nwait 3000\nback\nwait 500\n" + WingsOrder.Replace("tap Wings\n", "tap Wings\nwait 500\ntap Wings\n") + Settle + "tap CREDIT\nwait 1500\ntap SWIPE CARD\nwait 8000\n");
             var approved = screen.Substring(screen.IndexOf("> tap SWIPE CARD"));
             approved = approved.Substring(0, approved.IndexOf("> back"));
             Assert.Contains("APPROVED", approved);
             Assert.Matches(@"EMVSALE \d{6}", approved);
             Assert.Contains("VISA XXXXXXXXXXXX1111", approved);
+            Assert.Contains("Tax: | $0.72", screen);
             var declined = After(screen, "tap SWIPE CARD");
             Assert.Contains("DECLINED", declined);
             var order = LastOrder;
             Assert.Equal("1|2|9.71|1111", Query("SELECT Settled || '|' || TransactionTypeId || '|' || Amount || '|' || BankCheckNumber FROM Tickets JOIN Transactions ON Transactions.TicketId = Tickets.TicketId WHERE Tickets.TicketId = " + (order - 1)));
+            Assert.Equal(1L, Query("SELECT COUNT(*) FROM CreditCardTransactions WHERE TicketId = " + (order - 1)));
             Assert.Equal(0L, Query("SELECT Settled FROM Tickets WHERE TicketId = " + order));
             Assert.Equal("Declined|1", Query("SELECT TxResult || '|' || Void FROM CreditCardTransactions WHERE TicketId = " + order));
             Assert.Contains("EMVPadReset Success RESET", Terminal.Answered);
-            Assert.NotEmpty(Directory.GetFiles(Path.Combine(service.Folder, "Printers"), "*Signature-Slip_*"));
+            Assert.Contains(Slips(), slip => slip.Contains("DECLINED") && slip.Contains("AMOUNT: 19.42"));
         }
 
         [Fact]
@@ -130,8 +135,8 @@ namespace AndroidHost.Tests
         {
             ArchiveEarlierCardTransactions();
             var screen = After(Run(CardSale + Manager + "show\n"), "show");
-            Assert.Contains("=== CREDIT CARD TRANSACTIONS ===", screen);
-            foreach (var function in new[] { "ADD GRATUITY", "VOID", "REFUND", "VOICE AUTH", "BATCH SETTLEMENT", "SIGNATURE SLIP" })
+            Assert.DoesNotContain("SWIPE CARD", screen);
+            foreach (var function in new[] { "ADD GRATUITY", "VOID", "REFUND", "VOICE AUTH", "BATCH SETTLEMENT", "SIGNATURE SLIP", "DOWNLOAD EMV PARAMETERS" })
                 Assert.Contains("button: " + function, screen);
             Assert.Matches(@"#" + LastOrder + @" \| AUTH CODE +\d{6} \| TRANS ID +\d+ \| STATION +\d+ \| SALE +\S*9\.71 \| VISA XXXXX 1111 \| NO TIP", screen);
         }
@@ -140,7 +145,7 @@ namespace AndroidHost.Tests
         public void H2_ATipIsAddedToTheSaleOnTheTerminalAndOnTheOrdersPayment()
         {
             ArchiveEarlierCardTransactions();
-            var screen = After(Run(CardSale + Manager + "tap ADD GRATUITY\nwait 1000\ntap #10\nwait 1500\ntype 11 2.50\ntap PROCESS ADD GRATUITY\nwait 3000\n"), "tap PROCESS ADD GRATUITY");
+            var screen = After(Run(CardSale + Manager + "tap ADD GRATUITY\nwait 1000\ntap #11\nwait 1500\ntype 12 2.50\ntap PROCESS ADD GRATUITY\nwait 3000\n"), "tap PROCESS ADD GRATUITY");
             Assert.Contains("APPROVED", screen);
             Assert.Matches(@"ADJUSTBYRECORDNO \d{6}", screen);
             Assert.Contains("12.21", screen);
@@ -151,8 +156,8 @@ namespace AndroidHost.Tests
         public void H3_TheNewestSaleIsVoidedAndAnEarlierOneRefunded()
         {
             ArchiveEarlierCardTransactions();
-            var screen = Run(CardSale + "back\nwait 500\n" + CardSale + Manager + "tap VOID\nwait 1000\ntap #10\nwait 1500\ntap PROCESS VOID\nwait 3000\n"
-                + "tap REFUND\nwait 1000\ntap #12\nwait 1500\ntype 13 5.00\ntap PROCESS REFUND\nwait 3000\n");
+            var screen = Run(CardSale + "back\nwait 500\n" + CardSale + Manager + "tap VOID\nwait 1000\ntap #11\nwait 1500\ntap PROCESS VOID\nwait 3000\n"
+                + "tap REFUND\nwait 1000\ntap #13\nwait 1500\ntype 14 5.00\ntap PROCESS REFUND\nwait 3000\n");
             var voided = After(screen, "tap PROCESS VOID");
             Assert.Matches(@"VOIDSALEBYRECORDNO \d{6}", voided.Substring(0, voided.IndexOf("> tap REFUND")));
             var refunded = After(screen, "tap PROCESS REFUND");
@@ -169,24 +174,29 @@ namespace AndroidHost.Tests
             ArchiveEarlierCardTransactions();
             var first = (long)Query("SELECT IFNULL(MAX(TransactionId), 0) FROM CreditCardTransactions") + 1;
             var order = LastOrder + 1;
-            var screen = Run(CardSale + "back\nwait 500\n" + CardSale + Manager + "show\ntype 7 " + first + "\ntap SEARCH\nwait 1500\n");
+            var screen = Run(CardSale + "back\nwait 500\n" + CardSale + Manager + "show\ntype 8 " + first + "\ntap SEARCH\nwait 1500\n"
+                + "tap SIGNATURE SLIP\nwait 1500\ntap #11\nwait 1500\ntap PRINT SIGNATURE SLIP\nwait 3000\n");
             var list = After(screen, "show");
             Assert.True(list.IndexOf("#" + (order + 1) + " | AUTH CODE") < list.IndexOf("#" + order + " | AUTH CODE"), "newest first");
             var opened = After(screen, "tap SEARCH");
             Assert.Matches(@"TransactionId\s+" + first + @"\s", opened);
             Assert.Matches(@"ORDER ID\s+" + order + @"\s", opened);
             Assert.Contains("ENTER THE GRATUITY AMOUNT", opened);
+            var newest = "AUTH CODE: " + Query("SELECT TxAuthNo FROM CreditCardTransactions WHERE TicketId = " + (order + 1));
+            Assert.Contains(Slips(), slip => slip.Contains(newest) && slip.Contains("APPROVED"));
         }
 
         [Fact]
         public void H5_VoiceAuthAndTheBatchSettlementRunOnTheTerminal()
         {
-            var screen = Run("tap SETTINGS\nwait 1500\nback\nwait 500\ntap NEW ORDER\nback\nwait 500\ntap CREDIT CARDS\nwait 1500\ntap SETTINGS\nwait 2000\n"
-                + "tap VOICE AUTH\nwait 2000\ntap BATCH SETTLEMENT\nwait 2000\ntap SETTLE BATCH\nwait 2000\n");
+            var screen = Run("tap SETTINGS\nwait 1500\nback\nwait 500\ntap NEW ORDER\nback\nwait 500\ntap CREDIT CARDS\nwait 2000\n"
+                + "tap VOICE AUTH\nwait 2000\ntap BATCH SETTLEMENT\nwait 2000\ntap SETTLE BATCH\nwait 2000\ntap DOWNLOAD EMV PARAMETERS\nwait 1000\ntap DOWNLOAD\nwait 2000\n");
             Assert.Contains("EMVVoiceAuth Success VOICE AUTH ACCEPTED", Terminal.Answered);
             Assert.Contains("BatchSummary Success BATCH SUMMARY", Terminal.Answered);
             Assert.Contains("BatchClose Success BATCH CLOSED", Terminal.Answered);
+            Assert.Contains("EMVParamDownload Success PARAMETERS DOWNLOADED", Terminal.Answered);
             var closed = After(screen, "tap SETTLE BATCH");
+            closed = closed.Substring(0, closed.IndexOf("> tap DOWNLOAD EMV"));
             Assert.Contains("SUCCESS", closed);
             Assert.Contains("BATCH NO", closed);
         }

@@ -52,12 +52,16 @@ namespace AndroidHost.Tests
                 Assert.Equal(1, service.Client.SQLExecute("INSERT INTO TimeSheet (UserId, ShiftStart, PermissionId, PayType, HourlyPay, Archived, IsClockedOut) VALUES (2, DATEADD(minute, -" + minutesAgo + ", GETDATE()), 2, 0, 12, 0, 0)").Result);
         }
 
+        /// <summary>The printed documents of this name (as the printer stand-in writes them).</summary>
+        string[] Printed(string document) => Directory.GetFiles(Path.Combine(service.Folder, "Printers"), "*_" + document + "_*");
+
         [Fact]
-        public void J1_ClockInWithAChosenJobAndCashDrawerAndATimeClockOnlyUserIsSentToTheTimeClock()
+        public void J1_ClockInWithAChosenJobAndCashDrawerPrintsItsSlipAndATimeClockOnlyUserIsSentToTheTimeClockAndLoggedOutByBack()
         {
             SamsShift();
+            Assert.Equal(1, service.Client.SQLExecute("UPDATE LocationSettingsBoolean SET SettingValue = 1 WHERE SettingKey = 'PrintClockInConfirmation'").Result);
             var screen = RunAs(port, "5678", "tap TIME CLOCK\nwait 2000\ntap CLOCKIN\nwait 1500\ntap #6\nwait 2500\ntap CASH DRAWERS\nwait 1000\ntap #4\nwait 1500\n"
-                + "tap BACK\nwait 1000\ntap #1\nwait 1000\ntap 2\ntap 4\ntap 6\ntap 8\ntap OK\nwait 2500\n");
+                + "tap BACK\nwait 1000\ntap #1\nwait 1000\ntap 2\ntap 4\ntap 6\ntap 8\ntap OK\nwait 2500\ntap BACK\nwait 1500\n");
             Assert.Contains("=== JOB TYPE ===", screen);
             Assert.Contains("CASHDRAWER 2 INUSE", screen);
             var sheet = service.Client.UserTimeClockStatus(2).Result;
@@ -67,12 +71,15 @@ namespace AndroidHost.Tests
             var dee = screen.Substring(screen.LastIndexOf("> tap OK"));
             Assert.Contains("=== TIME CLOCK ===", dee);
             Assert.Contains("Dee Dishwasher", dee);
+            Assert.Matches("PIN ?LOGIN", dee.Substring(dee.IndexOf("> tap BACK")));
+            Assert.Contains("Sam Server", File.ReadAllText(Assert.Single(Printed("Clock-In"))));
         }
 
         [Fact]
-        public void J2_ClockOutWithACashTipDeclarationRecordsTheHoursTipsAndLaborCost()
+        public void J2_ClockOutWithACashTipDeclarationRecordsTheHoursTipsAndLaborCostAndPrintsItsSlip()
         {
             SamsShift(150);
+            Assert.Equal(1, service.Client.SQLExecute("UPDATE LocationSettingsBoolean SET SettingValue = 1 WHERE SettingKey = 'PrintClockOutConfirmation'").Result);
             var screen = RunAs(port, "5678", "tap TIME CLOCK\nwait 2000\ntap CLOCKOUT\nwait 1500\ntype 3 25\ntap #4\nwait 3000\n");
             Assert.Contains("=== GRATUITIES ===", screen);
             var sheet = service.Client.UserTimeClockStatus(2).Result;
@@ -82,6 +89,7 @@ namespace AndroidHost.Tests
             var minutes = (int)(sheet.ShiftEnd.Value - sheet.ShiftStart.Value).TotalMinutes;
             Assert.InRange(minutes, 150, 152);
             Assert.Equal(Math.Round(12.0 * minutes / 60.0, 2), sheet.LaborCost.Value, 2);
+            Assert.Contains("CLOCKEDOUT", File.ReadAllText(Assert.Single(Printed("TIME-CARD"))));
         }
 
         [Fact]

@@ -70,11 +70,19 @@ namespace DataService.Tests
         }
 
         [Fact]
-        public async Task ItemWithoutRecipeNeedsNoStock()
+        public async Task StockCheckCountsWhatOpenOrdersWillTake()
         {
-            var result = await Client.VerifyRetailInventory(new RegularMenu { RegularItemId = 1 }, 2);
-            Assert.True(result.IsSuccessful);
-            Assert.False(string.IsNullOrEmpty(result.ItemName));
+            // Item 1 takes one Cola Syrup (12 on hand); an open order of 4 has not taken its share yet.
+            await Client.SQLExecute("Insert Into InventoryItemAssignments (InventoryId, ItemId, ItemTypeId, Quantity) Values (@inventory, @item, 1, 1)", new { inventory = 2, item = 1 });
+            var order = new Ticket { UserId = 2, TerminalId = 1, OrderTypeId = 1, SeatingChartId = 1, Guests = 1, Subtotal = 20, Tax1 = 0, CustomerName = "", Notes = "" };
+            var line = new TicketDetail { Qty = 4, ItemName = "Wings", PriceEach = 5, TaxRateId = 0, ItemType = Enums.eItemTypeId.RegularItem, ItemId = 1, GuestId = 1 };
+            await Client.SaveOrder(new SubmitOrderDTO { Order = order, OrderDetails = new List<TicketDetail> { line }, UserId = 2 });
+
+            var retail = await Client.VerifyRetailInventory(new RegularMenu { RegularItemId = 1 }, 9);
+            Assert.False(retail.IsSuccessful);
+            Assert.Equal((12.0, 4.0, 9.0), (retail.QuantityOnHand, retail.QuantityAlreadyOnOrder, retail.QuantityRequested));
+            Assert.True((await Client.VerifyRetailItemRecipeInventory(1, 8)).IsSuccessful);
+            Assert.Contains("Cola Syrup", (await Client.VerifyRetailItemRecipeInventory(1, 9)).NotValidMessage);
         }
 
         [Fact]

@@ -58,16 +58,21 @@ Public Class CustomerInfoViewModelTests
     End Function
 
     <Fact>
-    Public Async Function C5_ABlockedCustomerIsUnblocked() As Task
+    Public Async Function C5_ABlockedCustomerIsUnblockedAndStaysShown() As Task
+        ' An earlier customer's second address puts the address ids ahead of the customer ids.
+        Dim early = Await Customer("Early", "5552220000", "1 King St")
+        Await Service.Client.SaveCustomerDetail(New CustomerDetail With {.CustomerId = early.SelectedCustomer.CustomerId, .StreetNumber = "", .Street = "2 King St", .City = "", .PostalCode = ""})
         Dim screen = Await Customer("Stone", "5552223333", "7 Oak Rd")
         Dim id = screen.SelectedCustomer.CustomerId
         Await screen.BlockCustomer("no show")
         Assert.True(CBool(Scalar("Select IsBlocked From Customers Where CustomerId = @p0", id)))
+        Assert.Equal(id, screen.SelectedCustomer.CustomerId)
 
         screen.MainButtonCommand.Execute("unblock")
 
         Await Until(Function() Not CBool(Scalar("Select IsNull(IsBlocked, 0) From Customers Where CustomerId = @p0", id)))
         Await Until(Function() screen.SelectedCustomer.IsBlocked = False)
+        Assert.Equal(id, screen.SelectedCustomer.CustomerId)
     End Function
 
     <Fact>

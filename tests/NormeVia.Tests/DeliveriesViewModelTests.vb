@@ -4,7 +4,8 @@ Imports NormeVia
 
 ''' <summary>
 ''' Delivery dispatch through its screen: a delivery order is sent out with a driver and checked
-''' back in with its cash.
+''' back in with its cash; a check-in is undone; a delivery is cancelled; the delivery app's device
+''' registrations are listed and removed; a call center's order going out is reported to it.
 ''' </summary>
 <Collection("Desktop")>
 Public Class DeliveriesViewModelTests
@@ -14,21 +15,35 @@ Public Class DeliveriesViewModelTests
         MyBase.New(service)
     End Sub
 
+    ''' <summary>A delivery order (order type 3) of one line at this price.</summary>
+    Private Async Function DeliveryOrder(price As Double, Optional discount As Double = 0, Optional address As Integer = 0, Optional callCenterTicketId As Integer = 0) As Task(Of Integer)
+        Dim order As New Ticket With {.UserId = 1, .TerminalId = 1, .OrderTypeId = 3, .Guests = 1, .Subtotal = price, .Tax1 = 0, .Discount = discount, .CustomerName = "", .Notes = "",
+            .CustomerDetailsId = address, .CallCenterTicketId = callCenterTicketId}
+        Dim item As New TicketDetail With {.Qty = 1, .ItemName = "Burger", .PriceEach = price, .TaxRateId = 0, .ItemType = Enums.eItemTypeId.RegularItem, .ItemId = 3, .GuestId = 1}
+        Return Await Service.Client.SaveOrder(New SubmitOrderDTO With {.Order = order, .OrderDetails = New List(Of TicketDetail) From {item}, .UserId = 1})
+    End Function
+
+    ''' <summary>The check-in panel with the seeded server (user 2) as the driver, once this order shows in it.</summary>
+    Private Shared Async Function CheckInPanel(deliveries As DeliveriesViewModel, orderId As Integer) As Task
+        deliveries.MainButtonCommand.Execute("CHECKIN")
+        Await Until(Function() deliveries.CheckInVisible)
+        deliveries.DriverSelectedCommand.Execute(2)
+        Await Until(Function() deliveries.DriverActiveDeliveries.Any(Function(x) x.OrderId = orderId))
+    End Function
+
     <Fact>
     Public Async Function DeliveryOrder_GoesOutWithTheDriverAndComesBackPaid() As Task
         Dim customer = Await Service.Client.SaveCustomer(New Customer With {.FirstName = "Dee", .LastName = "Livery", .PhoneNumber = "5550142"})
         Scalar("Insert Into CustomerDetails (CustomerId, StreetNumber, Street, City) Values (@p0, @p1, @p2, @p3)", customer.CustomerId, "12", "Harbour Road", "Port Town")
         Dim address = CInt(Scalar("Select Max(CustomerDetailsId) From CustomerDetails Where CustomerId = @p0", customer.CustomerId))
-        Dim order As New Ticket With {.UserId = 1, .TerminalId = 1, .OrderTypeId = 3, .Guests = 1, .Subtotal = 12, .Tax1 = 0, .CustomerName = "", .Notes = "", .CustomerDetailsId = address}
-        Dim item As New TicketDetail With {.Qty = 1, .ItemName = "Burger", .PriceEach = 12, .TaxRateId = 0, .ItemType = Enums.eItemTypeId.RegularItem, .ItemId = 3, .GuestId = 1}
-        Dim orderId = Await Service.Client.SaveOrder(New SubmitOrderDTO With {.Order = order, .OrderDetails = New List(Of TicketDetail) From {item}, .UserId = 1})
+        Dim orderId = Await DeliveryOrder(12, discount:=2, address:=address)
         Dim deliveries = Await Open(Function() New DeliveriesViewModel())
 
         deliveries.MainButtonCommand.Execute("SENDOUT")
         Await Until(Function() deliveries.CheckOutVisible)
         Dim unsent = deliveries.OpenDeliveries.Single(Function(x) x.OrderId = orderId)
         Assert.Equal("Dee Livery", unsent.Customer.FullNameText)
-        Assert.Equal(12, unsent.BalanceDue, 2)
+        Assert.Equal(10, unsent.BalanceDue, 2)
         Assert.Equal("12 Harbour Road", unsent.Customer.StreetNumberAndAddress)
         deliveries.DriverSelectedCommand.Execute(2)
         Await Until(Function() deliveries.SelectedDriverID = 2)
@@ -38,17 +53,90 @@ Public Class DeliveriesViewModelTests
         Await Until(Function() deliveries.CheckInOutVisible AndAlso Not deliveries.OpenDeliveries.Any(Function(x) x.OrderId = orderId))
         Assert.Equal(1, CInt(Scalar("Select DeliveryStatus From Tickets Where TicketId = @p0", orderId)))
 
-        deliveries.MainButtonCommand.Execute("CHECKIN")
-        Await Until(Function() deliveries.CheckInVisible)
-        deliveries.DriverSelectedCommand.Execute(2)
-        Await Until(Function() deliveries.DriverActiveDeliveries.Any(Function(x) x.OrderId = orderId))
-        ' The driver hands in the cash for it.
-        deliveries.CheckInSettleCashCommand.Execute(orderId)
-        Await Until(Function() Not deliveries.DriverActiveDeliveries.Any(Function(x) x.OrderId = orderId))
+        ' The driver, clocked in on drawer 2, hands in the cash for it.
+        Scalar("Insert Into TimeSheet (UserId, ShiftStart, CashDrawerId) Values (2, @p0, 2)", Now)
+        Try
+            Await CheckInPanel(deliveries, orderId)
+            deliveries.CheckInSettleCashCommand.Execute(orderId)
+            Await Until(Function() Not deliveries.DriverActiveDeliveries.Any(Function(x) x.OrderId = orderId))
+        Finally
+            Scalar("Delete From TimeSheet Where UserId = 2 And CashDrawerId = 2 And ShiftEnd Is Null")
+        End Try
         Assert.Equal(2, CInt(Scalar("Select DeliveryStatus From Tickets Where TicketId = @p0", orderId)))
         Assert.NotNull(Scalar("Select TimeIn From Deliveries Where TicketId = @p0 And UserId = 2", orderId))
         Assert.True(CBool(Scalar("Select Settled From Tickets Where TicketId = @p0", orderId)))
-        Assert.Equal(12.0, CDbl(Scalar("Select Sum(Amount) From Transactions Where TicketId = @p0 And TransactionTypeId = 1", orderId)), 2)
+        Assert.Equal(10.0, CDbl(Scalar("Select Sum(Amount) From Transactions Where TicketId = @p0 And TransactionTypeId = 1 And CashDrawerId = 2", orderId)), 2)
+    End Function
+
+    <Fact>
+    Public Async Function CheckIn_IsUndone() As Task
+        Dim orderId = Await DeliveryOrder(9)
+        Await Service.Client.SaveNewDelivery(orderId, 2, False)
+        Await Service.Client.CheckInDelivery(orderId)
+        Dim deliveries = Await Open(Function() New DeliveriesViewModel())
+
+        ' The driver's checked-in orders, then the check-in undone: the order is out again.
+        deliveries.MainButtonCommand.Execute("OPENCLOSEDBUTTON")
+        Await CheckInPanel(deliveries, orderId)
+        deliveries.UndoCheckInCommand.Execute(orderId)
+        Await Until(Function() Not deliveries.DriverActiveDeliveries.Any(Function(x) x.OrderId = orderId))
+        Assert.Equal(1, CInt(Scalar("Select DeliveryStatus From Tickets Where TicketId = @p0", orderId)))
+        Assert.Equal(DBNull.Value, Scalar("Select TimeIn From Deliveries Where TicketId = @p0", orderId))
+    End Function
+
+    <Fact>
+    Public Async Function Cancel_PutsTheOrderBackAmongTheUnsent() As Task
+        Dim orderId = Await DeliveryOrder(8)
+        Await Service.Client.SaveNewDelivery(orderId, 2, False)
+        Dim deliveries = Await Open(Function() New DeliveriesViewModel())
+        Await CheckInPanel(deliveries, orderId)
+
+        deliveries.CheckInCancelCommand.Execute(orderId)
+        Await Until(Function() deliveries.OpenDeliveries.Any(Function(x) x.OrderId = orderId))
+        Assert.Equal(0, CInt(Scalar("Select Count(*) From Deliveries Where TicketId = @p0", orderId)))
+        Assert.Equal(0, CInt(Scalar("Select DeliveryStatus From Tickets Where TicketId = @p0", orderId)))
+    End Function
+
+    <Fact>
+    Public Async Function DeviceRegistrations_AreListedAndRemoved() As Task
+        Scalar("Insert Into DeliveryAppRegistrations (DriverId, Code, TimeStamp) Values (2, 482913, @p0)", Now)
+        Dim id = CInt(Scalar("Select Max(Id) From DeliveryAppRegistrations"))
+        Dim deliveries = Await Open(Function() New DeliveriesViewModel())
+        deliveries.MainButtonCommand.Execute("CHECKIN")
+        Await Until(Function() deliveries.CheckInVisible)
+
+        deliveries.MainButtonCommand.Execute("MOBILEDEVICES")
+        Await Until(Function() deliveries.DeliveryAppRegistrations IsNot Nothing AndAlso deliveries.DeliveryAppRegistrations.Any(Function(x) x.Id = id))
+        Dim registration = deliveries.DeliveryAppRegistrations.Single(Function(x) x.Id = id)
+        Assert.Equal("Sam Server", registration.DriverName)
+        ' The delivery app's own service (its address is fixed in the code) is not stood in.
+        Assert.Equal("device not located", registration.CurrentLocation)
+
+        ' A new device's code is verified by that service, so here it is refused and not saved.
+        deliveries.MainButtonCommand.Execute("ADDNEWDEVICEREGISTRATION")
+        deliveries.NewDeviceRegistrationDriverSelectedCommand.Execute(2)
+        deliveries.NewDeviceVerificationCode = "123456"
+        deliveries.MainButtonCommand.Execute("SUBMITNEWDEVICEREGISTRATION")
+        deliveries.RemoveDeviceRegistrationCommand.Execute(id)
+        Await Until(Function() Not deliveries.DeliveryAppRegistrations.Any(Function(x) x.Id = id))
+        Assert.True(deliveries.NewDeviceRegistrationVisible)
+        Assert.Equal(0, CInt(Scalar("Select Count(*) From DeliveryAppRegistrations")))
+    End Function
+
+    <Fact>
+    Public Async Function CallCenterOrderOut_TellsTheCallCenterItsDriver() As Task
+        Dim orderId = Await DeliveryOrder(11, callCenterTicketId:=5501)
+        Dim deliveries = Await Open(Function() New DeliveriesViewModel())
+
+        deliveries.MainButtonCommand.Execute("SENDOUT")
+        Await Until(Function() deliveries.CheckOutVisible)
+        deliveries.DriverSelectedCommand.Execute(2)
+        Await Until(Function() deliveries.SelectedDriverID = 2)
+        deliveries.OpenDeliveryButtonCommand.Execute(orderId)
+        deliveries.MainButtonCommand.Execute("CONTINUENEWDELIVERY")
+        ' Status 6, "driver sent out", with the driver's name.
+        Await Until(Function() CInt(Scalar("Select Count(*) From OrderStatusUpdates Where PosOrderId = @p0 And OrderStatusId = 6 And CallCenterTicketId = 5501", orderId)) = 1)
+        Assert.EndsWith(": Sam Server", CStr(Scalar("Select Note From OrderStatusUpdates Where PosOrderId = @p0", orderId)))
     End Function
 
 End Class

@@ -3,8 +3,9 @@ Imports NormeVia.ViewModels.GiftCards
 
 ''' <summary>
 ''' Gift cards through the gift card screen's buttons, kept in the store's own database (a card is
-''' sold, activated with its amount on an order to settle, and value is added to it) or at the
-''' cloud service (its stand-in, stubs/CloudService).
+''' activated with its amount on an order to settle, value is added to it and sold, its status is
+''' shown and printed, cash out looks it up) or at the cloud service (its stand-in,
+''' stubs/CloudService: activated, value added, balance, status slip, deactivated).
 ''' </summary>
 <Collection("Desktop")>
 Public Class GiftCardsViewModelTests
@@ -21,6 +22,11 @@ Public Class GiftCardsViewModelTests
         Next
     End Sub
 
+    ''' <summary>A card of the store's own, sold with this amount as the screen's activation saves it.</summary>
+    Private Async Function LocalCard(track As String, amount As Double) As Task
+        Await Service.Client.SaveNewGiftCardAndReturnOrderId(New LormeTia.GiftCard With {.GiftCardStripe = track, .UserId = 1, .GiftCardTypeID = 3, .Expires = Now.AddDays(365)}, amount)
+    End Function
+
     <Fact>
     Public Async Function ActivateThenAddValue_KeepsTheBalanceAndSellsEachAmountOnAnOrder() As Task
         Dim cards = Await Open(Function() New GiftCardsViewModel())
@@ -35,7 +41,47 @@ Public Class GiftCardsViewModelTests
         Press(cards, "giftcardaddvalue", "giftcardnumber", "7", "7", "0", "1", "100", "giftcardamount", "1", "0", "0", "0", "100", "continue")
         Await Until(Function() cards.SettleButtonVisible AndAlso cards.ActiveGiftCardInfo.SettleOrderId <> soldOn)
         Assert.Equal(35, cards.ActiveGiftCardInfo.RemainingAmount.Value, 2)
+        ' 010's start amount is the card's latest add-value.
+        Assert.Equal(10, cards.ActiveGiftCardInfo.StartAmount.Value, 2)
         Assert.Equal(10, (Await Service.Client.LoadOrderToSettle(cards.ActiveGiftCardInfo.SettleOrderId.Value, False)).OrderTotal.Value, 2)
+
+        ' Settle opens the order that sells the value on the settle screen.
+        Press(cards, "giftcardsettle")
+        Dim settle = ServiceReferences.SettleScreenRef()
+        Await Until(Function() settle.CurrentOrder IsNot Nothing AndAlso settle.CurrentOrder.OrderId = cards.ActiveGiftCardInfo.SettleOrderId)
+        Assert.Equal(10, settle.CurrentOrder.BalanceDue.Value, 2)
+        Assert.True(ServiceReferences.MainWindowRef().SettleVisible)
+    End Function
+
+    <Fact>
+    Public Async Function Status_ShowsTheBalanceAndPrintsTheCardsSlip() As Task
+        Await LocalCard("7702", 20)
+        Dim cards = Await Open(Function() New GiftCardsViewModel())
+        Await cards.InitialSetup()
+
+        Press(cards, "giftcardstatus", "giftcardnumber", "7", "7", "0", "2", "100", "continue")
+        Await Until(Function() cards.GiftCardStatusVisible)
+        Assert.Equal(20, cards.ActiveGiftCardInfo.RemainingAmount.Value, 2)
+
+        Press(cards, "printstatus")
+        Dim slip = Await Printed("gift card status")
+        Assert.Contains("#7702", slip)
+        Assert.Contains("CURRENT AMOUNT", slip)
+        Assert.Contains(FormatCurrency(20), slip)
+    End Function
+
+    <Fact>
+    Public Async Function CashOut_ShowsTheCardAndLeavesItsValue() As Task
+        Await LocalCard("7703", 15)
+        Dim cards = Await Open(Function() New GiftCardsViewModel())
+        Await cards.InitialSetup()
+
+        ' The store's own cards have no cash out of their own: the card is looked up and kept.
+        Press(cards, "giftcardcashout", "giftcardnumber", "7", "7", "0", "3", "100", "continue")
+        Await Until(Function() cards.ActiveGiftCardInfo.GiftCardStripe = "7703")
+        Assert.Equal(15, cards.ActiveGiftCardInfo.RemainingAmount.Value, 2)
+        Assert.False(cards.SettleButtonVisible)
+        Assert.Equal(1, CInt(Scalar("Select Count(*) From GiftCardTransactions Where GiftCardStripe = @p0", "7703")))
     End Function
 
     <Fact>
@@ -65,6 +111,16 @@ Public Class GiftCardsViewModelTests
             Press(cards, "giftcardaddvalue", "giftcardnumber", "8", "8", "0", "2", "100", "giftcardamount", "1", "0", "0", "0", "100", "continue")
             Await Until(Function() cards.ActiveGiftCardInfo.GiftCardStripe = "8802" AndAlso cards.ActiveGiftCardInfo.RemainingAmount = 40)
             Assert.True(cards.GiftCardStatusVisible)
+
+            ' Its balance and status slip as the cloud service has them, then it is deactivated there.
+            Press(cards, "giftcardstatus", "giftcardnumber", "8", "8", "0", "2", "100", "continue")
+            Await Until(Function() cards.GiftCardStatusVisible AndAlso cards.ActiveGiftCardInfo.RemainingAmount = 40)
+            Press(cards, "printstatus")
+            Dim slip = Await Printed("gift card cloud status")
+            Assert.Contains("GIFT CARD #8802", slip)
+            Assert.Contains(FormatCurrency(40), slip)
+            Press(cards, "deactivate", "giftcardnumber", "8", "8", "0", "2", "100", "continue")
+            Await Until(Function() cards.ActiveGiftCardInfo.GiftCardStripe = "8802" AndAlso cards.ActiveGiftCardInfo.Disable = True)
         Finally
             Xamarin.Essentials.Preferences.Remove("GiftCardService")
             Environment.SetEnvironmentVariable("WELSANEX_PREFERENCES", preferencesBefore)

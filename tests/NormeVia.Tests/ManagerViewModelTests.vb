@@ -80,15 +80,15 @@ Public Class ManagerViewModelTests
     End Function
 
     ''' <summary>An order of the seeded server (user 2) that no payment covers yet: what the server owes.</summary>
-    Private Async Function ServerOrders(price As Double) As Task
+    Private Async Function ServerOrders(price As Double) As Task(Of Integer)
         Dim order As New Ticket With {.UserId = 2, .TerminalId = 1, .OrderTypeId = 1, .SeatingChartId = 1, .Guests = 1, .Subtotal = price, .Tax1 = 0, .CustomerName = "", .Notes = ""}
         Dim item As New TicketDetail With {.Qty = 1, .ItemName = "Burger", .PriceEach = price, .TaxRateId = 0, .ItemType = Enums.eItemTypeId.RegularItem, .ItemId = 3, .GuestId = 1}
-        Await Service.Client.SaveOrder(New SubmitOrderDTO With {.Order = order, .OrderDetails = New List(Of TicketDetail) From {item}, .UserId = 2})
+        Return Await Service.Client.SaveOrder(New SubmitOrderDTO With {.Order = order, .OrderDetails = New List(Of TicketDetail) From {item}, .UserId = 2})
     End Function
 
     <Fact>
     Public Async Function EmployeeBanking_DepositThenEndShift() As Task
-        Await ServerOrders(30)
+        Dim orderId = Await ServerOrders(30)
         Dim manager = Await Open(Function() New ManagerViewModel())
         manager.MainButtonClickedCommand.Execute("EMPLOYEEBANKING")
         Await Until(Function() manager.EmployeeBankingVisible)
@@ -106,6 +106,8 @@ Public Class ManagerViewModelTests
         manager.MainButtonClickedCommand.Execute("ENDSHIFTCONFIRM")
         Await Until(Function() Not manager.EndShiftVisible AndAlso manager.EmployeeBankingVisible)
         Assert.Contains(Await Service.Client.EndShiftLogsList(), Function(x) x.UserId = 2 AndAlso x.ManagerID = 1)
+        ' The shift's open orders are marked closed out (type 2) and kept.
+        Assert.Equal(1, CInt(Scalar("Select Count(*) From Tickets Where TicketId = @p0 And OrderType = 2 And Permanant = 1", orderId)))
     End Function
 
     <Fact>

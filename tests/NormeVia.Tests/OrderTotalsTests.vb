@@ -97,9 +97,10 @@ Public Class OrderTotalsTests
     End Sub
 
     <Fact>
-    Public Sub DeliverySurchargeAndGratuity_AreAddedToTheTotal()
+    Public Sub DeliveryChargeAndGratuity_AreAddedToTheTotal()
         Dim entry = Screen({Line(1, 10)})
 
+        ' The surcharge is the order type's (none for type 1), worked out with the totals.
         With entry.CurrentOrderInfo
             .DeliveryCharge = 3
             .SurchargeAmount = 2
@@ -108,7 +109,7 @@ Public Class OrderTotalsTests
         entry.UpdateQuantity()
 
         Assert.Equal(10, entry.CurrentOrderInfo.Subtotal.Value, 2)
-        Assert.Equal(20, entry.CurrentOrderInfo.OrderTotal.Value, 2)
+        Assert.Equal(18, entry.CurrentOrderInfo.OrderTotal.Value, 2)
     End Sub
 
 End Class

@@ -94,6 +94,15 @@ namespace SqlClient.Tests
         }
 
         [Fact]
+        public void BitColumnsKeepOneForAnyNonZeroValue()
+        {
+            var cs = SqlFolder.NewDatabase(Schema);
+            SqlFolder.Execute(cs, "Insert Into Tickets (CustomerName, Void) Values ('A', -1); Insert Into Tickets (CustomerName) Values ('B')");
+            SqlFolder.Execute(cs, "Update Tickets Set Void = -1 Where CustomerName = 'B'");
+            Assert.Equal(2, SqlFolder.Scalar(cs, "Select Count(*) From Tickets Where Void = 1"));
+        }
+
+        [Fact]
         public void ErrorsCarrySqlServerNumbers()
         {
             var cs = SqlFolder.NewDatabase(Schema);

@@ -51,9 +51,9 @@ namespace LanviVel.Views.CreditCards
 			var buttonsLayout = new StackLayout { Spacing = 10 };
 			buttonsLayout.SetBinding(IsVisibleProperty, nameof(CreditCardsViewModel.ResponseButtonsVisible));
 
-			var btnReceipt = CreateColoredResponseButton("TT_RECEIPT");
-			var btnSignatureSlip = CreateColoredResponseButton("TT_SIGNATURESLIP");
-			var btnAddGratuity = CreateColoredResponseButton(nameof(CreditCardsViewModel.AddGratuityButtonText));
+			var btnReceipt = CreateColoredResponseButton("TT_RECEIPT", "200");
+			var btnSignatureSlip = CreateColoredResponseButton("TT_SIGNATURESLIP", "201");
+			var btnAddGratuity = CreateColoredResponseButton(nameof(CreditCardsViewModel.AddGratuityButtonText), "202");
 			btnAddGratuity.SetBinding(IsEnabledProperty, nameof(CreditCardsViewModel.AddGratuityResponseButtonEnabled));
 
 			var lblResponseIcon = new Label
@@ -91,11 +91,11 @@ namespace LanviVel.Views.CreditCards
 
 		/// <summary>
 		/// Builds a button drawn in the current result colours (background, text and border), so it
-		/// matches the outcome panel; every such button runs the shared MainButtonCommand.
+		/// matches the outcome panel; every such button runs the shared MainButtonCommand with its id.
 		/// </summary>
-		private static SfButton CreateColoredResponseButton(string textPath)
+		private static SfButton CreateColoredResponseButton(string textPath, string buttonId)
 		{
-			var button = new SfButton { BorderWidth = 1 };
+			var button = new SfButton { BorderWidth = 1, CommandParameter = buttonId };
 			button.SetBinding(BackgroundColorProperty, nameof(CreditCardsViewModel.ResultsBackgroundColor));
 			button.SetBinding(SfButton.CommandProperty, nameof(CreditCardsViewModel.MainButtonCommand));
 			button.SetBinding(SfButton.TextColorProperty, nameof(CreditCardsViewModel.ResultsForegroundColor));

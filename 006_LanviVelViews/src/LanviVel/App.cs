@@ -95,6 +95,10 @@ namespace LanviVel
                     .AddSingleton<WebOrderStatusViewModel>()
                     .BuildServiceProvider();
                 Ioc.Default.ConfigureServices(ServiceProvider);
+                // The saved card interface and the settle button setting are read by the settings
+                // view model (LoadSettings): it is made with the first data load, not only when the
+                // settings page opens.
+                WeakReferenceMessenger.Default.Register<ViewModelInitialSetupMessage>(this, (r, m) => Ioc.Default.GetRequiredService<SettingsEditorViewModel>());
             }
             catch (Exception ex)
             {

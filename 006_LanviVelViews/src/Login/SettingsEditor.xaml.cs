@@ -56,5 +56,13 @@ namespace LanviVel.Views.Login
             // third segment would also map to TT_AUTOMATIC.
             viewModel.AppTheme.AppThemeDark = e.NewValue == 0 ? viewModel.TT_SETTINGS : viewModel.TT_AUTOMATIC;
         }
+
+        /// <summary>
+        /// Close leaves the page as Back does (its command only hides the login view's settings icons).
+        /// </summary>
+        private async void Close_Clicked(object sender, EventArgs e)
+        {
+            await LanviVel.Services.PagesFactory.PopAsync();
+        }
     }
 }

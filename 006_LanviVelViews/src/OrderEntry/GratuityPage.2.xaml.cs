@@ -1,4 +1,5 @@
 using NormeVia.ViewModels.OrderEntry;
+using CommunityToolkit.Mvvm.DependencyInjection;
 using Xamarin.Forms;
 using Xamarin.Forms.Xaml;
 
@@ -8,40 +9,45 @@ namespace LanviVel.Views.OrderEntry
     public partial class GratuityPage : ContentPage
     {
         /// <summary>
-        /// Key text doubles as the command parameter, so the view model receives "1".."9", "0", "."
-        /// or "C" as typed here.
+        /// Key text doubles as the command parameter, so the view model receives the digits as
+        /// typed here ("00" two zeros); "C" sends 99, which clears the amount.
         /// </summary>
         private static readonly string[] NumberPadKeys =
         {
             "1", "2", "3",
             "4", "5", "6",
             "7", "8", "9",
-            ".", "0", "C"
+            "00", "0", "C"
         };
 
         /// <summary>
-        /// No binding context is set here; every binding resolves only once the page is given an
-        /// OrderEntryViewModel.
+        /// The layout built here goes above the enter key that the XAML holds; the page shares the
+        /// app-wide OrderEntryViewModel, as the other order entry pages do.
         /// </summary>
         public GratuityPage()
         {
-            Content = BuildGratuityLayout();
+            InitializeComponent();
+            BindingContext = Ioc.Default.GetRequiredService<OrderEntryViewModel>();
+            gratuityLayout.Children.Insert(0, BuildGratuityLayout());
         }
 
         private View BuildGratuityLayout()
         {
             var fixedGratuity3Button = new Button();
             // Text and parameter bind to the same property, so the command gets the amount shown
-            // on the button.
+            // on the button (as text, which the command takes).
             fixedGratuity3Button.SetBinding(Button.TextProperty, nameof(OrderEntryViewModel.FixedGratuityAmount3));
-            fixedGratuity3Button.SetBinding(Button.CommandParameterProperty, nameof(OrderEntryViewModel.FixedGratuityAmount3));
+            fixedGratuity3Button.SetBinding(Button.CommandParameterProperty, nameof(OrderEntryViewModel.FixedGratuityAmount3), stringFormat: "{0}");
+            fixedGratuity3Button.SetBinding(Button.CommandProperty, nameof(OrderEntryViewModel.GuestCheckButtonCommand));
 
-            var guestCheckButton = new Button();
+            // The icon button closes the page.
+            var guestCheckButton = new Button { CommandParameter = "POPASYNC1" };
             guestCheckButton.SetBinding(Button.CommandProperty, nameof(OrderEntryViewModel.GuestCheckButtonCommand));
 
             var fixedGratuity4Button = new Button();
             fixedGratuity4Button.SetBinding(Button.TextProperty, nameof(OrderEntryViewModel.FixedGratuityAmount4));
-            fixedGratuity4Button.SetBinding(Button.CommandParameterProperty, nameof(OrderEntryViewModel.FixedGratuityAmount4));
+            fixedGratuity4Button.SetBinding(Button.CommandParameterProperty, nameof(OrderEntryViewModel.FixedGratuityAmount4), stringFormat: "{0}");
+            fixedGratuity4Button.SetBinding(Button.CommandProperty, nameof(OrderEntryViewModel.GuestCheckButtonCommand));
 
             var themeImage = new Image();
             themeImage.SetBinding(Image.SourceProperty, "AppTheme.AppThemeDark");
@@ -62,7 +68,7 @@ namespace LanviVel.Views.OrderEntry
                 var keyButton = new Button
                 {
                     Text = NumberPadKeys[i],
-                    CommandParameter = NumberPadKeys[i]
+                    CommandParameter = NumberPadKeys[i] == "C" ? "99" : NumberPadKeys[i]
                 };
                 keyButton.SetBinding(Button.CommandProperty, nameof(OrderEntryViewModel.GratuityNumberPadButtonCommand));
                 // Four rows of three: key index i lands in column i % 3, row i / 3, so "0" (i =

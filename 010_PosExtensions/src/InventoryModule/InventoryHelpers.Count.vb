@@ -73,6 +73,22 @@ Namespace InventoryModule
                 Dim cmd As New SqlCommand(sql, cn)
                 dt = Await cmd.ExecuteReaderAsync
                 Do While Await dt.ReadAsync
+                    Dim ticketDetailsId As Integer = IsIntNullOrEmpty(dt("TicketDetailsId"), 0)
+                    Dim inventoryId As Integer = IsIntNullOrEmpty(dt("InventoryId"), 0)
+                    Dim qtyUsed As Double = IsDoubleNullOrEmpty(dt("QtyUsed"), 0)
+                    Dim inventoryAdjust As Double = IsDoubleNullOrEmpty(dt("InventoryAdjust"), 1)
+                    Dim chargeTakeoutContainers As Boolean = IsBoolNullOrEmpty(dt("ChargeTakeoutContainers"), True)
+                    Dim carryOutOnly As Boolean = IsBoolNullOrEmpty(dt("CarryOutOnly"), False)
+                    Dim inventoryAddedQty As Double = IsDoubleNullOrEmpty(dt("TicketDetailsInventoryAddedQty"), 0)
+                    ' What the data service's inventory run took for the line (its InventoryAddedQty
+                    ' at the assigned quantity and adjust factor, a carry-out-only item only where
+                    ' the order type charges takeout containers) goes back to the item's received
+                    ' lots. For example, 2 added at 0.5 and adjust 1 gives back 1.
+                    Dim qtyReturned As Double = inventoryAddedQty * qtyUsed * inventoryAdjust
+                    If qtyReturned <> 0 AndAlso (chargeTakeoutContainers OrElse Not carryOutOnly) Then
+                        Await UpdateInventoryReceivedQtyRemaining(inventoryId, qtyReturned)
+                        Await SaveInventoryAuditLogInfo(FormatAuditLogInfo(inventoryId, qtyReturned, "InventoryReceived", "Pos", "ReturnToInventory", 0, "Return to inventory for order " & orderId & " (TicketDetailsId=" & ticketDetailsId & ")"))
+                    End If
                 Loop
                 cmd.Dispose()
                 dt.Close()

@@ -5,5 +5,6 @@ Namespace ViewModels.BarcodeScannerPage
 Public Enum BarcodeRequestType
     InventoryCount
     InventoryReceive
+    InventoryShrinkage
 End Enum
 End Namespace

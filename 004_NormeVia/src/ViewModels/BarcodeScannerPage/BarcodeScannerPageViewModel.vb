@@ -18,6 +18,8 @@ Namespace ViewModels.BarcodeScannerPage
                         Await Ioc.Default.GetRequiredService(Of InventoryReceivePageViewModel)().BarcodeScanned(barcode)
                     Case BarcodeRequestType.InventoryCount
                         Await Ioc.Default.GetRequiredService(Of InventoryCountPageViewModel)().BarcodeScanned(barcode)
+                    Case BarcodeRequestType.InventoryShrinkage
+                        Await Ioc.Default.GetRequiredService(Of InventoryShrinkagePageViewModel)().BarcodeScanned(barcode)
                 End Select
             Catch ex As Exception
                 ErrorLog.WriteErrorLog(ex)

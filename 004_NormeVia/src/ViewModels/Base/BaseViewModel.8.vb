@@ -651,8 +651,25 @@ Namespace ViewModels.Base
 
         End Function
 
+        ''' <summary>
+        ''' Prints the account's statement on the tablet receipt printer, as the customer screen
+        ''' prints it: a print job that the print server prints. Any failure is only logged.
+        ''' </summary>
         Public Async Function PrintCustomerAccount(ByVal customerAccountId As Integer) As Task
-
+            Try
+                Dim report As New LormeTia.DataServiceDTOs.HouseAccountTransactionReportDTO With {
+                    .CustomerAccountId = customerAccountId,
+                    .StartDate = DateAdd(DateInterval.Year, -1, Now),
+                    .Previous60DaysOnly = True}
+                Await HttpClient.SaveTabletServerPrintJob(New TabletServerPrintJob With {
+                    .DocumentName = "Customer Account #" & customerAccountId.ToString,
+                    .IsPrinted = False,
+                    .PrinterId = CInt(MiscUtilities.GetTabletReceiptPrinterId),
+                    .ReportText = Await HttpClient.HouseAccountTransactionReport(report),
+                    .TimeStamp = Now})
+            Catch ex As Exception
+                SettingsHelpers.ErrorLog.WriteErrorLog(ex)
+            End Try
         End Function
 
         ''' <summary>

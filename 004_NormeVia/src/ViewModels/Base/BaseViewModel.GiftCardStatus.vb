@@ -116,8 +116,16 @@ Namespace ViewModels.Base
 
         End Function
 
+        ''' <summary>
+        ''' Prints the status slip of the store's own gift card of this track, as the data service
+        ''' writes it (issued, expiry, start and current amounts, transactions).
+        ''' </summary>
         Public Async Function PrintGiftCard(id As String) As Task
-
+            Try
+                MiniReportFormat.PrintMiniReport(Await HttpClient.GiftCardStatusReport(id, Await GetBooleanSetting("GiftCardsNeverExpire")), "gift card status")
+            Catch ex As Exception
+                ErrorLog.WriteErrorLog(ex)
+            End Try
         End Function
 
     End Class

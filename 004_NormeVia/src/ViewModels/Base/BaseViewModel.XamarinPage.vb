@@ -67,8 +67,15 @@ Partial Public MustInherit Class BaseViewModel
 
 #Region "Xamarin Printing"
 
+    ''' <summary>
+    ''' Prints the status slip of the cloud service's card last read (_cloudServiceCardInfo).
+    ''' </summary>
     Public Async Function PrintGiftCardCloudStatus() As Task
-
+        Try
+            PosExtensions.MiniReportFormat.PrintMiniReport(Await CardStatusCloudReport(_cloudServiceCardInfo, Await GetBooleanSetting("GiftCardsNeverExpire")), "gift card cloud status")
+        Catch ex As Exception
+            ErrorLog.WriteErrorLog(ex)
+        End Try
     End Function
 
 #End Region

@@ -64,8 +64,8 @@ Namespace ViewModels.CreditCards
                     DataCapRequest.InvoiceNo = ActiveCreditCardTransaction.OrderId.ToString
                     DataCapRequest.NewCCTransactionId = ActiveCreditCardTransaction.TransactionId
                 End If
-                ' Every slip printed here is a reprint. If the selection matches none of the
-                ' cases, nothing prints, but the confirmation below still shows.
+                ' Every slip printed here is a reprint. A selection other than one copy (the
+                ' manager's 514 selects by entry) prints both, as after a sale.
                 Dim orderId As Integer = ActiveCreditCardTransaction.OrderId
                 Dim transactionId = 0
                 Select SignatureSlipButtonSelection
@@ -73,9 +73,9 @@ Namespace ViewModels.CreditCards
                         Await PrintCreditCardSignatureSlip(orderId, True, transactionId, eSignatureSlipType.cCustomerSlip)
                     Case eSignatureSlipType.cMerchantSlip
                         Await PrintCreditCardSignatureSlip(orderId, True, transactionId, eSignatureSlipType.cMerchantSlip)
-                    Case eSignatureSlipType.cBothSlips
-                        ' With both slips selected, the customer slip prints first, the reverse of
-                        ' the order in PrintSignatureSlip.
+                    Case Else
+                        ' Both slips: the customer slip prints first, the reverse of the order in
+                        ' PrintSignatureSlip.
                         Await PrintCreditCardSignatureSlip(orderId, True, transactionId, eSignatureSlipType.cCustomerSlip)
                         Await PrintCreditCardSignatureSlip(orderId, True, transactionId, eSignatureSlipType.cMerchantSlip)
                 End Select

@@ -53,6 +53,8 @@ Partial Public Class CreditCardsViewModel
                 ' shown.
                 .OrderIdText = If(.Split < 2, .OrderId.ToString, TT_ORDERSPLITINTO & " " & .Split)
                 .CashierUserId = currentUserId
+                ' The summary shows Tax; the settle load works out TaxTotal.
+                .Tax = .TaxTotal
                 .CashDrawerId = cashDrawerId
                 .QuickServe = quickServe
                 .StayOnOrderEntryScreen = stayOnOrderEntryScreen

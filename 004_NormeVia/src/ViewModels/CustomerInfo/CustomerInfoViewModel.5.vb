@@ -45,7 +45,7 @@ Partial Public Class CustomerInfoViewModel
             ' The reload runs only after the server call succeeds. If either step throws, the
             ' error is only logged and the caller's task still completes normally.
             Await HttpClient.BlockCustomer(SelectedCustomer.CustomerId, reason)
-            Await LoadCustomer(SelectedCustomer.CustomerId, True)
+            Await LoadCustomer(SelectedCustomerDetail.CustomerDetailsId, True)
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
         End Try
@@ -55,7 +55,7 @@ Partial Public Class CustomerInfoViewModel
     Private Async Function UnblockCustomer() As Task
         Try
             Await HttpClient.UnblockCustomer(SelectedCustomer.CustomerId)
-            Await LoadCustomer(SelectedCustomer.CustomerId, True)
+            Await LoadCustomer(SelectedCustomerDetail.CustomerDetailsId, True)
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
         End Try

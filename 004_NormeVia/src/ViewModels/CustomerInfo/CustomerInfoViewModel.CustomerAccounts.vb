@@ -54,7 +54,7 @@ Partial Public Class CustomerInfoViewModel
                         model.PosStationId = MiscUtilities.GetPosStationId
                         model.CustomerDetailsId = SelectedCustomerDetail.CustomerDetailsId
                         CustomerAccountPaymentOrderId = Await HttpClient.SaveCustomerAccountPayment(model)
-                        Await LoadCustomer(SelectedCustomer.CustomerId, True)
+                        Await LoadCustomer(SelectedCustomerDetail.CustomerDetailsId, True)
                         ' The settle screen is cleared before the new payment order is loaded, and
                         ' only then shown.
                         ServiceReferences.SettleScreenRef.StartOver()

@@ -246,8 +246,8 @@ Partial Public Class GiftCardsViewModel
             ActiveGiftCardInfo.SettleOrderId = answer.LastPosOrderId
             GiftCardStatusVisible = True
             If functionType = CloudServiceTransactionType.PrintStatus Then
-                PosExtensions.MiniReportFormat.PrintMiniReport(
-                    TT_GIFTCARD & " " & answer.TrackData & vbCr & FormatCurrency(answer.GiftCardAvailableBalance.GetValueOrDefault()), "gift card status")
+                _cloudServiceCardInfo = answer
+                Await PrintGiftCardCloudStatus()
             End If
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)

@@ -541,8 +541,8 @@ jmp:
                     Case "barcode"
                         Dim b = Ioc.Default.GetRequiredService(Of BarcodeScannerPageViewModel)
                         ' Set on the container's scanner instance before the page is pushed, so
-                        ' the scan is handled as an inventory count.
-                        b.BarcodeRequestType = BarcodeRequestType.InventoryCount
+                        ' the scan is handled as a shrinkage.
+                        b.BarcodeRequestType = BarcodeRequestType.InventoryShrinkage
                         WeakReferenceMessenger.Default.Send(New XamarinPushMessage() With {.PageType = XamarinPageType.BarcodeScanner})
 
                 End Select

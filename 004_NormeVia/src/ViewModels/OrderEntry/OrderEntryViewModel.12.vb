@@ -147,6 +147,22 @@ Partial Public Class OrderEntryViewModel
         End Try
     End Sub
 
+    ''' <summary>
+    ''' A fixed gratuity button passes its rate: the order takes the first of the four fixed rates
+    ''' that equals it (gratuity types 1 to 4, which CalculateGratuity applies), and the gratuity
+    ''' closes as the number pad's enter closes it.
+    ''' </summary>
+    Private Sub FixedGratuityButtonClicked(rate As Double)
+        Try
+            CurrentOrderInfo.GratuityTypeID = Array.IndexOf({FixedGratuityAmount1, FixedGratuityAmount2, FixedGratuityAmount3, FixedGratuityAmount4}, rate) + 1
+            GetTotals(CurrentOrderInfo, GuestCheckList)
+            GratuityNumberPadVisible = False
+            GratuityVisible = False
+        Catch ex As Exception
+            ErrorLog.WriteErrorLog(ex, NameOf(FixedGratuityButtonClicked))
+        End Try
+    End Sub
+
     Private Sub CalculateGratuity(order As Ticket)
         Dim useEnteredGratuity As Boolean
         Try

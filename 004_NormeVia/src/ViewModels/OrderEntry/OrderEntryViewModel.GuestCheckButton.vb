@@ -55,6 +55,7 @@ Namespace ViewModels.OrderEntry
                     Case "ADDGRATUITY"
                         HideAllPrompts()
                         GratuityVisible = True
+                        GratuityNumberPadVisible = True
                         PushPage(XamarinPageType.GratuityPage)
                     Case "DISCOUNT"
                         HideAllPrompts()
@@ -208,6 +209,11 @@ Namespace ViewModels.OrderEntry
                         XamarinCancelConfirmationClicked()
 
                     Case Else
+                        ' On the gratuity page a number is the rate of a fixed gratuity button.
+                        If GratuityVisible AndAlso IsNumeric(id) Then
+                            FixedGratuityButtonClicked(CDbl(id))
+                            Return
+                        End If
                         Dim guestCheck = GuestCheckList.FirstOrDefault(Function(x) x.GuestName = id)
                         If guestCheck IsNot Nothing Then
                             CurrentOrderInfo.CurrentGuestId = guestCheck.GuestID

@@ -84,6 +84,7 @@ Partial Public Class OrderEntryViewModel
         Try
             orderMenuItemsAlphabetically = Await GetBooleanSetting("OrderMenuItemsAlphabetically")
             itemNameLength = CInt(Await GetNumericSetting("GuestCheckItemNameWidth"))
+            NumberPadInputLimit = CInt(Await GetNumericSetting("NumberPadInputLimit"))
             Await GetMenuCategories()
             Await GetRegularMenu()
             GetRetailFavorites()

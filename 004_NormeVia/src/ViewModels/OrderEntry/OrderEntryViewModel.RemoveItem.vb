@@ -40,14 +40,16 @@ Partial Public Class OrderEntryViewModel
 
             Dim isItemRecipe As Boolean = Await InventoryUsageTicketDetailsMatch()
 
-            If isItemRecipe Then
-                ReturnToInventoryVisible = True
-            End If
-
             If StartupParameters.IsAndroidDevice() Then
                 'need to close both pop ups
                 WeakReferenceMessenger.Default.Send(Of XamarinPopAsyncMessage)(New XamarinPopAsyncMessage())
                 WeakReferenceMessenger.Default.Send(Of XamarinPopAsyncMessage)(New XamarinPopAsyncMessage())
+            End If
+
+            ' Asked after the pops, so that on Android the question's page opens on the order and
+            ' is not one of the two pages popped.
+            If isItemRecipe Then
+                ReturnToInventoryVisible = True
             End If
 
         Catch ex As Exception

@@ -21,8 +21,8 @@ Namespace ViewModels.OrderEntry
         ''' <summary>
         ''' Splits the order into one order per guest: each guest check is sent as a new order of
         ''' its own with its totals (the data service moves the guest's lines to it and voids the
-        ''' original), each new order gets its receipt when the print toggle is on, and order entry
-        ''' closes.
+        ''' original), each new order gets its receipt when the print toggle is on, and the tablet
+        ''' shows the split's status and returns to the main page.
         ''' </summary>
         Public Async Function SplitByGuest() As Task
             Try
@@ -44,7 +44,8 @@ Namespace ViewModels.OrderEntry
                     If PrintReceiptButtonValue Then Await PrintCustomerReceipt(orderId, False, False, False, False, False, "", False)
                     Await Dataservice.SaveSevenShiftsReceipt(orderId, VatTax)
                 Next
-                HideOrderEntry()
+                WeakReferenceMessenger.Default.Send(New LormeTia.StandardMessages.XamarinSnackBarMessage With {.Text = $"{TT_SPLIT} {TT_ORDER} {TT_STATUS}: {TT_OK}", .TextColor = "white", .BackgroundColor = "darkgreen"})
+                WeakReferenceMessenger.Default.Send(New LormeTia.StandardMessages.XamarinPopToRootMessage)
             Catch ex As Exception
                 ErrorLog.WriteErrorLog(ex, NameOf(SplitByGuest))
             End Try

@@ -123,7 +123,7 @@ Namespace ViewModels.OrderEntry
                 ' is set yet.
                 If CnP = True OrElse CnP Is Nothing Then
                     If Len(CurrentOrderInfo.CustomerName) = 0 AndAlso CnP IsNot Nothing Then
-                        ShowKeyboard(eOnScreenKeyboardType.TextAllCapsUseKeyboardKeyboard, "ENTER THE CUSTOMER NAME", 20, "", "", LastOrderIdSubmitted, PrintReceiptButtonValue)
+                        ShowKeyboard(eOnScreenKeyboardType.CustomerNamePrompt, "ENTER THE CUSTOMER NAME", 20, "", "", LastOrderIdSubmitted, PrintReceiptButtonValue)
                     End If
                 End If
 

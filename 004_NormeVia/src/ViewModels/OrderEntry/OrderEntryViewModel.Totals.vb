@@ -31,7 +31,9 @@ Namespace ViewModels.OrderEntry
         ''' <summary>
         ''' Works out the order's discounts, subtotal, taxes and total from its guest checks: the
         ''' pre-tax discounts go onto the lines first, the order discounts are then taken on the
-        ''' new subtotal, and the total is worked out again with them.
+        ''' new subtotal, and the total is worked out again with them. The order type's surcharge
+        ''' and its tax then go on top of the item tax, the gratuity is taken on that, and the total
+        ''' takes both.
         ''' </summary>
         Private Sub GetTotals(order As Ticket, guestCheckList As System.Collections.ObjectModel.ObservableCollection(Of GuestCheck))
             Try
@@ -40,6 +42,10 @@ Namespace ViewModels.OrderEntry
                 GetTotalFix(order, guestCheckList)
                 CalculateDiscounts(order)
                 GetTotalFix(order, guestCheckList)
+                CalculateSurcharge(order)
+                CalculateGratuity(order)
+                order.OrderTotal = order.Subtotal.GetValueOrDefault + order.DeliveryCharge.GetValueOrDefault + order.SurchargeAmount.GetValueOrDefault + order.GratuityAmount.GetValueOrDefault - order.Discount.GetValueOrDefault
+                If VatTax = False Then order.OrderTotal += order.Tax1.GetValueOrDefault + order.Tax2.GetValueOrDefault + order.Tax3.GetValueOrDefault
                 ' What the totals view shows: the taxes together and the total to the cent.
                 order.TaxTotal = order.Tax1.GetValueOrDefault + order.Tax2.GetValueOrDefault + order.Tax3.GetValueOrDefault
                 order.OrderTotalRounded = Math.Round(order.OrderTotal.GetValueOrDefault, 2)

@@ -60,7 +60,7 @@ Partial Public Class SettleScreenViewModel
                     ' Only Enter runs verification and routes by transaction type. A failed check
                     ' leaves the keypad visible.
                     If AmountTenderedVerify() Then
-                        If SelectedTransactionType.TransactionTypeId = eTransactionType.Cash Then
+                        If SelectedTransactionType.TransactionTypeId = eTransactionType.Cash OrElse SelectedTransactionType.TransactionTypeId = LormeTia.Enums.PaymentMethods.ForeignCurrency Then
                             Await AmountTenderedTransactionProcess(False, False)
                         ElseIf SelectedTransactionType.TransactionTypeId = eTransactionType.GiftCard Then
                             Await GiftCardTransactionProcess()

@@ -144,7 +144,7 @@ Namespace ViewModels.Settle
             Try
                 ' The scanner terminator is stripped from the bound text itself, so it also leaves
                 ' the search box.
-                CustomerAccountsFilterText = CustomerAccountsFilterText.Replace(wedgeScannerTerminator, "")
+                CustomerAccountsFilterText = Replace(CustomerAccountsFilterText, wedgeScannerTerminator, "")
 
                 Dim lowerFilterText As String = CustomerAccountsFilterText.ToLower
 

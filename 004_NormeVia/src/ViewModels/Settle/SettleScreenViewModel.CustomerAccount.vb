@@ -116,7 +116,21 @@ Namespace ViewModels.Settle
             End Try
         End Sub
 
+        ''' <summary>
+        ''' A scanned account card: the account of the loaded list whose card barcode it is (the
+        ''' scanner's terminator left out) is selected, as a tap on it in the list selects it. An
+        ''' unknown barcode changes nothing.
+        ''' </summary>
         Public Sub GetCustomerAccountByBarcode(ByVal barcode As String)
+            Try
+                barcode = Microsoft.VisualBasic.Strings.Replace(barcode, wedgeScannerTerminator, "")
+                Dim found = CustomerAccountsListAll.Where(Function(c) barcode <> "" AndAlso c.CardBarcode = barcode).ToList()
+                If found.Count = 0 Then Exit Sub
+                CustomerAccountsListFiltered = found
+                CustomerAccountSelectedClicked(found(0).CustomerAccountId)
+            Catch ex As Exception
+                SettingsHelpers.ErrorLog.WriteErrorLog(ex, "GetCustomerAccountByBarcode")
+            End Try
         End Sub
 #End Region
 

@@ -35,6 +35,7 @@ Namespace ViewModels.Settle
                             ' quotes are doubled so the text stays inside the SQL literal.
                             Dim q = "Update Transactions Set ExtendedInfo ='" & Strings.Left(extInfo, 100).Replace("'", "''") & "' Where TransactionId = " & transactionId
                             Await Dataservice.SqlExecute(q)
+                            Await HttpClient.VoidTransaction(t, CurrentOrder.CashierUserId)
 
                         End If    'Cloudbeds tran type 6 transaction
 

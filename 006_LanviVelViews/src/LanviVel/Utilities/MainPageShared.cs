@@ -65,6 +65,10 @@ public static class MainPageShared
 
             WeakReferenceMessenger.Default.Register<HideCustomerInfoScreen>(page, (r, x) => { vm().CustomerInfoVisible = false; });
 
+            // The customer page's MAP and ROUTE
+            WeakReferenceMessenger.Default.Register<ShowCustomerInfoMapMessage>(page, async (r, x) => { await Views.CustomerInfo.CustomerInfoMapPage.Show(null, x.DestinationAddress); });
+            WeakReferenceMessenger.Default.Register<ShowCustomerInfoDirectionsMessage>(page, async (r, x) => { await Views.CustomerInfo.CustomerInfoMapPage.Show(x.OriginAddress, x.DestinationAddress); });
+
             WeakReferenceMessenger.Default.Register<XamarinPushMessage>(page, async (r, x) =>
             {
                 await ProcessMessage.ProcessXamarinPushMessage(x.PageType, x.CachePages);
@@ -152,6 +156,8 @@ public static class MainPageShared
             var vm3 = Ioc.Default.GetRequiredService<ProgramInfoViewModel>();
             // The time clock reads its settings on the setup message too, so it must exist before it is sent
             var vm4 = Ioc.Default.GetRequiredService<TimeClockViewModel>();
+            // So does the customer page (number pad limit, order history length, account expiry)
+            var vm5 = Ioc.Default.GetRequiredService<NormeVia.ViewModels.CustomerInfo.CustomerInfoViewModel>();
         }
         catch (Exception ex)
         {

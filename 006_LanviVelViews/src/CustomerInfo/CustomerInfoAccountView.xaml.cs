@@ -1,0 +1,17 @@
+using Xamarin.Forms;
+using Xamarin.Forms.Xaml;
+
+namespace LanviVel.Views.CustomerInfo
+{
+    [XamlCompilation(XamlCompilationOptions.Compile)]
+    public partial class CustomerInfoAccountView : ContentView
+    {
+        /// <summary>
+        /// Takes the customer page's CustomerInfoViewModel as BindingContext.
+        /// </summary>
+        public CustomerInfoAccountView()
+        {
+            InitializeComponent();
+        }
+    }
+}
