@@ -183,7 +183,7 @@ namespace AndroidHost.Tests
             Assert.Matches(@"ORDER ID\s+" + order + @"\s", opened);
             Assert.Contains("ENTER THE GRATUITY AMOUNT", opened);
             var newest = "AUTH CODE: " + Query("SELECT TxAuthNo FROM CreditCardTransactions WHERE TicketId = " + (order + 1));
-            Assert.Contains(Slips(), slip => slip.Contains(newest) && slip.Contains("APPROVED"));
+            Assert.Contains(Slips(), slip => slip.Contains(newest) && slip.Contains("APPROVED") && slip.Contains("MERCHANT COPY"));
         }
 
         [Fact]
