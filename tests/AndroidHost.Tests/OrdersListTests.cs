@@ -152,11 +152,12 @@ namespace AndroidHost.Tests
         [Fact]
         public void I5_TransferFromATableGivesItsOrderToTheServerChosenInTheList()
         {
-            var screen = OrderStartTests.RunAt(port, "tap NEW ORDER\ntap #2\nwait 1500\ntap #1\nwait 1500\ntap TRANSFER\nwait 1500\nshow\ntap #10\nwait 2500\n");
+            var screen = OrderStartTests.RunAt(port, "tap NEW ORDER\ntap #2\nwait 1500\ntap #1\nwait 1500\ntap TRANSFER\nwait 1500\nshow\ntap Abe\nwait 2500\n");
             var choice = After(screen, "show");
-            Assert.Matches(@"\[10\] button: \S* \| Abe", choice);
-            Assert.DoesNotContain("Mary", choice.Substring(0, choice.IndexOf("> tap #10")));
-            var done = After(screen, "tap #10");
+            choice = choice.Substring(0, choice.IndexOf("> tap Abe"));
+            Assert.Matches(@"button: \S* \| Abe", choice);
+            Assert.DoesNotMatch(@"button: \S* \| Mary", choice);
+            var done = After(screen, "tap Abe");
             var orderId = int.Parse(System.Text.RegularExpressions.Regex.Match(done, @"ORDER TRANSFERRED\s+(\d+)").Groups[1].Value);
             Assert.Equal(50, service.Client.GetOrder(orderId).Result.UserId);
         }
