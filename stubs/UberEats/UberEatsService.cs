@@ -47,22 +47,26 @@ namespace UberEats
                     {
                         ["past_order_count"] = orders.Values.Count(o => (o["customers"] ?? new JArray()).Any(c => (string)c["name"]?["display_name"] == (string)customer["name"]?["display_name"]))
                     };
-                orders[id] = order;
+                lock (orders) orders[id] = order;
                 await Reply(context, 200, new JObject { ["id"] = id });
             });
             app.MapGet("/orders", async context =>
             {
                 var states = Words(context.Request.Query["state"]);
                 var statuses = Words(context.Request.Query["status"]);
-                var data = orders.Values
-                    .Where(o => states.Count == 0 || states.Contains((string)o["state"]))
-                    .Where(o => statuses.Count == 0 || statuses.Contains((string)o["status"]))
-                    .OrderBy(o => (DateTime)o["created_time"]);
-                await Reply(context, 200, new JObject { ["data"] = new JArray(data) });
+                JArray data;
+                // Orders change under other requests: each is copied as it stands.
+                lock (orders)
+                    data = new JArray(orders.Values
+                        .Where(o => states.Count == 0 || states.Contains((string)o["state"]))
+                        .Where(o => statuses.Count == 0 || statuses.Contains((string)o["status"]))
+                        .OrderBy(o => (DateTime)o["created_time"]).Select(o => o.DeepClone()));
+                await Reply(context, 200, new JObject { ["data"] = data });
             });
             app.MapGet("/orders/{id}", async (HttpContext context, string id) =>
             {
                 if (!orders.TryGetValue(id, out var order)) { await Reply(context, 404, Error("order not found")); return; }
+                lock (orders) order = (JObject)order.DeepClone();
                 await Reply(context, 200, new JObject { ["order"] = order });
             });
             app.MapPost("/orders/{id}/{action}", async (HttpContext context, string id, string action) =>
@@ -70,38 +74,42 @@ namespace UberEats
                 if (!orders.TryGetValue(id, out var order)) { await Reply(context, 404, Error("order not found")); return; }
                 var request = JObject.Parse(await Body(context) is var text && text != "" ? text : "{}");
                 var state = (string)order["state"];
-                switch (action)
+                lock (orders)
                 {
-                    case "accept" when state == "OFFERED":
-                        order["state"] = "ACCEPTED";
-                        order["ready_for_pickup_time_minutes"] = request["minutes"];
-                        order["accepted_by"] = request["accepted_by"];
-                        break;
-                    case "deny" when state == "OFFERED":
-                    case "cancel" when state == "OFFERED" || state == "ACCEPTED":
-                        order["state"] = "FAILED";
-                        order["status"] = "COMPLETED";
-                        order["cancel_reason"] = request["reason"];
-                        break;
-                    case "ready" when state == "ACCEPTED":
-                        order["state"] = "HANDED_OFF";
-                        break;
-                    case "readytime" when state == "ACCEPTED":
-                        order["ready_for_pickup_time_minutes"] = request["minutes"];
-                        break;
-                    case "fulfillmentissues" when state == "OFFERED" || state == "ACCEPTED":
-                        order["fulfillment_issues"] = request["fulfillment_issues"];
-                        break;
-                    case "adjustprice" when state != "FAILED":
-                        var adjustments = order["price_adjustments"] as JArray ?? new JArray();
-                        adjustments.Add(request);
-                        order["price_adjustments"] = adjustments;
-                        break;
-                    default:
-                        await Reply(context, 409, Error($"the order is {state}: {action} is not possible"));
-                        return;
+                    switch (action)
+                    {
+                        case "accept" when state == "OFFERED":
+                            order["state"] = "ACCEPTED";
+                            order["ready_for_pickup_time_minutes"] = request["minutes"];
+                            order["accepted_by"] = request["accepted_by"];
+                            break;
+                        case "deny" when state == "OFFERED":
+                        case "cancel" when state == "OFFERED" || state == "ACCEPTED":
+                            order["state"] = "FAILED";
+                            order["status"] = "COMPLETED";
+                            order["cancel_reason"] = request["reason"];
+                            break;
+                        case "ready" when state == "ACCEPTED":
+                            order["state"] = "HANDED_OFF";
+                            break;
+                        case "readytime" when state == "ACCEPTED":
+                            order["ready_for_pickup_time_minutes"] = request["minutes"];
+                            break;
+                        case "fulfillmentissues" when state == "OFFERED" || state == "ACCEPTED":
+                            order["fulfillment_issues"] = request["fulfillment_issues"];
+                            break;
+                        case "adjustprice" when state != "FAILED":
+                            var adjustments = order["price_adjustments"] as JArray ?? new JArray();
+                            adjustments.Add(request);
+                            order["price_adjustments"] = adjustments;
+                            break;
+                        default:
+                            state = null;
+                            break;
+                    }
                 }
-                await Reply(context, 204, null);
+                if (state == null) await Reply(context, 409, Error($"the order is {order["state"]}: {action} is not possible"));
+                else await Reply(context, 204, null);
             });
             app.MapPost("/token", async context =>
             {
