@@ -523,6 +523,7 @@ Partial Public Class SeatingChartDesignerViewModel
                 ' The string id is converted to Integer implicitly. An empty or non-numeric id
                 ' fails the conversion, and the exception is logged and the method returns False.
                 SelectedTableId = mobileSeatingChartId 'SeatingChartID
+                TableInUseOrders = (Await HttpClient.GetTableInUseOrders(SelectedTableId, _itemNameLength, CurrentUser.UserId, CurrentUser.CurrentPermission.AllowCrossEdit.GetValueOrDefault)).ToList
                 Dim title = ""
 
                 If CallingFunction <> SeatingChartCallingFunction.ManageTables AndAlso (TableInUseOrders.Count = 0 Or forceNewOrder) Then

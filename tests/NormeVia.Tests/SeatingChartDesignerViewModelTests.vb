@@ -5,8 +5,9 @@ Imports NormeVia
 
 ''' <summary>
 ''' The desktop seating chart: Manage Tables opens it so that a tapped table takes a status and
-''' starts no order; opened for a new order, a free table starts the order there in order entry;
-''' the designer shows every room button; the waiting list opens over the chart.
+''' starts no order; opened for a new order, a free table starts the order there in order entry
+''' and an occupied one shows its orders; the designer shows every room button; the waiting list
+''' opens over the chart.
 ''' </summary>
 <Collection("Desktop")>
 Public Class SeatingChartDesignerViewModelTests
@@ -50,6 +51,30 @@ Public Class SeatingChartDesignerViewModelTests
         Assert.Equal(0, entry.CurrentOrderInfo.OrderId.GetValueOrDefault)
         Assert.Equal(4, entry.CurrentOrderInfo.SeatingChartId)
         Assert.Equal(1, entry.CurrentOrderInfo.OrderTypeId.GetValueOrDefault)
+    End Function
+
+    <Fact>
+    Public Async Function NewOrder_AnOccupiedTableShowsItsOrdersAndStartsNone() As Task
+        Store.CurrentUser = New User With {.UserId = 1, .CurrentPermission = (Await Service.Client.Permissions()).Single(Function(p) p.PermissionId = 1)}
+        Dim orderIds As New List(Of Integer)
+        For Each subtotal In {10, 5}
+            Dim order As New Ticket With {.UserId = 1, .TerminalId = 1, .OrderTypeId = 1, .SeatingChartId = 3, .Guests = 2, .Subtotal = subtotal, .Tax1 = 0, .CustomerName = "", .Notes = ""}
+            orderIds.Add(Await Service.Client.SaveOrder(New SubmitOrderDTO With {.Order = order, .OrderDetails = New List(Of TicketDetail), .UserId = 1}))
+        Next
+        Dim main = ServiceReferences.MainWindowRef()
+        main.OrderEntryVisible = False
+        Dim chart = ServiceReferences.SeatingChartRef()
+        WeakReferenceMessenger.Default.Send(New StandardMessages.SetPermissionAndLoadRoom With {.OrderTypeId = 1})
+
+        Await chart.TableSelectedCommand.ExecuteAsync("3")
+
+        Assert.False(main.OrderEntryVisible)
+        Assert.True(chart.TableStatusVisible)
+        Assert.False(chart.TableInUseVisible)
+        Assert.Equal("2 ORDERS - 4 GUESTS", chart.SelectedTableInfo.OrderCountGuestCountText)
+        Assert.Equal($"{chart.TT_TOTAL} {FormatCurrency(15)}", chart.SelectedTableInfo.OrdersTotalText)
+        Assert.True(chart.TableInUseOrdersListVisible)
+        Assert.Equal(orderIds(0), chart.SelectedTableActiveOrder.Order.OrderId)
     End Function
 
     <Fact>
