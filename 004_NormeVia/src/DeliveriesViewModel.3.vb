@@ -18,7 +18,8 @@ Partial Public Class DeliveriesViewModel
     Public Async Function InitialSetup() As Task(Of Boolean)
         Try
             ' Delivery App Web Service URL
-            DeliveryServiceUrl = If(System.Diagnostics.Debugger.IsAttached, "https://localhost:7030/", "https://delivery.example/")
+            ' WELSANEX_DELIVERY_URL sends the requests to that address (the stand-in) instead.
+            DeliveryServiceUrl = If(Environment.GetEnvironmentVariable("WELSANEX_DELIVERY_URL"), If(System.Diagnostics.Debugger.IsAttached, "https://localhost:7030/", "https://delivery.example/"))
             DeliveryAppEnabled = Await GetBooleanSetting("DeliveryAppEnabled")
             ' When the delivery app is disabled, no client is created here.
             If DeliveryAppEnabled Then

@@ -40,7 +40,7 @@ Partial Public Class DeliveriesViewModel
 
     Private Async Function GeocodeAddress(coordinates As String) As Task(Of GoogleMapsReverseGeocodeInfo.Root)
         Try
-            Dim googleMapsUrl = $"https://maps.googleapis.com/maps/api/geocode/json?latlng={coordinates}&key={DeliveryMapSettings.GoogleMapsGeocodingApiKey}"
+            Dim googleMapsUrl = If(Environment.GetEnvironmentVariable("WELSANEX_GOOGLE_URL"), "https://maps.googleapis.com") & $"/maps/api/geocode/json?latlng={coordinates}&key={DeliveryMapSettings.GoogleMapsGeocodingApiKey}"
             Dim addressJson = Await deliveryServiceHttpClient.GetStringAsync(googleMapsUrl)
             Return JsonConvert.DeserializeObject(Of GoogleMapsReverseGeocodeInfo.Root)(addressJson)
         Catch ex As Exception

@@ -5,10 +5,12 @@
 //   sent is written to the sent folder as Sms_<sid>.txt.
 // - Google Maps web services: /maps/api/geocode/json, /maps/api/distancematrix/json,
 //   /maps/api/directions/json and /maps/api/staticmap (a blank PNG picture of its size) (010
-//   _googleGeocode, GoogleDistance; 004 GoogleDirections, MapControlViewModel.GetMap; setting
-//   WELSANEX_GOOGLE_URL points them here). Addresses are placed from a small table of streets
-//   ("<number> <street>", each house about 10 m along its street) or taken as "lat,lng"; distances are
-//   straight lines between the points, durations at the travel mode's speed.
+//   _googleGeocode, GoogleDistance; 004 GoogleDirections, MapControlViewModel.GetMap, the
+//   deliveries' GeocodeAddress; setting WELSANEX_GOOGLE_URL points them here). Addresses are placed
+//   from a small table of streets ("<number> <street>", each house about 10 m along its street) or
+//   taken as "lat,lng"; a reverse geocode (latlng=) names the house of that table at the point, else
+//   gives the coordinates; distances are straight lines between the points, durations at the travel
+//   mode's speed.
 // Settings: TwilioGoogle:Port (environment WELSANEX_TWILIOGOOGLE_PORT, default 7769),
 // TwilioGoogle:SentFolder (WELSANEX_SENT_FOLDER, default "Sent" under the current folder).
 // 127.0.0.1 only.
@@ -86,13 +88,14 @@ namespace TwilioGoogle
 
             app.MapGet("/maps/api/geocode/json", async context =>
             {
-                var point = Place(context.Request.Query["address"]);
+                var latlng = (string)context.Request.Query["latlng"];
+                var point = Place(latlng ?? context.Request.Query["address"]);
                 if (point == null) { await Reply(context, 200, new JObject { ["results"] = new JArray(), ["status"] = "ZERO_RESULTS" }); return; }
                 await Reply(context, 200, new JObject
                 {
                     ["results"] = new JArray(new JObject
                     {
-                        ["formatted_address"] = ((string)context.Request.Query["address"]).Trim(),
+                        ["formatted_address"] = latlng != null ? Address(point.Value) : ((string)context.Request.Query["address"]).Trim(),
                         ["geometry"] = new JObject { ["location"] = Point(point.Value) }
                     }),
                     ["status"] = "OK"
@@ -210,6 +213,18 @@ namespace TwilioGoogle
             var number = Regex.Match(text, @"\d+");
             var n = number.Success ? int.Parse(number.Value, Inv) : 0;
             return (Math.Round(street.Lat + n * street.DLat, 6), Math.Round(street.Lng + n * street.DLng, 6));
+        }
+
+        /// <summary>The address at a point: "<number> <Street>" of the table where a house stands there, else "lat,lng".</summary>
+        static string Address((double Lat, double Lng) p)
+        {
+            foreach (var s in Streets)
+            {
+                var n = Math.Round(s.DLat != 0 ? (p.Lat - s.Lat) / s.DLat : (p.Lng - s.Lng) / s.DLng);
+                if (n >= 0 && Math.Abs(s.Lat + n * s.DLat - p.Lat) < 0.00005 && Math.Abs(s.Lng + n * s.DLng - p.Lng) < 0.00005)
+                    return n.ToString(Inv) + " " + Inv.TextInfo.ToTitleCase(s.Street);
+            }
+            return p.Lat.ToString(Inv) + "," + p.Lng.ToString(Inv);
         }
 
         /// <summary>The straight-line distance (metres) between two points on the earth.</summary>

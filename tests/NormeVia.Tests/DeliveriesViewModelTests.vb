@@ -1,11 +1,17 @@
+Imports System.Net
+Imports System.Net.Http
+Imports System.Net.Sockets
+Imports CommunityToolkit.Mvvm.Messaging
 Imports DataService.Tests
 Imports LormeTia
 Imports NormeVia
 
 ''' <summary>
 ''' Delivery dispatch through its screen: a delivery order is sent out with a driver and checked
-''' back in with its cash; a check-in is undone; a delivery is cancelled; the delivery app's device
-''' registrations are listed and removed; a call center's order going out is reported to it.
+''' back in with its cash; a check-in is undone; a delivery is cancelled; a driver's phone is
+''' registered through the delivery app's service (its stand-in, stubs/DeliveryApp), located, its
+''' trail listed with Google's addresses (stubs/TwilioGoogle), and removed; a call center's order
+''' going out is reported to it.
 ''' </summary>
 <Collection("Desktop")>
 Public Class DeliveriesViewModelTests
@@ -99,28 +105,68 @@ Public Class DeliveriesViewModelTests
 
     <Fact>
     Public Async Function DeviceRegistrations_AreListedAndRemoved() As Task
-        Scalar("Insert Into DeliveryAppRegistrations (DriverId, Code, TimeStamp) Values (2, 482913, @p0)", Now)
-        Dim id = CInt(Scalar("Select Max(Id) From DeliveryAppRegistrations"))
-        Dim deliveries = Await Open(Function() New DeliveriesViewModel())
-        deliveries.MainButtonCommand.Execute("CHECKIN")
-        Await Until(Function() deliveries.CheckInVisible)
+        ' The delivery app's service and Google, their stand-ins on free ports, with the delivery app on.
+        Dim probes = {New TcpListener(IPAddress.Loopback, 0), New TcpListener(IPAddress.Loopback, 0)}
+        Array.ForEach(probes, Sub(p) p.Start())
+        Dim ports = probes.Select(Function(p) CType(p.LocalEndpoint, IPEndPoint).Port).ToArray()
+        Array.ForEach(probes, Sub(p) p.Stop())
+        Dim deliveryApp = Global.DeliveryApp.DeliveryAppService.Build({"--DeliveryApp:Port=" & ports(0)})
+        Dim google = Global.TwilioGoogle.TwilioGoogleService.Build({"--TwilioGoogle:Port=" & ports(1)})
+        Await deliveryApp.StartAsync()
+        Await google.StartAsync()
+        Dim phone As New HttpClient With {.BaseAddress = New Uri("http://127.0.0.1:" & ports(0) & "/")}
+        Environment.SetEnvironmentVariable("WELSANEX_DELIVERY_URL", phone.BaseAddress.ToString())
+        Dim urlBefore = Environment.GetEnvironmentVariable("WELSANEX_GOOGLE_URL")
+        Environment.SetEnvironmentVariable("WELSANEX_GOOGLE_URL", "http://127.0.0.1:" & ports(1))
+        Scalar("Update LocationSettingsBoolean Set SettingValue = 1 Where SettingKey = @p0", "DeliveryAppEnabled")
+        Dim notice As NotificationMessageInfo = Nothing
+        Dim receiver As New Object
+        WeakReferenceMessenger.Default.Register(Of NotificationMessageInfo)(receiver, Sub(r, m) notice = m)
+        Try
+            ' The driver's phone shows its code and sends two positions along Main St (100, then 200).
+            Await phone.PostAsync("devices/482913", Nothing)
+            For Each position In {"{""Latitude"":43.65,""Longitude"":-79.37}", "{""Latitude"":43.65,""Longitude"":-79.36}"}
+                Await phone.PostAsync("devices/482913/gps", New StringContent(position))
+            Next
+            Dim deliveries = Await Open(Function() New DeliveriesViewModel())
+            Await deliveries.InitialSetup()
+            deliveries.MainButtonCommand.Execute("CHECKIN")
+            Await Until(Function() deliveries.CheckInVisible)
+            deliveries.MainButtonCommand.Execute("MOBILEDEVICES")
+            Await Until(Function() deliveries.DeliveryAppRegistrations IsNot Nothing)
 
-        deliveries.MainButtonCommand.Execute("MOBILEDEVICES")
-        Await Until(Function() deliveries.DeliveryAppRegistrations IsNot Nothing AndAlso deliveries.DeliveryAppRegistrations.Any(Function(x) x.Id = id))
-        Dim registration = deliveries.DeliveryAppRegistrations.Single(Function(x) x.Id = id)
-        Assert.Equal("Sam Server", registration.DriverName)
-        ' The delivery app's own service (its address is fixed in the code) is not stood in.
-        Assert.Equal("device not located", registration.CurrentLocation)
+            ' A wrong code is refused and nothing saved; the phone's code registers it to the driver.
+            deliveries.MainButtonCommand.Execute("ADDNEWDEVICEREGISTRATION")
+            deliveries.NewDeviceRegistrationDriverSelectedCommand.Execute(2)
+            deliveries.NewDeviceVerificationCode = "123456"
+            deliveries.MainButtonCommand.Execute("SUBMITNEWDEVICEREGISTRATION")
+            Await Until(Function() notice IsNot Nothing)
+            Assert.Equal("Invalid verification code", notice.Message)
+            Assert.Equal(0, CInt(Scalar("Select Count(*) From DeliveryAppRegistrations")))
+            deliveries.NewDeviceVerificationCode = "482913"
+            deliveries.MainButtonCommand.Execute("SUBMITNEWDEVICEREGISTRATION")
+            Await Until(Function() Not deliveries.NewDeviceRegistrationVisible)
+            Dim registration = deliveries.DeliveryAppRegistrations.Single()
+            Assert.Equal("Sam Server", registration.DriverName)
+            Assert.Equal("200 Main St", registration.CurrentLocation)
 
-        ' A new device's code is verified by that service, so here it is refused and not saved.
-        deliveries.MainButtonCommand.Execute("ADDNEWDEVICEREGISTRATION")
-        deliveries.NewDeviceRegistrationDriverSelectedCommand.Execute(2)
-        deliveries.NewDeviceVerificationCode = "123456"
-        deliveries.MainButtonCommand.Execute("SUBMITNEWDEVICEREGISTRATION")
-        deliveries.RemoveDeviceRegistrationCommand.Execute(id)
-        Await Until(Function() Not deliveries.DeliveryAppRegistrations.Any(Function(x) x.Id = id))
-        Assert.True(deliveries.NewDeviceRegistrationVisible)
-        Assert.Equal(0, CInt(Scalar("Select Count(*) From DeliveryAppRegistrations")))
+            ' Selected: its positions, newest first, each with its address.
+            deliveries.DeviceSelectedCommand.Execute(482913)
+            Await Until(Function() deliveries.LocationHistoryVisible)
+            Assert.Equal({"200 Main St", "100 Main St"}, deliveries.LocationHistory.Select(Function(x) x.Address))
+            Assert.Equal("Sam Server", deliveries.CurrentLocationDriverName)
+
+            deliveries.RemoveDeviceRegistrationCommand.Execute(registration.Id)
+            Await Until(Function() Not deliveries.DeliveryAppRegistrations.Any())
+            Assert.Equal(0, CInt(Scalar("Select Count(*) From DeliveryAppRegistrations")))
+        Finally
+            WeakReferenceMessenger.Default.UnregisterAll(receiver)
+            Scalar("Update LocationSettingsBoolean Set SettingValue = 0 Where SettingKey = @p0", "DeliveryAppEnabled")
+            Environment.SetEnvironmentVariable("WELSANEX_DELIVERY_URL", Nothing)
+            Environment.SetEnvironmentVariable("WELSANEX_GOOGLE_URL", urlBefore)
+            deliveryApp.StopAsync().Wait()
+            google.StopAsync().Wait()
+        End Try
     End Function
 
     <Fact>
