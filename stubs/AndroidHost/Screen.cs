@@ -177,8 +177,10 @@ namespace AndroidHost
                 var i = index;
                 var start = Targets.Count;
                 var text = TextsOf(view);
-                // A row that is itself a button takes the touch as that button, as on the device.
-                if (select != null) Add(sb, depth, "item", text, view is IButtonController rowButton ? rowButton.SendClicked : () => select(item, i), null);
+                // A row that is itself a button, or shows only one button, takes the touch as that button, as on the device.
+                var covering = ButtonsIn(view).ToList();
+                var rowButton = view as IButtonController ?? (covering.Count == 1 && TextsOf((Element)covering[0]) == text ? covering[0] : null);
+                if (select != null) Add(sb, depth, "item", text, rowButton != null ? rowButton.SendClicked : () => select(item, i), null);
                 else sb.Append(' ', depth * 2).AppendLine(text);
                 var inner = new StringBuilder();
                 // Buttons inside an item row are touchable too (the row may be one button or tappable itself).
