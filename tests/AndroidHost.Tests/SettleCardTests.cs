@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using DataService.Tests;
@@ -47,7 +48,7 @@ namespace AndroidHost.Tests
 
         static CardTerminal.Terminal Terminal => terminalApp.Services.GetRequiredService<CardTerminal.Terminal>();
 
-        string Run(string script) => OrderStartTests.RunAt(new Uri(service.BaseAddress).Port, script, CardSettings);
+        string Run(string script, Dictionary<string, string> environment = null) => OrderStartTests.RunAt(new Uri(service.BaseAddress).Port, script, CardSettings, environment);
 
         /// <summary>The first column of the first row that the query gives, from the store's database.</summary>
         object Query(string sql)
@@ -199,6 +200,26 @@ namespace AndroidHost.Tests
             closed = closed.Substring(0, closed.IndexOf("> tap DOWNLOAD EMV"));
             Assert.Contains("SUCCESS", closed);
             Assert.Contains("BATCH NO", closed);
+        }
+
+        [Fact]
+        public void P1_OnThePhoneACardSaleShowsItsTotalAndIsApprovedAndTheCardManagerAdjustsATip()
+        {
+            ArchiveEarlierCardTransactions();
+            var before = Terminal.Answered.Count;
+            // The phone's Take Out order (its name prompt cancelled) takes Wings from the guest check's
+            // menu button (\uF2E7) and is settled from its settle button (\uF788).
+            var screen = Run("tap NEW ORDER\nwait 1000\ntap #4\nwait 2000\ntap Cancel\ntap \uF2E7\nwait 1500\ntap #2\nwait 1500\ntap Wings\nwait 500\ntap #1\nwait 1000\nback\nwait 1000\n"
+                + Settle.Replace("tap SETTLE", "tap \uF788") + "tap CREDIT\nwait 1500\ntap SWIPE CARD\nwait 2000\n" + Manager + "tap SETTINGS\nwait 2000\n"
+                + "tap ADD GRATUITY\nwait 1000\ntap #1\nwait 1500\ntap PROCESS ADD GRATUITY\nwait 1000\ntype 3 2.50\ntap PROCESS ADD GRATUITY\nwait 3000\n",
+                new Dictionary<string, string> { ["WELSANEX_IDIOM"] = "Phone" });
+            var order = LastOrder;
+            Assert.Matches(@"TOTAL\s+\S*9\.71", screen.Substring(screen.IndexOf("=== SETTLE CREDIT ===")));
+            Assert.Equal("1|Approved", Query("SELECT Settled || '|' || TxResult FROM Tickets JOIN CreditCardTransactions ON CreditCardTransactions.TicketId = Tickets.TicketId WHERE TransactionTypeId = 1 AND Tickets.TicketId = " + order));
+            Assert.Matches(@"#" + order + @" \| TRANS ID +\d+ \| STATION +\d+ \| SALE +\S*9\.71", After(screen, "tap SETTINGS"));
+            Assert.Contains("[snackbar] Enter a gratuity amount greater than zero", screen);
+            Assert.Equal(new[] { "EMVSale Approved APPROVED", "AdjustByRecordNo Approved APPROVED" }, Terminal.Answered.Skip(before).Where(answer => !answer.StartsWith("EMVPadReset")));
+            Assert.Equal(2.5, Query("SELECT GratuityAmount FROM Transactions WHERE Void = 0 AND TicketId = " + order));
         }
     }
 }

@@ -10,6 +10,11 @@ namespace LanviVel.Views.CreditCards
     [XamlCompilation(XamlCompilationOptions.Compile)]
     public partial class CreditCardsOrderSummaryView_Phone : ContentView
     {
+        public CreditCardsOrderSummaryView_Phone()
+        {
+            InitializeComponent();
+        }
+
         /// <summary>
         /// Runtime path that parses the XAML and binds every x:Name'd element to its field; it must
         /// run before any code touches those fields, or they stay null.

@@ -9,6 +9,9 @@ namespace LanviVel.Views.CreditCards
     [XamlCompilation(XamlCompilationOptions.Compile)]
     public partial class CreditCardsTransactionConfirmationView_Phone : ContentView
     {
-
+        public CreditCardsTransactionConfirmationView_Phone()
+        {
+            InitializeComponent();
+        }
     }
 }
