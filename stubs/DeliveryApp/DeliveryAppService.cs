@@ -49,7 +49,7 @@ namespace DeliveryApp
             app.MapPost("/devices/{code}/gps", async (HttpContext context, string code) =>
             {
                 if (!devices.TryGetValue(code, out var device)) { context.Response.StatusCode = 404; return; }
-                var position = JObject.Parse(await Body(context));
+                var position = JObject.Parse(await new StreamReader(context.Request.Body).ReadToEndAsync());
                 position["Id"] = Guid.NewGuid();
                 position["DeviceId"] = code;
                 lock (device) device.Positions.Add(position);
@@ -83,12 +83,6 @@ namespace DeliveryApp
                 await context.Response.WriteAsync(positions.ToString(Newtonsoft.Json.Formatting.None));
             });
             return app;
-        }
-
-        static async Task<string> Body(HttpContext context)
-        {
-            using var reader = new StreamReader(context.Request.Body);
-            return await reader.ReadToEndAsync();
         }
     }
 }

@@ -1,6 +1,4 @@
-Imports System.Net
 Imports System.Net.Http
-Imports System.Net.Sockets
 Imports DataService.Tests
 Imports LormeTia
 Imports NormeVia
@@ -21,10 +19,7 @@ Public Class CloudbedsViewModelTests
 
     ''' <summary>The hotel on a free port with its own token, the store's settings pointing at it.</summary>
     Private Shared Function StartHotel() As (App As Microsoft.AspNetCore.Builder.WebApplication, Address As String)
-        Dim probe As New TcpListener(IPAddress.Loopback, 0)
-        probe.Start()
-        Dim port = CType(probe.LocalEndpoint, IPEndPoint).Port
-        probe.Stop()
+        Dim port = FreePort()
         Dim token = Guid.NewGuid().ToString("N")
         Dim hotel = Global.Cloudbeds.CloudbedsService.Build({"--Cloudbeds:Port=" & port, "--Cloudbeds:ApiToken=" & token})
         hotel.StartAsync().Wait()

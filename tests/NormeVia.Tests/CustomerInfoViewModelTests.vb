@@ -1,6 +1,4 @@
 Imports CommunityToolkit.Mvvm.Messaging
-Imports System.Net
-Imports System.Net.Sockets
 Imports DataService.Tests
 Imports LormeTia
 Imports NormeVia
@@ -114,10 +112,7 @@ Public Class CustomerInfoViewModelTests
 
     <Fact>
     Public Async Function C8_TheDistanceToTheCustomerComesFromGooglesStandIn() As Task
-        Dim probe As New TcpListener(IPAddress.Loopback, 0)
-        probe.Start()
-        Dim port = CType(probe.LocalEndpoint, IPEndPoint).Port
-        probe.Stop()
+        Dim port = FreePort()
         Dim google = Global.TwilioGoogle.TwilioGoogleService.Build({"--TwilioGoogle:Port=" & port})
         Await google.StartAsync()
         Dim urlBefore = Environment.GetEnvironmentVariable("WELSANEX_GOOGLE_URL")

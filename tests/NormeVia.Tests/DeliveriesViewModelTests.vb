@@ -1,6 +1,4 @@
-Imports System.Net
 Imports System.Net.Http
-Imports System.Net.Sockets
 Imports CommunityToolkit.Mvvm.Messaging
 Imports DataService.Tests
 Imports LormeTia
@@ -106,10 +104,7 @@ Public Class DeliveriesViewModelTests
     <Fact>
     Public Async Function DeviceRegistrations_AreListedAndRemoved() As Task
         ' The delivery app's service and Google, their stand-ins on free ports, with the delivery app on.
-        Dim probes = {New TcpListener(IPAddress.Loopback, 0), New TcpListener(IPAddress.Loopback, 0)}
-        Array.ForEach(probes, Sub(p) p.Start())
-        Dim ports = probes.Select(Function(p) CType(p.LocalEndpoint, IPEndPoint).Port).ToArray()
-        Array.ForEach(probes, Sub(p) p.Stop())
+        Dim ports = {FreePort(), FreePort()}
         Dim deliveryApp = Global.DeliveryApp.DeliveryAppService.Build({"--DeliveryApp:Port=" & ports(0)})
         Dim google = Global.TwilioGoogle.TwilioGoogleService.Build({"--TwilioGoogle:Port=" & ports(1)})
         Await deliveryApp.StartAsync()

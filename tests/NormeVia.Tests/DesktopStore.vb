@@ -78,6 +78,14 @@ Public MustInherit Class DesktopStore
         Return drawer.CashInDrawer
     End Function
 
+    ''' <summary>A port on 127.0.0.1 that nothing listens on now, for a stand-in that a test starts.</summary>
+    Friend Shared Function FreePort() As Integer
+        Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        probe.Start()
+        FreePort = CType(probe.LocalEndpoint, Net.IPEndPoint).Port
+        probe.Stop()
+    End Function
+
     ''' <summary>The first value that the query finds in the store database (its values as parameters).</summary>
     Protected Shared Function Scalar(sql As String, ParamArray values As Object()) As Object
         Using connection As New System.Data.SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))

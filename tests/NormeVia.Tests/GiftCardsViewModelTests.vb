@@ -86,10 +86,7 @@ Public Class GiftCardsViewModelTests
 
     <Fact>
     Public Async Function CloudCard_IsActivatedAndTakesValueAtTheCloudService() As Task
-        Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        probe.Start()
-        Dim port = CType(probe.LocalEndpoint, Net.IPEndPoint).Port
-        probe.Stop()
+        Dim port = FreePort()
         Dim cloud = Global.CloudService.CloudGiftCardService.Build({"--CloudService:Port=" & port, "--CloudService:UserName=store@example.org"})
         Await cloud.StartAsync()
         ' Gift cards go through the cloud service: the store's settings and this station's choice.

@@ -1,5 +1,3 @@
-Imports System.Net
-Imports System.Net.Sockets
 Imports DataService.Tests
 Imports LormeTia
 Imports NormeVia
@@ -20,10 +18,7 @@ Public Class MapControlViewModelTests
 
     <Fact>
     Public Async Function Route_TakesTheNearestStopFirstAndGivesEachLegsDirectionsAndTheMap() As Task
-        Dim probe As New TcpListener(IPAddress.Loopback, 0)
-        probe.Start()
-        Dim port = CType(probe.LocalEndpoint, IPEndPoint).Port
-        probe.Stop()
+        Dim port = FreePort()
         Dim google = Global.TwilioGoogle.TwilioGoogleService.Build({"--TwilioGoogle:Port=" & port})
         Await google.StartAsync()
         Dim urlBefore = Environment.GetEnvironmentVariable("WELSANEX_GOOGLE_URL")

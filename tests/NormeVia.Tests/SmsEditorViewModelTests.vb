@@ -1,5 +1,3 @@
-Imports System.Net
-Imports System.Net.Sockets
 Imports DataService.Tests
 Imports LormeTia
 Imports NormeVia
@@ -20,10 +18,7 @@ Public Class SmsEditorViewModelTests
 
     <Fact>
     Public Async Function Send_ReachesTwilioAndIsLoggedWithItsSid() As Task
-        Dim probe As New TcpListener(IPAddress.Loopback, 0)
-        probe.Start()
-        Dim port = CType(probe.LocalEndpoint, IPEndPoint).Port
-        probe.Stop()
+        Dim port = FreePort()
         Dim sent = IO.Path.Combine(Service.Folder, "Sent")
         Dim twilio = Global.TwilioGoogle.TwilioGoogleService.Build({"--TwilioGoogle:Port=" & port, "--TwilioGoogle:SentFolder=" & sent})
         Await twilio.StartAsync()

@@ -1,6 +1,4 @@
-Imports System.Net
 Imports System.Net.Http
-Imports System.Net.Sockets
 Imports DataService.Tests
 Imports NormeVia
 Imports Newtonsoft.Json.Linq
@@ -28,10 +26,7 @@ Public Class UberEatsViewModelTests
         Public Address As String
 
         Public Async Function InitializeAsync() As Task Implements IAsyncLifetime.InitializeAsync
-            Dim probe As New TcpListener(IPAddress.Loopback, 0)
-            probe.Start()
-            Dim port = CType(probe.LocalEndpoint, IPEndPoint).Port
-            probe.Stop()
+            Dim port = DesktopStore.FreePort()
             _service = Global.UberEats.UberEatsService.Build({"--UberEats:Port=" & port})
             Await _service.StartAsync()
             Address = "http://127.0.0.1:" & port & "/"
