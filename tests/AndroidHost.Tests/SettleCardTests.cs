@@ -215,6 +215,8 @@ namespace AndroidHost.Tests
                 new Dictionary<string, string> { ["WELSANEX_IDIOM"] = "Phone" });
             var order = LastOrder;
             Assert.Matches(@"TOTAL\s+\S*9\.71", screen.Substring(screen.IndexOf("=== SETTLE CREDIT ===")));
+            var sale = After(screen, "tap SWIPE CARD");
+            Assert.Matches(@"STATUS\s+APPROVED", sale.Substring(0, sale.IndexOf("> back")));
             Assert.Equal("1|Approved", Query("SELECT Settled || '|' || TxResult FROM Tickets JOIN CreditCardTransactions ON CreditCardTransactions.TicketId = Tickets.TicketId WHERE TransactionTypeId = 1 AND Tickets.TicketId = " + order));
             Assert.Matches(@"#" + order + @" \| TRANS ID +\d+ \| STATION +\d+ \| SALE +\S*9\.71", After(screen, "tap SETTINGS"));
             Assert.Contains("[snackbar] Enter a gratuity amount greater than zero", screen);

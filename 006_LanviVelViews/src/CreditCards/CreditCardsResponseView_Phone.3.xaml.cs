@@ -13,8 +13,8 @@ public partial class CreditCardsResponseView_Phone : ContentView
     /// </summary>
     private static readonly string[] ResponseFieldBindingPaths =
     {
+        nameof(CreditCardsViewModel.ResponseFieldText1),
         nameof(CreditCardsViewModel.ResponseFieldValue1),
-        nameof(CreditCardsViewModel.ResponseFieldText2),
         nameof(CreditCardsViewModel.ResponseFieldText2),
         nameof(CreditCardsViewModel.ResponseFieldValue2),
         nameof(CreditCardsViewModel.ResponseFieldText3),

@@ -82,6 +82,8 @@ namespace LanviVel.Views.CreditCards
 			buttonsLayout.Children.Add(btnOverrideDuplicate);
 			buttonsLayout.Children.Add(btnReversal);
 
+			foreach (var label in CreateResponseFieldLabels())
+				responseLayout.Children.Add(label);
 			responseLayout.Children.Add(bdResponseBalanceDue);
 			responseLayout.Children.Add(buttonsLayout);
 			bdResponse.Content = responseLayout;
