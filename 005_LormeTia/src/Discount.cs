@@ -60,11 +60,11 @@ namespace LormeTia
             this.EndDate = DateTime.Now.AddDays(5);
             this.ExcludeBarItems = false;
             this.IsSynced = false;
-            // Year, month and day come from the current thread culture's calendar, and the time is
+            // Year, month and day come from today's local Gregorian date, and the time is
             // 00:00:00. With the line below, StartTime and EndTime both start at the same
             // midnight, so a new discount has a zero-length time window until someone edits it.
-            this.StartTime = new DateTime(System.Threading.Thread.CurrentThread.CurrentCulture.Calendar.GetYear(DateTime.Now), System.Threading.Thread.CurrentThread.CurrentCulture.Calendar.GetMonth(DateTime.Now), System.Threading.Thread.CurrentThread.CurrentCulture.Calendar.GetDayOfMonth(DateTime.Now), 0, 0, 0);
-            this.EndTime = new DateTime(System.Threading.Thread.CurrentThread.CurrentCulture.Calendar.GetYear(DateTime.Now), System.Threading.Thread.CurrentThread.CurrentCulture.Calendar.GetMonth(DateTime.Now), System.Threading.Thread.CurrentThread.CurrentCulture.Calendar.GetDayOfMonth(DateTime.Now), 0, 0, 0);
+            this.StartTime = new DateTime(DateTime.Today.Ticks);
+            this.EndTime = new DateTime(DateTime.Today.Ticks);
             this.RestrictTime = false;
             this.OrderTypeId = 0;
             this.OrderMinimum = 0;
