@@ -68,11 +68,9 @@ namespace LormeTia
             {
                 // Comparing through the getter means setting false on a fresh record raises no
                 // event; only real changes notify.
-                if (Void == value) return;
-                // The cast throws InvalidOperationException when value is null and the current
-                // value is true, because null differs from true; a null on a false record returns
-                // earlier.
-                _void = (bool)value;
+                if (Void == (value ?? false)) return;
+                // A null value is stored as false, matching the plain bool backing field.
+                _void = value ?? false;
                 OnPropertyChanged("Void");
             }
         }
