@@ -36,7 +36,10 @@ namespace AndroidHost.Tests
         public void K2_ReceivingADeliveryRaisesTheQuantityOnHand()
         {
             var before = OnHand(1);
-            var screen = TimeClockTests.RunAs(port, "1234", "tap INVENTORY\nwait 1500\ntap RECEIVE INVENTORY\nwait 2500\ntap #6\nwait 2000\ntype 3 20\ntype 4 2002\ntype 5 12\ntap SAVE\nwait 2500\n");
+            // The vendor and unit drop-downs are opened and their rows picked: #2 is the open list's row.
+            var screen = TimeClockTests.RunAs(port, "1234", "tap INVENTORY\nwait 1500\ntap RECEIVE INVENTORY\nwait 2500\ntap #6\nwait 2000\ntap Fresh Foods Co\ntap #2\ntap Each\ntap #3\ntype 3 20\ntype 4 2002\ntype 5 12\ntap SAVE\nwait 2500\n");
+            Assert.Contains("[2] tap: Fresh Foods Co", screen);
+            Assert.Contains("[3] tap: Each", screen);
             Assert.Contains("Inventory received:  20 Each Tomatoes", screen);
             Assert.Equal(before + 20, OnHand(1));
         }

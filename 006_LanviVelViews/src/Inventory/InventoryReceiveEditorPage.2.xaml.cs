@@ -54,7 +54,7 @@ namespace LanviVel.Views.Inventory {
                     Margin = new Thickness(10, 0),
                     VerticalTextAlignment = TextAlignment.Center
                 };
-                label.SetBinding(Label.TextProperty, new Binding("Supplier1", source: RelativeBindingSource.TemplatedParent));
+                label.SetBinding(Label.TextProperty, new Binding("Supplier1"));
                 return label;
             }));
             vendorGrid.Children.Add(vendorComboBox);
@@ -94,7 +94,7 @@ namespace LanviVel.Views.Inventory {
                     Margin = new Thickness(10, 0),
                     VerticalTextAlignment = TextAlignment.Center
                 };
-                label.SetBinding(Label.TextProperty, new Binding("Description", source: RelativeBindingSource.TemplatedParent));
+                label.SetBinding(Label.TextProperty, new Binding("Description"));
                 return label;
             }));
             unitGrid.Children.Add(unitComboBox);
