@@ -774,9 +774,8 @@ namespace LanviVel.Converters
                     return values[2];//notSelected
                 }
 
-                // Only the exact lowercase text "true" counts as true, so "True" or a boxed bool
-                // true both compare as false.
-                var booleanValue = values[1].ToString() == "true" ? true : false;
+                // Any casing of the text "true", including a boxed bool true, counts as true.
+                var booleanValue = string.Equals(values[1].ToString(), "true", StringComparison.OrdinalIgnoreCase);
 
                 if ((bool)values[0] == booleanValue)
                 {
