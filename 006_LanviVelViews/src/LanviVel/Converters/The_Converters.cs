@@ -178,14 +178,14 @@ namespace LanviVel.Converters
         {
             try
             {
-                // The two strings are font glyph entities chosen by whether the check is Open; any
+                // The two strings are font glyph characters chosen by whether the check is Open; any
                 // other status, and any failure, gives the second glyph.
-                return (int)value == (int)GuestCheckStatus.Open ? "&#xf2bd;" : "&#xf0c0;";
+                return (int)value == (int)GuestCheckStatus.Open ? "\uf2bd" : "\uf0c0";
             }
             catch (Exception ex)
             {
                 Crashes.TrackError(ex);
-                return "&#xf0c0;";
+                return "\uf0c0";
             }
         }
     }
@@ -272,12 +272,11 @@ namespace LanviVel.Converters
             {
                 if (value == null) return Color.Transparent;
                 // ToArgb packs alpha into the top byte. Opaque Red gives 0xFFFF0000, which
-                // "{0:x6}" prints as "ffff0000", and FromHex reads that as ARGB. An unknown name
-                // gives 0, printed as "000000", which is black rather than Transparent.
+                // "{0:x8}" prints as "ffff0000", and FromHex reads that as ARGB. An unknown name
+                // gives 0, printed as "00000000", which has zero alpha.
                 int color = System.Drawing.Color.FromName(value.ToString()).ToArgb();
-                // x6 only sets a minimum width, so an opaque colour yields eight digits with alpha
-                // first.
-                return Color.FromHex(string.Format("{0:x6}", color));
+                // x8 always yields eight digits with alpha first, so a zero alpha is kept.
+                return Color.FromHex(string.Format("{0:x8}", color));
             }
             catch (Exception ex)
             {
