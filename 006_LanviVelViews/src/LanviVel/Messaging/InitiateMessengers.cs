@@ -361,10 +361,16 @@ namespace LanviVel.Messaging
                 switch (pageType)
                 {
                     case XamarinPageType.CustomerInfo:
-                        PagesFactory.RemoveAsync<CustomerInfoPage>();
+                        if (IsPhone())
+                            PagesFactory.RemoveAsync<CustomerInfoPage_Phone>();
+                        else
+                            PagesFactory.RemoveAsync<CustomerInfoPage>();
                         break;
                     case XamarinPageType.CustomerInfoFieldsPage:
-                        PagesFactory.RemoveAsync<LanviVel.Views.CustomerInfo.CustomerInfoFieldsPage>();
+                        if (IsPhone())
+                            PagesFactory.RemoveAsync<CustomerInfoFieldsPage_Phone>();
+                        else
+                            PagesFactory.RemoveAsync<LanviVel.Views.CustomerInfo.CustomerInfoFieldsPage>();
                         break;
                     case XamarinPageType.ModifiersPage:
                     case XamarinPageType.AsyncModifyModifiersPage:
