@@ -182,7 +182,7 @@ public static class MainPageShared
     {
         try
         {
-            MainThread.BeginInvokeOnMainThread(async () =>
+            await MainThread.InvokeOnMainThreadAsync(async () =>
             {
                 // Shows the exclamation point
                 WeakReferenceMessenger.Default.Send(new SyncDataMessage { IsVisible = true });
@@ -191,7 +191,7 @@ public static class MainPageShared
                 await Task.Delay(1000);
 
                 //This sets up the viewModel.Dataservice
-                await vm().InitializeDataService().ConfigureAwait(false);
+                await vm().InitializeDataService();
 
                 // This was added for the "message has not yet been sent" errors...
                 await Task.Delay(1000);
