@@ -113,27 +113,27 @@ namespace LanviVel.Views.OrderEntry
         UpdateTextOnPropertyChangedBehavior<Discount> BehaviorCurrentDiscountGuid;
 
         /// <summary>
-        /// Throws if the entry's Text is null when focus leaves, because Trim is called without a
-        /// null check. The other three handlers behave the same way.
+        /// Copies the trimmed text, or null when the entry's Text is null, when focus leaves.
+        /// The other three handlers behave the same way.
         /// </summary>
         void EntryDiscountName_Unfocused(object sender, FocusEventArgs e)
         {
-            ((DiscountsVM)this.BindingContext).Discount.DiscountName = entryDiscountName.Text.Trim();
+            ((DiscountsVM)this.BindingContext).Discount.DiscountName = entryDiscountName.Text?.Trim();
         }
 
         void EntryDiscountCalcDescription_Unfocused(object sender, FocusEventArgs e)
         {
-            ((DiscountsVM)this.BindingContext).Discount.DiscountCalculationAmountDescription = entryDiscountCalcDescription.Text.Trim();
+            ((DiscountsVM)this.BindingContext).Discount.DiscountCalculationAmountDescription = entryDiscountCalcDescription.Text?.Trim();
         }
 
         void EntryDiscountItemsPerOrderDescription_Unfocused(object sender, FocusEventArgs e)
         {
-            ((DiscountsVM)this.BindingContext).Discount.DiscountItemsPerOrderDescription = entryDiscountItemsPerOrderDescription.Text.Trim();
+            ((DiscountsVM)this.BindingContext).Discount.DiscountItemsPerOrderDescription = entryDiscountItemsPerOrderDescription.Text?.Trim();
         }
 
         void EntryCurrentDiscountGuid_Unfocused(object sender, FocusEventArgs e)
         {
-            ((DiscountsVM)this.BindingContext).Discount.CurrentDiscountGuid = entryCurrentDiscountGuid.Text.Trim();
+            ((DiscountsVM)this.BindingContext).Discount.CurrentDiscountGuid = entryCurrentDiscountGuid.Text?.Trim();
         }
     }
     
