@@ -40,11 +40,11 @@ namespace LanviVel.Views.OrderEntry
         }
         private void OnTextCompleted(object sender, EventArgs e)
         {
-            // Finds an existing order type whose code matches the list box text ignoring case; if
+            // Finds an existing order type whose code matches the typed text ignoring case; if
             // none matches, a new type is built from the typed text. A null code or text throws
             // here.
             var ac = cvOrderTypes.ItemsSource.Cast<OrderType>().FirstOrDefault(a =>
-                a.OrderType1.ToLower().Equals(orderTypeListBox.Text.ToLower())) ?? new OrderType
+                a.OrderType1.ToLower().Equals(orderTypeTextBox.Text.ToLower())) ?? new OrderType
             {
                 Description = orderTypeTextBox.Text,
                 OrderType1 = orderTypeTextBox.Text
