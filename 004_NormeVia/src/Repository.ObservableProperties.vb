@@ -164,7 +164,7 @@ Partial Public Class Repository
     ''' </summary>
     Public Sub New(Optional httpClient As HttpClientAPI.Repository = Nothing)
         _HttpClient = httpClient
-        ' The user, permission, cash drawer and language messages reach the handlers of Repository.33.
+        ' The user, permission, cash drawer and language messages reach the handlers of Repository.MessageHandlers.
         WeakReferenceMessenger.Default.Register(Of Repository, UserLoggedInMessage)(Me, AddressOf UserLoggedIn)
         WeakReferenceMessenger.Default.Register(Of Repository, UserPermissionUpdatedMessage)(Me, AddressOf UserPermissionUpdated)
         WeakReferenceMessenger.Default.Register(Of Repository, UpdateUserCashDrawerMessage)(Me, AddressOf UpdateUserCashAssignment)
