@@ -1,5 +1,5 @@
 // Stands in for the cloud service's sign-in and gift card ledger as the app's cloud client
-// (003 ClientLibrary) and the gift card screen use them: POST /Token signs the store's account in
+// (CloudClient ClientLibrary) and the gift card screen use them: POST /Token signs the store's account in
 // (password grant), and with its bearer token api/giftcardactivate, api/giftcardverify,
 // api/giftcarddeactivate and api/gifttransaction activate a card with its first value, read it,
 // deactivate it, and add value to it or take a sale from it. Cards are held in memory. The store's

@@ -1,5 +1,5 @@
 // Stands in for the store's data service host: its settings, the database it serves from and
-// the routes under http://127.0.0.1:<port>/api/ that the app's client (008 HttpClientAPI) calls.
+// the routes under http://127.0.0.1:<port>/api/ that the app's client (HttpClientAPI) calls.
 using System;
 using System.Collections.Generic;
 using System.Data.Common;

@@ -246,7 +246,7 @@ namespace DataService
                 transaction.OrderId = transaction.TicketId;
             card.AddValueTotal = valid.Sum(x => x.AddValueAmount ?? 0);
             card.SalesTotal = valid.Sum(x => x.SaleAmount ?? 0);
-            // The start amount, the balance and the expiry as 010's gift card status slip reads them.
+            // The start amount, the balance and the expiry as PosExtensions' gift card status slip reads them.
             card.StartAmount = await GiftCardStatus<double>("GetGiftCardStartValueLocal", track);
             card.RemainingAmount = await GiftCardStatus<double>("GetGiftCardCurrentValueLocal", track);
             card.AddValueTotalText = string.Format("{0:C}", card.AddValueTotal);
@@ -259,7 +259,7 @@ namespace DataService
             return card;
         }
 
-        /// <summary>A figure of 010's gift card status slip (_giftCardStatus's private functions).</summary>
+        /// <summary>A figure of PosExtensions' gift card status slip (_giftCardStatus's private functions).</summary>
         static Task<T> GiftCardStatus<T>(string function, params object[] arguments) =>
             (Task<T>)typeof(PosExtensions._giftCardStatus).GetMethod(function, BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, arguments);
 
@@ -289,7 +289,7 @@ namespace DataService
 
         /// <summary>
         /// The delivery orders as the dispatch screen lists them: customer, address, lines and what
-        /// is still due (010's balance due of the order to settle).
+        /// is still due (PosExtensions' balance due of the order to settle).
         /// </summary>
         static async Task<List<OpenDelivery>> OpenDeliveries(AppDBContext db, List<Ticket> orders, bool vatTax, string dueText, bool settleButton, bool settleCashButton)
         {

@@ -1,7 +1,7 @@
 // Stands in for the delivery app's web service that the deliveries screen calls about the drivers'
-// phones (004 DeliveriesViewModel: VerifyCode, GetCurrentLocation, GetStaticMap; setting
+// phones (NormeVia DeliveriesViewModel: VerifyCode, GetCurrentLocation, GetStaticMap; setting
 // WELSANEX_DELIVERY_URL points it here), its devices held in memory. What a driver's phone sends:
-// POST /devices/{code} (the code it shows) and POST /devices/{code}/gps (a position, 009's GpsPost
+// POST /devices/{code} (the code it shows) and POST /devices/{code}/gps (a position, MobileEntities' GpsPost
 // as JSON). The POS asks GET api/pos/activatedevice?code=&driverId=&driverName= (200 and the driver
 // recorded for a code that a phone sent, 404 for another), api/pos/getcurrentlocation?code= (the
 // latest position as "lat,lng", "0,0" when none) and api/pos/getdevicegps?code= (the device's

@@ -1,11 +1,11 @@
 // Stands in for two outside web services that the POS calls and that can't be had here:
 // - Twilio's messaging API: POST /2010-04-01/Accounts/{AccountSid}/Messages.json (form To, From,
 //   Body; basic auth with the account sid) creates a message with a new SID, as the SMS editor's
-//   send asks (010 Sms.SendTwilioSMS; setting WELSANEX_TWILIO_URL points it here). Each message
+//   send asks (PosExtensions Sms.SendTwilioSMS; setting WELSANEX_TWILIO_URL points it here). Each message
 //   sent is written to the sent folder as Sms_<sid>.txt.
 // - Google Maps web services: /maps/api/geocode/json, /maps/api/distancematrix/json,
-//   /maps/api/directions/json and /maps/api/staticmap (a blank PNG picture of its size) (010
-//   _googleGeocode, GoogleDistance; 004 GoogleDirections, MapControlViewModel.GetMap, the
+//   /maps/api/directions/json and /maps/api/staticmap (a blank PNG picture of its size) (PosExtensions
+//   _googleGeocode, GoogleDistance; NormeVia GoogleDirections, MapControlViewModel.GetMap, the
 //   deliveries' GeocodeAddress; setting WELSANEX_GOOGLE_URL points them here). Addresses are placed
 //   from a small table of streets ("<number> <street>", each house about 10 m along its street) or
 //   taken as "lat,lng"; a reverse geocode (latlng=) names the house of that table at the point, else

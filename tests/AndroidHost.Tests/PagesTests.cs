@@ -8,7 +8,7 @@ using Xunit;
 
 namespace AndroidHost.Tests
 {
-    /// <summary>Every page and view of 006 opens in the host with no XAML error and no binding that names nothing.</summary>
+    /// <summary>Every page and view of LanviVel opens in the host with no XAML error and no binding that names nothing.</summary>
     public class PagesTests
     {
         /// <summary>The App with one page shown at start instead of the connection check.</summary>

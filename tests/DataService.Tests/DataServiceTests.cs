@@ -8,7 +8,7 @@ using Xunit;
 namespace DataService.Tests
 {
     /// <summary>
-    /// One route of each area, called through the app's client (008) against the seeded database.
+    /// One route of each area, called through the app's client (HttpClientAPI) against the seeded database.
     /// </summary>
     public class DataServiceTests : IClassFixture<RunningDataService>
     {

@@ -10,7 +10,7 @@ namespace DataService.Tests
 {
     /// <summary>
     /// The data service, in-process on a free 127.0.0.1 port, over a fresh store database in a
-    /// temporary folder; Client is the app's own client (008) pointed at it.
+    /// temporary folder; Client is the app's own client (HttpClientAPI) pointed at it.
     /// </summary>
     public class RunningDataService : IAsyncLifetime
     {

@@ -41,7 +41,7 @@ Public Class GiftCardsViewModelTests
         Press(cards, "giftcardaddvalue", "giftcardnumber", "7", "7", "0", "1", "100", "giftcardamount", "1", "0", "0", "0", "100", "continue")
         Await Until(Function() cards.SettleButtonVisible AndAlso cards.ActiveGiftCardInfo.SettleOrderId <> soldOn)
         Assert.Equal(35, cards.ActiveGiftCardInfo.RemainingAmount.Value, 2)
-        ' 010's start amount is the card's latest add-value.
+        ' PosExtensions' start amount is the card's latest add-value.
         Assert.Equal(10, cards.ActiveGiftCardInfo.StartAmount.Value, 2)
         Assert.Equal(10, (Await Service.Client.LoadOrderToSettle(cards.ActiveGiftCardInfo.SettleOrderId.Value, False)).OrderTotal.Value, 2)
 

@@ -51,7 +51,7 @@ Public Class UberEatsViewModelTests
         Me.Orders = orders
     End Sub
 
-    ''' <summary>The inbox with its reason lists filled (its public InitialSetup, which nothing in 004 calls).</summary>
+    ''' <summary>The inbox with its reason lists filled (its public InitialSetup, which nothing in NormeVia calls).</summary>
     Private Shared Async Function OpenInbox() As Task(Of UberEatsViewModel)
         Dim screen = Await Open(Function() New UberEatsViewModel())
         screen.InitialSetup()
