@@ -16,8 +16,8 @@ Partial Public Class StandardReports
     Public Shared Async Function DeliveriesReport(sql As String) As Task(Of IEnumerable(Of DeliveriesReportInfo))
         Try
             Dim customerInfo1 As New List(Of DeliveriesReportInfo)
-            Dim vatTotal = Await GetNumeric("RoundOrderTotal", 0)
-            Dim roundOrderTotal = Await GetBool("VatTax", False)
+            Dim roundOrderTotal = Await GetNumeric("RoundOrderTotal", 0)
+            Dim vatTax = Await GetBool("VatTax", False)
             Dim Connection = New SqlConnection(ConnString(False))
             Connection.Open()
             Dim ComboDeliveriesCommand = New SqlCommand(sql, Connection)
@@ -28,7 +28,7 @@ Partial Public Class StandardReports
             While Await DTComboDeliveries.ReadAsync
                 Dim customerInfo As New DeliveriesReportInfo
                 Dim deliveryInfo = Await DeliveryDetail(CInt(DTComboDeliveries("TicketId")))
-                Dim customerData = Await _customerInfo.GetCustomer(CInt(DTComboDeliveries("CustomerDetailsId")), roundOrderTotal, Nothing, 0, False, "Sale", "Payment", "Order")
+                Dim customerData = Await _customerInfo.GetCustomer(CInt(DTComboDeliveries("CustomerDetailsId")), vatTax, Nothing, 0, False, "Sale", "Payment", "Order")
                 customerInfo.TicketId = IsIntNullOrEmpty(DTComboDeliveries("TicketId"), 0)
                 ' Date plus a 24-hour time with an AM/PM marker, so 18:05 shows as "18:05 PM".
                 customerInfo.OrderStarted = IsDateNullOrEmpty(DTComboDeliveries("TimeDateStamp"), Now).ToShortDateString() & " " & Format(IsDateNullOrEmpty(DTComboDeliveries("TimeDateStamp"), Now), "H:mm tt")
@@ -48,7 +48,7 @@ Partial Public Class StandardReports
                 customerInfo.Customer = Trim($"{customerData.FullNameText}" & vbNewLine & $"{customerData.CustomerDetails.Where(Function(x) x Is customerData.SelectedCustomerDetail).Select(Function(x) x.Street).FirstOrDefault()}" & vbNewLine & $"{customerData.PhoneNumberFormatted}")
                 customerInfo.Phone = customerData.PhoneNumber
                 customerInfo.Address = customerData.CustomerDetails.Where(Function(x) x Is customerData.SelectedCustomerDetail).Select(Function(x) x.Street).FirstOrDefault()
-                customerInfo.Total = FormatCurrency(Await MiscUtilities.RoundOrderTotal(CInt(DTComboDeliveries("TicketId")), vatTotal))
+                customerInfo.Total = FormatCurrency(Await MiscUtilities.RoundOrderTotal(CInt(DTComboDeliveries("TicketId")), roundOrderTotal))
                 customerInfo1.Add(customerInfo)
             End While
             ComboDeliveriesCommand.Dispose()
