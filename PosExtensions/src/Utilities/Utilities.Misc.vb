@@ -577,7 +577,7 @@ Namespace Utilities
                 Dim Sql As String = String.Empty
                 Dim Subtotal As Double
                 Dim Tax As Double, Gratuity As Double, Surcharge As Double, Delivery As Double, Discount As Double
-                Dim RailsCentral As Boolean, Total As Double, AdjustedSubtotal As Double
+                Dim vatTax As Boolean, Total As Double, AdjustedSubtotal As Double
 
                 Surcharge = 0.0 : Delivery = 0.0 : Discount = 0.0
 
@@ -593,8 +593,8 @@ Namespace Utilities
                     Subtotal = CDbl(DBdr.Item("Subtotal"))
 
                     ' When VatTax is on, tax counts as zero in every sum below.
-                    RailsCentral = Await GetBool("VatTax", False)
-                    If Not RailsCentral Then
+                    vatTax = Await GetBool("VatTax", False)
+                    If Not vatTax Then
                         Tax = CDbl(DBdr.Item("Tax1") + DBdr.Item("Tax2") + DBdr.Item("Tax3"))
                     Else
                         Tax = 0.0
