@@ -20,7 +20,7 @@ Public Module mSplitString
                 tCaption = tCaption.Replace("TimeDateStamp", "Date/Time")
             End If
             For i = 1 To Len(tCaption)
-                Const ASCII_UPPERCASE_LETTERS As Integer = 48 'ASCII numbers and capital letters - included at top of loop to allow us to split up a number
+                Const ASCII_ZERO As Integer = 48 'ASCII code of '0': numbers and capital letters run from here up to Z - included at top of loop to allow us to split up a number
                 Const ASCII_Capital_Z As Integer = 90
                 If (i < Len(tCaption)) Then
                     nextChar = Mid(tCaption, i + 1, 1)
@@ -30,7 +30,7 @@ Public Module mSplitString
                 currentChar = Mid(tCaption, i, 1)
                 If (i = 1) Then
                     currentChar = currentChar.ToUpper 'no need to have a space before the first letter
-                ElseIf (Asc(currentChar) >= ASCII_UPPERCASE_LETTERS And Asc(currentChar) <= ASCII_Capital_Z) Or IsNumeric(nextChar) Then
+                ElseIf (Asc(currentChar) >= ASCII_ZERO And Asc(currentChar) <= ASCII_Capital_Z) Or IsNumeric(nextChar) Then
                     If IsNumeric(nextChar) And Not (IsNumeric(currentChar)) Then
                         If Not IsNumeric(nextChar) Then
                             SplitString = SplitString & " "
