@@ -26,7 +26,7 @@ Partial Public Class MiniReports
             Dim drCommand2 As SqlCommand
             Dim drCashierSalesDetail As SqlDataReader
 
-            '#19845 detailed missing waiters
+            ' Detailed missing waiters
             If managerReport = False Then
                 strText &= Await _miniReportHelpers.PrintDateRange(strStartDateLocal, strEndDateLocal)
                 sqlStr = "SELECT Tickets.UserId FROM Tickets INNER JOIN Transactions ON Tickets.TicketId = Transactions.TicketId "

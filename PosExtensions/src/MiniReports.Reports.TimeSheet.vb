@@ -86,7 +86,6 @@ Partial Public Class MiniReports
                 Next
                 If IsDBNullStd(dr2("ShiftEnd")) = False Then
                   shiftEnd = "-" & Convert.ToDateTime(dr2("ShiftEnd")).ToShortTimeString
-                  ' Ticket #1720.
                   Try
                     shiftMinutes = Convert.ToInt32(DateDiff("n", Convert.ToDateTime(dr2("ShiftStart")),
                         Convert.ToDateTime(dr2("ShiftEnd"))))
