@@ -122,7 +122,7 @@ Public Class CogsWell
                     Dim data = New StringContent(json, Text.Encoding.UTF8, "application/json")
                     client.DefaultRequestHeaders.Accept.Clear()
                     client.DefaultRequestHeaders.Accept.Add(New MediaTypeWithQualityHeaderValue("application/json"))
-                    client.DefaultRequestHeaders.Add("Authorization", Convert.ToString("Bearer ") & accessToken)
+                    client.DefaultRequestHeaders.Add("Authorization", "Bearer " & accessToken)
 
                     Dim response As HttpResponseMessage = Await client.PostAsync("api/cogswell", data)
                     Dim message = $"Status Code: {response.StatusCode}" & Environment.NewLine & $"Reason Phrase: {response.ReasonPhrase}" & Environment.NewLine & $"Headers: {response.Headers}" & Environment.NewLine & $"Content: {Await response.Content.ReadAsStringAsync}"

@@ -131,7 +131,7 @@ Public Class _pmsMSI
             pmsMessage &= PMSSpacer(False)
 
             'add reference number - 1
-            pmsMessage &= "0".ToString
+            pmsMessage &= "0"
 
             'add terminator - 1
             pmsMessage &= ChrW(3)

@@ -9,9 +9,9 @@ Namespace Devices.Printers.PrepTicketServer
         ''' </summary>
         Private Shared Function GetPrinterType(prepPrinterId As Integer, prepPrinterSettings As PrepPrinterSettings) As Integer
             Try
-                Dim pType = prepPrinterSettings.PrepPrinterDeviceSettings.Where(Function(x) x.PrepPrinterId = prepPrinterId).Select(Function(x) CType(x.PrinterType, Integer)).DefaultIfEmpty(0).FirstOrDefault()
+                Dim pType = prepPrinterSettings.PrepPrinterDeviceSettings.Where(Function(x) x.PrepPrinterId = prepPrinterId).Select(Function(x) x.PrinterType).DefaultIfEmpty(0).FirstOrDefault()
                 Select Case pType
-                    Case 0
+                    Case ePrinterDeviceType.Standard
                         Return 0
                     Case Else
                         Return 1
@@ -27,7 +27,7 @@ Namespace Devices.Printers.PrepTicketServer
         ''' </summary>
         Private Shared Function GetPrinterName(prepPrinterId As Integer, prepPrinterSettings As PrepPrinterSettings) As String
             Try
-                Dim pName = prepPrinterSettings.PrepPrinterDeviceSettings.Where(Function(x) x.PrepPrinterId = prepPrinterId).Select(Function(x) CType(x.PrinterName, String)).DefaultIfEmpty("Prep Printer Name").FirstOrDefault()
+                Dim pName = prepPrinterSettings.PrepPrinterDeviceSettings.Where(Function(x) x.PrepPrinterId = prepPrinterId).Select(Function(x) x.PrinterName).DefaultIfEmpty("Prep Printer Name").FirstOrDefault()
                 Return pName
             Catch ex As Exception
                 ErrorLog.WriteErrorLog(ex)
