@@ -8,21 +8,20 @@ Public Class CredomaticSaveResponse
     Public Shared Async Function SaveCredomatiCreditCardTransactionAndReturnId(credomaticTransaction As LormeTia.CredomaticTransaction) As Task(Of Integer)
         Try
 
-            Dim res = credomaticTransaction
             Dim CardNumber As Integer
 
-            If res.ZenraRexCCTransTypeID = 13 Then
+            If credomaticTransaction.ZenraRexCCTransTypeID = CreditCardTransTypes.Adjustment Then
 
-                CardNumber = res.OriginalCard4
-                Await mAdo.SqlExecuteAsync("Update CreditCardTransactions Set Void=1 Where (TransactionTypeId = 5 Or TransactionTypeId = 13) And TicketId = " & res.orderId.ToString & " And TxReference = '" + res.OriginalTxAuthNo.ToString.Replace("'", "''") + "'")
-                Await mAdo.SqlExecuteAsync("Update CreditCardTransactions Set Captured = 1 Where TicketId = " & res.orderId.ToString & " And TxAuthNo = '" + res.OriginalTxAuthNo.ToString.Replace("'", "''") + "'")
+                CardNumber = credomaticTransaction.OriginalCard4
+                Await mAdo.SqlExecuteAsync("Update CreditCardTransactions Set Void=1 Where (TransactionTypeId = 5 Or TransactionTypeId = 13) And TicketId = " & credomaticTransaction.orderId.ToString & " And TxReference = '" + credomaticTransaction.OriginalTxAuthNo.ToString.Replace("'", "''") + "'")
+                Await mAdo.SqlExecuteAsync("Update CreditCardTransactions Set Captured = 1 Where TicketId = " & credomaticTransaction.orderId.ToString & " And TxAuthNo = '" + credomaticTransaction.OriginalTxAuthNo.ToString.Replace("'", "''") + "'")
                 ' Runs after the void above, so the Void = 0 filter keeps the new tip off the rows
                 ' just voided.
-                Await mAdo.SqlExecuteAsync("Update CreditCardTransactions Set Gratuity = " & Str(res.TipAmount) & " Where Void = 0 And TicketId = " & res.orderId.ToString & " And TxAuthNo = '" + res.OriginalTxAuthNo.ToString.Replace("'", "''") + "'")
+                Await mAdo.SqlExecuteAsync("Update CreditCardTransactions Set Gratuity = " & Str(credomaticTransaction.TipAmount) & " Where Void = 0 And TicketId = " & credomaticTransaction.orderId.ToString & " And TxAuthNo = '" + credomaticTransaction.OriginalTxAuthNo.ToString.Replace("'", "''") + "'")
             Else
-                If IsNumeric(Right(res.MaskedAccount, 4)) Then
+                If IsNumeric(Right(credomaticTransaction.MaskedAccount, 4)) Then
                     ' Integer conversion drops leading zeros: "0042" is stored as 42.
-                    CardNumber = Right(res.MaskedAccount, 4)
+                    CardNumber = Right(credomaticTransaction.MaskedAccount, 4)
                 Else
                     ' "0000" converts to the Integer 0.
                     CardNumber = "0000"
@@ -31,19 +30,15 @@ Public Class CredomaticSaveResponse
             End If
 
 
-            res.Cardholder = res.Cardholder.Replace("'", "`")
-            res.Cardholder = res.Cardholder.Replace("#", String.Empty)
-            If Len(res.Cardholder) = 0 Then
+            credomaticTransaction.Cardholder = credomaticTransaction.Cardholder.Replace("'", "`")
+            credomaticTransaction.Cardholder = credomaticTransaction.Cardholder.Replace("#", String.Empty)
+            If Len(credomaticTransaction.Cardholder) = 0 Then
                 ' Falls back to the last four digits as text, for example "42".
-                res.Cardholder = CardNumber
+                credomaticTransaction.Cardholder = CardNumber
             End If
-            If Not (IsNumeric(res.TipAmount)) Then
-                res.TipAmount = 0
+            If Not (IsNumeric(credomaticTransaction.TipAmount)) Then
+                credomaticTransaction.TipAmount = 0
             End If
-
-            ' res is the same object as credomaticTransaction, so the cardholder and tip edits
-            ' above still reach the new row.
-            res = Nothing
 
             Using db As New LormeTia.AppDBContext()
 

@@ -44,29 +44,22 @@ Partial Public Class ServerLiabilityReport
             Do While Await myReader.ReadAsync
 
                 strLiabilityTextLog = strLiabilityTextLog & MiniReportFormat.CenterLineRpt("-----------------------------------", 40) & VBNewLine
-                Dim temp As String = strLiabilityTextLog
-                strLiabilityTextLog = temp & MiniReportFormat.CenterLineRpt(UCase(Await MiscUtilities.UserFullNameFirstLast(myReader.Item("UserId"))), 40) & VBNewLine
+                strLiabilityTextLog &= MiniReportFormat.CenterLineRpt(UCase(Await MiscUtilities.UserFullNameFirstLast(myReader.Item("UserId"))), 40) & VBNewLine
                 strLiabilityTextLog = strLiabilityTextLog & MiniReportFormat.CenterLineRpt("-----------------------------------", 40) & VBNewLine
 
-                temp = strLiabilityTextLog
                 ' Order matters: strGratuityDetails sets creditCardFees, and all six helpers must
                 ' finish before the liability below is computed.
-                strLiabilityTextLog = temp & Await strTicketDetails(myReader.Item("UserId"))
+                strLiabilityTextLog &= Await strTicketDetails(myReader.Item("UserId"))
 
-                temp = strLiabilityTextLog
-                strLiabilityTextLog = temp & Await strTransactionDetails(myReader.Item("UserId"))
+                strLiabilityTextLog &= Await strTransactionDetails(myReader.Item("UserId"))
 
-                temp = strLiabilityTextLog
-                strLiabilityTextLog = temp & Await strGratuityDetails(myReader.Item("UserId"))
+                strLiabilityTextLog &= Await strGratuityDetails(myReader.Item("UserId"))
 
-                temp = strLiabilityTextLog
-                strLiabilityTextLog = temp & Await strTotalServerDeposits(myReader.Item("UserId"))
+                strLiabilityTextLog &= Await strTotalServerDeposits(myReader.Item("UserId"))
 
-                temp = strLiabilityTextLog
-                strLiabilityTextLog = temp & Await strServerMandatoryGratuities(myReader.Item("UserId"))
+                strLiabilityTextLog &= Await strServerMandatoryGratuities(myReader.Item("UserId"))
 
-                temp = strLiabilityTextLog
-                strLiabilityTextLog = temp & Await strServerCashAlreadyPaidOut(myReader.Item("UserId"))
+                strLiabilityTextLog &= Await strServerCashAlreadyPaidOut(myReader.Item("UserId"))
 
                 strLiabilityTextLog = strLiabilityTextLog & MiniReportFormat.CenterLineRpt("-----------------------------------", 40) & VBNewLine
 
@@ -102,40 +95,32 @@ Partial Public Class ServerLiabilityReport
 
                 'Summary
 
-                temp = strLiabilityTextLog
-                strLiabilityTextLog = temp & MiniReportFormat.CenterLineRpt(Await _translations.TranStr(eScreenID.MultipleScreens, "SUMMARY"), 40) & VBNewLine
+                strLiabilityTextLog &= MiniReportFormat.CenterLineRpt(Await _translations.TranStr(eScreenID.MultipleScreens, "SUMMARY"), 40) & VBNewLine
                 strLiabilityTextLog = strLiabilityTextLog & MiniReportFormat.CenterLineRpt("-----------------------------------", 40) & VBNewLine
 
-                temp = strLiabilityTextLog
-                strLiabilityTextLog = temp & MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.MultipleScreens, "ORDERS") & ":  ", FormatNumber(ordersTotal, 2) & "+") & VBNewLine
-                temp = strLiabilityTextLog
-                strLiabilityTextLog = temp & MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.MultipleScreens, "TRANSACTIONS") & ":  ", FormatNumber(transactionsTotal, 2) & "-") & VBNewLine
+                strLiabilityTextLog &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.MultipleScreens, "ORDERS") & ":  ", FormatNumber(ordersTotal, 2) & "+") & VBNewLine
+                strLiabilityTextLog &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.MultipleScreens, "TRANSACTIONS") & ":  ", FormatNumber(transactionsTotal, 2) & "-") & VBNewLine
                 If depositsTotal > 0 Then
-                    temp = strLiabilityTextLog
-                    strLiabilityTextLog = temp & MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.MultipleScreens, "DEPOSITS") & ":  ", FormatNumber(depositsTotal, 2) & "-") & VBNewLine
+                    strLiabilityTextLog &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.MultipleScreens, "DEPOSITS") & ":  ", FormatNumber(depositsTotal, 2) & "-") & VBNewLine
                 End If
                 If cashAlreadyPaidOut > 0 Then
-                    temp = strLiabilityTextLog
-                    strLiabilityTextLog = temp & MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.MultipleScreens, "ALREADY PAID OUT") & ":  ", FormatNumber(cashAlreadyPaidOut, 2) & "+") & VBNewLine
+                    strLiabilityTextLog &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.MultipleScreens, "ALREADY PAID OUT") & ":  ", FormatNumber(cashAlreadyPaidOut, 2) & "+") & VBNewLine
                 End If
 
                 ' Reads the same setting as the deduction above, so the printed line matches what
                 ' was subtracted.
                 Dim displayNonCashGratuitiesAsPaid = Await MiscUtilities.GetBool("ServerBankingDeductGratuities", False)
                 If displayNonCashGratuitiesAsPaid AndAlso nonCashGratuitiesTotal > 0 Then
-                    temp = strLiabilityTextLog
-                    strLiabilityTextLog = temp & MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.MultipleScreens, "NON CASH GRATUITIES") & ":  ", FormatNumber(nonCashGratuitiesTotal, 2) & "-") & VBNewLine
+                    strLiabilityTextLog &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.MultipleScreens, "NON CASH GRATUITIES") & ":  ", FormatNumber(nonCashGratuitiesTotal, 2) & "-") & VBNewLine
                 End If
 
                 Dim displayMandatoryGratuitiesAsPaid = Await MiscUtilities.GetBool("ServerBankingDeductMandatoryGratuities", False)
                 If displayMandatoryGratuitiesAsPaid AndAlso mandatoryGratuitiesTotal > 0 Then
-                    temp = strLiabilityTextLog
-                    strLiabilityTextLog = temp & MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.MultipleScreens, "MANDATORY GRATUITIES") & ":  ", FormatNumber(mandatoryGratuitiesTotal, 2) & "-") & VBNewLine
+                    strLiabilityTextLog &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.MultipleScreens, "MANDATORY GRATUITIES") & ":  ", FormatNumber(mandatoryGratuitiesTotal, 2) & "-") & VBNewLine
                 End If
 
                 If creditCardFees > 0 Then
-                    temp = strLiabilityTextLog
-                    strLiabilityTextLog = temp & MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.MultipleScreens, "CREDIT CARD FEES") & ":  ", FormatNumber(creditCardFees, 2) & "+") & VBNewLine
+                    strLiabilityTextLog &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.MultipleScreens, "CREDIT CARD FEES") & ":  ", FormatNumber(creditCardFees, 2) & "+") & VBNewLine
                 End If
 
                 strLiabilityTextLog = strLiabilityTextLog & MiniReportFormat.CenterLineRpt("-----------------------------------", 40) & VBNewLine
@@ -151,8 +136,7 @@ Partial Public Class ServerLiabilityReport
 
                     Dim secondAttendant = Await MiscUtilities.UserFirstLastInitial(myReader.Item("UserId"))
 
-                    temp = strLiabilityTextLog
-                    strLiabilityTextLog = temp & MiniReportFormat.ExpandLineRpt("   " & UCase(secondAttendant) & " " & Await _translations.TranStr(eScreenID.MultipleScreens, "MUST PAY") & ":  ", FormatCurrency(ordersTotalAfterOtherPayments, -1)) & VBNewLine
+                    strLiabilityTextLog &= MiniReportFormat.ExpandLineRpt("   " & UCase(secondAttendant) & " " & Await _translations.TranStr(eScreenID.MultipleScreens, "MUST PAY") & ":  ", FormatCurrency(ordersTotalAfterOtherPayments, -1)) & VBNewLine
 
                 ElseIf ordersTotalAfterOtherPayments < 0 Then
                     ' Receives
@@ -163,8 +147,7 @@ Partial Public Class ServerLiabilityReport
                     reportInfo.LiabilityText = Await _translations.TranStr(eScreenID.MultipleScreens, "RECEIVES") & ":  +" & FormatCurrency(Math.Abs(ordersTotalAfterOtherPayments), -1)
 
                     Dim secondAttendant = Await MiscUtilities.UserFirstLastInitial(myReader.Item("UserId"))
-                    temp = strLiabilityTextLog
-                    strLiabilityTextLog = temp & MiniReportFormat.ExpandLineRpt("   " & UCase(secondAttendant) & " " & Await _translations.TranStr(eScreenID.MultipleScreens, "RECEIVES"), FormatCurrency(Math.Abs(ordersTotalAfterOtherPayments), -1)) & VBNewLine
+                    strLiabilityTextLog &= MiniReportFormat.ExpandLineRpt("   " & UCase(secondAttendant) & " " & Await _translations.TranStr(eScreenID.MultipleScreens, "RECEIVES"), FormatCurrency(Math.Abs(ordersTotalAfterOtherPayments), -1)) & VBNewLine
                 Else
                     ' With nothing due, end of shift is enabled only if the server still has
                     ' unsettled orders. UserHasOpenOrders returns True on error.
@@ -174,8 +157,7 @@ Partial Public Class ServerLiabilityReport
                     reportInfo.LiabilityText = Await _translations.TranStr(eScreenID.MultipleScreens, "NO BALANCE DUE")
 
                     Dim secondAttendant = Await MiscUtilities.UserFirstLastInitial(myReader.Item("UserId"))
-                    temp = strLiabilityTextLog
-                    strLiabilityTextLog = temp & MiniReportFormat.CenterLineRpt(UCase(secondAttendant) & " " & Await _translations.TranStr(eScreenID.MultipleScreens, "PAID IN FULL"), 40) & VBNewLine
+                    strLiabilityTextLog &= MiniReportFormat.CenterLineRpt(UCase(secondAttendant) & " " & Await _translations.TranStr(eScreenID.MultipleScreens, "PAID IN FULL"), 40) & VBNewLine
                 End If
 
                 strLiabilityTextLog = strLiabilityTextLog & MiniReportFormat.CenterLineRpt("-----------------------------------", 40) & VBNewLine & VBNewLine & VBNewLine
@@ -201,10 +183,8 @@ Partial Public Class ServerLiabilityReport
 
                 Do While Await myReader.ReadAsync
                     If myReader("CountOfTicketId") > 0 Then
-                        Dim temp = strLiabilityTextLog
-                        strLiabilityTextLog = temp & VBCr & MiniReportFormat.CenterLineRpt(myReader("CountOfTicketId").ToString & " " & UCase(Await _translations.TranStr(eScreenID.MultipleScreens, "OPEN ORDERS")), 40)
-                        temp = strLiabilityTextLog
-                        strLiabilityTextLog = temp & MiniReportFormat.CenterLineRpt(UCase(Await _translations.TranStr(eScreenID.MultipleScreens, "See Open Orders Log For Details")), 40) & VBNewLine
+                        strLiabilityTextLog &= VBCr & MiniReportFormat.CenterLineRpt(myReader("CountOfTicketId").ToString & " " & UCase(Await _translations.TranStr(eScreenID.MultipleScreens, "OPEN ORDERS")), 40)
+                        strLiabilityTextLog &= MiniReportFormat.CenterLineRpt(UCase(Await _translations.TranStr(eScreenID.MultipleScreens, "See Open Orders Log For Details")), 40) & VBNewLine
                     End If
                 Loop
 
