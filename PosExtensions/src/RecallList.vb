@@ -89,7 +89,7 @@ Public Class RecallList
                 If orderTypesFilterCommandIndex <> 0 And orderTypesFilterCommandIndex <= 11 Then
                     Qry &= "And OrderTypeId = @OrderTypeId "
                 End If
-                If orderTypesFilterCommandIndex = 77 Then Qry &= "And Tickets.CallCenterTicketId > 0 "
+                If orderTypesFilterCommandIndex = OrderType.Call_Center Then Qry &= "And Tickets.CallCenterTicketId > 0 "
                 If orderTypesFilterCommandIndex = 88 Then Qry &= "And Tickets.BarTabId > 0 "
                 If orderTypesFilterCommandIndex = 99 Then Qry &= "And WebOrderId > 0 "
                 If orderTypesFilterCommandIndex = 400 Then Qry &= "And OrderTypeId = 3 "
