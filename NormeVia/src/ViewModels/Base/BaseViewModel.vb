@@ -498,9 +498,9 @@ Namespace ViewModels.Base
                 ' CurrentPermission.
                 WeakReferenceMessenger.Default.Register(Of LormeTia.UserPermissionUpdatedDataserviceMessage)(Me, Sub(r, x) OnPropertyChanged(NameOf(CurrentUser)))
 
-                WeakReferenceMessenger.Default.Register(Of LormeTia.BaseViewModelSetupMessage)(Me, Sub() cmn())
+                WeakReferenceMessenger.Default.Register(Of LormeTia.BaseViewModelSetupMessage)(Me, Sub() OnBaseViewModelSetup())
 
-                WeakReferenceMessenger.Default.Register(Of LormeTia.StandardMessages.AppThemeUpdatedBaseViewModelMessage)(Me, Sub() cmp())
+                WeakReferenceMessenger.Default.Register(Of LormeTia.StandardMessages.AppThemeUpdatedBaseViewModelMessage)(Me, Sub() OnAppThemeUpdated())
 
                 Me.XamarinButtonCommand = New RelayCommand(Of String)(Async Sub(x)
                                                                           Await XamarinButtonClicked(x)
@@ -525,7 +525,7 @@ Namespace ViewModels.Base
         ''' Runs when the Repository has loaded the store data (BaseViewModelSetupMessage): reads the
         ''' location settings, labels the keyboard and announces the read-only store data again.
         ''' </summary>
-        Private Async Sub cmn()
+        Private Async Sub OnBaseViewModelSetup()
             Try
                 Await GetLocationSettings()
                 SetKeyboardMap()
@@ -538,7 +538,7 @@ Namespace ViewModels.Base
         ''' <summary>
         ''' Runs when the theme changed (AppThemeUpdatedBaseViewModelMessage), so bound colours follow.
         ''' </summary>
-        Private Sub cmp()
+        Private Sub OnAppThemeUpdated()
             Try
                 Me.OnPropertyChanged(NameOf(AppTheme))
             Catch ex As Exception
