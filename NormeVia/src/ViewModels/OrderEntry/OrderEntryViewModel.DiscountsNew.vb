@@ -21,7 +21,7 @@ Partial Public Class OrderEntryViewModel
     ''' </summary>
     Private Sub DiscountFindOnOrderPreTax(ByVal discountGuid As String, ByVal discountAssignment As DiscountAssignment)
         Try
-            Dim multiplier As Integer = 0
+            Dim itemMenuType As Integer = 0
             Dim totalDiscAmt As Double = 0
             Dim discountItemCount As Integer = 0
             Dim markYearsRemoved1 As Integer = 0
@@ -35,17 +35,17 @@ Partial Public Class OrderEntryViewModel
             For Each chk As GuestCheck In GuestCheckList
                 ' Only items whose PreTaxDiscountAmount is still zero and that are not marked for
                 ' removal are considered.
-                For Each instacart As TicketDetail In chk.OrderItems.Where(Function(x) x.PreTaxDiscountAmount = 0 AndAlso x.MarkedForRemoval = False)
-                    ' ItemType 1 and 8 map to MenuType 1, and 3 and 9 map to MenuType 3. The
-                    ' multiplier is not reset per item, so other item types keep the previous
+                For Each orderItem As TicketDetail In chk.OrderItems.Where(Function(x) x.PreTaxDiscountAmount = 0 AndAlso x.MarkedForRemoval = False)
+                    ' ItemType 1 and 8 map to MenuType 1, and 3 and 9 map to MenuType 3.
+                    ' itemMenuType is not reset per item, so other item types keep the previous
                     ' item's value, which is 0 before any match.
-                    If instacart.ItemType = 1 OrElse instacart.ItemType = 8 Then
-                        multiplier = 1
-                    ElseIf instacart.ItemType = 3 OrElse instacart.ItemType = 9 Then
-                        multiplier = 3
+                    If orderItem.ItemType = 1 OrElse orderItem.ItemType = 8 Then
+                        itemMenuType = 1
+                    ElseIf orderItem.ItemType = 3 OrElse orderItem.ItemType = 9 Then
+                        itemMenuType = 3
                     End If
 
-                    discountItemCount = CInt(instacart.Qty)
+                    discountItemCount = CInt(orderItem.Qty)
                     ' markYearsRemoved1 stays 0, so the cap is ItemsPerTicket. For example,
                     ' ItemsPerTicket 4, already counted 3 and Qty 2 discounts only 1. When
                     ' ItemsPerTicket is Nothing the comparison is Nothing and the full quantity is
@@ -56,41 +56,41 @@ Partial Public Class OrderEntryViewModel
 
 
                     If discountAssignment.ItemType = 0 Then
-                        If multiplier = discountAssignment.MenuType AndAlso instacart.ItemId = discountAssignment.ItemId AndAlso instacart.ExcludeFromDiscounts = False Then
+                        If itemMenuType = discountAssignment.MenuType AndAlso orderItem.ItemId = discountAssignment.ItemId AndAlso orderItem.ExcludeFromDiscounts = False Then
                             ' Calculation 0 is a fixed Amount per unit. Otherwise Amount is a
                             ' percent of PriceEach.
                             If discount.Calculation = 0 Then
                                 totalDiscAmt = discount.Amount.Value * discountItemCount
                             Else
                                 ' For example, 2 units at 10 percent of 5.00 gives 1.00.
-                                totalDiscAmt = (discountItemCount * discount.Amount.Value * instacart.PriceEach.Value * 0.01)
+                                totalDiscAmt = (discountItemCount * discount.Amount.Value * orderItem.PriceEach.Value * 0.01)
                             End If
                             ' The counters live on the shared discount object across every check
                             ' in the loop, so the cap above also counts items from earlier checks.
                             discount.CurrentDiscountItemCount += discountItemCount
                             discount.CurrentDiscountAmount += totalDiscAmt
                             ' The tax rate of the last matched item is the one kept.
-                            discount.CurrentDiscountItemTaxRateId = instacart.TaxRateId
+                            discount.CurrentDiscountItemTaxRateId = orderItem.TaxRateId
 
                             'Discounting Item
-                            instacart.DiscountQty += discountItemCount
-                            instacart.DiscountId = discount.DiscountId
+                            orderItem.DiscountQty += discountItemCount
+                            orderItem.DiscountId = discount.DiscountId
                             ' The name comes from Dataservice.Discounts by guid, not from the
                             ' current-list entry.
-                            instacart.PreTaxDiscountName = Dataservice.Discounts.Where(Function(x) x.CurrentDiscountGuid = discountGuid).Select(Function(x) x.DiscountName).FirstOrDefault
+                            orderItem.PreTaxDiscountName = Dataservice.Discounts.Where(Function(x) x.CurrentDiscountGuid = discountGuid).Select(Function(x) x.DiscountName).FirstOrDefault
                             ' For a partial quantity the count is appended, for example Qty 3 with
                             ' 2 discounted gives "Name (2)".
-                            If instacart.Qty > 1 AndAlso instacart.Qty > discountItemCount Then instacart.PreTaxDiscountName &= " (" & discountItemCount & ")"
-                            instacart.PreTaxDiscountAmount = totalDiscAmt
-                            instacart.PreTaxDiscountId = discount.DiscountId
-                            instacart.PreTaxPercentageDiscountIncludeModifiers = discountAssignment.IncludeModifiers
-                            instacart.PreTaxDiscountCalculation = discount.Calculation
-                            instacart.PreTaxDiscountUserId = CurrentUser.UserId
-                            instacart.PreTaxDiscountCount = discountItemCount
-                            instacart.PreTaxDiscountType = discount.Calculation
+                            If orderItem.Qty > 1 AndAlso orderItem.Qty > discountItemCount Then orderItem.PreTaxDiscountName &= " (" & discountItemCount & ")"
+                            orderItem.PreTaxDiscountAmount = totalDiscAmt
+                            orderItem.PreTaxDiscountId = discount.DiscountId
+                            orderItem.PreTaxPercentageDiscountIncludeModifiers = discountAssignment.IncludeModifiers
+                            orderItem.PreTaxDiscountCalculation = discount.Calculation
+                            orderItem.PreTaxDiscountUserId = CurrentUser.UserId
+                            orderItem.PreTaxDiscountCount = discountItemCount
+                            orderItem.PreTaxDiscountType = discount.Calculation
                         End If
                     ElseIf discountAssignment.ItemId = 0 Then
-                        If multiplier = discountAssignment.MenuType Then
+                        If itemMenuType = discountAssignment.MenuType Then
                             ' The counter is pulled back to ItemsPerTicket before this item's
                             ' count is added. The clamp is skipped when ItemsPerTicket is Nothing.
                             If discount.CurrentDiscountItemCount > discount.ItemsPerTicket Then
@@ -100,30 +100,30 @@ Partial Public Class OrderEntryViewModel
                             If discount.Calculation = 0 Then
                                 totalDiscAmt = discountItemCount * discount.Amount.Value
                             Else
-                                totalDiscAmt = (discountItemCount * discount.Amount.Value * instacart.PriceEach.Value * 0.01)
+                                totalDiscAmt = (discountItemCount * discount.Amount.Value * orderItem.PriceEach.Value * 0.01)
                             End If
                             discount.CurrentDiscountItemCount += discountItemCount
                             discount.CurrentDiscountAmount += totalDiscAmt
-                            discount.CurrentDiscountItemTaxRateId = instacart.TaxRateId
+                            discount.CurrentDiscountItemTaxRateId = orderItem.TaxRateId
 
                             'Discounting Item
-                            instacart.DiscountQty += discountItemCount
-                            instacart.DiscountId = discount.DiscountId
-                            instacart.PreTaxDiscountName = Dataservice.Discounts.Where(Function(x) x.CurrentDiscountGuid = discountGuid).Select(Function(x) x.DiscountName).FirstOrDefault
-                            If instacart.Qty > 1 AndAlso instacart.Qty > discountItemCount Then instacart.PreTaxDiscountName &= " (" & discountItemCount & ")"
-                            instacart.PreTaxDiscountAmount = totalDiscAmt
-                            instacart.PreTaxDiscountId = discount.DiscountId
-                            instacart.PreTaxPercentageDiscountIncludeModifiers = discountAssignment.IncludeModifiers
-                            instacart.PreTaxDiscountCalculation = discount.Calculation
-                            instacart.PreTaxDiscountUserId = CurrentUser.UserId
-                            instacart.PreTaxDiscountCount = discountItemCount
-                            instacart.PreTaxDiscountType = discount.Calculation
+                            orderItem.DiscountQty += discountItemCount
+                            orderItem.DiscountId = discount.DiscountId
+                            orderItem.PreTaxDiscountName = Dataservice.Discounts.Where(Function(x) x.CurrentDiscountGuid = discountGuid).Select(Function(x) x.DiscountName).FirstOrDefault
+                            If orderItem.Qty > 1 AndAlso orderItem.Qty > discountItemCount Then orderItem.PreTaxDiscountName &= " (" & discountItemCount & ")"
+                            orderItem.PreTaxDiscountAmount = totalDiscAmt
+                            orderItem.PreTaxDiscountId = discount.DiscountId
+                            orderItem.PreTaxPercentageDiscountIncludeModifiers = discountAssignment.IncludeModifiers
+                            orderItem.PreTaxDiscountCalculation = discount.Calculation
+                            orderItem.PreTaxDiscountUserId = CurrentUser.UserId
+                            orderItem.PreTaxDiscountCount = discountItemCount
+                            orderItem.PreTaxDiscountType = discount.Calculation
                         End If
 
                     Else
                         ' The menu category is looked up for each item and compared with the
                         ' assignment's ItemId.
-                        If multiplier = discountAssignment.MenuType AndAlso MenuCategoryIdFromMenuItemId(instacart.ItemId, instacart.ItemType) = discountAssignment.ItemId AndAlso instacart.ExcludeFromDiscounts = False Then
+                        If itemMenuType = discountAssignment.MenuType AndAlso MenuCategoryIdFromMenuItemId(orderItem.ItemId, orderItem.ItemType) = discountAssignment.ItemId AndAlso orderItem.ExcludeFromDiscounts = False Then
                             If discount.CurrentDiscountItemCount > discount.ItemsPerTicket Then
                                 discount.CurrentDiscountItemCount = discount.ItemsPerTicket.Value
                             End If
@@ -131,24 +131,24 @@ Partial Public Class OrderEntryViewModel
                             If discount.Calculation = 0 Then
                                 totalDiscAmt = discountItemCount * discount.Amount.Value
                             Else
-                                totalDiscAmt = (discountItemCount * discount.Amount.Value * instacart.PriceEach.Value * 0.01)
+                                totalDiscAmt = (discountItemCount * discount.Amount.Value * orderItem.PriceEach.Value * 0.01)
                             End If
                             discount.CurrentDiscountItemCount += discountItemCount
                             discount.CurrentDiscountAmount += totalDiscAmt
-                            discount.CurrentDiscountItemTaxRateId = instacart.TaxRateId
+                            discount.CurrentDiscountItemTaxRateId = orderItem.TaxRateId
 
                             'Discounting Item
-                            instacart.DiscountQty += discountItemCount
-                            instacart.DiscountId = discount.DiscountId
-                            instacart.PreTaxDiscountName = Dataservice.Discounts.Where(Function(x) x.CurrentDiscountGuid = discountGuid).Select(Function(x) x.DiscountName).FirstOrDefault
-                            If instacart.Qty > 1 AndAlso instacart.Qty > discountItemCount Then instacart.PreTaxDiscountName &= " (" & discountItemCount & ")"
-                            instacart.PreTaxDiscountAmount = totalDiscAmt
-                            instacart.PreTaxDiscountId = discount.DiscountId
-                            instacart.PreTaxPercentageDiscountIncludeModifiers = discountAssignment.IncludeModifiers
-                            instacart.PreTaxDiscountCalculation = discount.Calculation
-                            instacart.PreTaxDiscountUserId = CurrentUser.UserId
-                            instacart.PreTaxDiscountCount = discountItemCount
-                            instacart.PreTaxDiscountType = discount.Calculation
+                            orderItem.DiscountQty += discountItemCount
+                            orderItem.DiscountId = discount.DiscountId
+                            orderItem.PreTaxDiscountName = Dataservice.Discounts.Where(Function(x) x.CurrentDiscountGuid = discountGuid).Select(Function(x) x.DiscountName).FirstOrDefault
+                            If orderItem.Qty > 1 AndAlso orderItem.Qty > discountItemCount Then orderItem.PreTaxDiscountName &= " (" & discountItemCount & ")"
+                            orderItem.PreTaxDiscountAmount = totalDiscAmt
+                            orderItem.PreTaxDiscountId = discount.DiscountId
+                            orderItem.PreTaxPercentageDiscountIncludeModifiers = discountAssignment.IncludeModifiers
+                            orderItem.PreTaxDiscountCalculation = discount.Calculation
+                            orderItem.PreTaxDiscountUserId = CurrentUser.UserId
+                            orderItem.PreTaxDiscountCount = discountItemCount
+                            orderItem.PreTaxDiscountType = discount.Calculation
                         End If
                     End If
 
