@@ -16,9 +16,9 @@ Partial Public Class ManagerViewModel
             Dim drawerResetReportList As List(Of DrawerResetLog)
             Dim reportList As New List(Of String)
             Dim reports As String
-            Dim autoIncludeDrawerResetReports As Boolean = Await GetBooleanSetting("EndOfDayEmailReport")
-            Dim autoPrintModifer2 As Boolean = Await GetBooleanSetting("EndOfDayEmailIncludeDrawerResetReports")
-            Dim autoPrintModifer3 As Boolean = Await GetBooleanSetting("EndOfDayReportIncludeDrawerResetReports")
+            Dim emailEndOfDayReport As Boolean = Await GetBooleanSetting("EndOfDayEmailReport")
+            Dim emailIncludesDrawerResets As Boolean = Await GetBooleanSetting("EndOfDayEmailIncludeDrawerResetReports")
+            Dim reportIncludesDrawerResets As Boolean = Await GetBooleanSetting("EndOfDayReportIncludeDrawerResetReports")
             reports = String.Empty
             Dim eodString = PosExtensions.MiniReportFormat.CenterLineRpt("____________________________________", 40)
             ' Placeholder appended to each report because the end-of-day id does not exist until
@@ -69,7 +69,7 @@ Partial Public Class ManagerViewModel
 #Region "ADD DRAWR RESET REPORTS"
             ' Failures here are only logged, so drawer reset reports cannot stop the day close.
             Try
-                If (autoPrintModifer2 = True OrElse autoPrintModifer3 = True) Then
+                If (emailIncludesDrawerResets = True OrElse reportIncludesDrawerResets = True) Then
                     Dim drawerResetReports As String = ""
                     drawerResetReportList = DirectCast(Await HttpClient.GetDrawerResetLogs(lastEndOfDayID), List(Of DrawerResetLog))
                     If drawerResetReportList IsNot Nothing Then
@@ -79,7 +79,7 @@ Partial Public Class ManagerViewModel
 
                         ' This appends drawer resets to the end-of-day report itself, so they are
                         ' printed with it as well as saved.
-                        If autoPrintModifer3 = True Then
+                        If reportIncludesDrawerResets = True Then
                             EndOfDayInfo.EndOfDayReport &=
                            vbCr & eodString & vbCr &
                             drawerResetReports
@@ -87,7 +87,7 @@ Partial Public Class ManagerViewModel
 
                         ' With only this setting, drawer resets go into the saved and e-mailed
                         ' text but are not printed.
-                        If autoPrintModifer3 = False AndAlso autoPrintModifer2 = True Then
+                        If reportIncludesDrawerResets = False AndAlso emailIncludesDrawerResets = True Then
                             reports &= vbCr & eodString & drawerResetReports
                         End If
                     End If
@@ -118,7 +118,7 @@ Partial Public Class ManagerViewModel
             End If
 
             ' With a debugger attached, the e-mail is always sent, to the registry recipient.
-            If (autoIncludeDrawerResetReports = True OrElse Debugger.IsAttached = True) Then
+            If (emailEndOfDayReport = True OrElse Debugger.IsAttached = True) Then
                 Dim dto As New EmailEndOfDayReportDTO
                 Dim emailSubject As String = String.Concat(TT_ENDOFDAY, " ", TT_REPORTS, " ")
                 emailSubject &= FormatDateTime(Now, DateFormat.ShortDate) & " " & FormatDateTime(Now, DateFormat.ShortTime)
