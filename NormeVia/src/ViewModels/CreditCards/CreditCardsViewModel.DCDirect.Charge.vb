@@ -285,14 +285,14 @@ Partial Public Class CreditCardsViewModel
 
                             ' The status a paid table moves to comes from a setting rather than a
                             ' fixed value.
-                            Dim CCSeatingCharId As Double = Await GetNumericSetting("TableStatusAfterPayment")
+                            Dim tableStatusAfterPayment As Double = Await GetNumericSetting("TableStatusAfterPayment")
 
                             Dim TableEvent = New TableStatusEvent With
                                {.Archived = False,
                                        .IsSynced = False,
                                        .RowGuid = Guid.NewGuid(),
                                        .SeatingChartId = CurrentOrder.SeatingChartId.GetValueOrDefault,
-                                       .TableStatusId = CCSeatingCharId,
+                                       .TableStatusId = tableStatusAfterPayment,
                                        .TicketId = CurrentOrder.TicketId,
                                        .TimeDateStamp = Now,
                                        .UserId = CurrentUser.UserId
