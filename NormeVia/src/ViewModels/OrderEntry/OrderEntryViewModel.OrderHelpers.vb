@@ -229,7 +229,7 @@ Namespace ViewModels.OrderEntry
                         .DelayOrderDateTime = .TimeDateStamp
                     End If
 
-                    ''CR#1249 - Must track which date and time the order is set for 
+                    ''Must track which date and time the order is set for 
                     ''Use button caption of 7:42 PM to signify today's date as an easier shortcut
                     ''For any other date the button shows the date
                     If DelayOrder = True Then

@@ -25,7 +25,7 @@ Partial Public Class SettleScreenViewModel
             ChangeDueCompleteText = TT_NOCHANGEDUE
             ChangeDueBackground = Dataservice.AppTheme.AppThemeDark.ToString
 
-            'Issue #161: Decoded the amount just incase there are taxes applied to gift card. 
+            'Decoded the amount just incase there are taxes applied to gift card. 
             paidamount = Double.Parse(_AmountTenderedText, System.Globalization.NumberStyles.Currency)
 
             'Re-save the gift card into the transaction table for the payment. 
@@ -42,7 +42,6 @@ Partial Public Class SettleScreenViewModel
                                                               0.0,
                                                               CurrentOrder, CurrentUser.CashDrawerAssignment, AutoSettleFractionalBalance, AutoSettleOrdersWithNoTransactions, 0, 0.0, 0.0)
 
-            'Issue #239
             If SavedTransactionObject.IsSettled Then
                 ' Only a settled order prints a customer receipt; a partial gift card payment does
                 ' not.
