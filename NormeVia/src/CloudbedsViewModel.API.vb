@@ -30,7 +30,7 @@ Partial Public Class CloudbedsViewModel
                 client.BaseAddress = New Uri(baseAddress)
                 client.DefaultRequestHeaders.Accept.Clear()
                 client.DefaultRequestHeaders.Accept.Add(New MediaTypeWithQualityHeaderValue("application/json"))
-                client.DefaultRequestHeaders.Add("Authorization", Convert.ToString("Bearer ") & token)
+                client.DefaultRequestHeaders.Add("Authorization", "Bearer " & token)
                 response = Await client.GetAsync("getReservations?includeGuestsDetails=true")
                 Dim x = Await response.Content.ReadAsStringAsync()
                 responseString = x
@@ -256,7 +256,7 @@ Partial Public Class CloudbedsViewModel
                 client.BaseAddress = New Uri(baseAddress)
                 client.DefaultRequestHeaders.Accept.Clear()
                 client.DefaultRequestHeaders.Accept.Add(New MediaTypeWithQualityHeaderValue("application/json"))
-                client.DefaultRequestHeaders.Add("Authorization", Convert.ToString("Bearer ") & token)
+                client.DefaultRequestHeaders.Add("Authorization", "Bearer " & token)
                 ''post to /postVoidItem
                 Dim contentString As New List(Of KeyValuePair(Of String, String))()
                 contentString.Add(New KeyValuePair(Of String, String)("reservationID", reservationId))
@@ -288,7 +288,7 @@ Partial Public Class CloudbedsViewModel
                 client.BaseAddress = New Uri(baseAddress)
                 client.DefaultRequestHeaders.Accept.Clear()
                 client.DefaultRequestHeaders.Accept.Add(New MediaTypeWithQualityHeaderValue("application/json"))
-                client.DefaultRequestHeaders.Add("Authorization", Convert.ToString("Bearer ") & token)
+                client.DefaultRequestHeaders.Add("Authorization", "Bearer " & token)
                 response = Await client.GetAsync("getTaxesAndFees?propertyID=" & propertyId)
                 Dim x = Await response.Content.ReadAsStringAsync()
                 responseString = x
@@ -324,7 +324,7 @@ Partial Public Class CloudbedsViewModel
                 client.BaseAddress = New Uri(baseAddress)
                 client.DefaultRequestHeaders.Accept.Clear()
                 client.DefaultRequestHeaders.Accept.Add(New MediaTypeWithQualityHeaderValue("application/json"))
-                client.DefaultRequestHeaders.Add("Authorization", Convert.ToString("Bearer ") & token)
+                client.DefaultRequestHeaders.Add("Authorization", "Bearer " & token)
                 response = Await client.GetAsync("getHotelDetails")
                 Dim x = Await response.Content.ReadAsStringAsync()
                 responseString = x
