@@ -250,7 +250,7 @@ Add_Random_Weight_Input:
             ' item is added.
             If BarcodePlu = 0 Then
 
-                RetailLastBarcodeScanned = $"{TT_INVALIDPLU} ({BarcodePlu})".ToString
+                RetailLastBarcodeScanned = $"{TT_INVALIDPLU} ({BarcodePlu})"
                 RetailVisible = True
                 Exit Function
 
