@@ -104,7 +104,6 @@ Partial Public Class Repository
         Try
             Dim data As New List(Of DescriptionIntegerValuePair)
             Dim testVal As DescriptionIntegerValuePair
-            Dim thislist = data
             testVal = New DescriptionIntegerValuePair()
             Dim t As Task(Of String) = TranslationService.Translate("In-Store and Web", 0)
 
@@ -112,20 +111,15 @@ Partial Public Class Repository
             ' The values 0, 1 and 2 are the stored availability codes; only the descriptions are
             ' translated.
             testVal.Value = 0
-            thislist.Add(testVal)
-            thislist = Nothing
-            Dim thislist2 = data
+            data.Add(testVal)
             Dim testVal1 As New DescriptionIntegerValuePair()
             testVal1.Description = Await TranslationService.Translate("In-Store Only", 0)
             testVal1.Value = 1
-            thislist2.Add(testVal1)
-            thislist2 = Nothing
-            Dim thislist3 = data
+            data.Add(testVal1)
             Dim testVal2 As New DescriptionIntegerValuePair()
             testVal2.Description = Await TranslationService.Translate("Web Only", 0)
             testVal2.Value = 2
-            thislist3.Add(testVal2)
-            thislist3 = Nothing
+            data.Add(testVal2)
             Return data
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
