@@ -15,7 +15,6 @@ Namespace ViewModels.Inventory
 
       Try
 
-        Dim vm = Me
         InventoryItemsList = New ObservableCollection(Of LormeTia.Inventory)(Await HttpClient.GetInventoryList)
         InventoryAislesList = New ObservableCollection(Of InventoryAisle)(Await HttpClient.GetInventoryAislesList)
         InventoryAislesList.Insert(0, New InventoryAisle With {.AisleId = 0, .AisleName = "All Locations"})
@@ -42,7 +41,7 @@ Namespace ViewModels.Inventory
         ' everything in place.
         SelectedCountTime = CountTimeList.First.Value
         SelectedInventoryAisle = InventoryAislesList.FirstOrDefault()
-        Await vm.LoadItems()
+        Await LoadItems()
 
         Dim allText = "All"
         Dim lowStockText = "Low Stock"
@@ -77,22 +76,21 @@ Namespace ViewModels.Inventory
         Dim lit1 = "Monthly"
         Dim lit2 = "Weekly"
         Dim lit3 = "Bi-Weekly"
-        Dim vm = Me
 
         Dim list = Await HttpClient.GetInventoryQuantityOnHandList
-        vm.InventoryQuantityOnHandListAll = New ObservableCollection(Of InventoryQuantityOnHand)(list)
-        For Each i In vm.InventoryQuantityOnHandListAll
+        InventoryQuantityOnHandListAll = New ObservableCollection(Of InventoryQuantityOnHand)(list)
+        For Each i In InventoryQuantityOnHandListAll
           ' This is 0 when the item is not in InventoryItemsList. If no unit then matches, the
           ' name lookups below throw and the remaining rows are left unprocessed.
-          Dim unitId = (From x In vm.InventoryItemsList Where x.InventoryId = i.InventoryId Select x.InventoryUnitId).FirstOrDefault
+          Dim unitId = (From x In InventoryItemsList Where x.InventoryId = i.InventoryId Select x.InventoryUnitId).FirstOrDefault
           ' Every load starts each row's physical counts at zero.
           i.ResetToZero = False
           i.PhysicalCountUnit = 0.0
           i.PhysicalCountPack = 0.0
           i.PhysicalCountCase = 0.0
-          i.PhysicalCountUnitName = vm.InventoryUnitsList.FirstOrDefault(Function(x) x.InventoryUnitId = unitId).InventoryUnit1
-          i.PhysicalCountPackName = vm.InventoryUnitsList.FirstOrDefault(Function(x) x.InventoryUnitId = unitId).PackDescription
-          i.PhysicalCountCaseName = vm.InventoryUnitsList.FirstOrDefault(Function(x) x.InventoryUnitId = unitId).CaseDescription
+          i.PhysicalCountUnitName = InventoryUnitsList.FirstOrDefault(Function(x) x.InventoryUnitId = unitId).InventoryUnit1
+          i.PhysicalCountPackName = InventoryUnitsList.FirstOrDefault(Function(x) x.InventoryUnitId = unitId).PackDescription
+          i.PhysicalCountCaseName = InventoryUnitsList.FirstOrDefault(Function(x) x.InventoryUnitId = unitId).CaseDescription
           ' Other CountTime values leave CountTimeText unchanged.
           Select Case i.CountTime
             Case 0 : i.CountTimeText = lit1
@@ -107,13 +105,12 @@ Namespace ViewModels.Inventory
 
     Public Async Function BarcodeScanned(barcode As String) As Task
       Try
-        Dim vm = Me
-        Dim item = Await vm.HttpClient.InventoryItemFromSku(barcode)
+        Dim item = Await HttpClient.InventoryItemFromSku(barcode)
         If Not item Is Nothing Then
           ' The pop is sent before ItemSelected sends the push for the editor. The SKU is found on
           ' the server, but ItemSelected searches only the loaded list.
           WeakReferenceMessenger.Default.Send(New XamarinPopAsyncMessage())
-          vm.ItemSelected(item.InventoryId)
+          ItemSelected(item.InventoryId)
         Else
           WeakReferenceMessenger.Default.Send(New XamarinSnackBarMessage With {.Text = "Barcode not found: " & barcode,
           .TextColor = "white",
