@@ -8,11 +8,10 @@ Partial Public Class DeliveriesViewModel
     Private Async Function CheckInButtonSettleCash(orderId As Integer) As Task
         Try
             Dim regDouble = Await GetNumericSetting("CashPaymentDiscount")
-            Dim regVal As Double = regDouble
 
             ' The discount read from the CashPaymentDiscount setting is sent with the selected
             ' driver, the auto-settle flags and VAT.
-            Await HttpClient.CheckInAndSettleDeliveryCash(orderId, SelectedDriverID, AutoSettleFractionalBalance, AutoSettleOrdersWithNoTransactions, VatTax, regVal)
+            Await HttpClient.CheckInAndSettleDeliveryCash(orderId, SelectedDriverID, AutoSettleFractionalBalance, AutoSettleOrdersWithNoTransactions, VatTax, regDouble)
 
             'Local status bit for call center.  Call center will use this to sort orders awaiting pickup.
             Call SetCallCenterOrderStatus(orderId)
