@@ -157,7 +157,7 @@ Partial Public Class OrderEntryViewModel
                 .LineDiscountUserId = 0
                 .PriceChangeUserId = 0
                 .ItemId = barmodifier.BarOptionalId
-                .ItemStatusID = 0
+                .ItemStatusID = eItemStatusID.NewItem
                 .ItemType = eItemTypeId.BarModItem
                 .ItemName = oModifiers & barmodifier.BarOptionalName
                 .PriceEach = FormatNumber(barmodifier.Price.GetValueOrDefault, 2)

@@ -17,7 +17,7 @@ Partial Public Class OrderEntryViewModel
         Try
             Dim comboDiscountQty As New TicketDetail() With {.ItemNameLength = itemNameLength, .AppThemeDark = Dataservice.AppTheme.AppThemeDark.ToString}
             comboDiscountQty.Qty = 1
-            comboDiscountQty.ItemStatusID = 5 '.eItemStatus.Combo
+            comboDiscountQty.ItemStatusID = eItemStatusID.ComboDiscountItem
             comboDiscountQty.ItemName = ComboName
             ' Amount is negated so the line lowers the check total; for example, an Amount of 2.5
             ' stores -2.5 in PriceTotal, PriceEach and OriginalPrice.

@@ -99,7 +99,7 @@ NextCombo:
 
                                     ' An item is passed over once its ComboQty reaches its Qty, so
                                     ' units already used by earlier combos are not counted again.
-                                    If td.ItemStatusID <> 3 AndAlso
+                                    If td.ItemStatusID <> eItemStatusID.RemoveItem AndAlso
                                     td.ItemType = eItemTypeId.item AndAlso
                                     TestCurrentGuid(currentGuids, td.OrderItemGuid, td.tmpComboQty) AndAlso
                                     td.ComboQty < td.Qty AndAlso
@@ -138,7 +138,7 @@ NextCombo:
                                         End If
                                     End If
 
-                                    If td.ItemStatusID <> 3 AndAlso
+                                    If td.ItemStatusID <> eItemStatusID.RemoveItem AndAlso
                                     td.ItemType = eItemTypeId.item AndAlso
                                     TestCurrentGuid(currentGuids, td.OrderItemGuid, td.tmpComboQty) AndAlso
                                     td.ComboQty < td.Qty AndAlso
@@ -167,7 +167,7 @@ NextCombo:
                                         End If
                                     End If
 
-                                    If td.ItemStatusID <> 3 AndAlso
+                                    If td.ItemStatusID <> eItemStatusID.RemoveItem AndAlso
                                     td.ItemType = eItemTypeId.item AndAlso
                                     TestCurrentGuid(currentGuids, td.OrderItemGuid, td.tmpComboQty) AndAlso
                                     td.ComboQty < td.Qty AndAlso
@@ -196,7 +196,7 @@ NextCombo:
                                         End If
                                     End If
 
-                                    If td.ItemStatusID <> 3 AndAlso
+                                    If td.ItemStatusID <> eItemStatusID.RemoveItem AndAlso
                                     td.ItemType = eItemTypeId.item AndAlso
                                     TestCurrentGuid(currentGuids, td.OrderItemGuid, td.tmpComboQty) AndAlso
                                     td.ComboQty < td.Qty AndAlso
@@ -225,7 +225,7 @@ NextCombo:
                                         End If
                                     End If
 
-                                    If td.ItemStatusID <> 3 AndAlso
+                                    If td.ItemStatusID <> eItemStatusID.RemoveItem AndAlso
                                     td.ItemType = eItemTypeId.item AndAlso
                                     TestCurrentGuid(currentGuids, td.OrderItemGuid, td.tmpComboQty) AndAlso
                                     td.ComboQty < td.Qty AndAlso

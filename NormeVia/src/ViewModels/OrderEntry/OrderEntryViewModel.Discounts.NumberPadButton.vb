@@ -286,7 +286,7 @@ Add_Random_Weight_Input:
             menuItem.VoidUserId = 0
             menuItem.LineDiscountUserId = 0
             menuItem.PriceChangeUserId = 0
-            menuItem.ItemStatusID = 0
+            menuItem.ItemStatusID = eItemStatusID.NewItem
             'Set the text to the menu item name, not the barcode scanned
             menuItem.ItemName = RegularItemFound.ItemName
             menuItem.ItemNameLanguage2 = RegularItemFound.Language2

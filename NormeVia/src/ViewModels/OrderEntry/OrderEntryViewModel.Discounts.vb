@@ -414,7 +414,7 @@ Partial Public Class OrderEntryViewModel
                 For Each _item In _guestCheck.OrderItems
 
                     ' Items with status 3 are left out of the excluded subtotal.
-                    If _item.ItemStatusID <> 3 Then
+                    If _item.ItemStatusID <> LormeTia.Enums.eItemStatusID.RemoveItem Then
                         If _item.ExcludeFromDiscounts = True Then
                             _amount += (_item.Qty * _item.PriceEach)
 

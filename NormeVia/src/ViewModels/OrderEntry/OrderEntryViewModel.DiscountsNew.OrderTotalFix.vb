@@ -32,10 +32,10 @@ Namespace ViewModels.OrderEntry
                     For Each item In check.OrderItems
 
                         ' Lines in status 3 or 4 are left out of every total.
-                        If item.ItemStatusID <> 3 And item.ItemStatusID <> 4 Then
-                            If item.ItemStatusID = 6 Then
+                        If item.ItemStatusID <> eItemStatusID.RemoveItem And item.ItemStatusID <> eItemStatusID.CompItem Then
+                            If item.ItemStatusID = eItemStatusID.TimeBasedActive Then
                                 Dim MenuItem As RegularMenu = RegularMenuItems.Where(Function(x) x.RegularItemId = item.ItemId).FirstOrDefault
-                                If item.ItemStatusID = 6 Then
+                                If item.ItemStatusID = eItemStatusID.TimeBasedActive Then
                                     If MenuItem.TimeInterval = 0 Then
                                         ' DateDiff counts unit boundaries crossed, and the +1
                                         ' bills a hold that has just started as one unit. Held
@@ -91,7 +91,7 @@ Namespace ViewModels.OrderEntry
                 order.Subtotal = subtotal
                 For Each check As GuestCheck In guestCheckList
                     For Each item In check.OrderItems
-                        If item.ItemStatusID <> 3 And item.ItemStatusID <> 4 Then
+                        If item.ItemStatusID <> eItemStatusID.RemoveItem And item.ItemStatusID <> eItemStatusID.CompItem Then
 
                             ' A line with no TaxRateId falls under tax level 1. A level past 10
                             ' leaves the arrays and ends in the catch.

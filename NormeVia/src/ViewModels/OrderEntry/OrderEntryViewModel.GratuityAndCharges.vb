@@ -244,7 +244,7 @@ Partial Public Class OrderEntryViewModel
             Dim itemQty As Double? = SelectedOrderItem.Qty
             With takeoutItem
                 .ItemId = 0
-                .ItemStatusID = 0
+                .ItemStatusID = eItemStatusID.NewItem
                 .ItemType = eItemTypeId.Takeout
                 .ItemName = containerChargeText
                 .IsModifier = True
@@ -278,7 +278,7 @@ Partial Public Class OrderEntryViewModel
             Dim itemQty As Double? = SelectedOrderItem.Qty
             With depositItem
                 .ItemId = 0
-                .ItemStatusID = 0
+                .ItemStatusID = eItemStatusID.NewItem
                 .ItemType = eItemTypeId.BottleDeposit
                 .ItemName = bottleDepositText
                 .IsModifier = True

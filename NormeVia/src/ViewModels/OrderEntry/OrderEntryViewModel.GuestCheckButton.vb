@@ -241,7 +241,7 @@ Namespace ViewModels.OrderEntry
                     If rulePrice.BooleanValue Then price = rulePrice.DoubleValue
                 End If
                 Dim orderItem As New TicketDetail With {.ItemNameLength = itemNameLength, .AppThemeDark = Dataservice.AppTheme.AppThemeDark.ToString,
-                    .Qty = 1, .UserId = CurrentUser.UserId, .ItemStatusID = 0, .ItemId = barItem.BarItemId, .ItemType = eItemTypeId.BarItem,
+                    .Qty = 1, .UserId = CurrentUser.UserId, .ItemStatusID = eItemStatusID.NewItem, .ItemId = barItem.BarItemId, .ItemType = eItemTypeId.BarItem,
                     .ItemName = barItem.ItemName, .PriceEach = price, .PriceTotal = price, .OriginalPrice = price,
                     .MenuCategoryId = barItem.MenuCategoryId, .TakeoutNonTaxable = barItem.IsTakeOutNonTaxable,
                     .ExcludeFromDiscounts = barItem.ExcludeFromDiscounts, .HoldTime = Now, .InventoryAdjust = 1,

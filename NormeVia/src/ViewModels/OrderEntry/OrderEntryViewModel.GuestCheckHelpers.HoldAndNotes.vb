@@ -15,9 +15,9 @@ Partial Public Class OrderEntryViewModel
         Try
             ' Status 2 marks the item held and 0 active, so exactly one of the two button flags
             ' below ends up True.
-            SelectedOrderItem.ItemStatusID = If(hold, 2, 0)
-            ChangeQuantityHoldItemVisible = If(SelectedOrderItem.ItemStatusID = 0, True, False)
-            ChangeQuantityHoldItemUndoVisible = If(SelectedOrderItem.ItemStatusID = 2, True, False)
+            SelectedOrderItem.ItemStatusID = If(hold, LormeTia.Enums.eItemStatusID.HoldItem, LormeTia.Enums.eItemStatusID.NewItem)
+            ChangeQuantityHoldItemVisible = If(SelectedOrderItem.ItemStatusID = LormeTia.Enums.eItemStatusID.NewItem, True, False)
+            ChangeQuantityHoldItemUndoVisible = If(SelectedOrderItem.ItemStatusID = LormeTia.Enums.eItemStatusID.HoldItem, True, False)
             ' Totals are recomputed because the status of a line has just changed.
             GetTotals(CurrentOrderInfo, GuestCheckList)
         Catch ex As Exception

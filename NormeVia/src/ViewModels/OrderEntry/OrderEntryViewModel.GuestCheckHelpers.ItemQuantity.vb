@@ -143,8 +143,8 @@ Partial Public Class OrderEntryViewModel
 
                 ' Adding is allowed only on status 0 lines outside a bar tab. Deducting needs only
                 ' status 0.
-                QuantityAddButtonsEnabled = CurrentOrderInfo.BarTabId = 0 And lOrderItem.ItemStatusID = 0
-                QuantityDeductButtonsEnabled = lOrderItem.ItemStatusID = 0
+                QuantityAddButtonsEnabled = CurrentOrderInfo.BarTabId = 0 And lOrderItem.ItemStatusID = eItemStatusID.NewItem
+                QuantityDeductButtonsEnabled = lOrderItem.ItemStatusID = eItemStatusID.NewItem
 
                 TimeBasedOrderItemStart = lOrderItem.HoldDateTime.GetValueOrDefault
 
@@ -154,7 +154,7 @@ Partial Public Class OrderEntryViewModel
 
                 ChangeQuantityOriginalQty = lOrderItem.Qty
 
-                If lOrderItem.ItemStatusID = 0 Then
+                If lOrderItem.ItemStatusID = eItemStatusID.NewItem Then
 
                     RemoveItemButtonEnabled = True
 
@@ -166,13 +166,13 @@ Partial Public Class OrderEntryViewModel
 
                 End If
 
-                StopTimerButtonVisible = lOrderItem.ItemStatusID.Value = 6
+                StopTimerButtonVisible = lOrderItem.ItemStatusID.Value = eItemStatusID.TimeBasedActive
 
                 If lOrderItem.ItemType = eItemTypeId.Menu_Item Then
 
                     ' Modifiers can be edited only on status 0 items that have at least one
                     ' modifier group. Required-group highlighting is cleared so it starts neutral.
-                    ChangeQuantityModifiersEnabled = GetRegularMenuItemModifiersSelectedCount(lOrderItem.ItemId.Value).TotalGroupsCount > 0 And lOrderItem.ItemStatusID.Value = 0
+                    ChangeQuantityModifiersEnabled = GetRegularMenuItemModifiersSelectedCount(lOrderItem.ItemId.Value).TotalGroupsCount > 0 And lOrderItem.ItemStatusID.Value = eItemStatusID.NewItem
 
                     If ChangeQuantityModifiersEnabled Then
 
@@ -188,7 +188,7 @@ Partial Public Class OrderEntryViewModel
 
                 ElseIf lOrderItem.ItemType = eItemTypeId.Bar_Menu_Item Then
 
-                    ChangeQuantityModifiersEnabled = GetBarMenuModifiersZoom(lOrderItem.ItemId.Value) And lOrderItem.ItemStatusID.Value = 0
+                    ChangeQuantityModifiersEnabled = GetBarMenuModifiersZoom(lOrderItem.ItemId.Value) And lOrderItem.ItemStatusID.Value = eItemStatusID.NewItem
 
                 Else
 
@@ -196,16 +196,16 @@ Partial Public Class OrderEntryViewModel
 
                 End If
 
-                ChangeQuantityHoldItemVisible = lOrderItem.ItemStatusID = 0
-                ChangeQuantityHoldItemUndoVisible = lOrderItem.ItemStatusID = 2
-                RemoveItemUndoButtonVisible = lOrderItem.ItemStatusID = 3
-                RemoveItemButtonVisible = Not lOrderItem.ItemStatusID = 3
+                ChangeQuantityHoldItemVisible = lOrderItem.ItemStatusID = eItemStatusID.NewItem
+                ChangeQuantityHoldItemUndoVisible = lOrderItem.ItemStatusID = eItemStatusID.HoldItem
+                RemoveItemUndoButtonVisible = lOrderItem.ItemStatusID = eItemStatusID.RemoveItem
+                RemoveItemButtonVisible = Not lOrderItem.ItemStatusID = eItemStatusID.RemoveItem
 
                 GuestNameVisible = CurrentOrderInfo.OrderType.ShowGuestSelect
 
-                CompItemUndoButtonVisible = lOrderItem.ItemStatusID.Value = 4
+                CompItemUndoButtonVisible = lOrderItem.ItemStatusID.Value = eItemStatusID.CompItem
 
-                CompItemButtonVisible = Not (lOrderItem.ItemStatusID = 4 AndAlso CurrentUser.CurrentPermission.AllowComp)
+                CompItemButtonVisible = Not (lOrderItem.ItemStatusID = eItemStatusID.CompItem AndAlso CurrentUser.CurrentPermission.AllowComp)
 
                 If lOrderItem.ItemType = eItemTypeId.Menu_Item Then
 

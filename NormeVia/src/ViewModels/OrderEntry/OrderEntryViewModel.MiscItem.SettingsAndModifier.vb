@@ -186,7 +186,7 @@ Partial Public Class OrderEntryViewModel
 
             With td
                 .ItemId = modifier.OptionalId
-                .ItemStatusID = 0
+                .ItemStatusID = eItemStatusID.NewItem
                 .ItemType = 8
                 .ItemName = ModifierPrefix & ModifierCaption & modifier.OptionalName
                 .ItemNameLanguage2 = modifier.Language2

@@ -68,7 +68,7 @@ Namespace ViewModels.OrderEntry
                     newOrderItem.VoidUserId = 0
                     newOrderItem.LineDiscountUserId = 0
                     newOrderItem.PriceChangeUserId = 0
-                    newOrderItem.ItemStatusID = 0
+                    newOrderItem.ItemStatusID = eItemStatusID.NewItem
                     newOrderItem.ItemName = itemName
                     ' The price is stored as given, while modifiers are rounded to two decimals.
                     newOrderItem.PriceTotal = price
@@ -113,7 +113,7 @@ Namespace ViewModels.OrderEntry
                         For Each o As TicketDetail In g.OrderItems
                             If o.OrderItemGuid = itemGuid Then
                                 newModifier.ItemId = 0
-                                newModifier.ItemStatusID = 0
+                                newModifier.ItemStatusID = eItemStatusID.NewItem
                                 newModifier.ItemType = eItemTypeId.Modifier
                                 newModifier.ItemName = itemName
                                 ' The modifier quantity follows its parent item: at qty 3 and

@@ -28,10 +28,10 @@ Namespace ViewModels.OrderEntry
             Try
                 For Each GCItem As GuestCheck In GuestCheckList
                     For Each item As TicketDetail In GCItem.OrderItems
-                        item.ItemStatusID = 4
+                        item.ItemStatusID = eItemStatusID.CompItem
                         item.CompUserId = CurrentUser.UserId
                         For Each modItem In item.Modifiers
-                            modItem.ItemStatusID = 4
+                            modItem.ItemStatusID = eItemStatusID.CompItem
                             modItem.CompUserId = CurrentUser.UserId
                         Next
                         GetTotals(CurrentOrderInfo, GuestCheckList)

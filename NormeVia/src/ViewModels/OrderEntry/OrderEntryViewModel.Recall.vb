@@ -37,7 +37,7 @@ Partial Public Class OrderEntryViewModel
                 ' Every line is reset on a reorder, modifiers included, before any grouping.
                 If isReorder Then
                     detail.TicketDetailsId = 0
-                    detail.ItemStatusID = 0
+                    detail.ItemStatusID = eItemStatusID.NewItem
                     detail.AppThemeDark = Dataservice.AppTheme.AppThemeDark.ToString
                     detail.UserId = CurrentUser.UserId
                     detail.CompUserId = 0
@@ -53,7 +53,7 @@ Partial Public Class OrderEntryViewModel
             If ParentctList.Count > 0 Then
                 For Each tdl As TicketDetail In ParentctList
                     ' Status 2 is cleared to 0 for every parent line, on reorder or not.
-                    tdl.ItemStatusID = If(tdl.ItemStatusID = 2, 0, tdl.ItemStatusID)
+                    tdl.ItemStatusID = If(tdl.ItemStatusID = eItemStatusID.HoldItem, eItemStatusID.NewItem, tdl.ItemStatusID)
 
                     If combos.Count > 0 Then
                         If tdl.ItemType = LormeTia.Enums.eItemTypeId.ITEM Then

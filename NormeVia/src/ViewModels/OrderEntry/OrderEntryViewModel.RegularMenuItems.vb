@@ -103,7 +103,7 @@ Partial Public Class OrderEntryViewModel
                 orderItem.Qty = 1
                 orderItem.InitialQty = 1
                 orderItem.UserId = CurrentUser.UserId
-                orderItem.ItemStatusID = 0
+                orderItem.ItemStatusID = LormeTia.Enums.eItemStatusID.NewItem
                 orderItem.ItemId = .RegularItemId
                 orderItem.ItemType = Enums.eItemTypeId.RegularItem
                 orderItem.ItemName = .ItemName

@@ -309,7 +309,7 @@ Partial Public Class OrderEntryViewModel
 
     Private Sub RemoveItemUndoClicked()
         Try
-            SelectedOrderItem.ItemStatusID = 1
+            SelectedOrderItem.ItemStatusID = eItemStatusID.RecallItem
             ' Totals are recomputed after the status changes so they include the restored item.
             GetTotals(CurrentOrderInfo, GuestCheckList)
             RemoveItemUndoButtonVisible = False

@@ -24,12 +24,12 @@ Partial Public Class OrderEntryViewModel
             'Make modifiers the same
 
             'Remove 
-            SelectedOrderItem.ItemStatusID = 3
+            SelectedOrderItem.ItemStatusID = LormeTia.Enums.eItemStatusID.RemoveItem
             SelectedOrderItem.RemovedItemReasonId = removedItemReasonId
             SelectedOrderItem.VoidUserId = CurrentUser.UserId
 
             For Each modifier In SelectedOrderItem.Modifiers
-                modifier.ItemStatusID = 3
+                modifier.ItemStatusID = LormeTia.Enums.eItemStatusID.RemoveItem
                 modifier.RemovedItemReasonId = removedItemReasonId
                 modifier.VoidUserId = CurrentUser.UserId
             Next

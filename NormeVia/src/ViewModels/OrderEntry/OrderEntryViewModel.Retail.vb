@@ -75,7 +75,7 @@ Namespace ViewModels.OrderEntry
                         regularItem.LineDiscountUserId = 0
                         regularItem.PriceChangeUserId = 0
                         regularItem.InitialQty = 1
-                        regularItem.ItemStatusID = 0
+                        regularItem.ItemStatusID = eItemStatusID.NewItem
                         ' For example, weight 1.5 and price 4 give "1.5" plus the scale unit, then
                         ' the name and "(4.00/" plus the suffix and ")".
                         regularItem.ItemName = itemWeight & weightScaleUnit & " " & .ItemName & " (" & FormatNumber(specialPrice, 2) & "/" & .PriceByWeightSuffix & ")"

@@ -153,7 +153,7 @@ Partial Public Class OrderEntryViewModel
                 ' Only regular items with ItemStatusID 0 count. Each adds its recipe quantity
                 ' times its order quantity: a recipe using 2 units on an item ordered 3 times adds
                 ' 6.
-                For Each item In check.OrderItems.Where(Function(x) x.ItemType = eItemTypeId.Regular And x.ItemStatusID = 0)
+                For Each item In check.OrderItems.Where(Function(x) x.ItemType = eItemTypeId.Regular And x.ItemStatusID = eItemStatusID.NewItem)
                     ' An ordered item with no match in RegularMenuItems throws here, and the whole
                     ' function then returns 0.
                     Dim recipe = RegularMenuItems.Where(Function(x) x.RegularItemId = item.ItemID).FirstOrDefault.Recipe

@@ -120,8 +120,8 @@ Partial Public Class OrderEntryViewModel
                 For Each t In j.OrderItems
                     ' This runs after the save and before prep tickets, so only the printed copy
                     ' sees the reset status. It affects only items without a ticket detail row.
-                    If t.ItemStatusID = 4 AndAlso t.TicketDetailsId = 0 Then
-                        t.ItemStatusID = 0
+                    If t.ItemStatusID = LormeTia.Enums.eItemStatusID.CompItem AndAlso t.TicketDetailsId = 0 Then
+                        t.ItemStatusID = LormeTia.Enums.eItemStatusID.NewItem
                     End If
                 Next
             Next

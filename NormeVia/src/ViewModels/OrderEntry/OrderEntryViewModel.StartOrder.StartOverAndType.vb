@@ -148,10 +148,10 @@ Namespace ViewModels.OrderEntry
             Try
                 ' The item and all its modifiers get status 4 and the comping user before totals
                 ' are recalculated.
-                SelectedOrderItem.ItemStatusID = 4
+                SelectedOrderItem.ItemStatusID = eItemStatusID.CompItem
                 SelectedOrderItem.CompUserId = CurrentUser.UserId
                 For Each m In SelectedOrderItem.Modifiers
-                    m.ItemStatusID = 4
+                    m.ItemStatusID = eItemStatusID.CompItem
                     m.CompUserId = CurrentUser.UserId
                 Next
                 GetTotals(CurrentOrderInfo, GuestCheckList)
@@ -171,9 +171,9 @@ Namespace ViewModels.OrderEntry
                 ' Undo sets status 0 when TicketDetailsId is 0, otherwise 1. Modifiers copy the
                 ' item's status.
                 If SelectedOrderItem.TicketDetailsId = 0 Then
-                    SelectedOrderItem.ItemStatusID = 0
+                    SelectedOrderItem.ItemStatusID = eItemStatusID.NewItem
                 Else
-                    SelectedOrderItem.ItemStatusID = 1
+                    SelectedOrderItem.ItemStatusID = eItemStatusID.RecallItem
                 End If
 
                 For Each m In SelectedOrderItem.Modifiers
