@@ -39,9 +39,9 @@ Partial Public Class OrderEntryViewModel
                     ' ItemType 1 and 8 map to MenuType 1, and 3 and 9 map to MenuType 3.
                     ' itemMenuType is not reset per item, so other item types keep the previous
                     ' item's value, which is 0 before any match.
-                    If orderItem.ItemType = 1 OrElse orderItem.ItemType = 8 Then
+                    If orderItem.ItemType = eItemTypeId.RegularItem OrElse orderItem.ItemType = eItemTypeId.RegularModifier Then
                         itemMenuType = 1
-                    ElseIf orderItem.ItemType = 3 OrElse orderItem.ItemType = 9 Then
+                    ElseIf orderItem.ItemType = eItemTypeId.BarItem OrElse orderItem.ItemType = eItemTypeId.BarModifier Then
                         itemMenuType = 3
                     End If
 
