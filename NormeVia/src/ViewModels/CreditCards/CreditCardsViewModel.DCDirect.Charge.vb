@@ -110,11 +110,11 @@ Partial Public Class CreditCardsViewModel
                     If DataCapRequest.IsBarTab And DCDirectBarTabMethod() = "0" Then
                         .ZenraRexCCTransTypeID = 15 'CreditCardTransactionTypeEnum.CustomTip
                     ElseIf DataCapRequest.TranType = "Debit" Then
-                        .ZenraRexCCTransTypeID = 41 'CreditCardTransactionTypeEnum.DebitTransaction
+                        .ZenraRexCCTransTypeID = CreditCardTransTypes.DebitTransaction
                     ElseIf CCProcessingMethod() = CCTransMethod.Datacap Or DataCapRequest.TranCode = "PreAuth" Then
-                        .ZenraRexCCTransTypeID = 4 ' CreditCardTransactionTypeEnum.Authorization
+                        .ZenraRexCCTransTypeID = CreditCardTransTypes.PreAuthorization
                     ElseIf CCProcessingMethod() = CCTransMethod.Heartland Then
-                        .ZenraRexCCTransTypeID = 1 ' CreditCardTransactionTypeEnum.CaptureTransaction
+                        .ZenraRexCCTransTypeID = CreditCardTransTypes.CaptureTransaction
                     End If
 
                     ' Gratuity cannot be added to debit payments or to any bar tab.

@@ -104,9 +104,9 @@ Partial Public Class CreditCardsViewModel
         .IsSwiped = CCTrans.Swiped.GetValueOrDefault
         .BarTabId = CCTrans.BarTabId.GetValueOrDefault
         If CreditCardHelpers.CCProcessingMethod() = CreditCardHelpers.CCTransMethod.DCDirect Then
-          .ZenraRexCCTransTypeID = 5
+          .ZenraRexCCTransTypeID = CreditCardTransTypes.PreAuthCapture
         Else
-          .ZenraRexCCTransTypeID = 13
+          .ZenraRexCCTransTypeID = CreditCardTransTypes.Adjustment
         End If
         AddGratuityResponseButtonEnabled = False
         TransactionResultHeaderText = UCase(.CmdStatus)
