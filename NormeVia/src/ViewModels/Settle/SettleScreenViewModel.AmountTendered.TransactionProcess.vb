@@ -27,7 +27,7 @@ Namespace ViewModels.Settle
                 'Determines whether the use wants the exact change
                 If isExactChangeFromOrderEntryScreen Then
                     'Set different cash tender type on order entry screen
-                    SelectedTransactionType = _paymentMethodsAll.Where(Function(x) x.TransactionTypeId = 1).FirstOrDefault()
+                    SelectedTransactionType = _paymentMethodsAll.Where(Function(x) x.TransactionTypeId = Enums.PaymentMethods.Cash).FirstOrDefault()
                     ' For exact change, the amount tendered is set to the discounted balance, so
                     ' the check below finds no change due.
                     AmountTenderedText = balanceDueAfterDiscount
@@ -82,7 +82,7 @@ Namespace ViewModels.Settle
                 amountForeignTendered = CDbl(AmountTenderedText)
 
                 'The foreign currency is used for the actual amount tendered.
-                If SelectedTransactionType.TransactionTypeId = 7 Then
+                If SelectedTransactionType.TransactionTypeId = Enums.PaymentMethods.ForeignCurrency Then
                     ' Only the first currency whose id matches is used. If none matches, the
                     ' amounts stay in local currency.
                     For Each item As ForeignCurrency In ForeignCurrencyList
@@ -123,7 +123,7 @@ Namespace ViewModels.Settle
                 End If
 
                 'Cash Discount Text Message Update
-                If SelectedTransactionType.TransactionTypeId = 1 Then
+                If SelectedTransactionType.TransactionTypeId = Enums.PaymentMethods.Cash Then
 
                     ' For cash with a discount, this replaces the change text set earlier with one
                     ' based on the capped amount applied.

@@ -33,7 +33,7 @@ Namespace ViewModels.Settle
                         tempCash += _Preset6Value
                 End Select
                 'set Currency and leave text box with this Amount
-                If SelectedTransactionType.TransactionTypeId <> 7 Then
+                If SelectedTransactionType.TransactionTypeId <> LormeTia.Enums.PaymentMethods.ForeignCurrency Then
                     ' Transaction type 7 gets a plain number with no currency symbol, while every
                     ' other type gets currency formatting.
                     AmountTenderedText = FormatCurrency(tempCash)

@@ -153,7 +153,7 @@ Namespace ViewModels.Settle
 
                 ' The type is forced to cash, so the cash discount below is always calculated for
                 ' this path.
-                Me.SelectedTransactionType.TransactionTypeId = 1
+                Me.SelectedTransactionType.TransactionTypeId = Enums.PaymentMethods.Cash
                 ' The tendered amount is set to the balance due, so the change-due amount is
                 ' normally zero and the no-change branch runs.
                 Me._AmountTenderedText = Me.CurrentOrder.BalanceDue.ToString
@@ -184,10 +184,10 @@ Namespace ViewModels.Settle
                 Dim cashDiscountAmount As Double = 0.0
                 Dim creditCardFeeAmount As Double = 0.0
 
-                If Me.SelectedTransactionType.TransactionTypeId = 1 Then
+                If Me.SelectedTransactionType.TransactionTypeId = Enums.PaymentMethods.Cash Then
                     'cash transaction
                     cashDiscountAmount = Await Me.CalculateCashDiscount(lnetPayment)
-                ElseIf Me.SelectedTransactionType.TransactionTypeId = 2 Then
+                ElseIf Me.SelectedTransactionType.TransactionTypeId = Enums.PaymentMethods.Credit Then
                     'credit card payment
                     creditCardFeeAmount = Await Me.GetNumericSetting("CreditCardProcessingFees") * 0.01 * lnetPayment
                 End If

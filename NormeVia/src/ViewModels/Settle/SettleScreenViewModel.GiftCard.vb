@@ -14,7 +14,7 @@ Namespace ViewModels.Settle
         ''' </summary>
         Public Function GiftCardCanSwipe() As Boolean
             Try
-                Return SelectedTransactionType.TransactionTypeId = 4 And EnterIDVisible = True
+                Return SelectedTransactionType.TransactionTypeId = Enums.PaymentMethods.GiftCard And EnterIDVisible = True
             Catch ex As Exception
                 SettingsHelpers.ErrorLog.WriteErrorLog(ex, "GiftCardCanSwipe")
                 Return False

@@ -30,7 +30,7 @@ Partial Public Class SettleScreenViewModel
                         ' Type 4 checks a gift card, type 14 a loyalty card; other types leave the
                         ' entry unchanged.
                         Select Case SelectedTransactionType.TransactionTypeId
-                            Case 4
+                            Case Enums.PaymentMethods.GiftCard
                                 ' On post-approval, the screens are not switched here, whatever
                                 ' the cloud check returns.
                                 If PosExtensions._giftCards.GiftCardMethod = PosExtensions.eGiftCardMethod.ePostApproval Then
@@ -44,7 +44,7 @@ Partial Public Class SettleScreenViewModel
                                     End If
                                 End If
 
-                            Case 14
+                            Case Enums.PaymentMethods.LoyaltyCard
                                 ' With rewards enabled, the loyalty result does not switch to
                                 ' amount entry here.
                                 If RewardsEnabled Then

@@ -67,7 +67,7 @@ Partial Public Class SettleScreenViewModel
                 If paymentMethod <> 0 AndAlso Me.PaymentMethodsEnabled Then
                     Await Me.PaymentMethodSelected(paymentMethod)
                     ' Auto-settle only applies to method 1, tendering exactly the balance due.
-                    If paymentMethod = 1 And autoSettle Then
+                    If paymentMethod = Enums.PaymentMethods.Cash And autoSettle Then
                         Me._AmountTenderedText = .BalanceDue
                         Await Me.AmountTenderedNumberPadButtonClicked(100)
                     End If

@@ -11,7 +11,7 @@ Namespace ViewModels.Settle
         ''' </summary>
         Public Function LoyaltyCardCanSwipe() As Boolean
             Try
-                Return SelectedTransactionType.TransactionTypeId = 14 And EnterIDVisible = True
+                Return SelectedTransactionType.TransactionTypeId = Enums.PaymentMethods.LoyaltyCard And EnterIDVisible = True
             Catch ex As Exception
                 SettingsHelpers.ErrorLog.WriteErrorLog(ex, "LoyaltyCardCanSwipe")
                 Return False
