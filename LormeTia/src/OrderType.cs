@@ -17,117 +17,117 @@ namespace LormeTia
         /// </summary>
         public const int Call_Center = 77;
 
-        private string ard;
+        private string _orderType1;
 
-        private bool? are;
+        private bool? _disable;
 
-        private bool arf;
+        private bool _disableLocal;
 
-        private int? arg;
+        private int? _buttonPosition;
 
-        private bool? arh;
+        private bool? _chargeTakeoutContainers;
 
-        private int? ari;
+        private int? _defaultMenuCategoryId;
 
-        private bool? arj;
+        private bool? _printSuggestedGratuities;
 
-        private bool? ark;
+        private bool? _rewardsPrompt;
 
-        private bool? arl;
+        private bool? _loyaltyCardPrompt;
 
-        private string arm;
+        private string _surchargeText;
 
-        private int? arn;
+        private int? _surchargeType;
 
-        private double? aro;
+        private double? _surchargeAmount;
 
-        private int arp;
+        private int _surchargeTaxRateId;
 
-        private bool? arq;
+        private bool? _mandatoryGratuity;
 
-        private int? arr;
+        private int? _minimumGuestsForGratuity;
 
-        private double? ars;
+        private double? _gratuityAmount;
 
-        private bool? art;
+        private bool? _includeTaxInGratuityCalculation;
 
-        private bool? aru;
+        private bool? _excludeDiscountFromMandatoryGratuity;
 
-        private bool? arv;
+        private bool? _autoPrintReceipt;
 
-        private bool? arw;
+        private bool? _printLargeTicketIdAtBottom;
 
-        private bool? arx;
+        private bool? _printLabels;
 
-        private bool? ary;
+        private bool? _forceBeverageSelection;
 
-        private bool? arz;
+        private bool? _useExactChangeForCash;
 
-        private bool? asa;
+        private bool? _stayOnOrderEntryScreen;
 
-        private bool? asb;
+        private bool? _showRooms;
 
-        private bool? asc;
+        private bool? _guestAssignmentEnabled;
 
-        private bool? asd;
+        private bool? _showGuestSelect;
 
-        private bool? ase;
+        private bool? _showCustomerInfo;
 
-        private bool? asf;
+        private bool? _showDeliveryZones;
 
-        private bool? asg;
+        private bool? _showPhoneNumber;
 
-        private bool? ash;
+        private bool? _qsCustomerNamePrompt;
 
-        private bool? asi;
+        private bool? _barMenuTaxIncluded;
 
-        private bool? asj;
+        private bool? _nonTaxable;
 
-        private string ask;
+        private string _remoteDisplayColor;
 
-        private string asl;
+        private string _remoteDisplayTextColor;
 
-        private bool? asm;
+        private bool? _includeInMinimumTipDeclaration;
 
-        private bool? asn;
+        private bool? _callCenterEnabled;
 
-        private int aso;
+        private int _orderTypeId;
 
-        private bool? asp;
+        private bool? _printBlockLettersTop;
 
-        private bool? asq;
+        private bool? _printBlockLettersBottom;
 
-        private bool? asr;
+        private bool? _printBlockLettersRemoteTop;
 
-        private bool? ass;
+        private bool? _printBlockLettersRemoteBottom;
 
-        private bool? ast;
+        private bool? _printTicketItemCount;
 
-        private bool? asu;
+        private bool? _srmCounterMode;
 
-        private int? asv;
+        private int? _buttonImageId;
 
-        private int? asw;
+        private int? _startupCategories;
 
-        private bool? asx;
+        private bool? _taxInclusive;
 
-        private Guid asy;
+        private Guid _rowGuid;
 
-        private bool? asz;
+        private bool? _isSynced;
 
-        private string ata;
+        private string _storeId;
 
-        private string atb;
+        private string _merchantId;
 
-        private string atc;
+        private string _orderTypeIconData;
 
-        private string atd;
+        private string _gratuityAmountPercentText;
 
-        private string ate;
+        private string _gratuityMinimumGuestText;
 
-        private string atf;
+        private string _includeTaxInGratuityCalculationText;
 
-        private string atg;
+        private string _excludeDiscountFromMandatoryGratuityText;
 
         public OrderType()
         {
@@ -144,15 +144,15 @@ namespace LormeTia
         {
             get
             {
-                return ard;
+                return _orderType1;
             }
             set
             {
-                if (string.Equals(ard, value, StringComparison.Ordinal))
+                if (string.Equals(_orderType1, value, StringComparison.Ordinal))
                 {
                     return;
                 }
-                ard = value;
+                _orderType1 = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(OrderType1)));
             }
         }
@@ -163,15 +163,15 @@ namespace LormeTia
         {
             get
             {
-                return are;
+                return _disable;
             }
             set
             {
-                if (are == value)
+                if (_disable == value)
                 {
                     return;
                 }
-                are = value;
+                _disable = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(Disable)));
             }
         }
@@ -183,15 +183,15 @@ namespace LormeTia
         {
             get
             {
-                return arf;
+                return _disableLocal;
             }
             set
             {
-                if (arf == value)
+                if (_disableLocal == value)
                 {
                     return;
                 }
-                arf = value;
+                _disableLocal = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(DisableLocal)));
             }
         }
@@ -202,15 +202,15 @@ namespace LormeTia
         {
             get
             {
-                return arg;
+                return _buttonPosition;
             }
             set
             {
-                if (arg == value)
+                if (_buttonPosition == value)
                 {
                     return;
                 }
-                arg = value;
+                _buttonPosition = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(ButtonPosition)));
             }
         }
@@ -221,15 +221,15 @@ namespace LormeTia
         {
             get
             {
-                return arh;
+                return _chargeTakeoutContainers;
             }
             set
             {
-                if (arh == value)
+                if (_chargeTakeoutContainers == value)
                 {
                     return;
                 }
-                arh = value;
+                _chargeTakeoutContainers = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(ChargeTakeoutContainers)));
             }
         }
@@ -240,15 +240,15 @@ namespace LormeTia
         {
             get
             {
-                return ari;
+                return _defaultMenuCategoryId;
             }
             set
             {
-                if (ari == value)
+                if (_defaultMenuCategoryId == value)
                 {
                     return;
                 }
-                ari = value;
+                _defaultMenuCategoryId = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(DefaultMenuCategoryId)));
             }
         }
@@ -259,15 +259,15 @@ namespace LormeTia
         {
             get
             {
-                return arj;
+                return _printSuggestedGratuities;
             }
             set
             {
-                if (arj == value)
+                if (_printSuggestedGratuities == value)
                 {
                     return;
                 }
-                arj = value;
+                _printSuggestedGratuities = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(PrintSuggestedGratuities)));
             }
         }
@@ -278,15 +278,15 @@ namespace LormeTia
         {
             get
             {
-                return ark;
+                return _rewardsPrompt;
             }
             set
             {
-                if (ark == value)
+                if (_rewardsPrompt == value)
                 {
                     return;
                 }
-                ark = value;
+                _rewardsPrompt = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(RewardsPrompt)));
             }
         }
@@ -297,15 +297,15 @@ namespace LormeTia
         {
             get
             {
-                return arl;
+                return _loyaltyCardPrompt;
             }
             set
             {
-                if (arl == value)
+                if (_loyaltyCardPrompt == value)
                 {
                     return;
                 }
-                arl = value;
+                _loyaltyCardPrompt = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(LoyaltyCardPrompt)));
             }
         }
@@ -317,15 +317,15 @@ namespace LormeTia
         {
             get
             {
-                return arm;
+                return _surchargeText;
             }
             set
             {
-                if (string.Equals(arm, value, StringComparison.Ordinal))
+                if (string.Equals(_surchargeText, value, StringComparison.Ordinal))
                 {
                     return;
                 }
-                arm = value;
+                _surchargeText = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(SurchargeText)));
             }
         }
@@ -336,15 +336,15 @@ namespace LormeTia
         {
             get
             {
-                return arn;
+                return _surchargeType;
             }
             set
             {
-                if (arn == value)
+                if (_surchargeType == value)
                 {
                     return;
                 }
-                arn = value;
+                _surchargeType = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(SurchargeType)));
             }
         }
@@ -355,15 +355,15 @@ namespace LormeTia
         {
             get
             {
-                return aro;
+                return _surchargeAmount;
             }
             set
             {
-                if (Nullable.Equals(aro, value))
+                if (Nullable.Equals(_surchargeAmount, value))
                 {
                     return;
                 }
-                aro = value;
+                _surchargeAmount = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(SurchargeAmount)));
             }
         }
@@ -374,15 +374,15 @@ namespace LormeTia
         {
             get
             {
-                return arp;
+                return _surchargeTaxRateId;
             }
             set
             {
-                if (arp == value)
+                if (_surchargeTaxRateId == value)
                 {
                     return;
                 }
-                arp = value;
+                _surchargeTaxRateId = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(SurchargeTaxRateId)));
             }
         }
@@ -393,15 +393,15 @@ namespace LormeTia
         {
             get
             {
-                return arq;
+                return _mandatoryGratuity;
             }
             set
             {
-                if (arq == value)
+                if (_mandatoryGratuity == value)
                 {
                     return;
                 }
-                arq = value;
+                _mandatoryGratuity = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(MandatoryGratuity)));
             }
         }
@@ -412,15 +412,15 @@ namespace LormeTia
         {
             get
             {
-                return arr;
+                return _minimumGuestsForGratuity;
             }
             set
             {
-                if (arr == value)
+                if (_minimumGuestsForGratuity == value)
                 {
                     return;
                 }
-                arr = value;
+                _minimumGuestsForGratuity = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(MinimumGuestsForGratuity)));
             }
         }
@@ -431,15 +431,15 @@ namespace LormeTia
         {
             get
             {
-                return ars;
+                return _gratuityAmount;
             }
             set
             {
-                if (Nullable.Equals(ars, value))
+                if (Nullable.Equals(_gratuityAmount, value))
                 {
                     return;
                 }
-                ars = value;
+                _gratuityAmount = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(GratuityAmount)));
             }
         }
@@ -450,15 +450,15 @@ namespace LormeTia
         {
             get
             {
-                return art;
+                return _includeTaxInGratuityCalculation;
             }
             set
             {
-                if (art == value)
+                if (_includeTaxInGratuityCalculation == value)
                 {
                     return;
                 }
-                art = value;
+                _includeTaxInGratuityCalculation = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(IncludeTaxInGratuityCalculation)));
             }
         }
@@ -469,15 +469,15 @@ namespace LormeTia
         {
             get
             {
-                return aru;
+                return _excludeDiscountFromMandatoryGratuity;
             }
             set
             {
-                if (aru == value)
+                if (_excludeDiscountFromMandatoryGratuity == value)
                 {
                     return;
                 }
-                aru = value;
+                _excludeDiscountFromMandatoryGratuity = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(ExcludeDiscountFromMandatoryGratuity)));
             }
         }
@@ -488,15 +488,15 @@ namespace LormeTia
         {
             get
             {
-                return arv;
+                return _autoPrintReceipt;
             }
             set
             {
-                if (arv == value)
+                if (_autoPrintReceipt == value)
                 {
                     return;
                 }
-                arv = value;
+                _autoPrintReceipt = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(AutoPrintReceipt)));
             }
         }
@@ -507,15 +507,15 @@ namespace LormeTia
         {
             get
             {
-                return arw;
+                return _printLargeTicketIdAtBottom;
             }
             set
             {
-                if (arw == value)
+                if (_printLargeTicketIdAtBottom == value)
                 {
                     return;
                 }
-                arw = value;
+                _printLargeTicketIdAtBottom = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(PrintLargeTicketIdAtBottom)));
             }
         }
@@ -526,15 +526,15 @@ namespace LormeTia
         {
             get
             {
-                return arx;
+                return _printLabels;
             }
             set
             {
-                if (arx == value)
+                if (_printLabels == value)
                 {
                     return;
                 }
-                arx = value;
+                _printLabels = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(PrintLabels)));
             }
         }
@@ -545,15 +545,15 @@ namespace LormeTia
         {
             get
             {
-                return ary;
+                return _forceBeverageSelection;
             }
             set
             {
-                if (ary == value)
+                if (_forceBeverageSelection == value)
                 {
                     return;
                 }
-                ary = value;
+                _forceBeverageSelection = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(ForceBeverageSelection)));
             }
         }
@@ -564,15 +564,15 @@ namespace LormeTia
         {
             get
             {
-                return arz;
+                return _useExactChangeForCash;
             }
             set
             {
-                if (arz == value)
+                if (_useExactChangeForCash == value)
                 {
                     return;
                 }
-                arz = value;
+                _useExactChangeForCash = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(UseExactChangeForCash)));
             }
         }
@@ -583,15 +583,15 @@ namespace LormeTia
         {
             get
             {
-                return asa;
+                return _stayOnOrderEntryScreen;
             }
             set
             {
-                if (asa == value)
+                if (_stayOnOrderEntryScreen == value)
                 {
                     return;
                 }
-                asa = value;
+                _stayOnOrderEntryScreen = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(StayOnOrderEntryScreen)));
             }
         }
@@ -622,15 +622,15 @@ namespace LormeTia
         {
             get
             {
-                return asb;
+                return _showRooms;
             }
             set
             {
-                if (asb == value)
+                if (_showRooms == value)
                 {
                     return;
                 }
-                asb = value;
+                _showRooms = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(ShowRooms)));
             }
         }
@@ -641,15 +641,15 @@ namespace LormeTia
         {
             get
             {
-                return asc;
+                return _guestAssignmentEnabled;
             }
             set
             {
-                if (asc == value)
+                if (_guestAssignmentEnabled == value)
                 {
                     return;
                 }
-                asc = value;
+                _guestAssignmentEnabled = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(GuestAssignmentEnabled)));
             }
         }
@@ -660,15 +660,15 @@ namespace LormeTia
         {
             get
             {
-                return asd;
+                return _showGuestSelect;
             }
             set
             {
-                if (asd == value)
+                if (_showGuestSelect == value)
                 {
                     return;
                 }
-                asd = value;
+                _showGuestSelect = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(ShowGuestSelect)));
             }
         }
@@ -679,15 +679,15 @@ namespace LormeTia
         {
             get
             {
-                return ase;
+                return _showCustomerInfo;
             }
             set
             {
-                if (ase == value)
+                if (_showCustomerInfo == value)
                 {
                     return;
                 }
-                ase = value;
+                _showCustomerInfo = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(ShowCustomerInfo)));
             }
         }
@@ -698,15 +698,15 @@ namespace LormeTia
         {
             get
             {
-                return asf;
+                return _showDeliveryZones;
             }
             set
             {
-                if (asf == value)
+                if (_showDeliveryZones == value)
                 {
                     return;
                 }
-                asf = value;
+                _showDeliveryZones = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(ShowDeliveryZones)));
             }
         }
@@ -717,15 +717,15 @@ namespace LormeTia
         {
             get
             {
-                return asg;
+                return _showPhoneNumber;
             }
             set
             {
-                if (asg == value)
+                if (_showPhoneNumber == value)
                 {
                     return;
                 }
-                asg = value;
+                _showPhoneNumber = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(ShowPhoneNumber)));
             }
         }
@@ -736,15 +736,15 @@ namespace LormeTia
         {
             get
             {
-                return ash;
+                return _qsCustomerNamePrompt;
             }
             set
             {
-                if (ash == value)
+                if (_qsCustomerNamePrompt == value)
                 {
                     return;
                 }
-                ash = value;
+                _qsCustomerNamePrompt = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(QSCustomerNamePrompt)));
             }
         }
@@ -755,15 +755,15 @@ namespace LormeTia
         {
             get
             {
-                return asi;
+                return _barMenuTaxIncluded;
             }
             set
             {
-                if (asi == value)
+                if (_barMenuTaxIncluded == value)
                 {
                     return;
                 }
-                asi = value;
+                _barMenuTaxIncluded = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(BarMenuTaxIncluded)));
             }
         }
@@ -774,15 +774,15 @@ namespace LormeTia
         {
             get
             {
-                return asj;
+                return _nonTaxable;
             }
             set
             {
-                if (asj == value)
+                if (_nonTaxable == value)
                 {
                     return;
                 }
-                asj = value;
+                _nonTaxable = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(NonTaxable)));
             }
         }
@@ -793,15 +793,15 @@ namespace LormeTia
         {
             get
             {
-                return ask;
+                return _remoteDisplayColor;
             }
             set
             {
-                if (string.Equals(ask, value, StringComparison.Ordinal))
+                if (string.Equals(_remoteDisplayColor, value, StringComparison.Ordinal))
                 {
                     return;
                 }
-                ask = value;
+                _remoteDisplayColor = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(RemoteDisplayColor)));
             }
         }
@@ -812,15 +812,15 @@ namespace LormeTia
         {
             get
             {
-                return asl;
+                return _remoteDisplayTextColor;
             }
             set
             {
-                if (string.Equals(asl, value, StringComparison.Ordinal))
+                if (string.Equals(_remoteDisplayTextColor, value, StringComparison.Ordinal))
                 {
                     return;
                 }
-                asl = value;
+                _remoteDisplayTextColor = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(RemoteDisplayTextColor)));
             }
         }
@@ -831,15 +831,15 @@ namespace LormeTia
         {
             get
             {
-                return asm;
+                return _includeInMinimumTipDeclaration;
             }
             set
             {
-                if (asm == value)
+                if (_includeInMinimumTipDeclaration == value)
                 {
                     return;
                 }
-                asm = value;
+                _includeInMinimumTipDeclaration = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(IncludeInMinimumTipDeclaration)));
             }
         }
@@ -850,15 +850,15 @@ namespace LormeTia
         {
             get
             {
-                return asn;
+                return _callCenterEnabled;
             }
             set
             {
-                if (asn == value)
+                if (_callCenterEnabled == value)
                 {
                     return;
                 }
-                asn = value;
+                _callCenterEnabled = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(CallCenterEnabled)));
             }
         }
@@ -871,15 +871,15 @@ namespace LormeTia
         {
             get
             {
-                return aso;
+                return _orderTypeId;
             }
             set
             {
-                if (aso == value)
+                if (_orderTypeId == value)
                 {
                     return;
                 }
-                aso = value;
+                _orderTypeId = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(OrderTypeId)));
             }
         }
@@ -888,15 +888,15 @@ namespace LormeTia
         {
             get
             {
-                return asp;
+                return _printBlockLettersTop;
             }
             set
             {
-                if (asp == value)
+                if (_printBlockLettersTop == value)
                 {
                     return;
                 }
-                asp = value;
+                _printBlockLettersTop = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(PrintBlockLettersTop)));
             }
         }
@@ -905,15 +905,15 @@ namespace LormeTia
         {
             get
             {
-                return asq;
+                return _printBlockLettersBottom;
             }
             set
             {
-                if (asq == value)
+                if (_printBlockLettersBottom == value)
                 {
                     return;
                 }
-                asq = value;
+                _printBlockLettersBottom = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(PrintBlockLettersBottom)));
             }
         }
@@ -922,15 +922,15 @@ namespace LormeTia
         {
             get
             {
-                return asr;
+                return _printBlockLettersRemoteTop;
             }
             set
             {
-                if (asr == value)
+                if (_printBlockLettersRemoteTop == value)
                 {
                     return;
                 }
-                asr = value;
+                _printBlockLettersRemoteTop = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(PrintBlockLettersRemoteTop)));
             }
         }
@@ -939,15 +939,15 @@ namespace LormeTia
         {
             get
             {
-                return ass;
+                return _printBlockLettersRemoteBottom;
             }
             set
             {
-                if (ass == value)
+                if (_printBlockLettersRemoteBottom == value)
                 {
                     return;
                 }
-                ass = value;
+                _printBlockLettersRemoteBottom = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(PrintBlockLettersRemoteBottom)));
             }
         }
@@ -956,15 +956,15 @@ namespace LormeTia
         {
             get
             {
-                return ast;
+                return _printTicketItemCount;
             }
             set
             {
-                if (ast == value)
+                if (_printTicketItemCount == value)
                 {
                     return;
                 }
-                ast = value;
+                _printTicketItemCount = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(PrintTicketItemCount)));
             }
         }
@@ -973,15 +973,15 @@ namespace LormeTia
         {
             get
             {
-                return asu;
+                return _srmCounterMode;
             }
             set
             {
-                if (asu == value)
+                if (_srmCounterMode == value)
                 {
                     return;
                 }
-                asu = value;
+                _srmCounterMode = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(SRMCounterMode)));
             }
         }
@@ -990,15 +990,15 @@ namespace LormeTia
         {
             get
             {
-                return asv;
+                return _buttonImageId;
             }
             set
             {
-                if (asv == value)
+                if (_buttonImageId == value)
                 {
                     return;
                 }
-                asv = value;
+                _buttonImageId = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(ButtonImageId)));
             }
         }
@@ -1007,15 +1007,15 @@ namespace LormeTia
         {
             get
             {
-                return asw;
+                return _startupCategories;
             }
             set
             {
-                if (asw == value)
+                if (_startupCategories == value)
                 {
                     return;
                 }
-                asw = value;
+                _startupCategories = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(StartupCategories)));
             }
         }
@@ -1024,15 +1024,15 @@ namespace LormeTia
         {
             get
             {
-                return asx;
+                return _taxInclusive;
             }
             set
             {
-                if (asx == value)
+                if (_taxInclusive == value)
                 {
                     return;
                 }
-                asx = value;
+                _taxInclusive = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(TaxInclusive)));
             }
         }
@@ -1041,15 +1041,15 @@ namespace LormeTia
         {
             get
             {
-                return asy;
+                return _rowGuid;
             }
             set
             {
-                if (asy == value)
+                if (_rowGuid == value)
                 {
                     return;
                 }
-                asy = value;
+                _rowGuid = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(RowGuid)));
             }
         }
@@ -1058,15 +1058,15 @@ namespace LormeTia
         {
             get
             {
-                return asz;
+                return _isSynced;
             }
             set
             {
-                if (asz == value)
+                if (_isSynced == value)
                 {
                     return;
                 }
-                asz = value;
+                _isSynced = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(IsSynced)));
             }
         }
@@ -1076,15 +1076,15 @@ namespace LormeTia
         {
             get
             {
-                return ata;
+                return _storeId;
             }
             set
             {
-                if (string.Equals(ata, value, StringComparison.Ordinal))
+                if (string.Equals(_storeId, value, StringComparison.Ordinal))
                 {
                     return;
                 }
-                ata = value;
+                _storeId = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(StoreId)));
             }
         }
@@ -1094,15 +1094,15 @@ namespace LormeTia
         {
             get
             {
-                return atb;
+                return _merchantId;
             }
             set
             {
-                if (string.Equals(atb, value, StringComparison.Ordinal))
+                if (string.Equals(_merchantId, value, StringComparison.Ordinal))
                 {
                     return;
                 }
-                atb = value;
+                _merchantId = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(MerchantId)));
             }
         }
@@ -1112,15 +1112,15 @@ namespace LormeTia
         {
             get
             {
-                return atc;
+                return _orderTypeIconData;
             }
             set
             {
-                if (string.Equals(atc, value, StringComparison.Ordinal))
+                if (string.Equals(_orderTypeIconData, value, StringComparison.Ordinal))
                 {
                     return;
                 }
-                atc = value;
+                _orderTypeIconData = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(OrderTypeIconData)));
             }
         }
@@ -1130,15 +1130,15 @@ namespace LormeTia
         {
             get
             {
-                return atd;
+                return _gratuityAmountPercentText;
             }
             set
             {
-                if (string.Equals(atd, value, StringComparison.Ordinal))
+                if (string.Equals(_gratuityAmountPercentText, value, StringComparison.Ordinal))
                 {
                     return;
                 }
-                atd = value;
+                _gratuityAmountPercentText = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(GratuityAmountPercentText)));
             }
         }
@@ -1148,15 +1148,15 @@ namespace LormeTia
         {
             get
             {
-                return ate;
+                return _gratuityMinimumGuestText;
             }
             set
             {
-                if (string.Equals(ate, value, StringComparison.Ordinal))
+                if (string.Equals(_gratuityMinimumGuestText, value, StringComparison.Ordinal))
                 {
                     return;
                 }
-                ate = value;
+                _gratuityMinimumGuestText = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(GratuityMinimumGuestText)));
             }
         }
@@ -1166,15 +1166,15 @@ namespace LormeTia
         {
             get
             {
-                return atf;
+                return _includeTaxInGratuityCalculationText;
             }
             set
             {
-                if (string.Equals(atf, value, StringComparison.Ordinal))
+                if (string.Equals(_includeTaxInGratuityCalculationText, value, StringComparison.Ordinal))
                 {
                     return;
                 }
-                atf = value;
+                _includeTaxInGratuityCalculationText = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(IncludeTaxInGratuityCalculationText)));
             }
         }
@@ -1184,15 +1184,15 @@ namespace LormeTia
         {
             get
             {
-                return atg;
+                return _excludeDiscountFromMandatoryGratuityText;
             }
             set
             {
-                if (string.Equals(atg, value, StringComparison.Ordinal))
+                if (string.Equals(_excludeDiscountFromMandatoryGratuityText, value, StringComparison.Ordinal))
                 {
                     return;
                 }
-                atg = value;
+                _excludeDiscountFromMandatoryGratuityText = value;
                 OnPropertyChanged(new PropertyChangedEventArgs(nameof(ExcludeDiscountFromMandatoryGratuityText)));
             }
         }
