@@ -84,7 +84,7 @@ namespace LanviVel.Views.OrderEntry
             };
             Grid.SetRow(barMenuList, 2);
             barMenuList.SetBinding(SfListView.ItemsSourceProperty, "BarMenuSelected");
-            var barMenuTemplateLoader = new af { root = this };
+            var barMenuTemplateLoader = new BarMenuItemTemplateLoader { root = this };
             var barMenuTemplate = new DataTemplate(barMenuTemplateLoader.LoadDataTemplate);
             barMenuTemplateLoader.parentValues = new object[] { barMenuTemplate, barMenuList, mainGrid, this };
             barMenuList.ItemTemplate = barMenuTemplate;
@@ -104,7 +104,7 @@ namespace LanviVel.Views.OrderEntry
             };
             Grid.SetRow(lvBarModifiers, 0);
             lvBarModifiers.SetBinding(SfListView.ItemsSourceProperty, "BarModifiersSelected");
-            var modifiersTemplateLoader = new ag { root = this };
+            var modifiersTemplateLoader = new BarModifierTemplateLoader { root = this };
             var modifiersTemplate = new DataTemplate(modifiersTemplateLoader.LoadDataTemplate);
             modifiersTemplateLoader.parentValues = new object[] { modifiersTemplate, lvBarModifiers, grdBarModifiers, mainGrid, this };
             lvBarModifiers.ItemTemplate = modifiersTemplate;
@@ -229,7 +229,7 @@ namespace LanviVel.Views.OrderEntry
         /// Loads one bar menu item view for the bar menu list; root is the page that owns the
         /// template, parentValues the template and the views around the list.
         /// </summary>
-        private sealed class af
+        private sealed class BarMenuItemTemplateLoader
         {
             public BarMenuPage root;
             public object[] parentValues;
@@ -238,9 +238,9 @@ namespace LanviVel.Views.OrderEntry
         }
 
         /// <summary>
-        /// Loads one bar modifier view for the modifiers list, as af does for the bar menu.
+        /// Loads one bar modifier view for the modifiers list, as BarMenuItemTemplateLoader does for the bar menu.
         /// </summary>
-        private sealed class ag
+        private sealed class BarModifierTemplateLoader
         {
             public BarMenuPage root;
             public object[] parentValues;
