@@ -151,13 +151,13 @@ public static class MainPageShared
             });
 
             // This is required to get things going
-            var vm1 = Ioc.Default.GetRequiredService<OrderEntryViewModel>();
-            var vm2 = Ioc.Default.GetRequiredService<SeatingChartXamarinViewModel>();
-            var vm3 = Ioc.Default.GetRequiredService<ProgramInfoViewModel>();
+            _ = Ioc.Default.GetRequiredService<OrderEntryViewModel>();
+            _ = Ioc.Default.GetRequiredService<SeatingChartXamarinViewModel>();
+            _ = Ioc.Default.GetRequiredService<ProgramInfoViewModel>();
             // The time clock reads its settings on the setup message too, so it must exist before it is sent
-            var vm4 = Ioc.Default.GetRequiredService<TimeClockViewModel>();
+            _ = Ioc.Default.GetRequiredService<TimeClockViewModel>();
             // So does the customer page (number pad limit, order history length, account expiry)
-            var vm5 = Ioc.Default.GetRequiredService<NormeVia.ViewModels.CustomerInfo.CustomerInfoViewModel>();
+            _ = Ioc.Default.GetRequiredService<NormeVia.ViewModels.CustomerInfo.CustomerInfoViewModel>();
         }
         catch (Exception ex)
         {
