@@ -46,11 +46,11 @@ public partial class SeatingChartView : ContentPage
         }
     }
 
-    async Task<bool> LoadSeatingChartX(int seatingChartId = 1)
+    async Task<bool> LoadRoomTables(int seatingChartId = 1)
     {
         try
         {
-            var tmpAbsoluteLayout = new AbsoluteLayout();
+            var roomLayout = new AbsoluteLayout();
             // Image-only entries are filtered out here, so the image-only branch below is never
             // reached from this loop; at most the first five remaining tables are drawn.
             var seats = vm().ActiveSeatingChartDetails.ToList()
@@ -64,7 +64,7 @@ public partial class SeatingChartView : ContentPage
                 var tableFillColor = new SolidColorBrush(System.Drawing.Color.FromName(PosExtensions.SeatingChartHelpers.ColorFromTableStatus((LormeTia.Enums.TableStatus)curTableStatus, await vm().GetBooleanSetting("TableStatusEnabled"))));
                 Color tableStrokeColor = System.Drawing.Color.FromName("White");
                 var tableStrokeColorB = new SolidColorBrush(tableStrokeColor);
-                var tmpGrid = new Grid();
+                var tableShape = new Grid();
                 // One Path per stencil string, stacked in the same grid cell and scaled uniformly
                 // so all parts of a shape keep their proportions.
                 foreach (var s in Stencils.StencilFromKey(seat.StyleKey))
@@ -77,11 +77,11 @@ public partial class SeatingChartView : ContentPage
                         Stroke = tableStrokeColorB,
                         StrokeThickness = 1
                     };
-                    tmpGrid.Children.Add(p);
+                    tableShape.Children.Add(p);
                 }
                 if (seat.ShowCaption.GetValueOrDefault())
                 {
-                    var tmpL = new Label
+                    var captionLabel = new Label
                     {
                         Text = seat!.TableCaption,
                         FontAttributes = FontAttributes.Bold,
@@ -90,22 +90,22 @@ public partial class SeatingChartView : ContentPage
                         VerticalOptions = LayoutOptions.Center,
                         HorizontalOptions = LayoutOptions.Center
                     };
-                    tmpGrid.Children.Add(tmpL);
+                    tableShape.Children.Add(captionLabel);
                 }
                 if (seat.ImageOnly.GetValueOrDefault())
                 {
                     // The 5-unit shrink keeps neighbouring tables from touching; a null width
                     // gives -5.
-                    tmpGrid.WidthRequest = (int)(seat.ImageW ?? 0) - 5;
-                    tmpGrid.HeightRequest = (int)(seat.ImageH ?? 0) - 5;
+                    tableShape.WidthRequest = (int)(seat.ImageW ?? 0) - 5;
+                    tableShape.HeightRequest = (int)(seat.ImageH ?? 0) - 5;
                     // Margin on the layout child acts as the position: X and Y are scaled to 90%,
                     // so a stored X of 200 lands 180 units from the left edge.
-                    tmpGrid.Margin = new Thickness((double)((int)(seat.PositionX ?? 0) * 0.9), (double)((int)(seat.PositionY ?? 0) * 0.9), 0, 0);
-                    tmpAbsoluteLayout.Children.Add(tmpGrid);
+                    tableShape.Margin = new Thickness((double)((int)(seat.PositionX ?? 0) * 0.9), (double)((int)(seat.PositionY ?? 0) * 0.9), 0, 0);
+                    roomLayout.Children.Add(tableShape);
                 }
                 else
                 {
-                    var tmpSfButton = new SfButton
+                    var tableButton = new SfButton
                     {
                         BackgroundColor = Color.Transparent,
                         WidthRequest = (int)(seat.ImageW ?? 0) - 5,
@@ -113,9 +113,9 @@ public partial class SeatingChartView : ContentPage
                         Margin = new Thickness((double)((int)(seat.PositionX ?? 0) * 0.9), (double)((int)(seat.PositionY ?? 0) * 0.9), 0, 0),
                         Command = vm().TableSelectedCommand,
                         CommandParameter = seat.SeatingChartId.ToString(),
-                        Content = tmpGrid,
+                        Content = tableShape,
                     };
-                    tmpAbsoluteLayout.Children.Add(tmpSfButton);
+                    roomLayout.Children.Add(tableButton);
                 }
             }
             return true;
@@ -136,7 +136,7 @@ public partial class SeatingChartView : ContentPage
                 // The calling function is set before the room loads so the selection command sees
                 // how the page was opened.
                 vm().CallingFunction = SeatingChartCallingFunction.ChangeTable;
-                await LoadSeatingChartX(vm().SelectedRoomId);
+                await LoadRoomTables(vm().SelectedRoomId);
             }
             return true;
         }
