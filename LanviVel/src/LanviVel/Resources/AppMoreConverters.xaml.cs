@@ -4,7 +4,7 @@ using Xamarin.Forms.Xaml;
 namespace LanviVel.Resources
 {
     /// <summary>
-    /// The application-wide converters of The_Converters; the App merges one into Application.Resources.
+    /// The application-wide converters of AppMoreConverters.Converters.cs; the App merges one into Application.Resources.
     /// </summary>
     [XamlCompilation(XamlCompilationOptions.Compile)]
     public partial class AppMoreConverters : ResourceDictionary
