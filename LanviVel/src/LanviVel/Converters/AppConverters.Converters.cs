@@ -7,7 +7,7 @@ using Microsoft.AppCenter.Crashes;
 
 namespace LanviVel.Converters
 {
-    public class StringIsNumericBooleanConverter : IValueConverterBase
+    public class StringIsNumericBooleanConverter : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
@@ -43,7 +43,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class BooleanToGridLengthMultiConverter : IMultiValueConverterBase
+    public class BooleanToGridLengthMultiConverter : MultiValueConverterBase
     {
         public override object Convert(object[] values, Type targetType, object parameter, CultureInfo culture)
         {
@@ -67,7 +67,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class StringLengthToGridLengthStar : IValueConverterBase
+    public class StringLengthToGridLengthStar : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
@@ -88,7 +88,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class IsMiscModifierOpacity : IValueConverterBase
+    public class IsMiscModifierOpacity : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
@@ -105,7 +105,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class BooleanNotConverter : IValueConverterBase
+    public class BooleanNotConverter : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
@@ -122,7 +122,7 @@ namespace LanviVel.Converters
 
     }
 
-    public class IntegerEqualityBooleanConverter : IMultiValueConverterBase
+    public class IntegerEqualityBooleanConverter : MultiValueConverterBase
     {
         public override object Convert(object[] values, Type targetType, object parameter, CultureInfo culture)
         {
@@ -138,7 +138,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class ItemStatusIconConverter : IValueConverterBase
+    public class ItemStatusIconConverter : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
@@ -156,7 +156,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class DebuggerIsAttached : IValueConverterBase
+    public class DebuggerIsAttached : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
@@ -172,7 +172,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class IntToBooleanConverter : IValueConverterBase
+    public class IntToBooleanConverter : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
@@ -190,7 +190,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class IntToBooleanNotConverter : IValueConverterBase
+    public class IntToBooleanNotConverter : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
@@ -208,7 +208,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class OrderTypeColorConverter : IValueConverterBase
+    public class OrderTypeColorConverter : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
@@ -248,7 +248,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class StarToGridLengthConverter : IValueConverterBase
+    public class StarToGridLengthConverter : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
@@ -265,7 +265,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class BoolToGridLengthStarConverter : IValueConverterBase
+    public class BoolToGridLengthStarConverter : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
@@ -288,7 +288,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class BoolToGridLengthStarMultiConverter : IMultiValueConverterBase
+    public class BoolToGridLengthStarMultiConverter : MultiValueConverterBase
     {
         public override object Convert(object[] values, Type targetType, object parameter, CultureInfo culture)
         {
@@ -316,7 +316,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class BooleanMultiConverter : IMultiValueConverterBase
+    public class BooleanMultiConverter : MultiValueConverterBase
     {
         public override object Convert(object[] values, Type targetType, object parameter, CultureInfo culture)
         {
@@ -344,7 +344,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class BooleanMultiConverterNOT : IMultiValueConverterBase
+    public class BooleanMultiConverterNOT : MultiValueConverterBase
     {
         public override object Convert(object[] values, Type targetType, object parameter, CultureInfo culture)
         {
@@ -367,7 +367,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class TimeClockButtonEnabledMultiConverter : IMultiValueConverterBase
+    public class TimeClockButtonEnabledMultiConverter : MultiValueConverterBase
     {
         public override object Convert(object[] values, Type targetType, object parameter, CultureInfo culture)
         {
@@ -387,7 +387,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class ByteArrayToImageSource : IValueConverterBase
+    public class ByteArrayToImageSource : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
@@ -412,7 +412,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class ImageTypeToGridLength : IValueConverterBase
+    public class ImageTypeToGridLength : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
@@ -429,7 +429,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class ImageTypeToBooleanConverter : IValueConverterBase
+    public class ImageTypeToBooleanConverter : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
@@ -445,7 +445,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class StringLengthToBoolean : IValueConverterBase
+    public class StringLengthToBoolean : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
@@ -463,7 +463,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class StringLengthToBooleanNot : IValueConverterBase
+    public class StringLengthToBooleanNot : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
@@ -479,7 +479,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class IntegerEqualsOneNotBoolean : IValueConverterBase
+    public class IntegerEqualsOneNotBoolean : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
@@ -495,7 +495,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class GreaterThanZeroBoolean : IValueConverterBase
+    public class GreaterThanZeroBoolean : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
@@ -511,7 +511,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class EqualsZeroBoolean : IValueConverterBase
+    public class EqualsZeroBoolean : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
@@ -527,7 +527,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class GreaterThanZeroBooleanNot : IValueConverterBase
+    public class GreaterThanZeroBooleanNot : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
@@ -543,7 +543,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class IntGreaterThanZero : IValueConverterBase
+    public class IntGreaterThanZero : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
@@ -562,7 +562,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class GreaterThanOneBoolean : IValueConverterBase
+    public class GreaterThanOneBoolean : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
@@ -579,7 +579,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class IntNotEqualTo99999Converter : IValueConverterBase
+    public class IntNotEqualTo99999Converter : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
@@ -597,7 +597,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class GuestHeaderVisibleConverter : IMultiValueConverterBase
+    public class GuestHeaderVisibleConverter : MultiValueConverterBase
     {
         public override object Convert(object[] values, Type targetType, object parameter, CultureInfo culture)
         {
@@ -617,7 +617,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class IntEquality : IValueConverterBase
+    public class IntEquality : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
@@ -636,7 +636,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class IntegerToTwoColorMultiConverter : IMultiValueConverterBase
+    public class IntegerToTwoColorMultiConverter : MultiValueConverterBase
     {
         public override object Convert(object[] values, Type targetType, object parameter, CultureInfo culture)
         {
@@ -708,7 +708,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class IntEqualityMultiButtonColorConverter : IMultiValueConverterBase
+    public class IntEqualityMultiButtonColorConverter : MultiValueConverterBase
     {
         public override object Convert(object[] values, Type targetType, object parameter, CultureInfo culture)
         {
@@ -738,7 +738,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class BooleanMultiColorConverter : IMultiValueConverterBase
+    public class BooleanMultiColorConverter : MultiValueConverterBase
     {
         public override object Convert(object[] values, Type targetType, object parameter, CultureInfo culture)
         {
@@ -763,7 +763,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class BoolEqualityMultiButtonColorConverter : IMultiValueConverterBase
+    public class BoolEqualityMultiButtonColorConverter : MultiValueConverterBase
     {
         public override object Convert(object[] values, Type targetType, object parameter, CultureInfo culture)
         {
@@ -812,7 +812,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class ReceiptButtonBackgroundColor : IValueConverterBase
+    public class ReceiptButtonBackgroundColor : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
@@ -828,7 +828,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class ReceiptButtonForegroundColor : IValueConverterBase
+    public class ReceiptButtonForegroundColor : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
@@ -844,7 +844,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class DoubleToCurrencyWithCaptionConverter : IMultiValueConverterBase
+    public class DoubleToCurrencyWithCaptionConverter : MultiValueConverterBase
     {
         public override object Convert(object[] values, Type targetType, object parameter, CultureInfo culture)
         {
@@ -874,7 +874,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class CurrencyConverter : IValueConverterBase
+    public class CurrencyConverter : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
@@ -936,7 +936,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class CurrentOrderAmountGreaterThanZeroColumnWidthConverter : IMultiValueConverterBase
+    public class CurrentOrderAmountGreaterThanZeroColumnWidthConverter : MultiValueConverterBase
     {
         public override object Convert(object[] values, Type targetType, object parameter, CultureInfo culture)
         {
@@ -977,7 +977,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class SelectionBoolToBackgroundColorConverter : IValueConverterBase
+    public class SelectionBoolToBackgroundColorConverter : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {

@@ -10,7 +10,7 @@ using Xamarin.Forms.Xaml;
 
 namespace LanviVel.Converters
 {
-    public class ImageTypeToTextVisibleConverter : IValueConverterBase
+    public class ImageTypeToTextVisibleConverter : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
@@ -35,7 +35,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class RecallOrderSelectedBorderWidthConverter : IMultiValueConverterBase
+    public class RecallOrderSelectedBorderWidthConverter : MultiValueConverterBase
     {
         public override object Convert(object[] values, Type targetType, object parameter, CultureInfo culture)
         {
@@ -56,7 +56,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class RecallOrderOpacityConverter : IMultiValueConverterBase
+    public class RecallOrderOpacityConverter : MultiValueConverterBase
     {
         public override object Convert(object[] values, Type targetType, object parameter, CultureInfo culture)
         {
@@ -82,7 +82,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class ZeroToOpacityPoint2Converter : IValueConverterBase
+    public class ZeroToOpacityPoint2Converter : ValueConverterBase
     {
         // Used to make buttons grayish if not enabled
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
@@ -101,7 +101,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class TwoValueEqualityMultiButtonColorConverter : IMultiValueConverterBase
+    public class TwoValueEqualityMultiButtonColorConverter : MultiValueConverterBase
     {
         public override object Convert(object[] values, Type targetType, object parameter, CultureInfo culture)
         {
@@ -128,7 +128,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class StringEqualityMultiButtonColorConverter : IMultiValueConverterBase
+    public class StringEqualityMultiButtonColorConverter : MultiValueConverterBase
     {
         public override object Convert(object[] values, Type targetType, object parameter, CultureInfo culture)
         {
@@ -155,7 +155,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class StringToBrushConverter : IValueConverterBase
+    public class StringToBrushConverter : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
@@ -172,7 +172,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class MyOrdersOpenOrdersIconConverter : IValueConverterBase
+    public class MyOrdersOpenOrdersIconConverter : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
@@ -190,7 +190,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class ButtonSelectedRedBackgroundConverter : IMultiValueConverterBase
+    public class ButtonSelectedRedBackgroundConverter : MultiValueConverterBase
     {
         public override object Convert(object[] values, Type targetType, object parameter, CultureInfo culture)
         {
@@ -215,7 +215,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class VoidButtonEnabledConverter : IMultiValueConverterBase
+    public class VoidButtonEnabledConverter : MultiValueConverterBase
     {
         public override object Convert(object[] values, Type targetType, object parameter, CultureInfo culture)
         {
@@ -234,7 +234,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class GuestIdInUseConverter : IMultiValueConverterBase
+    public class GuestIdInUseConverter : MultiValueConverterBase
     {
         public override object Convert(object[] values, Type targetType, object parameter, CultureInfo culture)
         {
@@ -264,7 +264,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class NamedColorConverter : IValueConverterBase
+    public class NamedColorConverter : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
@@ -286,7 +286,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class BooleanToDoubleConverter : IMultiValueConverterBase
+    public class BooleanToDoubleConverter : MultiValueConverterBase
     {
         public override object Convert(object[] values, Type targetType, object parameter, CultureInfo culture)
         {
@@ -311,7 +311,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class LineItemDiscountMaxLength : IValueConverterBase
+    public class LineItemDiscountMaxLength : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
@@ -332,7 +332,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class PrepPrinterTypeToTextConverter : IValueConverterBase
+    public class PrepPrinterTypeToTextConverter : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
@@ -355,7 +355,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class StringToGeometryConverter: IValueConverterBase
+    public class StringToGeometryConverter: ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
@@ -417,7 +417,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class ButtonTypeIsVectorImageConverter : IValueConverterBase
+    public class ButtonTypeIsVectorImageConverter : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
@@ -434,7 +434,7 @@ namespace LanviVel.Converters
             }
         }
     }
-    public class ButtonTypeIsBitmapImageConverter : IValueConverterBase
+    public class ButtonTypeIsBitmapImageConverter : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
@@ -451,7 +451,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class ButtonTypeIsBuiltInImageConverter : IValueConverterBase
+    public class ButtonTypeIsBuiltInImageConverter : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
@@ -468,7 +468,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class AddCarriageReturnsConverter : IValueConverterBase
+    public class AddCarriageReturnsConverter : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
@@ -490,7 +490,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class IsPhoneConverter : IValueConverterBase
+    public class IsPhoneConverter : ValueConverterBase
     {
 
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
@@ -508,7 +508,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class IsPhoneConverterNOT : IValueConverterBase
+    public class IsPhoneConverterNOT : ValueConverterBase
     {
 
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
@@ -526,7 +526,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class FontSizeIdiomConverter : IMultiValueConverterBase
+    public class FontSizeIdiomConverter : MultiValueConverterBase
     {
         public override object Convert(object[] values, Type targetType, object parameter, CultureInfo culture)
         {
@@ -578,7 +578,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class MarginIdiomConverter : IMultiValueConverterBase
+    public class MarginIdiomConverter : MultiValueConverterBase
     {
         public override object Convert(object[] values, Type targetType, object parameter, CultureInfo culture)
         {
@@ -600,7 +600,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class PhoneNumberPadEnabledMultiConverter : IMultiValueConverterBase
+    public class PhoneNumberPadEnabledMultiConverter : MultiValueConverterBase
     {
         public override object Convert(object[] values, Type targetType, object parameter, CultureInfo culture)
         {
@@ -622,7 +622,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class CreditCardResultsErrorRowSpanConverter : IValueConverterBase
+    public class CreditCardResultsErrorRowSpanConverter : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
@@ -643,7 +643,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class CreditCardTransactionAmountVisibleConverter : IValueConverterBase
+    public class CreditCardTransactionAmountVisibleConverter : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
@@ -662,7 +662,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class SignatureSlipButtonMultiConverter: IMultiValueConverterBase
+    public class SignatureSlipButtonMultiConverter: MultiValueConverterBase
     {
         public override object Convert(object[] values, Type targetType, object parameter, CultureInfo culture)
         {
@@ -692,7 +692,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class EmptyStringToDoubleConverter : IValueConverterBase
+    public class EmptyStringToDoubleConverter : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {

@@ -11,14 +11,14 @@ namespace LanviVel.Converters
     /// Base for single-value converters. ConvertBack hands the value back unchanged, so a two-way
     /// binding writes the displayed value back as it is.
     /// </summary>
-    public abstract class IValueConverterBase : IValueConverter
+    public abstract class ValueConverterBase : IValueConverter
     {
         public abstract object Convert(object value, Type targetType, object parameter, CultureInfo culture);
 
         public virtual object ConvertBack(object value, Type targetType, object parameter, CultureInfo culture) => value;
     }
 
-    public abstract class IMultiValueConverterBase : IMultiValueConverter
+    public abstract class MultiValueConverterBase : IMultiValueConverter
     {
         public abstract object Convert(object[] values, Type targetType, object parameter, CultureInfo culture);
         /// <summary>
@@ -28,7 +28,7 @@ namespace LanviVel.Converters
         public object[] ConvertBack(object value, System.Type[] targetTypes, object parameter, CultureInfo culture) => null;
     }
 
-    public class ToUpperConverter : IValueConverterBase
+    public class ToUpperConverter : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
@@ -54,7 +54,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class CombineStringsConverter : IMultiValueConverterBase
+    public class CombineStringsConverter : MultiValueConverterBase
     {
         public override object Convert(object[] values, Type targetType, object parameter, CultureInfo culture)
         {
@@ -86,7 +86,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class CombineStringsToUpperConverter : IMultiValueConverterBase
+    public class CombineStringsToUpperConverter : MultiValueConverterBase
     {
         public override object Convert(object[] values, Type targetType, object parameter, CultureInfo culture)
         {
@@ -118,7 +118,7 @@ namespace LanviVel.Converters
     /// <summary>
     /// We need to output the opposite of Or, so return false if both values are not null and either of them is true, otherwise true
     /// </summary>
-    public class BooleanOrToBooleanMultiConverter : IMultiValueConverterBase
+    public class BooleanOrToBooleanMultiConverter : MultiValueConverterBase
     {
         public override object Convert(object[] values, Type targetType, object parameter, CultureInfo culture)
         {
@@ -142,7 +142,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class TableStatusOpacityMultiConverter : IMultiValueConverterBase
+    public class TableStatusOpacityMultiConverter : MultiValueConverterBase
     {
         public override object Convert(object[] values, Type targetType, object parameter, CultureInfo culture)
         {
@@ -166,7 +166,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class ColumnWidthGreaterThanZero : IValueConverterBase
+    public class ColumnWidthGreaterThanZero : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
@@ -187,7 +187,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class TableStatusKeyOpacityConverter : IMultiValueConverterBase
+    public class TableStatusKeyOpacityConverter : MultiValueConverterBase
     {
         public override object Convert(object[] values, Type targetType, object parameter, CultureInfo culture)
         {
@@ -209,7 +209,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class ImageToByteArrayConverter : IValueConverterBase
+    public class ImageToByteArrayConverter : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
@@ -234,7 +234,7 @@ namespace LanviVel.Converters
         }
     }
 
-    public class GratuityPercentageTextConverter : IValueConverterBase
+    public class GratuityPercentageTextConverter : ValueConverterBase
     {
         public override object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
