@@ -1340,42 +1340,42 @@ public class TicketDetail : ICloneable, INotifyPropertyChanged
         set
         {
             if (_itemStatusID == value) return;
-            string d;
-            string d2;
-            string d3;
-            string d4;
-            string d5;
-            string d6;
-            string d7;
+            string recallFill;
+            string holdFill;
+            string removeFill;
+            string compFill;
+            string comboDiscountFill;
+            string timeBasedActiveFill;
+            string timeBasedStoppedFill;
             // Read once here so that the default case and the null case both use the same value.
             // If AppThemeDark is still empty when the status is set, the fill becomes an empty
             // string.
-            var ad4 = AppThemeDark;
-            d = "Gray";
-            d2 = "Indigo";
-            d3 = "Red";
-            d4 = "DarkOrange";
-            d5 = "Crimson";
-            d6 = "Orange";
-            d7 = "IndianRed";
-            string d9;
-            string d10;
-            // These glyph strings are passed to the icon as text; d9 is used for the null and
-            // unknown status cases, and the others pair one to one with statuses 1 to 7 below.
-            d9 = Strings.ChrW(61537).ToString();
-            d10 = Strings.ChrW(61475).ToString();
-            string d11;
-            string d12;
-            d11 = Strings.ChrW(62091).ToString();
-            d12 = Strings.ChrW(61944).ToString();
-            string d13;
-            string d14;
-            d13 = Strings.ChrW(61445).ToString();
-            d14 = Strings.ChrW(63046).ToString();
-            string d15;
-            string d16;
-            d15 = Strings.ChrW(61463).ToString();
-            d16 = Strings.ChrW(63555).ToString();
+            var themeFill = AppThemeDark;
+            recallFill = "Gray";
+            holdFill = "Indigo";
+            removeFill = "Red";
+            compFill = "DarkOrange";
+            comboDiscountFill = "Crimson";
+            timeBasedActiveFill = "Orange";
+            timeBasedStoppedFill = "IndianRed";
+            string defaultGlyph;
+            string recallGlyph;
+            // These glyph strings are passed to the icon as text; defaultGlyph is used for the null
+            // and unknown status cases, and the others pair one to one with statuses 1 to 7 below.
+            defaultGlyph = Strings.ChrW(61537).ToString();
+            recallGlyph = Strings.ChrW(61475).ToString();
+            string holdGlyph;
+            string removeGlyph;
+            holdGlyph = Strings.ChrW(62091).ToString();
+            removeGlyph = Strings.ChrW(61944).ToString();
+            string compGlyph;
+            string comboDiscountGlyph;
+            compGlyph = Strings.ChrW(61445).ToString();
+            comboDiscountGlyph = Strings.ChrW(63046).ToString();
+            string timeBasedActiveGlyph;
+            string timeBasedStoppedGlyph;
+            timeBasedActiveGlyph = Strings.ChrW(61463).ToString();
+            timeBasedStoppedGlyph = Strings.ChrW(63555).ToString();
             // A null status takes the same fill and glyph as an unknown number, so clearing the
             // status resets the line to the theme colour.
             if (value.HasValue)
@@ -1384,67 +1384,67 @@ public class TicketDetail : ICloneable, INotifyPropertyChanged
                 // including zero or a negative, falls to the default branch.
                 switch (value.GetValueOrDefault())
                 {
-                    case 1:
+                    case (int)Enums.eItemStatusID.RecallItem:
                         {
-                            ItemStatusIconFill = d;
-                            ItemStatusIconData = d10;
+                            ItemStatusIconFill = recallFill;
+                            ItemStatusIconData = recallGlyph;
                             break;
                         }
 
-                    case 2:
+                    case (int)Enums.eItemStatusID.HoldItem:
                         {
-                            ItemStatusIconFill = d2;
-                            ItemStatusIconData = d11;
+                            ItemStatusIconFill = holdFill;
+                            ItemStatusIconData = holdGlyph;
                             break;
                         }
 
-                    case 3:
+                    case (int)Enums.eItemStatusID.RemoveItem:
                         {
-                            ItemStatusIconFill = d3;
-                            ItemStatusIconData = d12;
+                            ItemStatusIconFill = removeFill;
+                            ItemStatusIconData = removeGlyph;
                             break;
                         }
 
-                    case 4:
+                    case (int)Enums.eItemStatusID.CompItem:
                         {
-                            ItemStatusIconFill = d4;
-                            ItemStatusIconData = d13;
+                            ItemStatusIconFill = compFill;
+                            ItemStatusIconData = compGlyph;
                             break;
                         }
 
-                    case 5:
+                    case (int)Enums.eItemStatusID.ComboDiscountItem:
                         {
-                            ItemStatusIconFill = d5;
-                            ItemStatusIconData = d14;
+                            ItemStatusIconFill = comboDiscountFill;
+                            ItemStatusIconData = comboDiscountGlyph;
                             break;
                         }
 
-                    case 6:
+                    case (int)Enums.eItemStatusID.TimeBasedActive:
                         {
-                            ItemStatusIconFill = d6;
-                            ItemStatusIconData = d15;
+                            ItemStatusIconFill = timeBasedActiveFill;
+                            ItemStatusIconData = timeBasedActiveGlyph;
                             break;
                         }
 
-                    case 7:
+                    case (int)Enums.eItemStatusID.TimeBasedStopped:
                         {
-                            ItemStatusIconFill = d7;
-                            ItemStatusIconData = d16;
+                            ItemStatusIconFill = timeBasedStoppedFill;
+                            ItemStatusIconData = timeBasedStoppedGlyph;
                             break;
                         }
 
                     default:
                         {
-                            ItemStatusIconFill = ad4;
-                            ItemStatusIconData = d9;
+                            ItemStatusIconFill = themeFill;
+                            ItemStatusIconData = defaultGlyph;
                             break;
                         }
                 }
             }
             else
             {
-                ItemStatusIconFill = ad4;
-                ItemStatusIconData = d9;
+                ItemStatusIconFill = themeFill;
+                ItemStatusIconData = defaultGlyph;
             }
 
             // The line text follows the icon fill, so a status change also changes the colour of
