@@ -1,8 +1,0 @@
-using Xamarin.Forms;
-
-namespace LanviVel.Views.CreditCards
-{
-    public partial class CreditCardsResponseView : ContentView
-    {
-    }
-}
