@@ -43,10 +43,10 @@ Partial Public Class ManagerViewModel
                 Case "CASHDRAWERS",
                      "CASHDRAWERSAFTERRESET"
                     ' check if the drawer count should be shown
-                    Dim reportAllTransactions As Boolean = Await GetBooleanSetting("ShowDrawerCount")
+                    Dim drawerCountSetting As Boolean = Await GetBooleanSetting("ShowDrawerCount")
                     ' The ShowDrawerCount setting decides whether the button reads as a count or a
                     ' plain reset. The RESETDRAWER case branches on _ShowDrawerCount.
-                    ResetDrawerButtonText = If(reportAllTransactions, TT_COUNTDRAWER, TT_RESETDRAWER)
+                    ResetDrawerButtonText = If(drawerCountSetting, TT_COUNTDRAWER, TT_RESETDRAWER)
                     ' check if cash drawer report should include all transactions
                     Dim cashDrawerReportTransactions As Boolean = Await GetBooleanSetting("CashDrawerReportTransactions")
                     ' check if cash drawer report should include all non cash transactions
