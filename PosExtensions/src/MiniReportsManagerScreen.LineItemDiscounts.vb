@@ -47,7 +47,7 @@ Partial Public Class MiniReportsManagerScreen
                     ' line. Every other type is labelled FIXED.
                     If reader.Item("LineItemDiscountType") = 1 Then
                         rTxt = rTxt & vbCr &
-                                        MiniReportFormat.ExpandLineRpt(" " & Await _translations.TranStr(eScreenID.Orders, "VALUE") & ":", reader.Item("LineItemDiscountValue").ToString & "%".ToString)
+                                        MiniReportFormat.ExpandLineRpt(" " & Await _translations.TranStr(eScreenID.Orders, "VALUE") & ":", reader.Item("LineItemDiscountValue").ToString & "%")
                     End If
                     rTxt = rTxt & vbCr & MiniReportFormat.ExpandLineRpt(" " & Await _translations.TranStr(eScreenID.Orders, "AMOUNT") & ":", FormatCurrency(reader.Item("LineItemDiscountAmount"))) & vbCr & vbLf
                 Loop
