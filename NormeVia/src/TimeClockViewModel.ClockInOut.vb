@@ -77,9 +77,6 @@ Partial Public Class TimeClockViewModel
                             Await Dataservice.GetPermissionsMap()
 
                             Dim timeSheetPunchId = Await HttpClient.ClockIn(CurrentUser.UserId, Dataservice.PermissionMapListAll.Where(Function(x) x.PermissionMapId = timeSheetId).FirstOrDefault())
-                            ' The punch id returned by ClockIn is the one passed to
-                            ' SaveSevenShiftsTimePunch.
-                            Dim timeSheetBreakId As Integer = timeSheetPunchId
 
                             Await GetCurrentStatus()
 
@@ -91,7 +88,7 @@ Partial Public Class TimeClockViewModel
 
                             HideAllScreens()
                             CurrentStatusVisible = True
-                            Await Dataservice.SaveSevenShiftsTimePunch(timeSheetBreakId)
+                            Await Dataservice.SaveSevenShiftsTimePunch(timeSheetPunchId)
 
                         End If
 
@@ -103,7 +100,6 @@ Partial Public Class TimeClockViewModel
 
                             WeakReferenceMessenger.Default.Send(New UserClockedInOutMessage() With {.IsClockedIn = True})
                             Dim timeSheetPunchId = Await HttpClient.ClockIn(CurrentUser.UserId, permissionMapClockIn.FirstOrDefault())
-                            Dim timeSheetBreakId As Integer = timeSheetPunchId
 
                             Await GetCurrentStatus()
 
@@ -115,7 +111,7 @@ Partial Public Class TimeClockViewModel
 
                             HideAllScreens()
                             CurrentStatusVisible = True
-                            Await Dataservice.SaveSevenShiftsTimePunch(timeSheetBreakId)
+                            Await Dataservice.SaveSevenShiftsTimePunch(timeSheetPunchId)
 
                         End If
 
