@@ -24,9 +24,9 @@ Public Class CallCenterGetOrderNotes
       Dim dr As SqlClient.SqlDataReader = cmd.ExecuteReader
       Do While dr.Read
         Dim order As New OrderNote
-        order.Note = IsStringNullOrEmpty(dr.Item("Note"), "")
-        order.Id = IsIntNullOrEmpty(dr.Item("Id"), 0)
-        order.PrinterId = IsIntNullOrEmpty(dr.Item("PrinterId"), 0)
+        order.Note = StringOrDefault(dr.Item("Note"), "")
+        order.Id = IntOrDefault(dr.Item("Id"), 0)
+        order.PrinterId = IntOrDefault(dr.Item("PrinterId"), 0)
         lst.Add(order)
         ordernotes.Add(order)
       Loop

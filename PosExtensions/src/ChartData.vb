@@ -43,9 +43,9 @@ Public Class ChartData
                         ' The "m" format is the culture's month/day pattern, e.g. "March 5"
                         ' under en-US.
                         .BusinessDate = (Now.AddDays(-i)).ToString("m")
-                        .TotalSales = FormatNumber(Common.DbHelpers.IsDoubleNullOrEmpty(dt("TotalAmount"), 0), 2)
-                        .OrderCount = Common.DbHelpers.IsIntNullOrEmpty(dt("OrderCount"), 1)
-                        .GuestCount = Common.DbHelpers.IsIntNullOrEmpty(dt("GuestCount"), 1)
+                        .TotalSales = FormatNumber(Common.DbHelpers.DoubleOrDefault(dt("TotalAmount"), 0), 2)
+                        .OrderCount = Common.DbHelpers.IntOrDefault(dt("OrderCount"), 1)
+                        .GuestCount = Common.DbHelpers.IntOrDefault(dt("GuestCount"), 1)
                         .OrderAverage = FormatNumber(.TotalSales / .OrderCount, 2)
                         .GuestAverage = FormatNumber(.TotalSales / .GuestCount, 2)
                     End With
@@ -99,12 +99,12 @@ Public Class ChartData
             While Await dt.ReadAsync
                 Dim LastSaleNode As New ChartSalesByOrderTypeInfo
                 With LastSaleNode
-                    .TotalSales = Common.DbHelpers.IsDoubleNullOrEmpty(dt("TotalSales"), 0)
+                    .TotalSales = Common.DbHelpers.DoubleOrDefault(dt("TotalSales"), 0)
                     ' The label carries the amount, e.g. "Dine In ($1,250.00)".
-                    .OrderType = Common.DbHelpers.IsStringNullOrEmpty(dt("OrderType"), "-") & " (" & FormatCurrency(.TotalSales) & ")"
+                    .OrderType = Common.DbHelpers.StringOrDefault(dt("OrderType"), "-") & " (" & FormatCurrency(.TotalSales) & ")"
                     total += .TotalSales
-                    .GuestCount = Common.DbHelpers.IsIntNullOrEmpty(dt("GuestCount"), 0)
-                    .OrderCount = Common.DbHelpers.IsIntNullOrEmpty(dt("OrderCount"), 0)
+                    .GuestCount = Common.DbHelpers.IntOrDefault(dt("GuestCount"), 0)
+                    .OrderCount = Common.DbHelpers.IntOrDefault(dt("OrderCount"), 0)
                 End With
                 s2.Add(LastSaleNode)
             End While
@@ -152,9 +152,9 @@ Public Class ChartData
             While Await dt.ReadAsync
                 Dim LastSaleNode As New ChartSalesByServerInfo
                 With LastSaleNode
-                    .UserId = Common.DbHelpers.IsIntNullOrEmpty(dt("UserId"), 0)
+                    .UserId = Common.DbHelpers.IntOrDefault(dt("UserId"), 0)
                     .ServerName = Await MiscUtilities.UserFullName(.UserId)
-                    .TotalSales = Common.DbHelpers.IsDoubleNullOrEmpty(dt("TotalSales"), 0)
+                    .TotalSales = Common.DbHelpers.DoubleOrDefault(dt("TotalSales"), 0)
                 End With
                 s3.Add(LastSaleNode)
             End While
@@ -199,7 +199,7 @@ Public Class ChartData
                 ' e.g. " 12 Orders".
                 LastSaleNode.HourLabel = _miniReportHelpers.HourToString(CInt(dt("SalesByHour"))) &
                 vbCrLf & " " & dt("CountOfTicketId") & " " & "Orders"
-                LastSaleNode.TotalSales = Common.DbHelpers.IsDoubleNullOrEmpty(dt("TotalSales"), 0)
+                LastSaleNode.TotalSales = Common.DbHelpers.DoubleOrDefault(dt("TotalSales"), 0)
                 s4.Add(LastSaleNode)
             End While
             cmd.Dispose()
@@ -238,8 +238,8 @@ Public Class ChartData
             Dim dt As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync()
             While Await dt.ReadAsync
                 Dim LastSaleNode As New ChartSalesByPosStationInfo
-                LastSaleNode.StationName = "STATION " & Common.DbHelpers.IsIntNullOrEmpty(dt("TerminalId"), 1)
-                LastSaleNode.TotalSales = Common.DbHelpers.IsDoubleNullOrEmpty(dt("TotalSales"), 0)
+                LastSaleNode.StationName = "STATION " & Common.DbHelpers.IntOrDefault(dt("TerminalId"), 1)
+                LastSaleNode.TotalSales = Common.DbHelpers.DoubleOrDefault(dt("TotalSales"), 0)
                 s5.Add(LastSaleNode)
             End While
             cmd.Dispose()
@@ -291,9 +291,9 @@ Public Class ChartData
             While Await dt.ReadAsync
                 Dim LastSaleNode As New ChartOpenBarTabsInfo
                 With LastSaleNode
-                    .OrderId = Common.DbHelpers.IsIntNullOrEmpty(dt("TicketId"), 0)
-                    .TotalSales = Common.DbHelpers.IsDoubleNullOrEmpty(dt("TotalSales"), 0)
-                    .BarTabName = Common.DbHelpers.IsStringNullOrEmpty(dt("CustomerName"), "-") & vbCrLf &
+                    .OrderId = Common.DbHelpers.IntOrDefault(dt("TicketId"), 0)
+                    .TotalSales = Common.DbHelpers.DoubleOrDefault(dt("TotalSales"), 0)
+                    .BarTabName = Common.DbHelpers.StringOrDefault(dt("CustomerName"), "-") & vbCrLf &
                 FormatCurrency(.TotalSales)
                     grandTotal += .TotalSales
                     If .TotalSales > topvalue Then

@@ -53,13 +53,13 @@ Public Class CogsWell
                                     ' Zero means not yet set, so this keeps the ticket id of the
                                     ' first row read, which later bounds the status update.
                                     If startOrderId = 0 Then
-                                        startOrderId = IsIntNullOrEmpty(reader("TicketId"), 0)
+                                        startOrderId = IntOrDefault(reader("TicketId"), 0)
                                     End If
                                     Dim sm As New CogsWellSalesMixInfo
-                                    Dim itemId As Integer = IsIntNullOrEmpty(reader("ItemId"), 0)
+                                    Dim itemId As Integer = IntOrDefault(reader("ItemId"), 0)
                                     ' Only types 1 and 3 are looked up in the menu tables; types
                                     ' 8, 9 and any other type get fixed category ids and names.
-                                    Select Case IsIntNullOrEmpty(reader("ItemTypeId"), 0)
+                                    Select Case IntOrDefault(reader("ItemTypeId"), 0)
                                         Case 1 'regular menu
                                             Dim categoryId As Integer? = regularMenu.FirstOrDefault(Function(x) x.RegularItemId = itemId)?.MenuCategoryId
                                             Dim menuCategory As MenuCategory = If(categoryId Is Nothing, Nothing, menuCats.FirstOrDefault(Function(x) x.MenuCategoryId = categoryId))
@@ -91,19 +91,19 @@ Public Class CogsWell
                                             sm.SalesCategoryName = "MISC ITEM"
                                     End Select
                                     ' A missing timestamp falls back to the current local time.
-                                    sm.BusinessDate = IsDateNullOrEmpty(reader("TimeDateStamp"), Now)
+                                    sm.BusinessDate = DateOrDefault(reader("TimeDateStamp"), Now)
                                     sm.SiteId = siteId
-                                    sm.ItemId = IsStringNullOrEmpty(reader("ItemId"), 0.ToString)
+                                    sm.ItemId = StringOrDefault(reader("ItemId"), 0.ToString)
                                     ' Removes every "- " in the name, so "- EXTRA CHEESE" becomes
                                     ' "EXTRA CHEESE", then uppercases it.
-                                    sm.ItemName = IsStringNullOrEmpty(reader("ItemName"), "Unknown").Replace("- ", "").ToUpper
+                                    sm.ItemName = StringOrDefault(reader("ItemName"), "Unknown").Replace("- ", "").ToUpper
                                     ' A missing quantity counts as 1, so such a line still carries
                                     ' its price into net sales.
-                                    sm.NetQuantitySold = IsDoubleNullOrEmpty(reader("Quantity"), 1)
-                                    sm.ItemRetailPrice = IsDoubleNullOrEmpty(reader("Price"), 0)
+                                    sm.NetQuantitySold = DoubleOrDefault(reader("Quantity"), 1)
+                                    sm.ItemRetailPrice = DoubleOrDefault(reader("Price"), 0)
                                     ' Worked example: price 4.50, quantity 2 and a line discount
                                     ' of 1.00 give 4.50 * 2 - 1.00 = 8.00.
-                                    sm.TotalNetSales = (sm.ItemRetailPrice * sm.NetQuantitySold) - IsDoubleNullOrEmpty(reader("LineItemDiscountAmount"), 0)
+                                    sm.TotalNetSales = (sm.ItemRetailPrice * sm.NetQuantitySold) - DoubleOrDefault(reader("LineItemDiscountAmount"), 0)
                                     dta.Add(sm)
 
                                     uploadCount += 1
@@ -160,8 +160,8 @@ Public Class CogsWell
                     Using reader = Await cmd.ExecuteReaderAsync
                         If reader IsNot Nothing AndAlso reader.HasRows Then
                             While Await reader.ReadAsync
-                                result.MinValue = IsIntNullOrEmpty(reader("MinValue"), 0)
-                                result.MaxValue = IsIntNullOrEmpty(reader("MaxValue"), 0)
+                                result.MinValue = IntOrDefault(reader("MinValue"), 0)
+                                result.MaxValue = IntOrDefault(reader("MaxValue"), 0)
                             End While
                         End If
                     End Using
@@ -190,7 +190,7 @@ Public Class CogsWell
                             While Await reader.ReadAsync
                                 ' The aggregate query returns a single row, so the first read is
                                 ' the answer.
-                                Return IsIntNullOrEmpty(reader(0), 0)
+                                Return IntOrDefault(reader(0), 0)
                             End While
                         End If
                     End Using

@@ -263,19 +263,19 @@ Partial Public Class CreditCardSignatureSlip
             For Each detail As CreditCardTransaction In dbCreditCardTransactions
 
                 transactionId = detail.TransactionId
-                barTabId = IsIntNullOrEmpty(detail.BarTabId, 0)
+                barTabId = IntOrDefault(detail.BarTabId, 0)
                 txIdentifier = CStr(detail.TransactionId)
 
-                result = IsStringNullOrEmpty(detail.TxResult, "")
-                txSeqNo = IsStringNullOrEmpty(detail.TxSeqNo, "")
+                result = StringOrDefault(detail.TxResult, "")
+                txSeqNo = StringOrDefault(detail.TxSeqNo, "")
 
-                txFollowOn = CStr(IsIntNullOrEmpty(detail.TroutD, 0))
-                txTicketNo = CStr(IsIntNullOrEmpty(detail.TicketId, 0))
+                txFollowOn = CStr(IntOrDefault(detail.TroutD, 0))
+                txTicketNo = CStr(IntOrDefault(detail.TicketId, 0))
                 txReadType = If(detail.Swiped, "SWIPED", "HAND KEYED")
 
                 ' A null, empty or blank stored value falls back to the original transaction's
                 ' data, looked up by the follow-on id. That id is "0" when TroutD is null.
-                If IsStringNullOrEmpty(detail.TxReference, String.Empty).Length > 0 Then
+                If StringOrDefault(detail.TxReference, String.Empty).Length > 0 Then
                     If Trim(detail.TxReference) <> String.Empty Then
                         txReference = detail.TxReference
                     Else
@@ -285,7 +285,7 @@ Partial Public Class CreditCardSignatureSlip
                     txReference = Await CreditCards.GetOriginalCardData(txFollowOn, "TxReference")
                 End If
 
-                If IsStringNullOrEmpty(detail.TxAuthNo, String.Empty).Length > 0 Then
+                If StringOrDefault(detail.TxAuthNo, String.Empty).Length > 0 Then
                     If Trim(detail.TxAuthNo) <> String.Empty Then
                         txAuthNo = detail.TxAuthNo
                     Else
@@ -295,7 +295,7 @@ Partial Public Class CreditCardSignatureSlip
                     txAuthNo = Await CreditCards.GetOriginalCardData(txFollowOn, "TxAuthNo")
                 End If
 
-                If IsStringNullOrEmpty(detail.CardIssuer, String.Empty).Length > 0 Then
+                If StringOrDefault(detail.CardIssuer, String.Empty).Length > 0 Then
                     ' An issuer of UNKN in any letter case counts as missing and also triggers the
                     ' lookup.
                     If Trim(detail.CardIssuer) <> String.Empty And Trim(detail.CardIssuer).ToUpper <> "UNKN" Then
@@ -309,7 +309,7 @@ Partial Public Class CreditCardSignatureSlip
 
                 ' The cardholder name has no fallback: a blank name stays empty, which later
                 ' suppresses the CARDHOLDER line.
-                If IsStringNullOrEmpty(detail.CardMember, String.Empty).Length > 0 Then
+                If StringOrDefault(detail.CardMember, String.Empty).Length > 0 Then
                     If Trim(detail.CardMember) <> String.Empty Then
                         txCardMember = detail.CardMember
                     Else
@@ -324,7 +324,7 @@ Partial Public Class CreditCardSignatureSlip
                 txAmount = If(detail.BarTabId = 0, detail.TxAmount, Await OrderEntry.GetOrderTotalByBarTabId(detail.BarTabId, _cSettings.VatTax))
                 txGratuity = detail.Gratuity
 
-                If IsStringNullOrEmpty(detail.Card4, String.Empty).Length > 0 Then
+                If StringOrDefault(detail.Card4, String.Empty).Length > 0 Then
                     If Trim(detail.Card4) <> String.Empty Then
                         txCard4 = detail.Card4
                     Else
@@ -337,13 +337,13 @@ Partial Public Class CreditCardSignatureSlip
                 transactionType = detail.TransactionTypeId
 
                 ' A missing timestamp prints as the current time.
-                txDateStamp = IsDateNullOrEmpty(detail.TimeDateStamp, Now())
+                txDateStamp = DateOrDefault(detail.TimeDateStamp, Now())
 
                 seatingChartId = Await TempRoutinesNeedToUpdate.GetSeatingChartId(detail.TicketId)
 
                 isVoid = detail.Void
 
-                xmlResponse = IsStringNullOrEmpty(detail.XMLResponse, String.Empty)
+                xmlResponse = StringOrDefault(detail.XMLResponse, String.Empty)
 
                 Dim docHeaderGuidString As String = "Signature Slip " & transactionId
                 Select Case _signatureSlipType

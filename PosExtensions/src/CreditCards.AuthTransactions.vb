@@ -124,7 +124,7 @@ Partial Public Class CreditCards
             ' Nothing orders this query, so if several tabs share the ticket, the last row read
             ' sets barTabId.
             While Await sqlReader.ReadAsync
-                barTabId = DbHelpers.IsIntNullOrEmpty(sqlReader.Item("BarTabId"), 0)
+                barTabId = DbHelpers.IntOrDefault(sqlReader.Item("BarTabId"), 0)
             End While
             sqlCmd.Dispose()
             sqlReader.Close()

@@ -48,29 +48,29 @@ Partial Public Class CreditCards
                     While Await reader.ReadAsync()
                         Dim ct As New CreditCardTransaction
                         With ct
-                            .OrderId = IsIntNullOrEmpty(reader("TicketId"), 0)
+                            .OrderId = IntOrDefault(reader("TicketId"), 0)
                             .OrderIdText = "ORDER" & PadSpacesRowHeader("ORDER", 12) & .OrderId.ToString
-                            .TroutD = IsIntNullOrEmpty(reader("TroutD"), 0)
+                            .TroutD = IntOrDefault(reader("TroutD"), 0)
                             .TroutDText = "TROUTD" & PadSpacesRowHeader("TROUTD", 12) & .TroutD.ToString
-                            .BarTabId = IsIntNullOrEmpty(reader("BarTabId"), 0)
-                            .UserId = IsIntNullOrEmpty(reader("UserId"), 0)
-                            .Card4 = IsIntNullOrEmpty(reader("Card4"), 0)
-                            .CardIssuer = IsStringNullOrEmpty(reader("CardIssuer"), "UnK")
-                            .TransactionId = IsIntNullOrEmpty(reader("TransactionId"), 0)
+                            .BarTabId = IntOrDefault(reader("BarTabId"), 0)
+                            .UserId = IntOrDefault(reader("UserId"), 0)
+                            .Card4 = IntOrDefault(reader("Card4"), 0)
+                            .CardIssuer = StringOrDefault(reader("CardIssuer"), "UnK")
+                            .TransactionId = IntOrDefault(reader("TransactionId"), 0)
                             .TransactionIdText = "TRANS ID" & PadSpacesRowHeader("TRANS ID", 12) & .TransactionId.ToString
                             ' The card screen finds a listed transaction by the id typed or tapped under this name.
                             .TicketEntryId = .TransactionId
-                            .TxAmount = IsDoubleNullOrEmpty(reader("TxAmount"), 0)
-                            .TransactionTypeId = IsIntNullOrEmpty(reader("TransactionTypeId"), 0)
+                            .TxAmount = DoubleOrDefault(reader("TxAmount"), 0)
+                            .TransactionTypeId = IntOrDefault(reader("TransactionTypeId"), 0)
                             .TransactionTypeText = TransactionTypeNameFromID(.TransactionTypeId)
 
                             ' Bar tab rows are labelled "BAR TAB" instead of the transaction type
                             ' name. The label is cut to 12 characters.
                             .TransactionTypeAndAmountText = Left(If(.BarTabId = 0, .TransactionTypeText, "BAR TAB"), 12) & PadSpacesRowHeader(Left(.TransactionTypeText, 12), 12) & FormatCurrency(.TxAmount)
 
-                            .Gratuity = IsDoubleNullOrEmpty(reader("Gratuity"), 0)
+                            .Gratuity = DoubleOrDefault(reader("Gratuity"), 0)
                             .GratuityText = "TIP" & PadSpacesRowHeader("TIP", 12) & FormatCurrency(.Gratuity).ToString
-                            .Captured = IsBoolNullOrEmpty(reader("Captured"), False)
+                            .Captured = BoolOrDefault(reader("Captured"), False)
                             .CapturedBackgroundColor = If(.Captured, "Black", "DarkRed")
                             ' This runs after the type-and-amount text has been built. So that
                             ' text keeps the card's own amount, while TxAmount now holds the tab's
@@ -94,20 +94,20 @@ Partial Public Class CreditCards
                                 End If
                             End If
                             .CardIssuerAndNumberText = .CardIssuer & " XXXXX " & .Card4
-                            .ServerId = IsIntNullOrEmpty(reader("ServerId"), 0)
+                            .ServerId = IntOrDefault(reader("ServerId"), 0)
                             .ButtonVisible = True
-                            .MPAcqRefData = IsStringNullOrEmpty(reader("MPAcqRefData"), String.Empty)
-                            .MPRecordNo = IsStringNullOrEmpty(reader("MPRecordNo"), String.Empty)
+                            .MPAcqRefData = StringOrDefault(reader("MPAcqRefData"), String.Empty)
+                            .MPRecordNo = StringOrDefault(reader("MPRecordNo"), String.Empty)
 
-                            .TxAuthNo = IsStringNullOrEmpty(reader("TxAuthNo"), String.Empty)
-                            .TxReference = IsStringNullOrEmpty(reader("TxReference"), String.Empty)
-                            .CTroutD = IsIntNullOrEmpty(reader("CTroutD"), 0)
+                            .TxAuthNo = StringOrDefault(reader("TxAuthNo"), String.Empty)
+                            .TxReference = StringOrDefault(reader("TxReference"), String.Empty)
+                            .CTroutD = IntOrDefault(reader("CTroutD"), 0)
                             .CTroutDText = "AUTH CODE" & PadSpacesRowHeader("AUTH CODE", 12) & .TxAuthNo
                             ' A missing station defaults to 1, not 0.
-                            .PosStationId = IsIntNullOrEmpty(reader("PosStationId"), 1)
+                            .PosStationId = IntOrDefault(reader("PosStationId"), 1)
                             .PosStationIdText = "STATION" & PadSpacesRowHeader("STATION", 12) & .PosStationId.ToString
-                            .XMLRequest = IsStringNullOrEmpty(reader("XMLRequest"), String.Empty)
-                            .XMLResponse = IsStringNullOrEmpty(reader("XMLResponse"), String.Empty)
+                            .XMLRequest = StringOrDefault(reader("XMLRequest"), String.Empty)
+                            .XMLResponse = StringOrDefault(reader("XMLResponse"), String.Empty)
                         End With
                         CreditCardTransactions.Add(ct)
 
@@ -150,7 +150,7 @@ Partial Public Class CreditCards
 
             reader = Await cmd.ExecuteReaderAsync
             While Await reader.ReadAsync
-                newRecordNumber = IsStringNullOrEmpty(reader("MPRecordNo"), originalRecordNumber)
+                newRecordNumber = StringOrDefault(reader("MPRecordNo"), originalRecordNumber)
             End While
             cmd.Dispose()
             reader.Close()
@@ -186,7 +186,7 @@ Partial Public Class CreditCards
 
             reader = Await cmd.ExecuteReaderAsync
             While Await reader.ReadAsync
-                newRefNo = IsStringNullOrEmpty(reader("TxReference"), originalRecordNumber)
+                newRefNo = StringOrDefault(reader("TxReference"), originalRecordNumber)
             End While
             cmd.Dispose()
             reader.Close()

@@ -28,7 +28,7 @@ Partial Public Class CreditCards
             Do While Await reader.ReadAsync()
                 ' Top 1 with TransactionId Desc means at most one row, the newest match, is read.
                 ' OriginalRecordNumber comes back when nothing matches or any step throws.
-                sqlReturnValue = IsStringNullOrEmpty(reader("MPRecordNo"), originalRecordNumber)
+                sqlReturnValue = StringOrDefault(reader("MPRecordNo"), originalRecordNumber)
             Loop
             cmd.Dispose()
             reader.Close()

@@ -16,7 +16,7 @@ Partial Public Class CreditCards
             Dim dr1 = Await oCmd.ExecuteReaderAsync()
             ' With several matching rows the last one read wins; with none the result stays empty.
             While Await dr1.ReadAsync()
-                cardData = Common.DbHelpers.IsStringNullOrEmpty(dr1(fieldName), String.Empty)
+                cardData = Common.DbHelpers.StringOrDefault(dr1(fieldName), String.Empty)
             End While
             oCmd.Dispose()
             dr1.Close()

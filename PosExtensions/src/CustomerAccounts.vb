@@ -44,14 +44,14 @@ Public Class CustomerAccounts
                 With nInvoiceInfo
                     ' The address fields come from the customer's default detail. A null
                     ' CustomerId is looked up as 0.
-                    Dim defaultCustomer As CustomerDetail = Await _customerInfo.DefaultCustomerDetail(IsIntNullOrEmpty(myReader("CustomerId"), 0))
+                    Dim defaultCustomer As CustomerDetail = Await _customerInfo.DefaultCustomerDetail(IntOrDefault(myReader("CustomerId"), 0))
                     ' A null expiry date falls back to the current time instead of staying empty.
-                    .DateExpires = IsDateNullOrEmpty(myReader("DateExpires"), Date.Now)
-                    .MaximumValue = IsDoubleNullOrEmpty(myReader("MaximumValue"), 0)
-                    .FirstName = IsStringNullOrEmpty(myReader("FirstName"), "")
-                    .LastName = IsStringNullOrEmpty(myReader("LastName"), "")
-                    .EmailAddress = IsStringNullOrEmpty(myReader("Email"), "")
-                    .PhoneNumber = IsStringNullOrEmpty(myReader("PhoneNumber"), "")
+                    .DateExpires = DateOrDefault(myReader("DateExpires"), Date.Now)
+                    .MaximumValue = DoubleOrDefault(myReader("MaximumValue"), 0)
+                    .FirstName = StringOrDefault(myReader("FirstName"), "")
+                    .LastName = StringOrDefault(myReader("LastName"), "")
+                    .EmailAddress = StringOrDefault(myReader("Email"), "")
+                    .PhoneNumber = StringOrDefault(myReader("PhoneNumber"), "")
                     .NumberStreet = defaultCustomer.StreetNumber
                     .AddressStreet = defaultCustomer.Street
                     .AddressStreet2 = defaultCustomer.Street2
@@ -93,8 +93,8 @@ Public Class CustomerAccounts
             ' An aggregate query with no matching rows still returns one row with null sums, so
             ' both values default to 0 and the balance is 0.
             While Await myReader.ReadAsync
-                sSale = IsDoubleNullOrEmpty(myReader("SumOfSaleAmount"), 0)
-                sDeposit = IsDoubleNullOrEmpty(myReader("SumOfDepositAmount"), 0)
+                sSale = DoubleOrDefault(myReader("SumOfSaleAmount"), 0)
+                sDeposit = DoubleOrDefault(myReader("SumOfDepositAmount"), 0)
                 sBalance = (sSale - sDeposit)
             End While
 

@@ -75,7 +75,7 @@ Public Class DatabaseHelpers
             _command = New SqlCommand(_versionQuery, _connection)
             _dataReader = Await _command.ExecuteReaderAsync
             While Await _dataReader.ReadAsync()
-                _result = DbHelpers.IsStringNullOrEmpty(_dataReader(0), "12")
+                _result = DbHelpers.StringOrDefault(_dataReader(0), "12")
             End While
             _command.Dispose()
             _dataReader.Close()

@@ -37,9 +37,9 @@ Public Class DriverLiabilityReport
                     command.Parameters.AddWithValue("@UserId", userId)
                     Using reader = Await command.ExecuteReaderAsync()
                         Do While Await reader.ReadAsync()
-                            Dim orderTotal As Double = DbHelpers.IsDoubleNullOrEmpty(reader("OrderTotal"), 0)
+                            Dim orderTotal As Double = DbHelpers.DoubleOrDefault(reader("OrderTotal"), 0)
                             ordersTotal += orderTotal
-                            deliveryCharges += DbHelpers.IsDoubleNullOrEmpty(reader("DeliveryCharge"), 0)
+                            deliveryCharges += DbHelpers.DoubleOrDefault(reader("DeliveryCharge"), 0)
                             reportText &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.MultipleScreens, "ORDER") & " " & reader("TicketId").ToString, FormatNumber(orderTotal, 2)) & vbNewLine
                         Loop
                     End Using
@@ -47,7 +47,7 @@ Public Class DriverLiabilityReport
 
                 Using command As New SqlCommand("Select Sum(Amount) From ServerDeposits Where (Void = 0) And (EndShift = 0) And (Archived = 0) And (UserId = @UserId)", connection)
                     command.Parameters.AddWithValue("@UserId", userId)
-                    depositsTotal = DbHelpers.IsDoubleNullOrEmpty(Await command.ExecuteScalarAsync(), 0)
+                    depositsTotal = DbHelpers.DoubleOrDefault(Await command.ExecuteScalarAsync(), 0)
                 End Using
             End Using
 

@@ -153,20 +153,20 @@ Public Class EmployeeBanking
                 With DepositInfo
                     .IsDriverDeposit = False
                     .DepositTypeText = "SERVER DEPOSIT"
-                    .ServerDepositId = DbHelpers.IsIntNullOrEmpty(dr("ServerDepositId"), 0)
-                    .UserId = DbHelpers.IsIntNullOrEmpty(dr("UserId"), 0)
+                    .ServerDepositId = DbHelpers.IntOrDefault(dr("ServerDepositId"), 0)
+                    .UserId = DbHelpers.IntOrDefault(dr("UserId"), 0)
                     .UserInfo = Await _userAndPermissionsClasses.UserById(.UserId)
                     ' A missing terminal or drawer defaults to 1, not 0.
-                    .PosStationId = DbHelpers.IsIntNullOrEmpty(dr("TerminalId"), 1)
-                    .CashDrawerId = DbHelpers.IsIntNullOrEmpty(dr("CashDrawerId"), 1)
-                    .Archived = DbHelpers.IsBoolNullOrEmpty(dr("Archived"), False)
-                    .DrawerReset = DbHelpers.IsBoolNullOrEmpty(dr("DrawerReset"), False)
-                    .Amount = DbHelpers.IsDoubleNullOrEmpty(dr("Amount"), 0)
-                    .Void = DbHelpers.IsBoolNullOrEmpty(dr("Void"), False)
+                    .PosStationId = DbHelpers.IntOrDefault(dr("TerminalId"), 1)
+                    .CashDrawerId = DbHelpers.IntOrDefault(dr("CashDrawerId"), 1)
+                    .Archived = DbHelpers.BoolOrDefault(dr("Archived"), False)
+                    .DrawerReset = DbHelpers.BoolOrDefault(dr("DrawerReset"), False)
+                    .Amount = DbHelpers.DoubleOrDefault(dr("Amount"), 0)
+                    .Void = DbHelpers.BoolOrDefault(dr("Void"), False)
                     ' A missing timestamp shows as the time of listing.
-                    .TimeDateStamp = DbHelpers.IsDateNullOrEmpty(dr("TimeDateStamp"), Now)
+                    .TimeDateStamp = DbHelpers.DateOrDefault(dr("TimeDateStamp"), Now)
                     .TimeDateStampText = .TimeDateStamp.ToShortDateString() & " " & Format(.TimeDateStamp, "h:mm tt")
-                    .EndShift = DbHelpers.IsBoolNullOrEmpty(dr("EndShift"), False)
+                    .EndShift = DbHelpers.BoolOrDefault(dr("EndShift"), False)
                     .IconPathData = XamlPathDineInIcon
                     ' A new Guid on every call, so it identifies an item only within one returned
                     ' list.
@@ -187,18 +187,18 @@ Public Class EmployeeBanking
                     .DepositTypeText = "DRIVER DEPOSIT"
                     ' The driver key goes into ServerDepositId. IsDriverDeposit tells VoidDeposit
                     ' which table the id belongs to.
-                    .ServerDepositId = DbHelpers.IsIntNullOrEmpty(dr("DriverDepositID"), 0)
-                    .UserId = DbHelpers.IsIntNullOrEmpty(dr("UserId"), 0)
+                    .ServerDepositId = DbHelpers.IntOrDefault(dr("DriverDepositID"), 0)
+                    .UserId = DbHelpers.IntOrDefault(dr("UserId"), 0)
                     .UserInfo = Await _userAndPermissionsClasses.UserById(.UserId)
-                    .PosStationId = DbHelpers.IsIntNullOrEmpty(dr("TerminalId"), 1)
-                    .CashDrawerId = DbHelpers.IsIntNullOrEmpty(dr("CashDrawerId"), 1)
-                    .Archived = DbHelpers.IsBoolNullOrEmpty(dr("Archived"), False)
-                    .DrawerReset = DbHelpers.IsBoolNullOrEmpty(dr("DrawerReset"), False)
-                    .Amount = DbHelpers.IsDoubleNullOrEmpty(dr("Amount"), 0)
-                    .Void = DbHelpers.IsBoolNullOrEmpty(dr("Void"), False)
-                    .TimeDateStamp = DbHelpers.IsDateNullOrEmpty(dr("TimeDateStamp"), Now)
+                    .PosStationId = DbHelpers.IntOrDefault(dr("TerminalId"), 1)
+                    .CashDrawerId = DbHelpers.IntOrDefault(dr("CashDrawerId"), 1)
+                    .Archived = DbHelpers.BoolOrDefault(dr("Archived"), False)
+                    .DrawerReset = DbHelpers.BoolOrDefault(dr("DrawerReset"), False)
+                    .Amount = DbHelpers.DoubleOrDefault(dr("Amount"), 0)
+                    .Void = DbHelpers.BoolOrDefault(dr("Void"), False)
+                    .TimeDateStamp = DbHelpers.DateOrDefault(dr("TimeDateStamp"), Now)
                     .TimeDateStampText = .TimeDateStamp.ToShortDateString() & " " & Format(.TimeDateStamp, "h:mm tt")
-                    .EndShift = DbHelpers.IsBoolNullOrEmpty(dr("EndShift"), False)
+                    .EndShift = DbHelpers.BoolOrDefault(dr("EndShift"), False)
                     .IconPathData = XamlPathDeliveryIcon
                     .DepositGuid = Guid.NewGuid.ToString
                 End With
@@ -240,7 +240,7 @@ Public Class EmployeeBanking
             Do While Await dr.ReadAsync()
                 ' The aggregate returns one row. Sum yields NULL when nothing matches, which maps
                 ' to 0 here. A 0 result therefore means either "no deposits" or an error.
-                DepositsTotal = DbHelpers.IsDoubleNullOrEmpty(dr("SumOfDeposits"), 0)
+                DepositsTotal = DbHelpers.DoubleOrDefault(dr("SumOfDeposits"), 0)
             Loop
             dr.Close()
             _cmd.Dispose()

@@ -156,7 +156,7 @@ Public Class EmployeeSchedule
             If hasRows Then
                 Do While Await scheduleReader.ReadAsync
                     Dim startDateWithDayString = FormatDateTime(scheduleReader("StartTime"), DateFormat.ShortDate)
-                    Dim date1 = (DbHelpers.IsDateNullOrEmpty(scheduleReader("StartTime"), Now))
+                    Dim date1 = (DbHelpers.DateOrDefault(scheduleReader("StartTime"), Now))
                     ' The weekday abbreviation follows the current culture.
                     Dim shortDateTimeString = New DateTime(date1.Year, date1.Month, date1.Day).ToString("ddd")
                     nextLine = "  " & shortDateTimeString & " " & startDateWithDayString & "  " &

@@ -57,10 +57,10 @@ Public Class LoginUtilities
             Dim rsUserData As SqlDataReader = Await sqlCmd.ExecuteReaderAsync
             If rsUserData.HasRows Then
                 Do While Await rsUserData.ReadAsync
-                    accountDisabled = DbHelpers.IsBoolNullOrEmpty(rsUserData.Item("Disable"), False)
-                    dbLoginPassword = DbHelpers.IsStringNullOrEmpty(rsUserData.Item("LoginPassword"), String.Empty)
+                    accountDisabled = DbHelpers.BoolOrDefault(rsUserData.Item("Disable"), False)
+                    dbLoginPassword = DbHelpers.StringOrDefault(rsUserData.Item("LoginPassword"), String.Empty)
                     With ul
-                        .UserId = DbHelpers.IsIntNullOrEmpty(rsUserData.Item("UserId"), 0)
+                        .UserId = DbHelpers.IntOrDefault(rsUserData.Item("UserId"), 0)
                         If Not loginMethod = Enums.LoginMethod.UsernamePassword Then
                             .UserStatus = If(accountDisabled, Enums.UserStatus.Disabled, Enums.UserStatus.Successful)
                         Else

@@ -25,7 +25,7 @@ Public Class ManagerSpecialEvents
             While Await thisR.ReadAsync
                 ' Rows whose description is null or empty are skipped, so they never appear in the
                 ' list.
-                If DbHelpers.IsStringNullOrEmpty(thisR("SpecialEventDescription"), String.Empty).Length > 0 Then
+                If DbHelpers.StringOrDefault(thisR("SpecialEventDescription"), String.Empty).Length > 0 Then
                     Dim mEvent As New SpecialEvent
                     mEvent.SpecialEventId = thisR("SpecialEventId")
                     mEvent.SpecialEventDescription = thisR("SpecialEventDescription")
@@ -122,7 +122,7 @@ Public Class ManagerSpecialEvents
 
             While Await thisR.ReadAsync
                 ' Top 1 gives at most one row; a null id becomes 0.
-                thisId = DbHelpers.IsIntNullOrEmpty(thisR("SpecialEventId"), 0)
+                thisId = DbHelpers.IntOrDefault(thisR("SpecialEventId"), 0)
             End While
 
             thisCmd.Dispose()

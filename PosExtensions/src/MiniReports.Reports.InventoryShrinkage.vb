@@ -76,13 +76,13 @@ Partial Public Class MiniReports
                             ItemName = String.Empty
                         End If
 
-                        InvUnit = IsStringNullOrEmpty(SwSQLReader("InventoryUnit"), "-")
-                        CostText = FormatCurrency(IsDoubleNullOrEmpty(SwSQLReader("Cost"), 0))
-                        TotalCost += IsDoubleNullOrEmpty(SwSQLReader("Cost"), 0)
+                        InvUnit = StringOrDefault(SwSQLReader("InventoryUnit"), "-")
+                        CostText = FormatCurrency(DoubleOrDefault(SwSQLReader("Cost"), 0))
+                        TotalCost += DoubleOrDefault(SwSQLReader("Cost"), 0)
 
-                        Dim userFullName As String = Await MiscUtilities.UserFullNameFirstLast(IsIntNullOrEmpty(SwSQLReader("UserId"), 0))
+                        Dim userFullName As String = Await MiscUtilities.UserFullNameFirstLast(IntOrDefault(SwSQLReader("UserId"), 0))
                         ' A missing timestamp shows the current time.
-                        Dim timeStamp As Date = IsDateNullOrEmpty(SwSQLReader("TimeStamp"), Now)
+                        Dim timeStamp As Date = DateOrDefault(SwSQLReader("TimeStamp"), Now)
 
                         sReport += Environment.NewLine & MiniReportFormat.ExpandLineRpt(" " & Left(Convert.ToString(SwSQLReader("ItemName")), 18) & ItemName, "-" & FormatNumber(Convert.ToDouble(SwSQLReader("QtyUsed")), 2) & " " & InvUnit & "/" & FormatCurrency(CostText))
                         sReport += Environment.NewLine & MiniReportFormat.ExpandLineRpt(" " & userFullName, timeStamp.ToString)

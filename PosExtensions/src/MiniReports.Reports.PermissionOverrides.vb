@@ -45,7 +45,7 @@ Partial Public Class MiniReports
                         Dim empData = Await dbE.Users.Where(Function(x) x.UserId = plo.UserId).FirstOrDefaultAsync
                         Dim MgrData = Await dbE.Users.Where(Function(x) x.UserId = plo.OverrideUserId).FirstOrDefaultAsync
                         ' A null permission name becomes an empty string before it is split.
-                        Dim per = mSplitString.SplitString(IsStringNullOrEmpty(plo.PermissionName, "")).ToUpper
+                        Dim per = mSplitString.SplitString(StringOrDefault(plo.PermissionName, "")).ToUpper
                         Dim requestedBy As String = ""
                         Dim grantedBy As String = ""
                         ' A user id with no match leaves the name blank instead of failing the

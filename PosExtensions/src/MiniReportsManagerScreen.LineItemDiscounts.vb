@@ -36,7 +36,7 @@ Partial Public Class MiniReportsManagerScreen
                                     vbCr &
                                     MiniReportFormat.ExpandLineRpt(" " & Await _translations.TranStr(eScreenID.Orders, "ORDER") & "# " & reader.Item("TicketId"), Await _miniReportHelpers.GetOrderTypeNameFromID(reader.Item("OrderTypeId")))
                     rTxt = rTxt & vbCr & MiniReportFormat.ExpandLineRpt(" " & Await _translations.TranStr(eScreenID.Orders, "SERVER") & ":", Await MiscUtilities.UserFirstLastInitial(reader.Item("UserId")))
-                    itemName = DbHelpers.IsStringNullOrEmpty(reader.Item("ItemName"), String.Empty)
+                    itemName = DbHelpers.StringOrDefault(reader.Item("ItemName"), String.Empty)
                     ' Item names are cut to 20 characters; a 25-character name shows only its
                     ' first 20.
                     rTxt = rTxt & vbCr & MiniReportFormat.ExpandLineRpt(" " & Await _translations.TranStr(eScreenID.Orders, "ITEM") & ":", Left(itemName, 20))

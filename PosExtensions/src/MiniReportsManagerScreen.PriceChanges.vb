@@ -48,7 +48,7 @@ Partial Public Class MiniReportsManagerScreen
                     rep &= vbCr & ExpandLineRpt(" " & Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "ORDER") & "# " & reader("TicketId"), Await _miniReportHelpers.GetOrderTypeNameFromID(CInt(reader("OrderTypeId"))))
                     ' User name section
                     rep &= vbCr & ExpandLineRpt(" " & Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "SERVER") & ":", Await MiscUtilities.UserFirstLastInitial(CInt(reader("UserId"))))
-                    Itm = DbHelpers.IsStringNullOrEmpty(reader("ItemName"), String.Empty)
+                    Itm = DbHelpers.StringOrDefault(reader("ItemName"), String.Empty)
                     ' Item names longer than 20 characters are cut to fit the report line.
                     rep &= vbCr & ExpandLineRpt(" " & Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "ITEM") & ":", Left(Itm, 20))
                     rep &= vbCr & ExpandLineRpt(" " & Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "ORIGINAL PRICE") & ":", FormatCurrency(reader("OriginalPrice")))

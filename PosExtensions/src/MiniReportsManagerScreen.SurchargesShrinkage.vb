@@ -104,14 +104,14 @@ Partial Public Class MiniReportsManagerScreen
                     ' Long names are cut to 18 characters plus "...", so a 25-character name
                     ' prints as 21 characters.
                     If Len(rs!ItemName) > 18 Then wh = "..." Else wh = String.Empty
-                    mu = IsStringNullOrEmpty(rs!InventoryUnit, "-")
-                    Dim tc As String = FormatCurrency(IsDoubleNullOrEmpty(rs!Cost, 0))
+                    mu = StringOrDefault(rs!InventoryUnit, "-")
+                    Dim tc As String = FormatCurrency(DoubleOrDefault(rs!Cost, 0))
                     ' A null Cost counts as 0 in both the line and the total.
-                    shrinkageTotal += IsDoubleNullOrEmpty(rs!Cost, 0)
-                    Dim userName As String = Await MiscUtilities.UserFullNameFirstLast(IsIntNullOrEmpty(rs!UserId, 0))
+                    shrinkageTotal += DoubleOrDefault(rs!Cost, 0)
+                    Dim userName As String = Await MiscUtilities.UserFullNameFirstLast(IntOrDefault(rs!UserId, 0))
 
                     ' A missing timestamp prints as the current time.
-                    Dim ts As Date = IsDateNullOrEmpty(rs!TimeStamp, Now)
+                    Dim ts As Date = DateOrDefault(rs!TimeStamp, Now)
                     r &= Environment.NewLine & ExpandLineRpt(" " & Left(Convert.ToString(rs!ItemName), 18) & wh,
                                        "-" & FormatNumber(Convert.ToDouble(rs!QtyUsed), 2) & " " & mu &
                                        "/" & FormatCurrency(tc)) &

@@ -87,7 +87,7 @@ Partial Public Class MiniReportsManagerScreen
                             Dim pCode As String
                             Do While Await reader.ReadAsync
                                 Dim itemShortcut As String
-                                Dim itemName As String = DbHelpers.IsStringNullOrEmpty(reader("ItemName"), String.Empty)
+                                Dim itemName As String = DbHelpers.StringOrDefault(reader("ItemName"), String.Empty)
                                 ' Names longer than 18 characters are cut to 18 and get "..."
                                 ' appended, so a 25-character name prints as 21 characters.
                                 If itemName.Length > 18 Then
@@ -95,11 +95,11 @@ Partial Public Class MiniReportsManagerScreen
                                 Else
                                     itemShortcut = ""
                                 End If
-                                Dim qOh As Double = DbHelpers.IsDoubleNullOrEmpty(reader("SumOfQtyRemaining"), 0)
+                                Dim qOh As Double = DbHelpers.DoubleOrDefault(reader("SumOfQtyRemaining"), 0)
                                 ' A null reorder level reads as 0, so that item prints only when
                                 ' its remaining quantity is negative.
-                                Dim reorderLevel As Double = DbHelpers.IsDoubleNullOrEmpty(reader("ReorderLevel"), 0)
-                                Dim invId As Integer = DbHelpers.IsIntNullOrEmpty(reader("InventoryId"), 0)
+                                Dim reorderLevel As Double = DbHelpers.DoubleOrDefault(reader("ReorderLevel"), 0)
+                                Dim invId As Integer = DbHelpers.IntOrDefault(reader("InventoryId"), 0)
                                 ' A quantity equal to the reorder level counts as in stock.
                                 ' Filtering happens here, not in SQL, so every joined item is
                                 ' read.

@@ -20,11 +20,11 @@ Public Class OnScreenKeyboard
             Dim rsKeyboardMap As SqlClient.SqlDataReader = Await sqlCmd.ExecuteReaderAsync
 
             Do While Await rsKeyboardMap.ReadAsync
-                englishKey = DbHelpers.IsStringNullOrEmpty(rsKeyboardMap.Item("EnglishText"), String.Empty)
-                displayKey = DbHelpers.IsStringNullOrEmpty(rsKeyboardMap.Item("DisplayText"), String.Empty)
+                englishKey = DbHelpers.StringOrDefault(rsKeyboardMap.Item("EnglishText"), String.Empty)
+                displayKey = DbHelpers.StringOrDefault(rsKeyboardMap.Item("DisplayText"), String.Empty)
                 If englishKey.Length > 0 AndAlso displayKey.Length > 0 Then
                     Dim k As New KeyboardMap
-                    k.KeyboardMapId = DbHelpers.IsIntNullOrEmpty(rsKeyboardMap.Item("KeyboardMapId"), 0)
+                    k.KeyboardMapId = DbHelpers.IntOrDefault(rsKeyboardMap.Item("KeyboardMapId"), 0)
                     k.EnglishText = englishKey
                     k.DisplayText = displayKey
                     kbMap.Add(k)

@@ -23,11 +23,11 @@ Partial Public Class OrderEntry
 			While Await reader.ReadAsync()
 				Dim AgeVerificationMethod As New AgeVerificationMethod
 				With AgeVerificationMethod
-					.AgeVerificationMethodId = IsIntNullOrEmpty(reader.Item("AgeVerificationMethodId"))
-					.AgeVerificationMethod1 = IsStringNullOrEmpty(reader.Item("AgeVerificationMethod"), Await _translations.TranStr(eScreenID.NoScreen, "ERROR"))
-					.ButtonPosition = IsIntNullOrEmpty(reader.Item("ButtonPosition"))
-					.KeyboardPrompt = IsStringNullOrEmpty(reader.Item("KeyboardPrompt"), Await _translations.TranStr(eScreenID.NoScreen, "ERROR"))
-					.ShowKeyboard = IsBoolNullOrEmpty(reader.Item("ShowKeyboard"))
+					.AgeVerificationMethodId = IntOrDefault(reader.Item("AgeVerificationMethodId"))
+					.AgeVerificationMethod1 = StringOrDefault(reader.Item("AgeVerificationMethod"), Await _translations.TranStr(eScreenID.NoScreen, "ERROR"))
+					.ButtonPosition = IntOrDefault(reader.Item("ButtonPosition"))
+					.KeyboardPrompt = StringOrDefault(reader.Item("KeyboardPrompt"), Await _translations.TranStr(eScreenID.NoScreen, "ERROR"))
+					.ShowKeyboard = BoolOrDefault(reader.Item("ShowKeyboard"))
 				End With
 				returnThis.Add(AgeVerificationMethod)
 			End While
@@ -64,10 +64,10 @@ Partial Public Class OrderEntry
 			' than Nothing.
 			While Await reader.ReadAsync()
 				With alog
-					.AgeVerificationMethod.AgeVerificationMethodId = IsIntNullOrEmpty(reader.Item("AgeVerificationMethodId"))
+					.AgeVerificationMethod.AgeVerificationMethodId = IntOrDefault(reader.Item("AgeVerificationMethodId"))
 					' A missing birthdate is passed to GetAgeVerified as the current time.
-					.Birthdate = IsDateNullOrEmpty(reader.Item("Birthdate"), Now)
-					.Description = IsStringNullOrEmpty(reader.Item("Description"), String.Empty)
+					.Birthdate = DateOrDefault(reader.Item("Birthdate"), Now)
+					.Description = StringOrDefault(reader.Item("Description"), String.Empty)
 					.AgeVerified = GetAgeVerified(.Birthdate)
 					' The full method is loaded only for an id above zero; otherwise
 					' AgeVerificationMethod keeps just the id read above.
@@ -109,12 +109,12 @@ Partial Public Class OrderEntry
 			reader = Await cmd.ExecuteReaderAsync()
 			While Await reader.ReadAsync()
 				With ageMeth
-					.AgeVerificationMethodId = IsIntNullOrEmpty(reader.Item("AgeVerificationMethodId"))
+					.AgeVerificationMethodId = IntOrDefault(reader.Item("AgeVerificationMethodId"))
 					' Unlike the list query, no translated ERROR fallback is passed here.
-					.AgeVerificationMethod1 = IsStringNullOrEmpty(reader.Item("AgeVerificationMethod"))
-					.ButtonPosition = IsIntNullOrEmpty(reader.Item("ButtonPosition"))
-					.ShowKeyboard = IsBoolNullOrEmpty(reader.Item("ShowKeyboard"))
-					.KeyboardPrompt = IsStringNullOrEmpty(reader.Item("KeyboardPrompt"))
+					.AgeVerificationMethod1 = StringOrDefault(reader.Item("AgeVerificationMethod"))
+					.ButtonPosition = IntOrDefault(reader.Item("ButtonPosition"))
+					.ShowKeyboard = BoolOrDefault(reader.Item("ShowKeyboard"))
+					.KeyboardPrompt = StringOrDefault(reader.Item("KeyboardPrompt"))
 				End With
 			End While
 			reader.Close()

@@ -46,7 +46,7 @@ Partial Public Class OrderEntry
 
             ' Top 1 yields at most one row. If nothing matches, thisID stays 0.
             While Await rd.ReadAsync
-                thisID = DbHelpers.IsIntNullOrEmpty(rd.Item("AgeVerificationMethodId"), 0)
+                thisID = DbHelpers.IntOrDefault(rd.Item("AgeVerificationMethodId"), 0)
             End While
 
             cmd.Dispose()

@@ -41,40 +41,40 @@ Partial Public Class OrderEntry
                     ' Convert.ToInt32 throws on a null id, so the catch below returns Nothing for
                     ' the whole list rather than skipping the row.
                     .BarOptionalId = Convert.ToInt32(dt("BarOptionalId"))
-                    .BarOptionalName = IsStringNullOrEmpty(dt("BarOptionalName"), "BAR MODIFIER NAME")
+                    .BarOptionalName = StringOrDefault(dt("BarOptionalName"), "BAR MODIFIER NAME")
                     .ItemName = .BarOptionalName
-                    .PrepText = IsStringNullOrEmpty(dt("PrepText"), .BarOptionalName)
-                    .ButtonPosition = IsIntNullOrEmpty(dt("ButtonPosition"), 1)
-                    .Visibility = IsIntNullOrEmpty(dt("Visibility"), 2)
-                    .Price = IsDoubleNullOrEmpty(dt("Price"), 0)
-                    .AllCategories = IsBoolNullOrEmpty(dt("AllCategories"), True)
-                    .Category1 = IsIntNullOrEmpty(dt("Category1"), 0)
-                    .Category2 = IsIntNullOrEmpty(dt("Category2"), 0)
-                    .Category3 = IsIntNullOrEmpty(dt("Category3"), 0)
-                    .Category4 = IsIntNullOrEmpty(dt("Category4"), 0)
-                    .Category5 = IsIntNullOrEmpty(dt("Category5"), 0)
-                    .ButtonImageId = IsIntNullOrEmpty(dt("ButtonImageId"), 0)
-                    .RevenueCenterId = IsIntNullOrEmpty(dt("RevenueCenterId"), 0)
-                    .ERPID = IsStringNullOrEmpty(dt("ERPID"), String.Empty)
+                    .PrepText = StringOrDefault(dt("PrepText"), .BarOptionalName)
+                    .ButtonPosition = IntOrDefault(dt("ButtonPosition"), 1)
+                    .Visibility = IntOrDefault(dt("Visibility"), 2)
+                    .Price = DoubleOrDefault(dt("Price"), 0)
+                    .AllCategories = BoolOrDefault(dt("AllCategories"), True)
+                    .Category1 = IntOrDefault(dt("Category1"), 0)
+                    .Category2 = IntOrDefault(dt("Category2"), 0)
+                    .Category3 = IntOrDefault(dt("Category3"), 0)
+                    .Category4 = IntOrDefault(dt("Category4"), 0)
+                    .Category5 = IntOrDefault(dt("Category5"), 0)
+                    .ButtonImageId = IntOrDefault(dt("ButtonImageId"), 0)
+                    .RevenueCenterId = IntOrDefault(dt("RevenueCenterId"), 0)
+                    .ERPID = StringOrDefault(dt("ERPID"), String.Empty)
                     'circle colors
-                    .dnButtonBackground = IsStringNullOrEmpty(dt("dnButtonBackground"), "DarkSlateGray")
+                    .dnButtonBackground = StringOrDefault(dt("dnButtonBackground"), "DarkSlateGray")
                     ' A stored value that is not a recognised colour gets the same default as a
                     ' null one.
                     If Not MiscUtilities.IsColor(.dnButtonBackground) Then .dnButtonBackground = "DarkSlateGray"
-                    .dnButtonImagePathFill = IsStringNullOrEmpty(dt("dnButtonImagePathFill"), "White")
+                    .dnButtonImagePathFill = StringOrDefault(dt("dnButtonImagePathFill"), "White")
                     If Not MiscUtilities.IsColor(.dnButtonImagePathFill) Then .dnButtonImagePathFill = "White"
-                    .dnButtonForeground = IsStringNullOrEmpty(dt("dnButtonForeground"), "White")
+                    .dnButtonForeground = StringOrDefault(dt("dnButtonForeground"), "White")
                     If Not MiscUtilities.IsColor(.dnButtonForeground) Then .dnButtonForeground = "White"
-                    .dnImageType = IsIntNullOrEmpty(dt("dnImageType"), 0)
-                    .dnImagePathId = IsIntNullOrEmpty(dt("dnImagePathId"), 0)
+                    .dnImageType = IntOrDefault(dt("dnImageType"), 0)
+                    .dnImagePathId = IntOrDefault(dt("dnImagePathId"), 0)
                     ' Only call-center startups read StoreId from the row. Every other startup
                     ' uses "0" whatever the column holds.
                     If (StartupParameters.IsCallCenter()) Then
-                        .StoreId = IsStringNullOrEmpty(dt("StoreId"), "0")
+                        .StoreId = StringOrDefault(dt("StoreId"), "0")
                     Else
                         .StoreId = "0"
                     End If
-                    .VectorImage = IsStringNullOrEmpty(dt("VectorImage"), "")
+                    .VectorImage = StringOrDefault(dt("VectorImage"), "")
                     .BitmapImage = IsByteNullOrEmpty(dt("BitmapImage"), Nothing)
                 End With
                 barModifiers.Add(item)
@@ -136,30 +136,30 @@ Partial Public Class OrderEntry
                 Dim item As New Global.LormeTia.BarPrep
 
                 With item
-                    .BarPrepId = IsIntNullOrEmpty(dt("BarPrepId"), 0)
-                    .BarPrepName = IsStringNullOrEmpty(dt("BarPrepName"), "BAR PREP ITEM")
-                    .ButtonPosition = IsIntNullOrEmpty(dt("ButtonPosition"), 0)
+                    .BarPrepId = IntOrDefault(dt("BarPrepId"), 0)
+                    .BarPrepName = StringOrDefault(dt("BarPrepName"), "BAR PREP ITEM")
+                    .ButtonPosition = IntOrDefault(dt("ButtonPosition"), 0)
                     ' When PrepText has a value it replaces BarPrepName. The name read above only
                     ' fills in when PrepText is null or empty.
-                    .BarPrepName = IsStringNullOrEmpty(dt("PrepText"), .BarPrepName)
-                    .Visibility = IsIntNullOrEmpty(dt("Visibility"), 0)
-                    .ButtonImageId = IsIntNullOrEmpty(dt("ButtonImageId"), 0)
+                    .BarPrepName = StringOrDefault(dt("PrepText"), .BarPrepName)
+                    .Visibility = IntOrDefault(dt("Visibility"), 0)
+                    .ButtonImageId = IntOrDefault(dt("ButtonImageId"), 0)
                     'circle colors
-                    .dnButtonBackground = IsStringNullOrEmpty(dt("dnButtonBackground"), "DarkSlateGray")
+                    .dnButtonBackground = StringOrDefault(dt("dnButtonBackground"), "DarkSlateGray")
                     If Not MiscUtilities.IsColor(.dnButtonBackground) Then .dnButtonBackground = "DarkSlateGray"
-                    .dnButtonImagePathFill = IsStringNullOrEmpty(dt("dnButtonImagePathFill"), "White")
+                    .dnButtonImagePathFill = StringOrDefault(dt("dnButtonImagePathFill"), "White")
                     If Not MiscUtilities.IsColor(.dnButtonImagePathFill) Then .dnButtonImagePathFill = "White"
-                    .dnButtonForeground = IsStringNullOrEmpty(dt("dnButtonForeground"), "White")
+                    .dnButtonForeground = StringOrDefault(dt("dnButtonForeground"), "White")
                     If Not MiscUtilities.IsColor(.dnButtonForeground) Then .dnButtonForeground = "White"
-                    .dnImageType = IsIntNullOrEmpty(dt("dnImageType"), 0)
-                    .dnImagePathId = IsIntNullOrEmpty(dt("dnImagePathId"), 0)
+                    .dnImageType = IntOrDefault(dt("dnImageType"), 0)
+                    .dnImagePathId = IntOrDefault(dt("dnImagePathId"), 0)
                     ' The originals are captured after colour validation, so restoring them never
                     ' brings back an invalid colour.
                     .OriginaldnButtonBackground = .dnButtonBackground
                     .OriginaldnButtonForeground = .dnButtonForeground
                     .IsSelected = False
-                    .StoreId = If(StartupParameters.IsCallCenter(), IsStringNullOrEmpty(dt("StoreId"), "0"), "0")
-                    .VectorImage = IsStringNullOrEmpty(dt("VectorImage"), "")
+                    .StoreId = If(StartupParameters.IsCallCenter(), StringOrDefault(dt("StoreId"), "0"), "0")
+                    .VectorImage = StringOrDefault(dt("VectorImage"), "")
                     .BitmapImage = IsByteNullOrEmpty(dt("BitmapImage"), Nothing)
                 End With
 

@@ -43,7 +43,7 @@ Partial Public Class OrderEntry
             While Await Dt.ReadAsync
                 ' If there is no row or the ID is null, the result stays 0, the same value
                 ' returned on failure.
-                SpecialPriceId = Common.DbHelpers.IsIntNullOrEmpty(Dt.Item("SpecialPriceID"), 0)
+                SpecialPriceId = Common.DbHelpers.IntOrDefault(Dt.Item("SpecialPriceID"), 0)
             End While
 
             Cmd.Dispose()

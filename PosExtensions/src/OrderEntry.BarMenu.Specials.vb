@@ -90,7 +90,7 @@ Partial Public Class OrderEntry
                             ' If several rows match, the last one read wins. If none match, the
                             ' markup stays 0.
                             Do While Await dr.ReadAsync
-                                theMarkup = DbHelpers.IsDoubleNullOrEmpty(dr("Markup"), 0)
+                                theMarkup = DbHelpers.DoubleOrDefault(dr("Markup"), 0)
                             Loop
                         End If
                     End Using

@@ -107,7 +107,7 @@ Partial Public Class OrderEntry
                     cmd.Parameters.AddWithValue("@SpecialPriceId", specialPriceId)
                     Using reader = cmd.ExecuteReader()
                         While reader.Read()
-                            prices.Add(Common.DbHelpers.IsDoubleNullOrEmpty(reader("Amount"), 0))
+                            prices.Add(Common.DbHelpers.DoubleOrDefault(reader("Amount"), 0))
                         End While
                     End Using
                 End Using

@@ -21,9 +21,9 @@ Partial Public Class OrderEntry
             While Await reader.ReadAsync 'go through the rows
                 Dim x As New BarRecipeCategory
                 ' A missing id falls back to 0.
-                x.BarRecipeCategoryId = PosExtensions.Common.DbHelpers.IsIntNullOrEmpty(reader("BarRecipeCategoryId"), 0)
+                x.BarRecipeCategoryId = PosExtensions.Common.DbHelpers.IntOrDefault(reader("BarRecipeCategoryId"), 0)
                 ' A missing name gets placeholder text, so the row still loads.
-                x.BarRecipeCategory1 = PosExtensions.Common.DbHelpers.IsStringNullOrEmpty(reader("BarRecipeCategory"), "CATEGORY NAME ERROR")
+                x.BarRecipeCategory1 = PosExtensions.Common.DbHelpers.StringOrDefault(reader("BarRecipeCategory"), "CATEGORY NAME ERROR")
                 list.Add(x)
             End While
             cmd.Dispose()
@@ -53,12 +53,12 @@ Partial Public Class OrderEntry
             reader = Await cmd.ExecuteReaderAsync
             While Await reader.ReadAsync 'go through the rows
                 Dim x As New BarRecipe
-                x.BarRecipeId = PosExtensions.Common.DbHelpers.IsIntNullOrEmpty(reader("BarRecipeId"), 0)
-                x.BarRecipeCategoryId = PosExtensions.Common.DbHelpers.IsIntNullOrEmpty(reader("BarRecipeCategoryId"), 0)
-                x.BarRecipeName = PosExtensions.Common.DbHelpers.IsStringNullOrEmpty(reader("BarRecipeName"), 0)
-                x.BarRecipeIngredients = PosExtensions.Common.DbHelpers.IsStringNullOrEmpty(reader("BarRecipeIngredients"), 0)
-                x.BarRecipeDesc = PosExtensions.Common.DbHelpers.IsStringNullOrEmpty(reader("BarRecipeDesc"), 0)
-                x.ImageId = PosExtensions.Common.DbHelpers.IsIntNullOrEmpty(reader("ImageId"), 0)
+                x.BarRecipeId = PosExtensions.Common.DbHelpers.IntOrDefault(reader("BarRecipeId"), 0)
+                x.BarRecipeCategoryId = PosExtensions.Common.DbHelpers.IntOrDefault(reader("BarRecipeCategoryId"), 0)
+                x.BarRecipeName = PosExtensions.Common.DbHelpers.StringOrDefault(reader("BarRecipeName"), 0)
+                x.BarRecipeIngredients = PosExtensions.Common.DbHelpers.StringOrDefault(reader("BarRecipeIngredients"), 0)
+                x.BarRecipeDesc = PosExtensions.Common.DbHelpers.StringOrDefault(reader("BarRecipeDesc"), 0)
+                x.ImageId = PosExtensions.Common.DbHelpers.IntOrDefault(reader("ImageId"), 0)
                 ' The glass info is derived from ImageId, so this line must stay after ImageId is
                 ' set.
                 x.DrinkGlass = DrinkGlassInfoFromID(x.ImageId)

@@ -20,7 +20,7 @@ Partial Public Class OrderEntry
             Dim command As SqlCommand = New SqlCommand(SQL, cn)
             Dim reader As SqlDataReader = Await command.ExecuteReaderAsync
             While Await reader.ReadAsync
-                FloatTotal = DbHelpers.IsDoubleNullOrEmpty(reader("BarTabTotal"), 0.0)
+                FloatTotal = DbHelpers.DoubleOrDefault(reader("BarTabTotal"), 0.0)
             End While
             command.Dispose()
             reader.Close()
@@ -45,7 +45,7 @@ Partial Public Class OrderEntry
             Dim command As SqlCommand = New SqlCommand(SQL, cn)
             Dim reader As SqlDataReader = Await command.ExecuteReaderAsync
             While Await reader.ReadAsync
-                IntBarTabId = DbHelpers.IsIntNullOrEmpty(reader("BarTabId"), 0)
+                IntBarTabId = DbHelpers.IntOrDefault(reader("BarTabId"), 0)
             End While
             command.Dispose()
             reader.Close()
@@ -79,7 +79,7 @@ Partial Public Class OrderEntry
             Dim command As SqlCommand = New SqlCommand(SQL, cn)
             Dim reader As SqlDataReader = Await command.ExecuteReaderAsync
             While Await reader.ReadAsync
-                FloatTotal = DbHelpers.IsDoubleNullOrEmpty(reader("Amount"), 0.0)
+                FloatTotal = DbHelpers.DoubleOrDefault(reader("Amount"), 0.0)
             End While
             command.Dispose()
             reader.Close()
@@ -103,7 +103,7 @@ Partial Public Class OrderEntry
             Dim reader As SqlDataReader = Await command.ExecuteReaderAsync
             ' With several matching rows, only the last one is kept.
             While Await reader.ReadAsync
-                TSID = DbHelpers.IsIntNullOrEmpty(reader("PreAuthTransactionId"), 0)
+                TSID = DbHelpers.IntOrDefault(reader("PreAuthTransactionId"), 0)
             End While
             command.Dispose()
             reader.Close()

@@ -74,7 +74,7 @@ Partial Public Class OrderEntry
             Do While Await dr.ReadAsync
                 ' A null name reads as empty. With no row the result stays empty, and if several
                 ' rows match, the last one read wins.
-                Result = DbHelpers.IsStringNullOrEmpty(dr("CustomerName"), String.Empty)
+                Result = DbHelpers.StringOrDefault(dr("CustomerName"), String.Empty)
             Loop
             cm.Dispose()
             dr.Close()
@@ -106,7 +106,7 @@ Partial Public Class OrderEntry
             Do While Await dr.ReadAsync
                 ' A null pre-auth id counts as 0, so only a positive id marks the tab as
                 ' pre-authorised.
-                Dim val As Integer = DbHelpers.IsIntNullOrEmpty(dr("PreAuthTransactionId"), 0)
+                Dim val As Integer = DbHelpers.IntOrDefault(dr("PreAuthTransactionId"), 0)
                 Result = (val > 0)
             Loop
             cm.Dispose()

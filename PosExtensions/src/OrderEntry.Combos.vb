@@ -25,24 +25,24 @@ Partial Public Class OrderEntry
             Dim Com As Combo
             While Await dr.ReadAsync
                 Com = New Combo
-                Com.ComboID = IsIntNullOrEmpty(dr("ComboID"), 0)
-                Com.Description = IsStringNullOrEmpty(dr("Description"), "COMBO")
-                Com.Disable = IsBoolNullOrEmpty(dr("Disable"), False)
-                Com.Price = IsDoubleNullOrEmpty(dr("Price"), 0)
-                Com.Upsize = IsDoubleNullOrEmpty(dr("Upsize"), 0)
+                Com.ComboID = IntOrDefault(dr("ComboID"), 0)
+                Com.Description = StringOrDefault(dr("Description"), "COMBO")
+                Com.Disable = BoolOrDefault(dr("Disable"), False)
+                Com.Price = DoubleOrDefault(dr("Price"), 0)
+                Com.Upsize = DoubleOrDefault(dr("Upsize"), 0)
                 ' NULL dates in Expires, TimeOn and TimeOff become the current time rather than
                 ' staying empty.
-                Com.Expires = IsDateNullOrEmpty(dr("Expires"), Now)
-                Com.TimeOn = IsDateNullOrEmpty(dr("TimeOn"), Now)
+                Com.Expires = DateOrDefault(dr("Expires"), Now)
+                Com.TimeOn = DateOrDefault(dr("TimeOn"), Now)
                 ' Keeps only the time of day, so 11:30:00 on any date gives a span of 11:30:00.
                 Com.TimeSpanOn = New TimeSpan(Hour(CDate(dr("TimeOn"))), Minute(CDate(dr("TimeOn"))), Second(CDate(dr("TimeOn"))))
-                Com.TimeOff = IsDateNullOrEmpty(dr("TimeOff"), Now)
+                Com.TimeOff = DateOrDefault(dr("TimeOff"), Now)
                 Com.TimeSpanOff = New TimeSpan(Hour(CDate(dr("TimeOff"))), Minute(CDate(dr("TimeOff"))), Second(CDate(dr("TimeOff"))))
-                Com.Category1 = IsIntNullOrEmpty(dr("Category1"), 0)
-                Com.Category2 = IsIntNullOrEmpty(dr("Category2"), 0)
-                Com.Category3 = IsIntNullOrEmpty(dr("Category3"), 0)
-                Com.Category4 = IsIntNullOrEmpty(dr("Category4"), 0)
-                Com.Category5 = IsIntNullOrEmpty(dr("Category5"), 0)
+                Com.Category1 = IntOrDefault(dr("Category1"), 0)
+                Com.Category2 = IntOrDefault(dr("Category2"), 0)
+                Com.Category3 = IntOrDefault(dr("Category3"), 0)
+                Com.Category4 = IntOrDefault(dr("Category4"), 0)
+                Com.Category5 = IntOrDefault(dr("Category5"), 0)
                 Coms.Add(Com)
             End While
             dr.Close()
@@ -119,7 +119,7 @@ Partial Public Class OrderEntry
             Dim cmd As New SqlCommand(strSql, cn)
             Dim dr As SqlDataReader = Await cmd.ExecuteReaderAsync
             While Await dr.ReadAsync
-                intReturn = IsIntNullOrEmpty(dr("ComboID"), 0)
+                intReturn = IntOrDefault(dr("ComboID"), 0)
             End While
             cmd.Dispose()
             dr.Close()

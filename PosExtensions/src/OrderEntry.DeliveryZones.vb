@@ -29,19 +29,19 @@ Partial Public Class OrderEntry
                     .ButtonPosition = oRd.Item("ButtonPosition")
                     ' A null or empty name becomes "DELIVERY ZONE", and an empty description falls
                     ' back to that name.
-                    .ZoneName = DbHelpers.IsStringNullOrEmpty(oRd.Item("ZoneName"), "DELIVERY ZONE")
-                    .ZoneDescription = DbHelpers.IsStringNullOrEmpty(oRd.Item("ZoneDescription"), .ZoneName)
+                    .ZoneName = DbHelpers.StringOrDefault(oRd.Item("ZoneName"), "DELIVERY ZONE")
+                    .ZoneDescription = DbHelpers.StringOrDefault(oRd.Item("ZoneDescription"), .ZoneName)
                     .ZoneNameDisplay = .ZoneDescription
                     ' A null or non-numeric charge becomes 0, and a missing tax rate becomes 5.
                     .ZoneCharge = If(IsNumeric(oRd.Item("ZoneCharge")), oRd.Item("ZoneCharge"), 0R)
                     .TaxRateId = If(IsNumeric(oRd.Item("TaxRateId")), oRd.Item("TaxRateId"), 5S)
                     .Disable = oRd.Item("Disable")
-                    .FreeLimit = DbHelpers.IsDoubleNullOrEmpty(oRd.Item("FreeLimit"))
+                    .FreeLimit = DbHelpers.DoubleOrDefault(oRd.Item("FreeLimit"))
 
                     ' StoreId is read only in call-center mode; otherwise every zone gets StoreId
                     ' 0.
                     If SettingsHelpers.StartupParameters.IsCallCenter Then
-                        .StoreId = DbHelpers.IsStringNullOrEmpty(oRd.Item("StoreId"))
+                        .StoreId = DbHelpers.StringOrDefault(oRd.Item("StoreId"))
                     Else
                         .StoreId = 0
                     End If

@@ -22,16 +22,16 @@ Partial Public Class OrderEntry
 				' When start and end give the same short time, no time window is shown, only the
 				' expiry date.
 				row.DiscountExpiresDescription = If(row.StartTime.Value.ToShortTimeString = row.EndTime.Value.ToShortTimeString, "EXPIRES " & row.EndDate.Value.ToShortDateString, Format(row.StartTime, "h:mm tt") & " - " & Format(row.EndTime, "h:mm tt") & " EXPIRES " & row.EndDate.Value.ToShortDateString)
-				Dim startTime = Common.DbHelpers.IsDateNullOrEmpty(row.StartTime, CDate(System.DateTime.MinValue.ToShortTimeString))
+				Dim startTime = Common.DbHelpers.DateOrDefault(row.StartTime, CDate(System.DateTime.MinValue.ToShortTimeString))
 				row.TimeSpanOn = New TimeSpan(Hour(startTime), Minute(startTime), Second(startTime))
 				' Keeps only the short-time text, so seconds kept in TimeSpanOn are dropped here.
 				row.StartTime = CDate(startTime.ToShortTimeString)
-				Dim endTime = Common.DbHelpers.IsDateNullOrEmpty(row.EndTime, CDate(System.DateTime.MinValue.ToShortTimeString))
+				Dim endTime = Common.DbHelpers.DateOrDefault(row.EndTime, CDate(System.DateTime.MinValue.ToShortTimeString))
 				row.TimeSpanOff = New TimeSpan(Hour(endTime), Minute(endTime), Second(endTime))
 				row.EndTime = CDate(endTime.ToShortTimeString)
 				' StoreId is kept only in call-center mode; elsewhere it is always 0.
 				If StartupParameters.IsCallCenter Then
-					row.StoreId = Common.DbHelpers.IsStringNullOrEmpty(row.StoreId, String.Empty)
+					row.StoreId = Common.DbHelpers.StringOrDefault(row.StoreId, String.Empty)
 				Else
 					row.StoreId = 0
 				End If

@@ -39,12 +39,12 @@ Partial Public Class OrderEntry
                     .Mandatory = dr("Mandatory")
                     .IncludeModifiers = dr("IncludeModifiers")
                     .ItemType = dr("ItemType")
-                    .Amount = DbHelpers.IsDoubleNullOrEmpty(dr("Amount"), 0)
+                    .Amount = DbHelpers.DoubleOrDefault(dr("Amount"), 0)
 
                     ' StoreId is read only in call-center mode. Otherwise every assignment gets
                     ' store 0.
                     If StartupParameters.IsCallCenter Then
-                        .StoreId = DbHelpers.IsStringNullOrEmpty(dr("StoreId"), String.Empty)
+                        .StoreId = DbHelpers.StringOrDefault(dr("StoreId"), String.Empty)
                     Else
                         .StoreId = 0
                     End If

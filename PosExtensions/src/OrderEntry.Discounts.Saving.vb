@@ -52,8 +52,8 @@ Partial Public Class OrderEntry
             While Await dr.ReadAsync
                 ' A null id becomes 0 and a null name becomes "-", so every row still yields a
                 ' pair.
-                Dim Value As Integer = DbHelpers.IsIntNullOrEmpty(dr(0), 0)
-                Dim Description As String = DbHelpers.IsStringNullOrEmpty(dr(1), "-")
+                Dim Value As Integer = DbHelpers.IntOrDefault(dr(0), 0)
+                Dim Description As String = DbHelpers.StringOrDefault(dr(1), "-")
                 ReturnItem.Add(New DescriptionIntegerValuePair With {.Value = Value, .Description = Description})
             End While
             cmd.Dispose()
@@ -94,7 +94,7 @@ Partial Public Class OrderEntry
             Dim dr As SqlDataReader = Await New SqlCommand(DatabaseRoutines.CleanSql(SQL), cn).ExecuteReaderAsync
             While Await dr.ReadAsync
                 ' A null GuestId also counts as guest 1, the same value returned on error.
-                GuestId = DbHelpers.IsIntNullOrEmpty(dr("GuestId"), 1)
+                GuestId = DbHelpers.IntOrDefault(dr("GuestId"), 1)
             End While
             dr.Close()
             cn.Close()

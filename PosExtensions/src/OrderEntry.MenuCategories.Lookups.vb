@@ -57,7 +57,7 @@ Partial Public Class OrderEntry
             sd = Await sc.ExecuteReaderAsync
             ' If several rows come back, the last one read wins. With no rows the value stays "".
             Do While Await sd.ReadAsync
-                hasUpcharge = IsStringNullOrEmpty(sd.Item("b"), "")
+                hasUpcharge = StringOrDefault(sd.Item("b"), "")
             Loop
             sc.Dispose()
             sd.Close()
@@ -90,7 +90,7 @@ Partial Public Class OrderEntry
             sc.Parameters.AddWithValue("@barItemId", barItemId)
             sd = Await sc.ExecuteReaderAsync
             Do While Await sd.ReadAsync
-                upchargeName = IsStringNullOrEmpty(sd.Item("b"), "")
+                upchargeName = StringOrDefault(sd.Item("b"), "")
             Loop
             sc.Dispose()
             sd.Close()
@@ -123,7 +123,7 @@ Partial Public Class OrderEntry
             sc.Parameters.AddWithValue("@menuCategoryId", menuCategoryId)
             sd = Await sc.ExecuteReaderAsync
             Do While Await sd.ReadAsync
-                menuCategoryName = IsStringNullOrEmpty(sd.Item("MenuCategoryName"), "NULL VALUE")
+                menuCategoryName = StringOrDefault(sd.Item("MenuCategoryName"), "NULL VALUE")
             Loop
             sc.Dispose()
             sd.Close()

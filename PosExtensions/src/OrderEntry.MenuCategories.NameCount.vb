@@ -15,7 +15,7 @@ Partial Public Class OrderEntry
             ' If no row matches, the loop never runs and the empty string is returned; if several
             ' rows match, the last one read wins.
             While Await reader.ReadAsync()
-                labelText = Common.DbHelpers.IsStringNullOrEmpty(reader("MenuCategoryName"), "Empty")
+                labelText = Common.DbHelpers.StringOrDefault(reader("MenuCategoryName"), "Empty")
             End While
             command.Dispose()
             reader.Close()

@@ -31,9 +31,9 @@ Partial Public Class OrderEntry
                     ' wins.
                     Do While Await dr.ReadAsync
                         With output
-                            .BarTabId = IsIntNullOrEmpty(dr("BarTabId"), 0)
-                            .CustomerName = IsStringNullOrEmpty(dr("CustomerName"), "NO NAME")
-                            .PreAuthTransactionId = IsIntNullOrEmpty(dr("PreAuthTransactionId"), 0)
+                            .BarTabId = IntOrDefault(dr("BarTabId"), 0)
+                            .CustomerName = StringOrDefault(dr("CustomerName"), "NO NAME")
+                            .PreAuthTransactionId = IntOrDefault(dr("PreAuthTransactionId"), 0)
                             ' A pre-auth id above zero splits the two rows 0.5/0.5, e.g. id 1234
                             ' gives warning 0.5 and caption 0.5. Zero gives warning 0 and caption
                             ' 1.
@@ -44,11 +44,11 @@ Partial Public Class OrderEntry
                             .BarTabTypeID = If(.PreAuthTransactionId = 0, eBarTabTypeID.NameOnly, eBarTabTypeID.PreAuth)
                             ' A null stamp becomes the current time, so it cannot show when the
                             ' tab was saved.
-                            .TimeDateStamp = IsDateNullOrEmpty(dr("TimeDateStamp"), Now)
-                            .TicketId = IsIntNullOrEmpty(dr("TicketId"), 0)
-                            .Amount = IsDoubleNullOrEmpty(dr("Amount"), 0.00)
-                            .BarTabNumber = IsDoubleNullOrEmpty(dr("BarTabNumber"), 0.00)
-                            .Hide = IsBoolNullOrEmpty(dr("Hide"), False)
+                            .TimeDateStamp = DateOrDefault(dr("TimeDateStamp"), Now)
+                            .TicketId = IntOrDefault(dr("TicketId"), 0)
+                            .Amount = DoubleOrDefault(dr("Amount"), 0.00)
+                            .BarTabNumber = DoubleOrDefault(dr("BarTabNumber"), 0.00)
+                            .Hide = BoolOrDefault(dr("Hide"), False)
                         End With
                     Loop
 
@@ -111,16 +111,16 @@ Partial Public Class OrderEntry
                 Do While Await dr.ReadAsync()
                     discountsLogItem = New DiscountsLog
                     With discountsLogItem
-                        .DiscountLogId = IsIntNullOrEmpty(dr("DiscountLogId"), 0)
-                        .DiscountId = IsIntNullOrEmpty(dr("DiscountId"), 0)
-                        .TaxRateId = IsIntNullOrEmpty(dr("TaxRateID"), 0)
-                        .TicketId = IsIntNullOrEmpty(dr("TicketId"), 0)
-                        .TotalAmount = IsDoubleNullOrEmpty(dr("TotalAmount"), 0.00)
-                        .TotalItems = IsIntNullOrEmpty(dr("TotalItems"), 0)
-                        .UserId = IsIntNullOrEmpty(dr("UserId"), 0)
+                        .DiscountLogId = IntOrDefault(dr("DiscountLogId"), 0)
+                        .DiscountId = IntOrDefault(dr("DiscountId"), 0)
+                        .TaxRateId = IntOrDefault(dr("TaxRateID"), 0)
+                        .TicketId = IntOrDefault(dr("TicketId"), 0)
+                        .TotalAmount = DoubleOrDefault(dr("TotalAmount"), 0.00)
+                        .TotalItems = IntOrDefault(dr("TotalItems"), 0)
+                        .UserId = IntOrDefault(dr("UserId"), 0)
                         ' Each row opens its own extra connection for the name, so the cost grows
                         ' with the number of discounts.
-                        .PrintText = Await DiscountNameFromId(IsIntNullOrEmpty(.DiscountId, 0))
+                        .PrintText = Await DiscountNameFromId(IntOrDefault(.DiscountId, 0))
                     End With
                     output.Add(discountsLogItem)
                 Loop
@@ -196,14 +196,14 @@ Partial Public Class OrderEntry
                 Do While Await dr.ReadAsync
                     tableItem = New DiscountsLog
                     With dr
-                        tableItem.DiscountLogId = IsIntNullOrEmpty(.Item("DiscountLogId"), 0)
-                        tableItem.DiscountId = IsIntNullOrEmpty(.Item("DiscountId"), 0)
-                        tableItem.TaxRateId = IsIntNullOrEmpty(.Item("TaxRateID"), 0)
-                        tableItem.TicketId = IsIntNullOrEmpty(.Item("TicketId"), 0)
-                        tableItem.TotalAmount = IsDoubleNullOrEmpty(.Item("TotalAmount"), 0.00)
-                        tableItem.TotalItems = IsIntNullOrEmpty(.Item("TotalItems"), 0)
-                        tableItem.UserId = IsIntNullOrEmpty(.Item("UserId"), 0)
-                        tableItem.PrintText = IsStringNullOrEmpty(.Item("PrintText"), 0)
+                        tableItem.DiscountLogId = IntOrDefault(.Item("DiscountLogId"), 0)
+                        tableItem.DiscountId = IntOrDefault(.Item("DiscountId"), 0)
+                        tableItem.TaxRateId = IntOrDefault(.Item("TaxRateID"), 0)
+                        tableItem.TicketId = IntOrDefault(.Item("TicketId"), 0)
+                        tableItem.TotalAmount = DoubleOrDefault(.Item("TotalAmount"), 0.00)
+                        tableItem.TotalItems = IntOrDefault(.Item("TotalItems"), 0)
+                        tableItem.UserId = IntOrDefault(.Item("UserId"), 0)
+                        tableItem.PrintText = StringOrDefault(.Item("PrintText"), 0)
                     End With
                     output.Add(tableItem)
                 Loop

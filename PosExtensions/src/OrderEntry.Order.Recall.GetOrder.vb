@@ -36,79 +36,79 @@ Partial Public Class OrderEntry
                             With order
                                 ' A null timestamp reads back as the current time, so a missing
                                 ' value looks like a fresh order.
-                                .TimeDateStamp = IsDateNullOrEmpty(DReader("TimeDateStamp"), Now)
-                                .OrderStarted = IsDateNullOrEmpty(DReader("OrderStarted"), Now)
-                                .CustomerDetailsId = IsIntNullOrEmpty(DReader("CustomerDetailsId"), 0)
+                                .TimeDateStamp = DateOrDefault(DReader("TimeDateStamp"), Now)
+                                .OrderStarted = DateOrDefault(DReader("OrderStarted"), Now)
+                                .CustomerDetailsId = IntOrDefault(DReader("CustomerDetailsId"), 0)
                                 ' Delivery zone and tax-exempt status are looked up only for a
                                 ' positive customer id. Otherwise they keep their defaults.
                                 If .CustomerDetailsId > 0 Then
                                     .DeliveryZoneId = Await _customerInfo.DeliveryZoneIdFromCustomerDetailsId(CInt(.CustomerDetailsId))
                                     .TaxExempt = Await _customerInfo.GetTaxExemptStatusByCustomerDetailsId(CInt(.CustomerDetailsId))
                                 End If
-                                .Discount = IsDoubleNullOrEmpty(DReader("Discount"), 0D)
-                                .CompUserId = IsIntNullOrEmpty(DReader("CompUserId"), 0)
-                                .CombineUserId = IsIntNullOrEmpty(DReader("CombineUserId"), 0)
-                                .BarTabId = IsIntNullOrEmpty(DReader("BarTabId"), 0)
+                                .Discount = DoubleOrDefault(DReader("Discount"), 0D)
+                                .CompUserId = IntOrDefault(DReader("CompUserId"), 0)
+                                .CombineUserId = IntOrDefault(DReader("CombineUserId"), 0)
+                                .BarTabId = IntOrDefault(DReader("BarTabId"), 0)
                                 If .BarTabId > 0 Then
                                     .BarTab = Await GetBarTab(CInt(.BarTabId))
                                 End If
-                                .TicketId = IsIntNullOrEmpty(DReader("TicketId"), 0)
+                                .TicketId = IntOrDefault(DReader("TicketId"), 0)
                                 ' OriginalTicketId, OrderId and OrderIdText all start as the
                                 ' stored ticket number.
                                 .OriginalTicketId = .TicketId
                                 .OrderId = .TicketId
                                 .OrderIdText = .OrderId.ToString
-                                .Void = IsBoolNullOrEmpty(DReader("Void"), False)
-                                .VoidReasonId = IsIntNullOrEmpty(DReader("VoidReasonId"), 0)
-                                .Settled = IsBoolNullOrEmpty(DReader("Settled"), False)
+                                .Void = BoolOrDefault(DReader("Void"), False)
+                                .VoidReasonId = IntOrDefault(DReader("VoidReasonId"), 0)
+                                .Settled = BoolOrDefault(DReader("Settled"), False)
                                 If .VoidReasonId > 0 Then
                                     .VoidReasonText = Await TempRoutinesNeedToUpdate.VoidReasonFromId(CInt(.VoidReasonId))
                                 Else
                                     .VoidReasonText = String.Empty
                                 End If
-                                .VoidUserId = IsIntNullOrEmpty(DReader("VoidUserId"), 0)
+                                .VoidUserId = IntOrDefault(DReader("VoidUserId"), 0)
                                 If .VoidUserId > 0 Then
                                     .VoidUserNameFirstLastInitial = Await PosExtensions.Utilities.MiscUtilities.UserFirstLastInitial(CInt(.VoidUserId))
                                 Else
                                     .VoidUserNameFirstLastInitial = String.Empty
                                 End If
-                                .TerminalId = IsIntNullOrEmpty(DReader("TerminalId"), 0)
-                                .Guests = IsIntNullOrEmpty(DReader("Guests"), 0)
-                                .SeatingChartId = IsIntNullOrEmpty(DReader("SeatingChartId"), 0)
-                                .Subtotal = IsDoubleNullOrEmpty(DReader("Subtotal"), 0D)
-                                .Tax1 = IsDoubleNullOrEmpty(DReader("Tax1"), 0D)
-                                .Tax2 = IsDoubleNullOrEmpty(DReader("Tax2"), 0D)
-                                .Tax3 = IsDoubleNullOrEmpty(DReader("Tax3"), 0D)
-                                .OrderTypeId = IsIntNullOrEmpty(DReader("OrderTypeId"), 0)
-                                .UserId = IsIntNullOrEmpty(DReader("UserId"), 0)
+                                .TerminalId = IntOrDefault(DReader("TerminalId"), 0)
+                                .Guests = IntOrDefault(DReader("Guests"), 0)
+                                .SeatingChartId = IntOrDefault(DReader("SeatingChartId"), 0)
+                                .Subtotal = DoubleOrDefault(DReader("Subtotal"), 0D)
+                                .Tax1 = DoubleOrDefault(DReader("Tax1"), 0D)
+                                .Tax2 = DoubleOrDefault(DReader("Tax2"), 0D)
+                                .Tax3 = DoubleOrDefault(DReader("Tax3"), 0D)
+                                .OrderTypeId = IntOrDefault(DReader("OrderTypeId"), 0)
+                                .UserId = IntOrDefault(DReader("UserId"), 0)
                                 .UserNameFirstLastInitial = Await PosExtensions.Utilities.MiscUtilities.UserFirstLastInitial(CInt(.UserId))
-                                .DelayOrder = IsBoolNullOrEmpty(DReader("DelayOrder"), False)
+                                .DelayOrder = BoolOrDefault(DReader("DelayOrder"), False)
                                 ' A null DelayOrderDateTime becomes the current time, so
                                 ' DelayOrder is what tells whether the order is really delayed.
-                                .DelayOrderDateTime = IsDateNullOrEmpty(DReader("DelayOrderDateTime"), Now)
-                                .GratuityTypeID = IsIntNullOrEmpty(DReader("GratuityTypeID"), 0)
-                                .GratuityAmount = IsDoubleNullOrEmpty(DReader("GratuityAmount"), 0D)
-                                .DeliveryCharge = IsDoubleNullOrEmpty(DReader("DeliveryCharge"), 0D)
-                                .SurchargeAmount = IsDoubleNullOrEmpty(DReader("SurchargeAmount"), 0D)
-                                .RefundId = IsIntNullOrEmpty(DReader("RefundId"), 0)
-                                .LoyaltyCard.LoyaltyCardId = IsIntNullOrEmpty(DReader("LoyaltyCardId"), 0)
-                                .LoyaltyCard.TrackData = IsStringNullOrEmpty(DReader("LoyaltyCardTrack"), String.Empty)
-                                .LoyaltyBonusAmount = IsDoubleNullOrEmpty(DReader("LoyaltyCardBonus"), 0D)
-                                .WebOrderId = IsIntNullOrEmpty(DReader("WebOrderId"), 0)
-                                .Notes = IsStringNullOrEmpty(DReader("Notes"), String.Empty)
-                                .CustomerName = IsStringNullOrEmpty(DReader("CustomerName"), String.Empty)
-                                .DrawerResetId = IsIntNullOrEmpty(DReader("DrawerResetId"), 0)
-                                .Split = IsIntNullOrEmpty(DReader("Split"), 0)
-                                .ThirdPartyId = IsStringNullOrEmpty(DReader("ThirdPartyId"), String.Empty)
-                                .UberEatsOrderId = IsStringNullOrEmpty(DReader("UberEatsOrderId"), String.Empty)
+                                .DelayOrderDateTime = DateOrDefault(DReader("DelayOrderDateTime"), Now)
+                                .GratuityTypeID = IntOrDefault(DReader("GratuityTypeID"), 0)
+                                .GratuityAmount = DoubleOrDefault(DReader("GratuityAmount"), 0D)
+                                .DeliveryCharge = DoubleOrDefault(DReader("DeliveryCharge"), 0D)
+                                .SurchargeAmount = DoubleOrDefault(DReader("SurchargeAmount"), 0D)
+                                .RefundId = IntOrDefault(DReader("RefundId"), 0)
+                                .LoyaltyCard.LoyaltyCardId = IntOrDefault(DReader("LoyaltyCardId"), 0)
+                                .LoyaltyCard.TrackData = StringOrDefault(DReader("LoyaltyCardTrack"), String.Empty)
+                                .LoyaltyBonusAmount = DoubleOrDefault(DReader("LoyaltyCardBonus"), 0D)
+                                .WebOrderId = IntOrDefault(DReader("WebOrderId"), 0)
+                                .Notes = StringOrDefault(DReader("Notes"), String.Empty)
+                                .CustomerName = StringOrDefault(DReader("CustomerName"), String.Empty)
+                                .DrawerResetId = IntOrDefault(DReader("DrawerResetId"), 0)
+                                .Split = IntOrDefault(DReader("Split"), 0)
+                                .ThirdPartyId = StringOrDefault(DReader("ThirdPartyId"), String.Empty)
+                                .UberEatsOrderId = StringOrDefault(DReader("UberEatsOrderId"), String.Empty)
                                 ' A call-center terminal treats every ticket as a call-center
                                 ' order. A store terminal does so only when CallCenterTicketId is
                                 ' non-zero.
                                 If StartupParameters.IsCallCenter Then
-                                    .StoreId = IsStringNullOrEmpty(DReader("StoreId"), String.Empty)
+                                    .StoreId = StringOrDefault(DReader("StoreId"), String.Empty)
                                     .IsCallCenterOrder = True
                                 Else
-                                    .CallCenterTicketId = IsIntNullOrEmpty(DReader("CallCenterTicketId"), 0)
+                                    .CallCenterTicketId = IntOrDefault(DReader("CallCenterTicketId"), 0)
                                     .IsCallCenterOrder = .CallCenterTicketId <> 0
                                 End If
                             End With

@@ -26,7 +26,7 @@ Partial Public Class OrderEntry
       dr = Await cmd.ExecuteReaderAsync
       ' If several rows match, the last one read wins.
       While Await dr.ReadAsync
-        storeId = IsStringNullOrEmpty(dr("StoreId"), String.Empty)
+        storeId = StringOrDefault(dr("StoreId"), String.Empty)
       End While
       cmd.Dispose()
       dr.Close()

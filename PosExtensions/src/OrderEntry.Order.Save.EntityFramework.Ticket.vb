@@ -28,7 +28,7 @@ Partial Public Class OrderEntry
                     mSqlString &= If(StartupParameters.IsCallCenter, ")", ", CallCenterTicketId) ")
                     mSqlString &= "VALUES(" & mOrder.UserId & "," & mOrder.CustomerDetailsId & ", '" & EscapeSqlLiteral(mOrder.CustomerName) & "', " & Str(mOrder.Subtotal) & "," & order.Guests & "," & Str(mOrder.Tax1) & "," & Str(mOrder.Tax2)
                     mSqlString &= "," & Str(mOrder.Tax3) & "," & Str(mOrder.BarTaxInc1) & "," & Str(mOrder.BarTaxInc2) & "," & Str(mOrder.BarTaxInc3) & "," & mOrder.OrderTypeId
-                    mSqlString &= "," & mOrder.SeatingChartId & "," & Str(mOrder.Discount) & "," & mOrder.TerminalId & ", 0, " & DbHelpers.IsIntNullOrEmpty(mOrder.SplitUserId, 0) & ","
+                    mSqlString &= "," & mOrder.SeatingChartId & "," & Str(mOrder.Discount) & "," & mOrder.TerminalId & ", 0, " & DbHelpers.IntOrDefault(mOrder.SplitUserId, 0) & ","
                     mSqlString &= Math.Abs(CInt(mOrder.DelayOrder)) & ", " & MiscUtilities.MakeUSDate(mOrder.DelayOrderDateTime) & ", GetDate(), " & mOrder.GratuityTypeID
                     mSqlString &= ", " & Str(mOrder.GratuityAmount) & ", " & Str(mOrder.DeliveryCharge) & ", " & Str(mOrder.SurchargeAmount) & ", " & mOrder.LoyaltyCard.LoyaltyCardId
                     mSqlString &= ", " & Str(mOrder.LoyaltyBonusAmount) & ", " & mOrder.WebOrderId & ", N'" & DatabaseRoutines.CleanSql(Trim(mOrder.Notes)) & "', N'" & EscapeSqlLiteral(mOrder.LoyaltyCard.TrackData) & "'"

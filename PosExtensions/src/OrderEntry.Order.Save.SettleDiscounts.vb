@@ -40,7 +40,7 @@ Partial Public Class OrderEntry
             Dim rs = Await (New SqlCommand(DatabaseRoutines.CleanSql(sql), currConn)).ExecuteReaderAsync
             ' Top 1 with descending order means this loop runs at most once.
             While Await rs.ReadAsync
-                Dim newGuestId As Integer = DbHelpers.IsIntNullOrEmpty(rs!GuestId, 1)
+                Dim newGuestId As Integer = DbHelpers.IntOrDefault(rs!GuestId, 1)
                 i = newGuestId
             End While
             rs.Close()

@@ -33,62 +33,62 @@ Partial Public Class OrderEntry
                 ' nameless order type shows as "-".
                 Dim item = New OrderType With
                 {
-                    .OrderTypeId = IsIntNullOrEmpty(rdr("OrderTypeId"), 0),
-                    .OrderType1 = IsStringNullOrEmpty(rdr("OrderType"), "-"),
-                    .ButtonPosition = IsIntNullOrEmpty(rdr("ButtonPosition"), 0),
-                    .ButtonImageId = IsIntNullOrEmpty(rdr("ButtonImageId"), 0),
-                    .Disable = IsBoolNullOrEmpty(rdr("Disable"), False),
-                    .StartupCategories = IsIntNullOrEmpty(rdr("StartupCategories"), 0),
-                    .SurchargeType = IsIntNullOrEmpty(rdr("SurchargeType"), 0),
-                    .SurchargeText = IsStringNullOrEmpty(rdr("SurchargeText"), ""),
-                    .SurchargeAmount = IsDoubleNullOrEmpty(rdr("SurchargeAmount"), 0),
-                    .SurchargeTaxRateId = IsIntNullOrEmpty(rdr("SurchargeTaxRateId"), 0),
-                    .ChargeTakeoutContainers = IsBoolNullOrEmpty(rdr("ChargeTakeoutContainers"), False),
-                    .NonTaxable = IsBoolNullOrEmpty(rdr("NonTaxable"), False),
-                    .TaxInclusive = IsBoolNullOrEmpty(rdr("TaxInclusive"), False),
-                    .MandatoryGratuity = IsBoolNullOrEmpty(rdr("MandatoryGratuity"), False),
-                    .GratuityAmount = IsDoubleNullOrEmpty(rdr("GratuityAmount"), 0),
-                    .IncludeTaxInGratuityCalculation = IsBoolNullOrEmpty(rdr("IncludeTaxInGratuityCalculation"), False),
-                    .ExcludeDiscountFromMandatoryGratuity = IsBoolNullOrEmpty(rdr("ExcludeDiscountFromMandatoryGratuity"), False),
-                    .MinimumGuestsForGratuity = IsIntNullOrEmpty(rdr("MinimumGuestsForGratuity"), 0),
-                    .PrintSuggestedGratuities = IsBoolNullOrEmpty(rdr("PrintSuggestedGratuities"), False),
-                    .PrintBlockLettersTop = IsBoolNullOrEmpty(rdr("PrintBlockLettersTop"), False),
-                    .PrintBlockLettersBottom = IsBoolNullOrEmpty(rdr("PrintBlockLettersBottom"), False),
-                    .PrintBlockLettersRemoteTop = IsBoolNullOrEmpty(rdr("PrintBlockLettersRemoteTop"), False),
-                    .PrintBlockLettersRemoteBottom = IsBoolNullOrEmpty(rdr("PrintBlockLettersRemoteBottom"), False),
-                    .PrintLargeTicketIdAtBottom = IsBoolNullOrEmpty(rdr("PrintLargeTicketIdAtBottom"), False),
-                    .PrintTicketItemCount = IsBoolNullOrEmpty(rdr("PrintTicketItemCount"), False),
-                    .PrintLabels = IsBoolNullOrEmpty(rdr("PrintLabels"), False),
-                    .ShowMenuItems = IsBoolNullOrEmpty(rdr("ShowMenuItems"), True),
-                    .ShowRooms = IsBoolNullOrEmpty(rdr("ShowRooms"), False),
-                    .ShowGuestSelect = IsBoolNullOrEmpty(rdr("ShowGuestSelect"), False),
-                    .ShowCustomerInfo = IsBoolNullOrEmpty(rdr("ShowCustomerInfo"), False),
-                    .ShowDeliveryZones = IsBoolNullOrEmpty(rdr("ShowDeliveryZones"), False),
-                    .ShowPhoneNumber = IsBoolNullOrEmpty(rdr("ShowPhoneNumber"), False),
-                    .ForceBeverageSelection = IsBoolNullOrEmpty(rdr("ForceBeverageSelection"), False),
-                    .StayOnOrderEntryScreen = IsBoolNullOrEmpty(rdr("StayOnOrderEntryScreen"), False),
-                    .AutoPrintReceipt = IsBoolNullOrEmpty(rdr("AutoPrintReceipt"), False),
-                    .LoyaltyCardPrompt = IsBoolNullOrEmpty(rdr("LoyaltyCardPrompt"), False)
+                    .OrderTypeId = IntOrDefault(rdr("OrderTypeId"), 0),
+                    .OrderType1 = StringOrDefault(rdr("OrderType"), "-"),
+                    .ButtonPosition = IntOrDefault(rdr("ButtonPosition"), 0),
+                    .ButtonImageId = IntOrDefault(rdr("ButtonImageId"), 0),
+                    .Disable = BoolOrDefault(rdr("Disable"), False),
+                    .StartupCategories = IntOrDefault(rdr("StartupCategories"), 0),
+                    .SurchargeType = IntOrDefault(rdr("SurchargeType"), 0),
+                    .SurchargeText = StringOrDefault(rdr("SurchargeText"), ""),
+                    .SurchargeAmount = DoubleOrDefault(rdr("SurchargeAmount"), 0),
+                    .SurchargeTaxRateId = IntOrDefault(rdr("SurchargeTaxRateId"), 0),
+                    .ChargeTakeoutContainers = BoolOrDefault(rdr("ChargeTakeoutContainers"), False),
+                    .NonTaxable = BoolOrDefault(rdr("NonTaxable"), False),
+                    .TaxInclusive = BoolOrDefault(rdr("TaxInclusive"), False),
+                    .MandatoryGratuity = BoolOrDefault(rdr("MandatoryGratuity"), False),
+                    .GratuityAmount = DoubleOrDefault(rdr("GratuityAmount"), 0),
+                    .IncludeTaxInGratuityCalculation = BoolOrDefault(rdr("IncludeTaxInGratuityCalculation"), False),
+                    .ExcludeDiscountFromMandatoryGratuity = BoolOrDefault(rdr("ExcludeDiscountFromMandatoryGratuity"), False),
+                    .MinimumGuestsForGratuity = IntOrDefault(rdr("MinimumGuestsForGratuity"), 0),
+                    .PrintSuggestedGratuities = BoolOrDefault(rdr("PrintSuggestedGratuities"), False),
+                    .PrintBlockLettersTop = BoolOrDefault(rdr("PrintBlockLettersTop"), False),
+                    .PrintBlockLettersBottom = BoolOrDefault(rdr("PrintBlockLettersBottom"), False),
+                    .PrintBlockLettersRemoteTop = BoolOrDefault(rdr("PrintBlockLettersRemoteTop"), False),
+                    .PrintBlockLettersRemoteBottom = BoolOrDefault(rdr("PrintBlockLettersRemoteBottom"), False),
+                    .PrintLargeTicketIdAtBottom = BoolOrDefault(rdr("PrintLargeTicketIdAtBottom"), False),
+                    .PrintTicketItemCount = BoolOrDefault(rdr("PrintTicketItemCount"), False),
+                    .PrintLabels = BoolOrDefault(rdr("PrintLabels"), False),
+                    .ShowMenuItems = BoolOrDefault(rdr("ShowMenuItems"), True),
+                    .ShowRooms = BoolOrDefault(rdr("ShowRooms"), False),
+                    .ShowGuestSelect = BoolOrDefault(rdr("ShowGuestSelect"), False),
+                    .ShowCustomerInfo = BoolOrDefault(rdr("ShowCustomerInfo"), False),
+                    .ShowDeliveryZones = BoolOrDefault(rdr("ShowDeliveryZones"), False),
+                    .ShowPhoneNumber = BoolOrDefault(rdr("ShowPhoneNumber"), False),
+                    .ForceBeverageSelection = BoolOrDefault(rdr("ForceBeverageSelection"), False),
+                    .StayOnOrderEntryScreen = BoolOrDefault(rdr("StayOnOrderEntryScreen"), False),
+                    .AutoPrintReceipt = BoolOrDefault(rdr("AutoPrintReceipt"), False),
+                    .LoyaltyCardPrompt = BoolOrDefault(rdr("LoyaltyCardPrompt"), False)
                 }
 
                 ' RewardsPrompt is read only outside call-center mode, so call-center items keep
                 ' the property's default.
                 If isCallCenter = False Then
-                    item.RewardsPrompt = IsBoolNullOrEmpty(rdr("RewardsPrompt"), False)
+                    item.RewardsPrompt = BoolOrDefault(rdr("RewardsPrompt"), False)
                 End If
 
-                item.QSCustomerNamePrompt = IsBoolNullOrEmpty(rdr("QSCustomerNamePrompt"), False)
-                item.BarMenuTaxIncluded = IsBoolNullOrEmpty(rdr("BarMenuTaxIncluded"), False)
-                item.RemoteDisplayColor = IsStringNullOrEmpty(rdr("RemoteDisplayColor"), "Black")
-                item.RemoteDisplayTextColor = IsStringNullOrEmpty(rdr("RemoteDisplayTextColor"), "Black")
+                item.QSCustomerNamePrompt = BoolOrDefault(rdr("QSCustomerNamePrompt"), False)
+                item.BarMenuTaxIncluded = BoolOrDefault(rdr("BarMenuTaxIncluded"), False)
+                item.RemoteDisplayColor = StringOrDefault(rdr("RemoteDisplayColor"), "Black")
+                item.RemoteDisplayTextColor = StringOrDefault(rdr("RemoteDisplayTextColor"), "Black")
                 ' A missing default category falls back to 1 rather than 0, unlike the other ids.
-                item.DefaultMenuCategoryId = IsIntNullOrEmpty(rdr("DefaultMenuCategoryId"), 1)
-                item.GuestAssignmentEnabled = IsBoolNullOrEmpty(rdr("GuestAssignmentEnabled"), False)
-                item.SRMCounterMode = IsBoolNullOrEmpty(rdr("SRMCounterMode"), False)
+                item.DefaultMenuCategoryId = IntOrDefault(rdr("DefaultMenuCategoryId"), 1)
+                item.GuestAssignmentEnabled = BoolOrDefault(rdr("GuestAssignmentEnabled"), False)
+                item.SRMCounterMode = BoolOrDefault(rdr("SRMCounterMode"), False)
                 ' This flag defaults to True, so an order type with no value still counts toward
                 ' the minimum tip declaration.
-                item.IncludeInMinimumTipDeclaration = IsBoolNullOrEmpty(rdr("IncludeInMinimumTipDeclaration"), True)
-                item.UseExactChangeForCash = IsBoolNullOrEmpty(rdr("UseExactChangeForCash"), False)
+                item.IncludeInMinimumTipDeclaration = BoolOrDefault(rdr("IncludeInMinimumTipDeclaration"), True)
+                item.UseExactChangeForCash = BoolOrDefault(rdr("UseExactChangeForCash"), False)
 
 
                 ' The display texts depend only on MandatoryGratuity; when it is off, the stored
@@ -109,12 +109,12 @@ Partial Public Class OrderEntry
                 ' StoreId is read only for call-center lists; other lists always get an empty
                 ' string.
                 If isCallCenter = True Then
-                    item.StoreId = IsStringNullOrEmpty(rdr("StoreId"), String.Empty)
+                    item.StoreId = StringOrDefault(rdr("StoreId"), String.Empty)
                 Else
                     item.StoreId = ""
                 End If
 
-                item.CallCenterEnabled = IsBoolNullOrEmpty(rdr("CallCenterEnabled"), False)
+                item.CallCenterEnabled = BoolOrDefault(rdr("CallCenterEnabled"), False)
 
                 ' On a tablet, order types that show a phone number are left out of the list.
                 If StartupParameters.IsTabletPos() Then

@@ -90,9 +90,9 @@ Partial Public Class OrderEntry
             rs = Await cmd.ExecuteReaderAsync()
             While Await rs.ReadAsync
                 Dim rr As New RefundReason
-                rr.RefundReasonId = DbHelpers.IsIntNullOrEmpty(rs.Item("RefundReasonId"), 0)
-                rr.RefundReason1 = DbHelpers.IsStringNullOrEmpty(rs.Item("RefundReason"), "-")
-                rr.Disabled = DbHelpers.IsBoolNullOrEmpty(rs.Item("Disabled"), False)
+                rr.RefundReasonId = DbHelpers.IntOrDefault(rs.Item("RefundReasonId"), 0)
+                rr.RefundReason1 = DbHelpers.StringOrDefault(rs.Item("RefundReason"), "-")
+                rr.Disabled = DbHelpers.BoolOrDefault(rs.Item("Disabled"), False)
                 sv.Add(rr)
             End While
 

@@ -28,7 +28,7 @@ Partial Public Class OrderEntry
             ' Top 1 returns at most one row. If no row matches, id stays 0, the same value
             ' returned on failure.
             While Await dbRead.ReadAsync
-                id = PosExtensions.Common.DbHelpers.IsIntNullOrEmpty(dbRead.Item("RefundReasonId"), 0)
+                id = PosExtensions.Common.DbHelpers.IntOrDefault(dbRead.Item("RefundReasonId"), 0)
             End While
 
             dbCmd.Dispose()

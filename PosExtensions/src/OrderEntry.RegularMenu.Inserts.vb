@@ -23,7 +23,7 @@ Partial Public Class OrderEntry
             Dim sqlCommand As SqlCommand = New SqlCommand(query, sqlConnection)
             dr = Await sqlCommand.ExecuteReaderAsync
             Do While Await dr.ReadAsync
-                firstOptionalGroupId = DbHelpers.IsIntNullOrEmpty(dr("OptionalGroupId"), 0)
+                firstOptionalGroupId = DbHelpers.IntOrDefault(dr("OptionalGroupId"), 0)
             Loop
             sqlCommand.Dispose()
             dr.Close()

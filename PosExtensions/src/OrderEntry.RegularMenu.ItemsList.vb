@@ -72,13 +72,13 @@ Partial Public Class OrderEntry
             While Await reader.ReadAsync
                 modAssignment = New MenuModifierMappingEditorInfo
                 With modAssignment
-                    .MenuCategoryName = IsStringNullOrEmpty(reader("MenuCategoryName"))
-                    .ItemName = IsStringNullOrEmpty(reader("ItemName"))
+                    .MenuCategoryName = StringOrDefault(reader("MenuCategoryName"))
+                    .ItemName = StringOrDefault(reader("ItemName"))
                     ' Produces text such as "Pizza: Margherita" from the category and item names.
                     .DisplayName = .MenuCategoryName & ": " & .ItemName
-                    .RegularItemId = IsIntNullOrEmpty(reader("RegularItemId"))
-                    .MenuOptionalMapID = IsIntNullOrEmpty(reader("MenuOptionalMapID"))
-                    .Mandatory = IsBoolNullOrEmpty(reader("Mandatory"))
+                    .RegularItemId = IntOrDefault(reader("RegularItemId"))
+                    .MenuOptionalMapID = IntOrDefault(reader("MenuOptionalMapID"))
+                    .Mandatory = BoolOrDefault(reader("Mandatory"))
                 End With
                 allAssignments.Add(modAssignment)
             End While
@@ -115,34 +115,34 @@ Partial Public Class OrderEntry
             While Await reader.ReadAsync
                 modGroup = New OptionalGroup
                 With modGroup
-                    .OptionalGroupId = IsIntNullOrEmpty(reader("OptionalGroupId"))
+                    .OptionalGroupId = IntOrDefault(reader("OptionalGroupId"))
                     ' A missing description becomes "NULL " plus the id, so group 7 reads "NULL
                     ' 7". Language2 then falls back to that text.
-                    .OptionalGroupDescription = IsStringNullOrEmpty(reader("OptionalGroupDescription"), "NULL " & .OptionalGroupId.ToString)
-                    .Language2 = IsStringNullOrEmpty(reader("Language2"), .OptionalGroupDescription)
-                    .Disable = IsBoolNullOrEmpty(reader("Disable"))
-                    .Exclusive = IsBoolNullOrEmpty(reader("Exclusive"))
-                    .OptionalLevel1 = IsIntNullOrEmpty(reader("OptionalLevel1"))
-                    .OptionalLevel2 = IsIntNullOrEmpty(reader("OptionalLevel2"))
-                    .OptionalLevel3 = IsIntNullOrEmpty(reader("OptionalLevel3"))
-                    .OptionalLevel4 = IsIntNullOrEmpty(reader("OptionalLevel4"))
-                    .OptionalLevel5 = IsIntNullOrEmpty(reader("OptionalLevel5"))
-                    .Markup = IsDoubleNullOrEmpty(reader("Markup"))
-                    .OptionalType = IsIntNullOrEmpty(reader("OptionalType"))
-                    .IngredientsIncluded = IsIntNullOrEmpty(reader("IngredientsIncluded"))
-                    .IngredientsPrefix = IsStringNullOrEmpty(reader("IngredientsPrefix"))
-                    .MaximumAllowed = IsDoubleNullOrEmpty(reader("MaximumAllowed"))
-                    .PreventDuplicateModifierLevels = If(IsBoolNullOrEmpty(reader("PreventDuplicateModifierLevels")), True, False)
-                    .dnBackground = IsStringNullOrEmpty(reader("dnBackground"), "DarkSlateGray")
-                    .dnForeground = IsStringNullOrEmpty(reader("dnForeground"), "White")
-                    Dim rowsInt = IsIntNullOrEmpty(reader("Rows"), 1)
-                    Dim columnsInt = IsIntNullOrEmpty(reader("Columns"), 1)
+                    .OptionalGroupDescription = StringOrDefault(reader("OptionalGroupDescription"), "NULL " & .OptionalGroupId.ToString)
+                    .Language2 = StringOrDefault(reader("Language2"), .OptionalGroupDescription)
+                    .Disable = BoolOrDefault(reader("Disable"))
+                    .Exclusive = BoolOrDefault(reader("Exclusive"))
+                    .OptionalLevel1 = IntOrDefault(reader("OptionalLevel1"))
+                    .OptionalLevel2 = IntOrDefault(reader("OptionalLevel2"))
+                    .OptionalLevel3 = IntOrDefault(reader("OptionalLevel3"))
+                    .OptionalLevel4 = IntOrDefault(reader("OptionalLevel4"))
+                    .OptionalLevel5 = IntOrDefault(reader("OptionalLevel5"))
+                    .Markup = DoubleOrDefault(reader("Markup"))
+                    .OptionalType = IntOrDefault(reader("OptionalType"))
+                    .IngredientsIncluded = IntOrDefault(reader("IngredientsIncluded"))
+                    .IngredientsPrefix = StringOrDefault(reader("IngredientsPrefix"))
+                    .MaximumAllowed = DoubleOrDefault(reader("MaximumAllowed"))
+                    .PreventDuplicateModifierLevels = If(BoolOrDefault(reader("PreventDuplicateModifierLevels")), True, False)
+                    .dnBackground = StringOrDefault(reader("dnBackground"), "DarkSlateGray")
+                    .dnForeground = StringOrDefault(reader("dnForeground"), "White")
+                    Dim rowsInt = IntOrDefault(reader("Rows"), 1)
+                    Dim columnsInt = IntOrDefault(reader("Columns"), 1)
                     ' A stored zero or negative size is clamped to 1 as well as a null one. For
                     ' example, Rows = 0 and Columns = 4 gives a 1 x 4 grid.
                     .Rows = If(rowsInt > 0, rowsInt, 1)
                     .Columns = If(columnsInt > 0, columnsInt, 1)
                     If StartupParameters.IsCallCenter Then
-                        .StoreId = IsStringNullOrEmpty(reader("StoreId"))
+                        .StoreId = StringOrDefault(reader("StoreId"))
                     Else
                         ' Outside a call center every group is tagged with store 0.
                         .StoreId = 0

@@ -32,31 +32,31 @@ Partial Public Class OrderEntry
 
                     With lvl
                         .OptionalLevelId = reader("OptionalLevelId")
-                        .ButtonCaption = IsStringNullOrEmpty(reader("ButtonCaption"), "---")
+                        .ButtonCaption = StringOrDefault(reader("ButtonCaption"), "---")
                         .Visibility = reader("Visibility")
                         ' ButtonCaption must be set before this line because it serves as the
                         ' fallback here. For example, a null caption and a null Language2 both end
                         ' up as "---".
-                        .Language2 = IsStringNullOrEmpty(reader("Language2"), .ButtonCaption)
-                        .PrepText = IsStringNullOrEmpty(reader("PrepText"), .ButtonCaption)
+                        .Language2 = StringOrDefault(reader("Language2"), .ButtonCaption)
+                        .PrepText = StringOrDefault(reader("PrepText"), .ButtonCaption)
                         ' The fallbacks chain as PrepTextLangauge2, then PrepText, then
                         ' ButtonCaption, then "---". Reordering these assignments would break that
                         ' chain.
-                        .PrepTextLangauge2 = IsStringNullOrEmpty(reader("PrepTextLangauge2"), .PrepText)
+                        .PrepTextLangauge2 = StringOrDefault(reader("PrepTextLangauge2"), .PrepText)
                         .ButtonImageId = reader("ButtonImageId")
                         .RecipeImageId = reader("RecipeImageId")
                         .QuantityMultiplier = reader("QuantityMultiplier")
                         ' An empty value gets the default first. The IsColor check then also
                         ' replaces names that are stored but not valid colours, so this field ends
                         ' up holding only a value that passes IsColor or the default.
-                        .dnButtonBackground = IsStringNullOrEmpty(reader("dnButtonBackground"), "DarkSlateGray")
+                        .dnButtonBackground = StringOrDefault(reader("dnButtonBackground"), "DarkSlateGray")
                         If IsColor(.dnButtonBackground) = False Then .dnButtonBackground = "DarkSlateGray"
-                        .dnButtonImagePathFill = IsStringNullOrEmpty(reader("dnButtonImagePathFill"), "White")
+                        .dnButtonImagePathFill = StringOrDefault(reader("dnButtonImagePathFill"), "White")
                         If IsColor(.dnButtonImagePathFill) = False Then .dnButtonImagePathFill = "White"
-                        .dnButtonForeground = IsStringNullOrEmpty(reader("dnButtonForeground"), "White")
+                        .dnButtonForeground = StringOrDefault(reader("dnButtonForeground"), "White")
                         If IsColor(.dnButtonForeground) = False Then .dnButtonForeground = "White"
-                        .dnImageType = IsIntNullOrEmpty(reader("dnImageType"), 0)
-                        .dnImagePathId = IsIntNullOrEmpty(reader("dnImagePathId"), 0)
+                        .dnImageType = IntOrDefault(reader("dnImageType"), 0)
+                        .dnImagePathId = IntOrDefault(reader("dnImagePathId"), 0)
                         ' The copies are taken after colour validation, so they keep the colour
                         ' actually applied rather than the raw column text.
                         .OriginaldnButtonBackground = .dnButtonBackground
@@ -64,11 +64,11 @@ Partial Public Class OrderEntry
                         ' StoreId is read from the row only in call-center mode. Otherwise the
                         ' column is not read and every record gets 0.
                         If StartupParameters.IsCallCenter Then
-                            .StoreId = IsStringNullOrEmpty(reader("StoreId"), String.Empty)
+                            .StoreId = StringOrDefault(reader("StoreId"), String.Empty)
                         Else
                             .StoreId = 0
                         End If
-                        .VectorImage = IsStringNullOrEmpty(reader("VectorImage"), Nothing)
+                        .VectorImage = StringOrDefault(reader("VectorImage"), Nothing)
                         .BitmapImage = IsByteNullOrEmpty(reader("BitmapImage"), Nothing)
                     End With
 
@@ -128,13 +128,13 @@ Partial Public Class OrderEntry
                     Dim ma = New MenuOptionalAssignment
 
                     With ma
-                        .MenuOptionalMapId = IsIntNullOrEmpty(reader("MenuOptionalMapId"), 0)
-                        .RegularItemId = IsIntNullOrEmpty(reader("RegularItemId"), 0)
-                        .OptionalGroupId = IsIntNullOrEmpty(reader("OptionalGroupId"), 0)
-                        .SortOrder = IsIntNullOrEmpty(reader("SortOrder"), 0)
-                        .Mandatory = IsBoolNullOrEmpty(reader("Mandatory"), False)
+                        .MenuOptionalMapId = IntOrDefault(reader("MenuOptionalMapId"), 0)
+                        .RegularItemId = IntOrDefault(reader("RegularItemId"), 0)
+                        .OptionalGroupId = IntOrDefault(reader("OptionalGroupId"), 0)
+                        .SortOrder = IntOrDefault(reader("SortOrder"), 0)
+                        .Mandatory = BoolOrDefault(reader("Mandatory"), False)
                         If StartupParameters.IsCallCenter Then
-                            .StoreId = IsStringNullOrEmpty(reader("StoreId"), String.Empty)
+                            .StoreId = StringOrDefault(reader("StoreId"), String.Empty)
                         Else
                             .StoreId = "0"
                         End If
@@ -189,13 +189,13 @@ Partial Public Class OrderEntry
                     Dim ma = New MenuOptionalAssignment
 
                     With ma
-                        .MenuOptionalMapId = IsIntNullOrEmpty(reader("MenuOptionalMapId"), 0)
-                        .RegularItemId = IsIntNullOrEmpty(reader("RegularItemId"), 0)
-                        .OptionalGroupId = IsIntNullOrEmpty(reader("OptionalGroupId"), 0)
-                        .SortOrder = IsIntNullOrEmpty(reader("SortOrder"), 0)
-                        .Mandatory = IsBoolNullOrEmpty(reader("Mandatory"), False)
+                        .MenuOptionalMapId = IntOrDefault(reader("MenuOptionalMapId"), 0)
+                        .RegularItemId = IntOrDefault(reader("RegularItemId"), 0)
+                        .OptionalGroupId = IntOrDefault(reader("OptionalGroupId"), 0)
+                        .SortOrder = IntOrDefault(reader("SortOrder"), 0)
+                        .Mandatory = BoolOrDefault(reader("Mandatory"), False)
                         If StartupParameters.IsCallCenter Then
-                            .StoreId = IsStringNullOrEmpty(reader("StoreId"), 0)
+                            .StoreId = StringOrDefault(reader("StoreId"), 0)
                         Else
                             .StoreId = 0
                         End If

@@ -27,7 +27,7 @@ Partial Public Class OrderEntry
             Dim oData As SqlDataReader = Await oComm.ExecuteReaderAsync
             ' At most one row comes back. nIdItem stays 0 when nothing matches.
             Do While Await oData.ReadAsync
-                nIdItem = PosExtensions.Common.DbHelpers.IsIntNullOrEmpty(oData.Item("RemovedItemReasonId"))
+                nIdItem = PosExtensions.Common.DbHelpers.IntOrDefault(oData.Item("RemovedItemReasonId"))
             Loop
             oComm.Dispose()
             oData.Close()
@@ -78,7 +78,7 @@ Partial Public Class OrderEntry
                         ' Always False, even for disabled rows returned to back office.
                         .Disabled = False
                         If StartupParameters.IsCallCenter Then
-                            .StoreId = PosExtensions.Common.DbHelpers.IsStringNullOrEmpty(oReader("StoreId"))
+                            .StoreId = PosExtensions.Common.DbHelpers.StringOrDefault(oReader("StoreId"))
                         Else
                             .StoreId = 0
                         End If

@@ -31,8 +31,8 @@ Partial Public Class OrderEntry
             myReader = Await cmd6.ExecuteReaderAsync()
             While Await myReader.ReadAsync()
                 Dim revObj As New RevenueCenter
-                revObj.RevenueCenterId = IsIntNullOrEmpty(myReader("RevenueCenterId"), 0)
-                revObj.RevenueCenter1 = IsStringNullOrEmpty(myReader("RevenueCenter"), 1)
+                revObj.RevenueCenterId = IntOrDefault(myReader("RevenueCenterId"), 0)
+                revObj.RevenueCenter1 = StringOrDefault(myReader("RevenueCenter"), 1)
                 revObjList.Add(revObj)
             End While
             cmd6.Dispose()
@@ -66,7 +66,7 @@ Partial Public Class OrderEntry
             cmd6.Parameters.AddWithValue("@RevenueCenter", If(RevenueCenter.RevenueCenter1, String.Empty))
             myReader = Await cmd6.ExecuteReaderAsync()
             Do While Await myReader.ReadAsync()
-                id = IsIntNullOrEmpty(myReader("RevenueCenterId"), 0)
+                id = IntOrDefault(myReader("RevenueCenterId"), 0)
             Loop
             cmd6.Dispose()
             myReader.Close()

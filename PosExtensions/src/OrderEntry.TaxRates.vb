@@ -56,7 +56,7 @@ Partial Public Class OrderEntry
                     ' StoreId is read from the row only for call centers; otherwise it is always
                     ' 0.
                     If StartupParameters.IsCallCenter() Then
-                        .StoreId = DbHelpers.IsStringNullOrEmpty(dr("StoreId"), String.Empty)
+                        .StoreId = DbHelpers.StringOrDefault(dr("StoreId"), String.Empty)
                     Else
                         .StoreId = 0
                     End If

@@ -46,16 +46,16 @@ Partial Public Class OrderEntry
 
                 ' Null columns fall back to defaults: id 0, button position 1, text "-", and not
                 ' disabled.
-                reason.VoidReasonId = DbHelpers.IsIntNullOrEmpty(
+                reason.VoidReasonId = DbHelpers.IntOrDefault(
                     rdr("VoidReasonId"), 0)
 
-                reason.ButtonPosition = DbHelpers.IsIntNullOrEmpty(
+                reason.ButtonPosition = DbHelpers.IntOrDefault(
                     rdr("ButtonPosition"), 1)
 
-                reason.VoidReason1 = DbHelpers.IsStringNullOrEmpty(
+                reason.VoidReason1 = DbHelpers.StringOrDefault(
                     rdr("VoidReason"), "-")
 
-                reason.Disabled = DbHelpers.IsBoolNullOrEmpty(
+                reason.Disabled = DbHelpers.BoolOrDefault(
                     rdr("Disabled"), False)
 
 
@@ -122,7 +122,7 @@ Partial Public Class OrderEntry
 
             While Await rdr.ReadAsync
 
-                VoidReasonId = DbHelpers.IsIntNullOrEmpty(
+                VoidReasonId = DbHelpers.IntOrDefault(
                     rdr("VoidReasonId"), 0)
 
 

@@ -27,8 +27,8 @@ Public Module OrderFunctions
             While Await dr.ReadAsync
                 ' Card fees are subtracted so that only Amount plus CashDiscount, less fees,
                 ' reduces the balance.
-                dTotal += PosExtensions.Common.DbHelpers.IsDoubleNullOrEmpty(dr("TxAmount"), 0) _
-                    - PosExtensions.Common.DbHelpers.IsDoubleNullOrEmpty(dr("CreditCardFees"), 0)
+                dTotal += PosExtensions.Common.DbHelpers.DoubleOrDefault(dr("TxAmount"), 0) _
+                    - PosExtensions.Common.DbHelpers.DoubleOrDefault(dr("CreditCardFees"), 0)
             End While
 
             cmd.Dispose()

@@ -601,7 +601,7 @@ Public Class QuickBooksHelpers
                         If readr IsNot Nothing Then
                             If readr.HasRows Then
                                 Do While Await readr.ReadAsync
-                                    dtLastUpdate = CDate(DbHelpers.IsDateNullOrEmpty(readr("TimeStamp"), New Date(2025, 1, 1, 0, 0, 0)))
+                                    dtLastUpdate = CDate(DbHelpers.DateOrDefault(readr("TimeStamp"), New Date(2025, 1, 1, 0, 0, 0)))
                                 Loop
                             End If
                         End If

@@ -134,30 +134,30 @@ Public Class RecallList
                 order = New OrderRecallList With {.Keywords = String.Empty}
 
                 With order
-                    .OrderTypeId = PosExtensions.Common.DbHelpers.IsIntNullOrEmpty(reader("OrderTypeId"), 0)
-                    .OrderId = PosExtensions.Common.DbHelpers.IsIntNullOrEmpty(reader("TicketId"), 0)
-                    .WebOrderId = PosExtensions.Common.DbHelpers.IsIntNullOrEmpty(reader("WebOrderId"), 0)
-                    .CallCenterTicketId = PosExtensions.Common.DbHelpers.IsIntNullOrEmpty(reader("CallCenterTicketId"), 0)
-                    .BarTabId = PosExtensions.Common.DbHelpers.IsIntNullOrEmpty(reader("BarTabId"), 0)
-                    .UserId = PosExtensions.Common.DbHelpers.IsIntNullOrEmpty(reader("UserId"), 0)
-                    .SplitMethod = PosExtensions.Common.DbHelpers.IsIntNullOrEmpty(reader("Split"), 0)
-                    .DelayOrder = PosExtensions.Common.DbHelpers.IsBoolNullOrEmpty(reader("DelayOrder"), False)
-                    .Void = PosExtensions.Common.DbHelpers.IsBoolNullOrEmpty(reader("Void"), False)
+                    .OrderTypeId = PosExtensions.Common.DbHelpers.IntOrDefault(reader("OrderTypeId"), 0)
+                    .OrderId = PosExtensions.Common.DbHelpers.IntOrDefault(reader("TicketId"), 0)
+                    .WebOrderId = PosExtensions.Common.DbHelpers.IntOrDefault(reader("WebOrderId"), 0)
+                    .CallCenterTicketId = PosExtensions.Common.DbHelpers.IntOrDefault(reader("CallCenterTicketId"), 0)
+                    .BarTabId = PosExtensions.Common.DbHelpers.IntOrDefault(reader("BarTabId"), 0)
+                    .UserId = PosExtensions.Common.DbHelpers.IntOrDefault(reader("UserId"), 0)
+                    .SplitMethod = PosExtensions.Common.DbHelpers.IntOrDefault(reader("Split"), 0)
+                    .DelayOrder = PosExtensions.Common.DbHelpers.BoolOrDefault(reader("DelayOrder"), False)
+                    .Void = PosExtensions.Common.DbHelpers.BoolOrDefault(reader("Void"), False)
                     'If Settled orders start to display the Void button must disabled and the Reactivate button must be visible
                     .VoidVisible = Not order.Void
-                    .Settled = PosExtensions.Common.DbHelpers.IsBoolNullOrEmpty(reader("Settled"), False)
-                    .IsCheckedIn = PosExtensions.Common.DbHelpers.IsBoolNullOrEmpty(reader("CheckIn"), False)
-                    .Archived = PosExtensions.Common.DbHelpers.IsBoolNullOrEmpty(reader("Archived"), False)
-                    .DrawerReset = PosExtensions.Common.DbHelpers.IsBoolNullOrEmpty(reader("DrawerReset"), False)
-                    .CustomerDetailsId = PosExtensions.Common.DbHelpers.IsIntNullOrEmpty(reader("CustomerDetailsId"), 0)
-                    .SeatingChartId = PosExtensions.Common.DbHelpers.IsIntNullOrEmpty(reader("SeatingChartId"), 0)
+                    .Settled = PosExtensions.Common.DbHelpers.BoolOrDefault(reader("Settled"), False)
+                    .IsCheckedIn = PosExtensions.Common.DbHelpers.BoolOrDefault(reader("CheckIn"), False)
+                    .Archived = PosExtensions.Common.DbHelpers.BoolOrDefault(reader("Archived"), False)
+                    .DrawerReset = PosExtensions.Common.DbHelpers.BoolOrDefault(reader("DrawerReset"), False)
+                    .CustomerDetailsId = PosExtensions.Common.DbHelpers.IntOrDefault(reader("CustomerDetailsId"), 0)
+                    .SeatingChartId = PosExtensions.Common.DbHelpers.IntOrDefault(reader("SeatingChartId"), 0)
                     ' A null start time or time stamp shows as the current time rather than
                     ' failing the row.
-                    .OrderStarted = PosExtensions.Common.DbHelpers.IsDateNullOrEmpty(reader("OrderStarted"), Now)
-                    .TimeDateStamp = PosExtensions.Common.DbHelpers.IsDateNullOrEmpty(reader("TimeDateStamp"), Now)
-                    .DeliveryStatus = PosExtensions.Common.DbHelpers.IsIntNullOrEmpty(reader("DeliveryStatus"), 0)
+                    .OrderStarted = PosExtensions.Common.DbHelpers.DateOrDefault(reader("OrderStarted"), Now)
+                    .TimeDateStamp = PosExtensions.Common.DbHelpers.DateOrDefault(reader("TimeDateStamp"), Now)
+                    .DeliveryStatus = PosExtensions.Common.DbHelpers.IntOrDefault(reader("DeliveryStatus"), 0)
                     .IsDeliveryInProgress = .DeliveryStatus <> 0
-                    .UberEatsOrderId = PosExtensions.Common.DbHelpers.IsStringNullOrEmpty(reader("UberEatsOrderId"), "")
+                    .UberEatsOrderId = PosExtensions.Common.DbHelpers.StringOrDefault(reader("UberEatsOrderId"), "")
 
                     ' The driver is looked up only for tickets with a delivery status. Each such
                     ' row opens its own context.
@@ -176,9 +176,9 @@ Public Class RecallList
                     ' CStr does not pad decimals, so 27.60 is stored as "27.6".
                     .OrderTotal = CStr(orderTotal)
 
-                    .Notes = PosExtensions.Common.DbHelpers.IsStringNullOrEmpty(reader("Notes"), "")
-                    .DelayOrderDateTime = PosExtensions.Common.DbHelpers.IsDateNullOrEmpty(reader("DelayOrderDateTime"), Now)
-                    .CustomerName = PosExtensions.Common.DbHelpers.IsStringNullOrEmpty(reader("CustomerName"), "")
+                    .Notes = PosExtensions.Common.DbHelpers.StringOrDefault(reader("Notes"), "")
+                    .DelayOrderDateTime = PosExtensions.Common.DbHelpers.DateOrDefault(reader("DelayOrderDateTime"), Now)
+                    .CustomerName = PosExtensions.Common.DbHelpers.StringOrDefault(reader("CustomerName"), "")
 
                     ' App calls skip these four per-ticket queries, so balance, prep count and the
                     ' card and time-session flags keep their defaults.

@@ -79,16 +79,16 @@ Public Class RemoteDisplay
                 webOrder = False : queryLimit += 1
                 Dim baseTime As DateTime = reader("SendDateTime")
 
-                OrderInstruction = DbHelpers.IsStringNullOrEmpty(reader("OrderInstruction"))
+                OrderInstruction = DbHelpers.StringOrDefault(reader("OrderInstruction"))
 
-                Phone = DbHelpers.IsStringNullOrEmpty(reader("PhoneNumber"))
-                IsOptional = DbHelpers.IsBoolNullOrEmpty(reader("IsOptional"))
-                IsDeleted = DbHelpers.IsBoolNullOrEmpty(reader("IsDeleted"))
+                Phone = DbHelpers.StringOrDefault(reader("PhoneNumber"))
+                IsOptional = DbHelpers.BoolOrDefault(reader("IsOptional"))
+                IsDeleted = DbHelpers.BoolOrDefault(reader("IsDeleted"))
                 ' A row counts as new when its log id is not among the ids the caller already
                 ' holds.
                 Dim IsNew As Boolean = Not RemoteDisplayLogIDs.Contains(reader("RemoteDisplayLogId"))
 
-                Dim rName As String = DbHelpers.IsStringNullOrEmpty(reader("CustomerName"))
+                Dim rName As String = DbHelpers.StringOrDefault(reader("CustomerName"))
                 If rName.Length > 0 Then
                     ' A case-insensitive "web" prefix marks a web order and is stripped, e.g.
                     ' "WebAnna" becomes "Anna".
@@ -97,7 +97,7 @@ Public Class RemoteDisplay
                     If webOrder = True Then CustomerName = Strings.Right(CustomerName, Strings.Len(CustomerName) - 3)
                 End If
 
-                Dim tempItem As String = DbHelpers.IsStringNullOrEmpty(reader("ItemName"))
+                Dim tempItem As String = DbHelpers.StringOrDefault(reader("ItemName"))
                 ' This removes control characters 0 to 31, such as tab and newline, from the item
                 ' name.
                 For i = 0 To 31

@@ -27,11 +27,11 @@ Partial Public Class StandardReports
             While Await sqlDr.ReadAsync
                 Dim iu As New InventoryUsageByCategoryReportInfo
                 With iu
-                    .InventoryCategory = DbHelpers.IsStringNullOrEmpty(sqlDr.Item("InventoryCategory"), "")
-                    .ItemName = DbHelpers.IsStringNullOrEmpty(sqlDr.Item("ItemName"), "")
-                    .InventoryUnit = DbHelpers.IsStringNullOrEmpty(sqlDr.Item("InventoryUnit"), "")
-                    .SumQty = DbHelpers.IsDoubleNullOrEmpty(sqlDr.Item("SumQty"), 0D)
-                    .SumCost = DbHelpers.IsDoubleNullOrEmpty(sqlDr.Item("SumCost"), 0D)
+                    .InventoryCategory = DbHelpers.StringOrDefault(sqlDr.Item("InventoryCategory"), "")
+                    .ItemName = DbHelpers.StringOrDefault(sqlDr.Item("ItemName"), "")
+                    .InventoryUnit = DbHelpers.StringOrDefault(sqlDr.Item("InventoryUnit"), "")
+                    .SumQty = DbHelpers.DoubleOrDefault(sqlDr.Item("SumQty"), 0D)
+                    .SumCost = DbHelpers.DoubleOrDefault(sqlDr.Item("SumCost"), 0D)
 
                 End With
                 usages.Add(iu)
@@ -79,13 +79,13 @@ Partial Public Class StandardReports
             While Await sqlDr.ReadAsync
                 Dim iu As New InventoryUsageByWeekdayReportInfo
                 With iu
-                    .DayNumber = DbHelpers.IsIntNullOrEmpty(sqlDr.Item("DayNumber"), 0)
-                    .DayName = DbHelpers.IsStringNullOrEmpty(sqlDr.Item("DayName"), "")
-                    .InventoryCategory = DbHelpers.IsStringNullOrEmpty(sqlDr.Item("InventoryCategory"), "")
-                    .ItemName = DbHelpers.IsStringNullOrEmpty(sqlDr.Item("ItemName"), "")
-                    .InventoryUnit = DbHelpers.IsStringNullOrEmpty(sqlDr.Item("InventoryUnit"), "")
-                    .SumQty = DbHelpers.IsDoubleNullOrEmpty(sqlDr.Item("SumQty"), 0D)
-                    .SumCost = DbHelpers.IsDoubleNullOrEmpty(sqlDr.Item("SumCost"), 0D)
+                    .DayNumber = DbHelpers.IntOrDefault(sqlDr.Item("DayNumber"), 0)
+                    .DayName = DbHelpers.StringOrDefault(sqlDr.Item("DayName"), "")
+                    .InventoryCategory = DbHelpers.StringOrDefault(sqlDr.Item("InventoryCategory"), "")
+                    .ItemName = DbHelpers.StringOrDefault(sqlDr.Item("ItemName"), "")
+                    .InventoryUnit = DbHelpers.StringOrDefault(sqlDr.Item("InventoryUnit"), "")
+                    .SumQty = DbHelpers.DoubleOrDefault(sqlDr.Item("SumQty"), 0D)
+                    .SumCost = DbHelpers.DoubleOrDefault(sqlDr.Item("SumCost"), 0D)
                 End With
                 usages.Add(iu)
 
@@ -152,19 +152,19 @@ Partial Public Class StandardReports
             While Await sqlDr.ReadAsync
                 Dim iu As New InventoryReceivedBySupplierReportInfo
                 With iu
-                    .Supplier = DbHelpers.IsStringNullOrEmpty(sqlDr.Item("Supplier"), "")
-                    .ItemName = DbHelpers.IsStringNullOrEmpty(sqlDr.Item("ItemName"), "")
-                    .UnitCost = DbHelpers.IsDoubleNullOrEmpty(sqlDr.Item("UnitCost"), 0D)
-                    .QtyReceived = DbHelpers.IsDoubleNullOrEmpty(sqlDr.Item("QtyReceived"), 0D)
-                    .QtyRemaining = DbHelpers.IsDoubleNullOrEmpty(sqlDr.Item("QtyRemaining"), 0D)
-                    .UserId = DbHelpers.IsIntNullOrEmpty(sqlDr.Item("UserId"), 0)
-                    .InvoiceNumber = DbHelpers.IsStringNullOrEmpty(sqlDr.Item("InvoiceNumber"), "")
+                    .Supplier = DbHelpers.StringOrDefault(sqlDr.Item("Supplier"), "")
+                    .ItemName = DbHelpers.StringOrDefault(sqlDr.Item("ItemName"), "")
+                    .UnitCost = DbHelpers.DoubleOrDefault(sqlDr.Item("UnitCost"), 0D)
+                    .QtyReceived = DbHelpers.DoubleOrDefault(sqlDr.Item("QtyReceived"), 0D)
+                    .QtyRemaining = DbHelpers.DoubleOrDefault(sqlDr.Item("QtyRemaining"), 0D)
+                    .UserId = DbHelpers.IntOrDefault(sqlDr.Item("UserId"), 0)
+                    .InvoiceNumber = DbHelpers.StringOrDefault(sqlDr.Item("InvoiceNumber"), "")
                     ' Now is passed as the second argument here, and it is evaluated afresh for
                     ' each row.
-                    .TimeDateStamp = DbHelpers.IsDateNullOrEmpty(sqlDr.Item("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
-                    .ReceivedBy = DbHelpers.IsStringNullOrEmpty(sqlDr.Item("ReceivedBy"), "")
+                    .TimeDateStamp = DbHelpers.DateOrDefault(sqlDr.Item("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
+                    .ReceivedBy = DbHelpers.StringOrDefault(sqlDr.Item("ReceivedBy"), "")
 
-                    .InventoryUnitAbbreviation = DbHelpers.IsStringNullOrEmpty(sqlDr.Item("InventoryUnitAbbreviation"), "")
+                    .InventoryUnitAbbreviation = DbHelpers.StringOrDefault(sqlDr.Item("InventoryUnitAbbreviation"), "")
                 End With
                 received.Add(iu)
 

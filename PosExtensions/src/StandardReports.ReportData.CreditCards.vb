@@ -27,27 +27,27 @@ Partial Public Class StandardReports
 
                 ' Missing numbers fall back to 0, so a 0 in these fields can mean the value was
                 ' absent rather than truly zero.
-                i.TicketId = IsIntNullOrEmpty(reader("TicketId"), 0)
-                i.TicketTotal = IsDoubleNullOrEmpty(reader("TicketTotal"), 0)
-                i.CCTransactionType = IsStringNullOrEmpty(reader("CCTransactionType"), "")
-                i.TransactionId = IsIntNullOrEmpty(reader("TransactionId"), 0)
+                i.TicketId = IntOrDefault(reader("TicketId"), 0)
+                i.TicketTotal = DoubleOrDefault(reader("TicketTotal"), 0)
+                i.CCTransactionType = StringOrDefault(reader("CCTransactionType"), "")
+                i.TransactionId = IntOrDefault(reader("TransactionId"), 0)
                 ' A missing stamp becomes the time this row is read, so such rows sort and filter
                 ' as if they just happened.
-                i.TimeDateStamp = IsDateNullOrEmpty(reader("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
-                i.TxResult = IsStringNullOrEmpty(reader("TxResult"), "")
-                i.TxAuthNo = IsStringNullOrEmpty(reader("TxAuthNo"), "")
-                i.TxReference = IsStringNullOrEmpty(reader("TxReference"), "")
-                i.TxSeqNo = IsStringNullOrEmpty(reader("TxSeqNo"), "")
-                i.Swiped = IsBoolNullOrEmpty(reader("Swiped"), False)
-                i.CardIssuer = IsStringNullOrEmpty(reader("CardIssuer"), "")
-                i.CardMember = IsStringNullOrEmpty(reader("CardMember"), "")
-                i.TxAmount = IsDoubleNullOrEmpty(reader("TxAmount"), 0)
-                i.Gratuity = IsDoubleNullOrEmpty(reader("Gratuity"), 0)
-                i.Card4 = IsIntNullOrEmpty(reader("Card4"), 0)
-                i.BarTabId = IsIntNullOrEmpty(reader("BarTabId"), 0)
+                i.TimeDateStamp = DateOrDefault(reader("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
+                i.TxResult = StringOrDefault(reader("TxResult"), "")
+                i.TxAuthNo = StringOrDefault(reader("TxAuthNo"), "")
+                i.TxReference = StringOrDefault(reader("TxReference"), "")
+                i.TxSeqNo = StringOrDefault(reader("TxSeqNo"), "")
+                i.Swiped = BoolOrDefault(reader("Swiped"), False)
+                i.CardIssuer = StringOrDefault(reader("CardIssuer"), "")
+                i.CardMember = StringOrDefault(reader("CardMember"), "")
+                i.TxAmount = DoubleOrDefault(reader("TxAmount"), 0)
+                i.Gratuity = DoubleOrDefault(reader("Gratuity"), 0)
+                i.Card4 = IntOrDefault(reader("Card4"), 0)
+                i.BarTabId = IntOrDefault(reader("BarTabId"), 0)
                 ' Void is read as a number. Any nonzero value counts as voided, and a missing
                 ' value falls back to 0, which counts as not voided.
-                i.Void = IsIntNullOrEmpty(reader("Void"), 0) <> 0
+                i.Void = IntOrDefault(reader("Void"), 0) <> 0
                 trans.Add(i)
             End While
             cmd.Dispose()
@@ -82,23 +82,23 @@ Partial Public Class StandardReports
 
                 Dim i As New CreditCardVoidsByOrderIDReportInfo
 
-                i.TicketId = IsIntNullOrEmpty(reader("TicketId"), 0)
-                i.TicketTotal = IsDoubleNullOrEmpty(reader("TicketTotal"), 0)
-                i.CCTransactionType = IsStringNullOrEmpty(reader("CCTransactionType"), "")
-                i.TransactionId = IsIntNullOrEmpty(reader("TransactionId"), 0)
-                i.TimeDateStamp = IsDateNullOrEmpty(reader("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
-                i.TxResult = IsStringNullOrEmpty(reader("TxResult"), "")
-                i.TxAuthNo = IsStringNullOrEmpty(reader("TxAuthNo"), "")
-                i.TxReference = IsStringNullOrEmpty(reader("TxReference"), "")
-                i.TxSeqNo = IsStringNullOrEmpty(reader("TxSeqNo"), "")
-                i.Swiped = IsBoolNullOrEmpty(reader("Swiped"), False)
-                i.CardIssuer = IsStringNullOrEmpty(reader("CardIssuer"), "")
-                i.CardMember = IsStringNullOrEmpty(reader("CardMember"), "")
-                i.TxAmount = IsDoubleNullOrEmpty(reader("TxAmount"), 0)
-                i.Gratuity = IsDoubleNullOrEmpty(reader("Gratuity"), 0)
-                i.Card4 = IsIntNullOrEmpty(reader("Card4"), 0)
-                i.BarTabId = IsIntNullOrEmpty(reader("BarTabId"), 0)
-                i.Void = IsIntNullOrEmpty(reader("Void"), 0) <> 0
+                i.TicketId = IntOrDefault(reader("TicketId"), 0)
+                i.TicketTotal = DoubleOrDefault(reader("TicketTotal"), 0)
+                i.CCTransactionType = StringOrDefault(reader("CCTransactionType"), "")
+                i.TransactionId = IntOrDefault(reader("TransactionId"), 0)
+                i.TimeDateStamp = DateOrDefault(reader("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
+                i.TxResult = StringOrDefault(reader("TxResult"), "")
+                i.TxAuthNo = StringOrDefault(reader("TxAuthNo"), "")
+                i.TxReference = StringOrDefault(reader("TxReference"), "")
+                i.TxSeqNo = StringOrDefault(reader("TxSeqNo"), "")
+                i.Swiped = BoolOrDefault(reader("Swiped"), False)
+                i.CardIssuer = StringOrDefault(reader("CardIssuer"), "")
+                i.CardMember = StringOrDefault(reader("CardMember"), "")
+                i.TxAmount = DoubleOrDefault(reader("TxAmount"), 0)
+                i.Gratuity = DoubleOrDefault(reader("Gratuity"), 0)
+                i.Card4 = IntOrDefault(reader("Card4"), 0)
+                i.BarTabId = IntOrDefault(reader("BarTabId"), 0)
+                i.Void = IntOrDefault(reader("Void"), 0) <> 0
                 trans.Add(i)
             End While
             cmd.Dispose()
@@ -131,18 +131,18 @@ Partial Public Class StandardReports
 
                 Dim i As New CreditCardTransactionsSummaryReportInfo
 
-                i.TicketId = IsIntNullOrEmpty(reader("TicketId"), 0)
-                i.CCTransactionType = IsStringNullOrEmpty(reader("CCTransactionType"), "")
-                i.TimeDateStamp = IsDateNullOrEmpty(reader("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
-                i.TxResult = IsStringNullOrEmpty(reader("TxResult"), "")
-                i.TxSeqNo = IsStringNullOrEmpty(reader("TxSeqNo"), "")
-                i.Swiped = IsBoolNullOrEmpty(reader("Swiped"), False)
-                i.CardIssuer = IsStringNullOrEmpty(reader("CardIssuer"), "")
-                i.CardMember = IsStringNullOrEmpty(reader("CardMember"), "")
-                i.TxAmount = IsDoubleNullOrEmpty(reader("TxAmount"), 0)
-                i.Gratuity = IsDoubleNullOrEmpty(reader("Gratuity"), 0)
-                i.Card4 = IsIntNullOrEmpty(reader("Card4"), 0)
-                i.TransactionId = IsIntNullOrEmpty(reader("TransactionId"), 0)
+                i.TicketId = IntOrDefault(reader("TicketId"), 0)
+                i.CCTransactionType = StringOrDefault(reader("CCTransactionType"), "")
+                i.TimeDateStamp = DateOrDefault(reader("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
+                i.TxResult = StringOrDefault(reader("TxResult"), "")
+                i.TxSeqNo = StringOrDefault(reader("TxSeqNo"), "")
+                i.Swiped = BoolOrDefault(reader("Swiped"), False)
+                i.CardIssuer = StringOrDefault(reader("CardIssuer"), "")
+                i.CardMember = StringOrDefault(reader("CardMember"), "")
+                i.TxAmount = DoubleOrDefault(reader("TxAmount"), 0)
+                i.Gratuity = DoubleOrDefault(reader("Gratuity"), 0)
+                i.Card4 = IntOrDefault(reader("Card4"), 0)
+                i.TransactionId = IntOrDefault(reader("TransactionId"), 0)
                 trans.Add(i)
             End While
             cmd.Dispose()

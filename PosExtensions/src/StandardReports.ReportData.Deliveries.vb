@@ -29,9 +29,9 @@ Partial Public Class StandardReports
                 Dim customerInfo As New DeliveriesReportInfo
                 Dim deliveryInfo = Await DeliveryDetail(CInt(DTComboDeliveries("TicketId")))
                 Dim customerData = Await _customerInfo.GetCustomer(CInt(DTComboDeliveries("CustomerDetailsId")), vatTax, Nothing, 0, False, "Sale", "Payment", "Order")
-                customerInfo.TicketId = IsIntNullOrEmpty(DTComboDeliveries("TicketId"), 0)
+                customerInfo.TicketId = IntOrDefault(DTComboDeliveries("TicketId"), 0)
                 ' Date plus a 24-hour time with an AM/PM marker, so 18:05 shows as "18:05 PM".
-                customerInfo.OrderStarted = IsDateNullOrEmpty(DTComboDeliveries("TimeDateStamp"), Now).ToShortDateString() & " " & Format(IsDateNullOrEmpty(DTComboDeliveries("TimeDateStamp"), Now), "H:mm tt")
+                customerInfo.OrderStarted = DateOrDefault(DTComboDeliveries("TimeDateStamp"), Now).ToShortDateString() & " " & Format(DateOrDefault(DTComboDeliveries("TimeDateStamp"), Now), "H:mm tt")
 
                 ' Orders with no delivery record leave the times, total and driver unset.
                 If deliveryInfo.DeliveryID > 0 Then

@@ -23,24 +23,24 @@ Partial Public Class StandardReports
             While Await reader.ReadAsync
                 Dim record = New DiscountDefinitionsReportInfo
                 With record
-                    .DiscountId = IsIntNullOrEmpty(reader.Item("DiscountId"), 0)
-                    .DiscountName = IsStringNullOrEmpty(reader.Item("DiscountName"), "")
-                    .Method = IsIntNullOrEmpty(reader.Item("Method"), 0)
-                    .Amount = IsDoubleNullOrEmpty(reader.Item("Amount"), 0D)
-                    .Calculation = IsIntNullOrEmpty(reader.Item("Calculation"), 0)
-                    .Disable = IsBoolNullOrEmpty(reader.Item("Disable"), False)
+                    .DiscountId = IntOrDefault(reader.Item("DiscountId"), 0)
+                    .DiscountName = StringOrDefault(reader.Item("DiscountName"), "")
+                    .Method = IntOrDefault(reader.Item("Method"), 0)
+                    .Amount = DoubleOrDefault(reader.Item("Amount"), 0D)
+                    .Calculation = IntOrDefault(reader.Item("Calculation"), 0)
+                    .Disable = BoolOrDefault(reader.Item("Disable"), False)
                     ' A null date becomes the time that row is read, not a fixed marker. Rows with
                     ' no start or end date show the current moment, and that moment can differ
                     ' from row to row.
-                    .StartDate = IsDateNullOrEmpty(reader.Item("StartDate"), Microsoft.VisualBasic.DateAndTime.Now)
-                    .EndDate = IsDateNullOrEmpty(reader.Item("EndDate"), Microsoft.VisualBasic.DateAndTime.Now)
-                    .StartTime = IsDateNullOrEmpty(reader.Item("StartTime"), Microsoft.VisualBasic.DateAndTime.Now)
-                    .EndTime = IsDateNullOrEmpty(reader.Item("EndTime"), Microsoft.VisualBasic.DateAndTime.Now)
-                    .OrderMinimum = IsDoubleNullOrEmpty(reader.Item("OrderMinimum"), 0D)
-                    .OrderTypeId = IsIntNullOrEmpty(reader.Item("OrderTypeId"), 0)
-                    .IdenticalDiscountsPerTicket = IsIntNullOrEmpty(reader.Item("IdenticalDiscountsPerTicket"), 0)
-                    .ItemsPerTicket = IsIntNullOrEmpty(reader.Item("ItemsPerTicket"), 0)
-                    .AllowOtherDiscounts = IsBoolNullOrEmpty(reader.Item("AllowOtherDiscounts"), False)
+                    .StartDate = DateOrDefault(reader.Item("StartDate"), Microsoft.VisualBasic.DateAndTime.Now)
+                    .EndDate = DateOrDefault(reader.Item("EndDate"), Microsoft.VisualBasic.DateAndTime.Now)
+                    .StartTime = DateOrDefault(reader.Item("StartTime"), Microsoft.VisualBasic.DateAndTime.Now)
+                    .EndTime = DateOrDefault(reader.Item("EndTime"), Microsoft.VisualBasic.DateAndTime.Now)
+                    .OrderMinimum = DoubleOrDefault(reader.Item("OrderMinimum"), 0D)
+                    .OrderTypeId = IntOrDefault(reader.Item("OrderTypeId"), 0)
+                    .IdenticalDiscountsPerTicket = IntOrDefault(reader.Item("IdenticalDiscountsPerTicket"), 0)
+                    .ItemsPerTicket = IntOrDefault(reader.Item("ItemsPerTicket"), 0)
+                    .AllowOtherDiscounts = BoolOrDefault(reader.Item("AllowOtherDiscounts"), False)
                 End With
                 reportInfo.Add(record)
             End While
@@ -74,11 +74,11 @@ Partial Public Class StandardReports
             While Await reader.ReadAsync
                 Dim record = New DiscountDetailsReportInfo
                 With record
-                    .TicketId = IsIntNullOrEmpty(reader.Item("TicketId"), 0)
-                    .TimeDateStamp = IsDateNullOrEmpty(reader.Item("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
-                    .UserName = IsStringNullOrEmpty(reader.Item("UserName"), "")
-                    .DiscountName = IsStringNullOrEmpty(reader.Item("DiscountName"), "")
-                    .TotalAmount = IsDoubleNullOrEmpty(reader.Item("TotalAmount"), 0D)
+                    .TicketId = IntOrDefault(reader.Item("TicketId"), 0)
+                    .TimeDateStamp = DateOrDefault(reader.Item("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
+                    .UserName = StringOrDefault(reader.Item("UserName"), "")
+                    .DiscountName = StringOrDefault(reader.Item("DiscountName"), "")
+                    .TotalAmount = DoubleOrDefault(reader.Item("TotalAmount"), 0D)
                 End With
                 reportInfo.Add(record)
             End While
@@ -106,10 +106,10 @@ Partial Public Class StandardReports
             While Await reader.ReadAsync
                 Dim record = New OneTimeDiscountsReportInfo
                 With record
-                    .TicketId = IsIntNullOrEmpty(reader.Item("TicketId"), 0)
-                    .TimeDateStamp = IsDateNullOrEmpty(reader.Item("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
-                    .UserName = IsStringNullOrEmpty(reader.Item("UserName"), "")
-                    .TotalAmount = IsDoubleNullOrEmpty(reader.Item("TotalAmount"), 0D)
+                    .TicketId = IntOrDefault(reader.Item("TicketId"), 0)
+                    .TimeDateStamp = DateOrDefault(reader.Item("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
+                    .UserName = StringOrDefault(reader.Item("UserName"), "")
+                    .TotalAmount = DoubleOrDefault(reader.Item("TotalAmount"), 0D)
                 End With
                 reportInfo.Add(record)
             End While
@@ -138,10 +138,10 @@ Partial Public Class StandardReports
             While Await reader.ReadAsync
                 Dim record = New DiscountSummaryReportInfo
                 With record
-                    .DiscountName = IsStringNullOrEmpty(reader.Item("DiscountName"), "")
-                    .SumOfTotalAmount = IsDoubleNullOrEmpty(reader.Item("SumOfTotalAmount"), 0D)
-                    .CountOfTicketId = IsIntNullOrEmpty(reader.Item("CountOfTicketId"), 0)
-                    .SumOfTotalItems = IsIntNullOrEmpty(reader.Item("SumOfTotalItems"), 0)
+                    .DiscountName = StringOrDefault(reader.Item("DiscountName"), "")
+                    .SumOfTotalAmount = DoubleOrDefault(reader.Item("SumOfTotalAmount"), 0D)
+                    .CountOfTicketId = IntOrDefault(reader.Item("CountOfTicketId"), 0)
+                    .SumOfTotalItems = IntOrDefault(reader.Item("SumOfTotalItems"), 0)
                 End With
                 reportInfo.Add(record)
             End While

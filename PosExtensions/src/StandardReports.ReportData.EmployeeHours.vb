@@ -33,20 +33,20 @@ Partial Public Class StandardReports
                 ' A row with no TimeDateStamp gets the current time, so it lands in today's date
                 ' range.
                 discount = New OrderItemDiscountsReportInfo With {
-                    .Quantity = IsDoubleNullOrEmpty(dr("Quantity"), 0),
-                    .ItemId = IsIntNullOrEmpty(dr("ItemId"), 0),
-                    .ItemName = IsStringNullOrEmpty(dr("ItemName"), ""),
-                    .TicketId = IsIntNullOrEmpty(dr("TicketId"), 0),
-                    .TimeDateStamp = IsDateNullOrEmpty(dr("TimeDateStamp"), Now),
-                    .Price = IsDoubleNullOrEmpty(dr("Price"), 0),
-                    .PreTaxDiscountAmount = IsDoubleNullOrEmpty(dr("PreTaxDiscountAmount"), 0),
-                    .PreTaxDiscountType = IsIntNullOrEmpty(dr("PreTaxDiscountType"), 0),
-                    .PreTaxDiscountName = IsStringNullOrEmpty(dr("PreTaxDiscountName"), ""),
-                    .UserName = IsStringNullOrEmpty(dr("UserName"), ""),
-                    .PreTaxDiscountId = IsIntNullOrEmpty(dr("PreTaxDiscountId"), 0),
-                    .PreTaxDiscountUserId = IsIntNullOrEmpty(dr("PreTaxDiscountUserId"), 0),
-                    .LastName = IsStringNullOrEmpty(dr("LastName"), ""),
-                    .FirstName = IsStringNullOrEmpty(dr("FirstName"), "")
+                    .Quantity = DoubleOrDefault(dr("Quantity"), 0),
+                    .ItemId = IntOrDefault(dr("ItemId"), 0),
+                    .ItemName = StringOrDefault(dr("ItemName"), ""),
+                    .TicketId = IntOrDefault(dr("TicketId"), 0),
+                    .TimeDateStamp = DateOrDefault(dr("TimeDateStamp"), Now),
+                    .Price = DoubleOrDefault(dr("Price"), 0),
+                    .PreTaxDiscountAmount = DoubleOrDefault(dr("PreTaxDiscountAmount"), 0),
+                    .PreTaxDiscountType = IntOrDefault(dr("PreTaxDiscountType"), 0),
+                    .PreTaxDiscountName = StringOrDefault(dr("PreTaxDiscountName"), ""),
+                    .UserName = StringOrDefault(dr("UserName"), ""),
+                    .PreTaxDiscountId = IntOrDefault(dr("PreTaxDiscountId"), 0),
+                    .PreTaxDiscountUserId = IntOrDefault(dr("PreTaxDiscountUserId"), 0),
+                    .LastName = StringOrDefault(dr("LastName"), ""),
+                    .FirstName = StringOrDefault(dr("FirstName"), "")
                 }
 
                 customers.Add(discount)
@@ -115,25 +115,25 @@ Partial Public Class StandardReports
 
                 With t
 
-                    .TimeSheetId = IsIntNullOrEmpty(dr("TimeSheetId"), 0)
-                    .GratuitiesCash = IsDoubleNullOrEmpty(dr("GratuitiesCash"), 0)
-                    .GratuitiesNonCash = IsDoubleNullOrEmpty(dr("GratuitiesNonCash"), 0)
-                    .GratuitiesTotal = IsDoubleNullOrEmpty(dr("GratuitiesTotal"), 0)
-                    .TipableSales = IsDoubleNullOrEmpty(dr("TipableSales"), 0)
-                    .Permission = IsStringNullOrEmpty(dr("Permission"), "")
-                    .TimeSheetId = IsIntNullOrEmpty(dr("TimeSheetId"), 0)
-                    .UserId = IsIntNullOrEmpty(dr("UserId"), 0)
-                    .FirstName = IsStringNullOrEmpty(dr("FirstName"), "")
-                    .MiddleName = IsStringNullOrEmpty(dr("MiddleName"), "")
-                    .LastName = IsStringNullOrEmpty(dr("LastName"), "")
+                    .TimeSheetId = IntOrDefault(dr("TimeSheetId"), 0)
+                    .GratuitiesCash = DoubleOrDefault(dr("GratuitiesCash"), 0)
+                    .GratuitiesNonCash = DoubleOrDefault(dr("GratuitiesNonCash"), 0)
+                    .GratuitiesTotal = DoubleOrDefault(dr("GratuitiesTotal"), 0)
+                    .TipableSales = DoubleOrDefault(dr("TipableSales"), 0)
+                    .Permission = StringOrDefault(dr("Permission"), "")
+                    .TimeSheetId = IntOrDefault(dr("TimeSheetId"), 0)
+                    .UserId = IntOrDefault(dr("UserId"), 0)
+                    .FirstName = StringOrDefault(dr("FirstName"), "")
+                    .MiddleName = StringOrDefault(dr("MiddleName"), "")
+                    .LastName = StringOrDefault(dr("LastName"), "")
                     ' An open shift with a null ShiftEnd is shown as ending now.
-                    .ShiftStart = IsDateNullOrEmpty(dr("ShiftStart"), Now)
-                    .ShiftEnd = IsDateNullOrEmpty(dr("ShiftEnd"), Now)
-                    .ShiftDuration = IsDoubleNullOrEmpty(dr("ShiftDuration"), 0)
-                    .HourlyPay = IsDoubleNullOrEmpty(dr("HourlyPay"), 0)
-                    .OtHours1 = IsDoubleNullOrEmpty(dr("OTHours1"), 0)
-                    .OtHours2 = IsDoubleNullOrEmpty(dr("OTHours2"), 0)
-                    .LaborCost = IsDoubleNullOrEmpty(dr("LaborCost"), 0)
+                    .ShiftStart = DateOrDefault(dr("ShiftStart"), Now)
+                    .ShiftEnd = DateOrDefault(dr("ShiftEnd"), Now)
+                    .ShiftDuration = DoubleOrDefault(dr("ShiftDuration"), 0)
+                    .HourlyPay = DoubleOrDefault(dr("HourlyPay"), 0)
+                    .OtHours1 = DoubleOrDefault(dr("OTHours1"), 0)
+                    .OtHours2 = DoubleOrDefault(dr("OTHours2"), 0)
+                    .LaborCost = DoubleOrDefault(dr("LaborCost"), 0)
 
                     ' Each row makes its own break lookup, keyed by the TimeSheetId read above.
                     Dim breaks As List(Of TimeSheetBreak) = Await StandardReports.TimeSheetBreaks(.TimeSheetId)

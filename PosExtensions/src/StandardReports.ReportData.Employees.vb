@@ -29,43 +29,43 @@ Partial Public Class StandardReports
                 With reportInfoItem
                     ' The query must return every column read below by name. If one is absent, the
                     ' reader throws and the whole call returns Nothing rather than a partial list.
-                    .LastName = IsStringNullOrEmpty(ReportInfoReader("LastName"), "")
-                    .FirstName = IsStringNullOrEmpty(ReportInfoReader("FirstName"), "")
-                    .MiddleName = IsStringNullOrEmpty(ReportInfoReader("MiddleName"), "")
-                    .Disabled = IsBoolNullOrEmpty(ReportInfoReader("Disable"), False)
+                    .LastName = StringOrDefault(ReportInfoReader("LastName"), "")
+                    .FirstName = StringOrDefault(ReportInfoReader("FirstName"), "")
+                    .MiddleName = StringOrDefault(ReportInfoReader("MiddleName"), "")
+                    .Disabled = BoolOrDefault(ReportInfoReader("Disable"), False)
                     ' A null hire date becomes the current time at the moment the row is read.
                     ' Rows without a date therefore show when the report ran, and two such rows
                     ' may differ slightly.
-                    .DateHired = IsDateNullOrEmpty(ReportInfoReader("DateHired"), Microsoft.VisualBasic.DateAndTime.Now)
-                    .UserName = IsStringNullOrEmpty(ReportInfoReader("UserName"), "")
+                    .DateHired = DateOrDefault(ReportInfoReader("DateHired"), Microsoft.VisualBasic.DateAndTime.Now)
+                    .UserName = StringOrDefault(ReportInfoReader("UserName"), "")
                     ' Null ids come back as 0, so a zero id cannot be told apart from a missing
                     ' one.
-                    .LoginId = IsIntNullOrEmpty(ReportInfoReader("LoginId"), 0)
-                    .UserId = IsIntNullOrEmpty(ReportInfoReader("UserId"), 0)
-                    .CardTrackData = IsStringNullOrEmpty(ReportInfoReader("CardTrackData"), "")
-                    .DriverLicenseId = IsStringNullOrEmpty(ReportInfoReader("DriverLicenseId"), "")
-                    .DriverLicenseExpires = IsStringNullOrEmpty(ReportInfoReader("DriverLicenseExpires"), "")
-                    .AutoInsuranceCompany = IsStringNullOrEmpty(ReportInfoReader("AutoInsuranceCompany"), "")
-                    .AutoInsuranceId = IsStringNullOrEmpty(ReportInfoReader("AutoInsuranceId"), "")
-                    .AutoInsuranceExpires = IsStringNullOrEmpty(ReportInfoReader("AutoInsuranceExpires"), "")
-                    .PayRateId = IsIntNullOrEmpty(ReportInfoReader("PayRateId"), 0)
-                    .ScheduleMandatory = IsBoolNullOrEmpty(ReportInfoReader("ScheduleMandatory"), False)
-                    .TimeClockMandatory = IsBoolNullOrEmpty(ReportInfoReader("TimeClockMandatory"), False)
-                    .AddressStreet = IsStringNullOrEmpty(ReportInfoReader("StreetAddress"), "")
-                    .AddressLine2 = IsStringNullOrEmpty(ReportInfoReader("AddressLine2"), "")
-                    .City = IsStringNullOrEmpty(ReportInfoReader("City"), "")
-                    .Region = IsStringNullOrEmpty(ReportInfoReader("Region"), "")
-                    .PostalCode = IsStringNullOrEmpty(ReportInfoReader("PostalCode"), "")
-                    .Phone = IsStringNullOrEmpty(ReportInfoReader("Phone"), "")
-                    .Birthdate = IsDateNullOrEmpty(ReportInfoReader("BirthDate"), Microsoft.VisualBasic.DateAndTime.Now)
-                    .NationalIdNumber = IsStringNullOrEmpty(ReportInfoReader("NationalIdNumber"), "")
-                    .Released = IsBoolNullOrEmpty(ReportInfoReader("Released"), False)
+                    .LoginId = IntOrDefault(ReportInfoReader("LoginId"), 0)
+                    .UserId = IntOrDefault(ReportInfoReader("UserId"), 0)
+                    .CardTrackData = StringOrDefault(ReportInfoReader("CardTrackData"), "")
+                    .DriverLicenseId = StringOrDefault(ReportInfoReader("DriverLicenseId"), "")
+                    .DriverLicenseExpires = StringOrDefault(ReportInfoReader("DriverLicenseExpires"), "")
+                    .AutoInsuranceCompany = StringOrDefault(ReportInfoReader("AutoInsuranceCompany"), "")
+                    .AutoInsuranceId = StringOrDefault(ReportInfoReader("AutoInsuranceId"), "")
+                    .AutoInsuranceExpires = StringOrDefault(ReportInfoReader("AutoInsuranceExpires"), "")
+                    .PayRateId = IntOrDefault(ReportInfoReader("PayRateId"), 0)
+                    .ScheduleMandatory = BoolOrDefault(ReportInfoReader("ScheduleMandatory"), False)
+                    .TimeClockMandatory = BoolOrDefault(ReportInfoReader("TimeClockMandatory"), False)
+                    .AddressStreet = StringOrDefault(ReportInfoReader("StreetAddress"), "")
+                    .AddressLine2 = StringOrDefault(ReportInfoReader("AddressLine2"), "")
+                    .City = StringOrDefault(ReportInfoReader("City"), "")
+                    .Region = StringOrDefault(ReportInfoReader("Region"), "")
+                    .PostalCode = StringOrDefault(ReportInfoReader("PostalCode"), "")
+                    .Phone = StringOrDefault(ReportInfoReader("Phone"), "")
+                    .Birthdate = DateOrDefault(ReportInfoReader("BirthDate"), Microsoft.VisualBasic.DateAndTime.Now)
+                    .NationalIdNumber = StringOrDefault(ReportInfoReader("NationalIdNumber"), "")
+                    .Released = BoolOrDefault(ReportInfoReader("Released"), False)
                     ' A null release date also reads as the current time, so this date alone does
                     ' not show whether the employee was released. The Released flag carries that.
-                    .DateReleased = IsDateNullOrEmpty(ReportInfoReader("DateReleased"), Microsoft.VisualBasic.DateAndTime.Now)
-                    .ReasonReleased = IsStringNullOrEmpty(ReportInfoReader("ReasonReleased"), "")
-                    .LanguageId = IsIntNullOrEmpty(ReportInfoReader("LanguageId"), 0)
-                    .Notes = IsStringNullOrEmpty(ReportInfoReader("Notes"), "")
+                    .DateReleased = DateOrDefault(ReportInfoReader("DateReleased"), Microsoft.VisualBasic.DateAndTime.Now)
+                    .ReasonReleased = StringOrDefault(ReportInfoReader("ReasonReleased"), "")
+                    .LanguageId = IntOrDefault(ReportInfoReader("LanguageId"), 0)
+                    .Notes = StringOrDefault(ReportInfoReader("Notes"), "")
                 End With
                 dt.Add(reportInfoItem)
             End While
@@ -107,19 +107,19 @@ Partial Public Class StandardReports
             While Await ReportInfoReader.ReadAsync
                 Dim reportInfoItem As New NonCashGratuitiesReportInfo
                 With reportInfoItem
-                    .TicketTotal = IsDoubleNullOrEmpty(ReportInfoReader("TicketTotal"), 0D)
-                    .TransactionType = IsStringNullOrEmpty(ReportInfoReader("TransactionType"), "")
-                    .Amount = IsDoubleNullOrEmpty(ReportInfoReader("Amount"), 0D)
-                    .LastName = IsStringNullOrEmpty(ReportInfoReader("LastName"), "")
-                    .FirstName = IsStringNullOrEmpty(ReportInfoReader("FirstName"), "")
-                    .MiddleName = IsStringNullOrEmpty(ReportInfoReader("MiddleName"), "")
-                    .TransactionId = IsIntNullOrEmpty(ReportInfoReader("TransactionId"), 0)
-                    .TicketId = IsIntNullOrEmpty(ReportInfoReader("TicketId"), 0)
-                    .OrderType = IsStringNullOrEmpty(ReportInfoReader("OrderType"), "")
+                    .TicketTotal = DoubleOrDefault(ReportInfoReader("TicketTotal"), 0D)
+                    .TransactionType = StringOrDefault(ReportInfoReader("TransactionType"), "")
+                    .Amount = DoubleOrDefault(ReportInfoReader("Amount"), 0D)
+                    .LastName = StringOrDefault(ReportInfoReader("LastName"), "")
+                    .FirstName = StringOrDefault(ReportInfoReader("FirstName"), "")
+                    .MiddleName = StringOrDefault(ReportInfoReader("MiddleName"), "")
+                    .TransactionId = IntOrDefault(ReportInfoReader("TransactionId"), 0)
+                    .TicketId = IntOrDefault(ReportInfoReader("TicketId"), 0)
+                    .OrderType = StringOrDefault(ReportInfoReader("OrderType"), "")
                     ' A null time stamp becomes the time this row was read, so ordering or
                     ' filtering by it after loading can mix real and substituted times.
-                    .TimeDateStamp = IsDateNullOrEmpty(ReportInfoReader("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
-                    .UserId = IsIntNullOrEmpty(ReportInfoReader("UserId"), 0)
+                    .TimeDateStamp = DateOrDefault(ReportInfoReader("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
+                    .UserId = IntOrDefault(ReportInfoReader("UserId"), 0)
                 End With
                 dt.Add(reportInfoItem)
             End While
@@ -160,14 +160,14 @@ Partial Public Class StandardReports
             While Await ReportInfoReader.ReadAsync
                 Dim reportInfoItem As New RemovedItemsByUserReportInfo
                 With reportInfoItem
-                    .UserId = IsIntNullOrEmpty(ReportInfoReader("UserId"), 0)
-                    .LastName = IsStringNullOrEmpty(ReportInfoReader("LastName"), "")
-                    .FirstName = IsStringNullOrEmpty(ReportInfoReader("FirstName"), "")
-                    .ItemName = IsStringNullOrEmpty(ReportInfoReader("ItemName"), "")
-                    .ItemTypeDescription = IsStringNullOrEmpty(ReportInfoReader("ItemTypeDescription"), "")
-                    .Price = IsDoubleNullOrEmpty(ReportInfoReader("Price"), 0D)
-                    .RemovedItemReason = IsStringNullOrEmpty(ReportInfoReader("RemovedItemReason"), "")
-                    .TimeDateStamp = IsDateNullOrEmpty(ReportInfoReader("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
+                    .UserId = IntOrDefault(ReportInfoReader("UserId"), 0)
+                    .LastName = StringOrDefault(ReportInfoReader("LastName"), "")
+                    .FirstName = StringOrDefault(ReportInfoReader("FirstName"), "")
+                    .ItemName = StringOrDefault(ReportInfoReader("ItemName"), "")
+                    .ItemTypeDescription = StringOrDefault(ReportInfoReader("ItemTypeDescription"), "")
+                    .Price = DoubleOrDefault(ReportInfoReader("Price"), 0D)
+                    .RemovedItemReason = StringOrDefault(ReportInfoReader("RemovedItemReason"), "")
+                    .TimeDateStamp = DateOrDefault(ReportInfoReader("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
                 End With
                 dt.Add(reportInfoItem)
             End While

@@ -24,17 +24,17 @@ Partial Public Class StandardReports
                 addRow = New GiftCardSummaryActiveReportInfo
 
 
-                addRow.GiftCardID = Common.DbHelpers.IsIntNullOrEmpty(rs("GiftCardID"), 0)
-                addRow.GiftCardStripe = Common.DbHelpers.IsStringNullOrEmpty(rs("GiftCardStripe"), "")
-                addRow.SoldBy = Common.DbHelpers.IsStringNullOrEmpty(rs("SoldBy"), "")
-                addRow.CurrentValue = Common.DbHelpers.IsDoubleNullOrEmpty(rs("CurrentValue"), 0.0)
-                addRow.Disabled = Common.DbHelpers.IsBoolNullOrEmpty(rs("Disabled"), False)
+                addRow.GiftCardID = Common.DbHelpers.IntOrDefault(rs("GiftCardID"), 0)
+                addRow.GiftCardStripe = Common.DbHelpers.StringOrDefault(rs("GiftCardStripe"), "")
+                addRow.SoldBy = Common.DbHelpers.StringOrDefault(rs("SoldBy"), "")
+                addRow.CurrentValue = Common.DbHelpers.DoubleOrDefault(rs("CurrentValue"), 0.0)
+                addRow.Disabled = Common.DbHelpers.BoolOrDefault(rs("Disabled"), False)
                 ' A card with no expiry date gets the time the report ran, so it looks as if it
                 ' expires now rather than never.
-                addRow.Expires = Common.DbHelpers.IsDateNullOrEmpty(rs("Expires"), DateAndTime.Now)
+                addRow.Expires = Common.DbHelpers.DateOrDefault(rs("Expires"), DateAndTime.Now)
                 ' A missing sale date also becomes the current time, so such cards sort as sold
                 ' most recently.
-                addRow.SoldOn = Common.DbHelpers.IsDateNullOrEmpty(rs("SoldOn"), DateAndTime.Now)
+                addRow.SoldOn = Common.DbHelpers.DateOrDefault(rs("SoldOn"), DateAndTime.Now)
 
                 rowList.Add(addRow)
 
@@ -70,15 +70,15 @@ Partial Public Class StandardReports
             While Await rs.ReadAsync()
                 addRow = New GiftCardTransactionsReportInfo
 
-                addRow.TransactionId = Common.DbHelpers.IsIntNullOrEmpty(rs("TransactionId"), 0)
+                addRow.TransactionId = Common.DbHelpers.IntOrDefault(rs("TransactionId"), 0)
                 ' A missing timestamp becomes the time the report ran, which places that row at
                 ' the end of any date-ordered view.
-                addRow.TimeDateStamp = Common.DbHelpers.IsDateNullOrEmpty(rs("TimeDateStamp"), DateAndTime.Now)
-                addRow.GiftCardStripe = Common.DbHelpers.IsStringNullOrEmpty(rs("GiftCardStripe"), "")
-                addRow.TicketId = Common.DbHelpers.IsIntNullOrEmpty(rs("TicketId"), 0)
-                addRow.Cashier = Common.DbHelpers.IsStringNullOrEmpty(rs("Cashier"), "")
-                addRow.AddValueAmount = Common.DbHelpers.IsDoubleNullOrEmpty(rs("AddValueAmount"), 0.0)
-                addRow.SaleAmount = Common.DbHelpers.IsDoubleNullOrEmpty(rs("SaleAmount"), 0.0)
+                addRow.TimeDateStamp = Common.DbHelpers.DateOrDefault(rs("TimeDateStamp"), DateAndTime.Now)
+                addRow.GiftCardStripe = Common.DbHelpers.StringOrDefault(rs("GiftCardStripe"), "")
+                addRow.TicketId = Common.DbHelpers.IntOrDefault(rs("TicketId"), 0)
+                addRow.Cashier = Common.DbHelpers.StringOrDefault(rs("Cashier"), "")
+                addRow.AddValueAmount = Common.DbHelpers.DoubleOrDefault(rs("AddValueAmount"), 0.0)
+                addRow.SaleAmount = Common.DbHelpers.DoubleOrDefault(rs("SaleAmount"), 0.0)
 
 
                 rowList.Add(addRow)
@@ -112,14 +112,14 @@ Partial Public Class StandardReports
             While Await rs.ReadAsync()
                 addRow = New GiftCardTransactionsVoidsReportInfo
 
-                addRow.TransactionId = Common.DbHelpers.IsIntNullOrEmpty(rs("TransactionId"), 0)
+                addRow.TransactionId = Common.DbHelpers.IntOrDefault(rs("TransactionId"), 0)
                 ' As in the transactions report, a missing timestamp becomes the current time.
-                addRow.TimeDateStamp = Common.DbHelpers.IsDateNullOrEmpty(rs("TimeDateStamp"), DateAndTime.Now)
-                addRow.GiftCardStripe = Common.DbHelpers.IsStringNullOrEmpty(rs("GiftCardStripe"), "")
-                addRow.TicketId = Common.DbHelpers.IsIntNullOrEmpty(rs("TicketId"), 0)
-                addRow.Cashier = Common.DbHelpers.IsStringNullOrEmpty(rs("Cashier"), "")
-                addRow.AddValueAmount = Common.DbHelpers.IsDoubleNullOrEmpty(rs("AddValueAmount"), 0.0)
-                addRow.SaleAmount = Common.DbHelpers.IsDoubleNullOrEmpty(rs("SaleAmount"), 0.0)
+                addRow.TimeDateStamp = Common.DbHelpers.DateOrDefault(rs("TimeDateStamp"), DateAndTime.Now)
+                addRow.GiftCardStripe = Common.DbHelpers.StringOrDefault(rs("GiftCardStripe"), "")
+                addRow.TicketId = Common.DbHelpers.IntOrDefault(rs("TicketId"), 0)
+                addRow.Cashier = Common.DbHelpers.StringOrDefault(rs("Cashier"), "")
+                addRow.AddValueAmount = Common.DbHelpers.DoubleOrDefault(rs("AddValueAmount"), 0.0)
+                addRow.SaleAmount = Common.DbHelpers.DoubleOrDefault(rs("SaleAmount"), 0.0)
 
 
                 rowList.Add(addRow)

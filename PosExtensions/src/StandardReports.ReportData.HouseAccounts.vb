@@ -25,14 +25,14 @@ Partial Public Class StandardReports
             Dim reader = Await cmd.ExecuteReaderAsync()
             Do While Await reader.ReadAsync
                 Dim nr As New HouseAccountSummaryReportInfo
-                nr.CustomerAccountId = IsIntNullOrEmpty(reader("CustomerAccountId"), 0)
-                nr.CustomerName = IsStringNullOrEmpty(reader("CustomerName"), "")
-                nr.CustomerId = IsIntNullOrEmpty(reader("CustomerId"), 0)
+                nr.CustomerAccountId = IntOrDefault(reader("CustomerAccountId"), 0)
+                nr.CustomerName = StringOrDefault(reader("CustomerName"), "")
+                nr.CustomerId = IntOrDefault(reader("CustomerId"), 0)
                 ' A null balance becomes 0, so the report cannot tell it apart from a true zero
                 ' balance.
-                nr.BalanceDue = IsDoubleNullOrEmpty(reader("BalanceDue"), 0)
-                nr.MaximumValue = IsDoubleNullOrEmpty(reader("MaximumValue"), 0)
-                nr.CountOfTransactionId = IsIntNullOrEmpty(reader("CountOfTransactionId"), 0)
+                nr.BalanceDue = DoubleOrDefault(reader("BalanceDue"), 0)
+                nr.MaximumValue = DoubleOrDefault(reader("MaximumValue"), 0)
+                nr.CountOfTransactionId = IntOrDefault(reader("CountOfTransactionId"), 0)
                 ret.Add(nr)
 
             Loop
@@ -67,12 +67,12 @@ Partial Public Class StandardReports
             Dim reader = Await cmd.ExecuteReaderAsync()
             Do While Await reader.ReadAsync
                 Dim nr As New HouseAccountSummaryBalanceDueReportInfo
-                nr.CustomerAccountId = IsIntNullOrEmpty(reader("CustomerAccountId"), 0)
-                nr.CustomerName = IsStringNullOrEmpty(reader("CustomerName"), "")
-                nr.CustomerId = IsIntNullOrEmpty(reader("CustomerId"), 0)
-                nr.BalanceDue = IsDoubleNullOrEmpty(reader("BalanceDue"), 0)
-                nr.MaximumValue = IsDoubleNullOrEmpty(reader("MaximumValue"), 0)
-                nr.CountOfTransactionId = IsIntNullOrEmpty(reader("CountOfTransactionId"), 0)
+                nr.CustomerAccountId = IntOrDefault(reader("CustomerAccountId"), 0)
+                nr.CustomerName = StringOrDefault(reader("CustomerName"), "")
+                nr.CustomerId = IntOrDefault(reader("CustomerId"), 0)
+                nr.BalanceDue = DoubleOrDefault(reader("BalanceDue"), 0)
+                nr.MaximumValue = DoubleOrDefault(reader("MaximumValue"), 0)
+                nr.CountOfTransactionId = IntOrDefault(reader("CountOfTransactionId"), 0)
                 ret.Add(nr)
 
             Loop
@@ -98,14 +98,14 @@ Partial Public Class StandardReports
             Dim reader = Await cmd.ExecuteReaderAsync()
             Do While Await reader.ReadAsync
                 Dim nr As New HouseAccountTransactionsReportInfo
-                nr.CustomerName = IsStringNullOrEmpty(reader("CustomerName"), "")
+                nr.CustomerName = StringOrDefault(reader("CustomerName"), "")
                 ' A null TimeDateStamp becomes the time the row was read, not a fixed value.
-                nr.TimeDateStamp = IsDateNullOrEmpty(reader("TimeDateStamp"), Now)
-                nr.SaleAmount = IsDoubleNullOrEmpty(reader("SaleAmount"), 0)
-                nr.DepositAmount = IsDoubleNullOrEmpty(reader("DepositAmount"), 0)
-                nr.TicketId = IsIntNullOrEmpty(reader("TicketId"), 0)
-                nr.CustomerAccountId = IsIntNullOrEmpty(reader("CustomerAccountId"), 0)
-                nr.TransactionId = IsIntNullOrEmpty(reader("TransactionId"), 0)
+                nr.TimeDateStamp = DateOrDefault(reader("TimeDateStamp"), Now)
+                nr.SaleAmount = DoubleOrDefault(reader("SaleAmount"), 0)
+                nr.DepositAmount = DoubleOrDefault(reader("DepositAmount"), 0)
+                nr.TicketId = IntOrDefault(reader("TicketId"), 0)
+                nr.CustomerAccountId = IntOrDefault(reader("CustomerAccountId"), 0)
+                nr.TransactionId = IntOrDefault(reader("TransactionId"), 0)
                 ret.Add(nr)
 
             Loop
@@ -131,16 +131,16 @@ Partial Public Class StandardReports
             Dim reader = Await cmd.ExecuteReaderAsync()
             Do While Await reader.ReadAsync
                 Dim nr As New GiftCardSummaryAllReportInfo
-                nr.GiftCardID = IsIntNullOrEmpty(reader("GiftCardID"), 0)
-                nr.GiftCardStripe = IsStringNullOrEmpty(reader("GiftCardStripe"), "")
-                nr.SoldBy = IsStringNullOrEmpty(reader("SoldBy"), "")
-                nr.CurrentValue = IsDoubleNullOrEmpty(reader("CurrentValue"), 0)
+                nr.GiftCardID = IntOrDefault(reader("GiftCardID"), 0)
+                nr.GiftCardStripe = StringOrDefault(reader("GiftCardStripe"), "")
+                nr.SoldBy = StringOrDefault(reader("SoldBy"), "")
+                nr.CurrentValue = DoubleOrDefault(reader("CurrentValue"), 0)
                 ' A null Disabled reads as False, so the card counts as enabled.
-                nr.Disabled = IsBoolNullOrEmpty(reader("Disabled"), False)
+                nr.Disabled = BoolOrDefault(reader("Disabled"), False)
                 ' A null Expires or SoldOn becomes the current time, so a card with no expiry
                 ' shows as expiring now.
-                nr.Expires = IsDateNullOrEmpty(reader("Expires"), Now)
-                nr.SoldOn = IsDateNullOrEmpty(reader("SoldOn"), Now)
+                nr.Expires = DateOrDefault(reader("Expires"), Now)
+                nr.SoldOn = DateOrDefault(reader("SoldOn"), Now)
                 ret.Add(nr)
 
             Loop

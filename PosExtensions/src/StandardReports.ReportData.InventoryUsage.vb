@@ -24,23 +24,23 @@ Partial Public Class StandardReports
             While Await rdr.ReadAsync
                 Dim report As New InventoryItemsSummaryReportInfo
 
-                report.InventoryCategory = IsStringNullOrEmpty(rdr("InventoryCategory"), "")
-                report.InventoryId = IsIntNullOrEmpty(rdr("InventoryId"), 0)
-                report.ItemName = IsStringNullOrEmpty(rdr("ItemName"), "")
+                report.InventoryCategory = StringOrDefault(rdr("InventoryCategory"), "")
+                report.InventoryId = IntOrDefault(rdr("InventoryId"), 0)
+                report.ItemName = StringOrDefault(rdr("ItemName"), "")
                 ' A NULL stamp becomes the current local time, so such rows show when the report
                 ' ran.
-                report.TimeDateStamp = IsDateNullOrEmpty(rdr("TimeDateStamp"), Now)
-                report.Supplier = IsStringNullOrEmpty(rdr("Supplier"), "")
-                report.CaseSKU = IsStringNullOrEmpty(rdr("CaseSKU"), "")
-                report.CaseCost = IsDoubleNullOrEmpty(rdr("CaseCost"), 0)
-                report.ReorderLevel = IsDoubleNullOrEmpty(rdr("ReorderLevel"), 0)
-                report.MaximumQuantity = IsDoubleNullOrEmpty(rdr("MaximumQuantity"), 0)
-                report.ItemsPerPack = IsIntNullOrEmpty(rdr("ItemsPerPack"), 0)
-                report.PacksPerCase = IsIntNullOrEmpty(rdr("PacksPerCase"), 0)
-                report.CurrentQuantityEstimate = IsDoubleNullOrEmpty(rdr("CurrentQuantityEstimate"), 0)
-                report.CurrentQuantityActual = IsDoubleNullOrEmpty(rdr("CurrentQuantityActual"), 0)
-                report.AisleName = IsStringNullOrEmpty(rdr("AisleName"), "")
-                report.InventoryUnitAbbreviation = IsStringNullOrEmpty(rdr("InventoryUnitAbbreviation"), "")
+                report.TimeDateStamp = DateOrDefault(rdr("TimeDateStamp"), Now)
+                report.Supplier = StringOrDefault(rdr("Supplier"), "")
+                report.CaseSKU = StringOrDefault(rdr("CaseSKU"), "")
+                report.CaseCost = DoubleOrDefault(rdr("CaseCost"), 0)
+                report.ReorderLevel = DoubleOrDefault(rdr("ReorderLevel"), 0)
+                report.MaximumQuantity = DoubleOrDefault(rdr("MaximumQuantity"), 0)
+                report.ItemsPerPack = IntOrDefault(rdr("ItemsPerPack"), 0)
+                report.PacksPerCase = IntOrDefault(rdr("PacksPerCase"), 0)
+                report.CurrentQuantityEstimate = DoubleOrDefault(rdr("CurrentQuantityEstimate"), 0)
+                report.CurrentQuantityActual = DoubleOrDefault(rdr("CurrentQuantityActual"), 0)
+                report.AisleName = StringOrDefault(rdr("AisleName"), "")
+                report.InventoryUnitAbbreviation = StringOrDefault(rdr("InventoryUnitAbbreviation"), "")
 
                 ' Matches on IntegerValue = InventoryId. If an id appears more than once in the
                 ' remaining quantities, only the first entry is used.
@@ -73,11 +73,11 @@ Partial Public Class StandardReports
             While Await rdr.ReadAsync
                 Dim report As New InventoryUsageSummaryReportInfo
 
-                report.ItemName = IsStringNullOrEmpty(rdr("ItemName"), "")
-                report.InventoryUnit = IsStringNullOrEmpty(rdr("InventoryUnit"), "")
-                report.Supplier = IsStringNullOrEmpty(rdr("Supplier"), "")
-                report.SumQty = IsDoubleNullOrEmpty(rdr("SumQty"), 0)
-                report.SumCost = IsDoubleNullOrEmpty(rdr("SumCost"), 0)
+                report.ItemName = StringOrDefault(rdr("ItemName"), "")
+                report.InventoryUnit = StringOrDefault(rdr("InventoryUnit"), "")
+                report.Supplier = StringOrDefault(rdr("Supplier"), "")
+                report.SumQty = DoubleOrDefault(rdr("SumQty"), 0)
+                report.SumCost = DoubleOrDefault(rdr("SumCost"), 0)
 
                 lReports.Add(report)
             End While
@@ -101,11 +101,11 @@ Partial Public Class StandardReports
             Dim rdr As SqlDataReader = Await cmd.ExecuteReaderAsync
             While Await rdr.ReadAsync
                 Dim report As New InventoryUsageBySupplierReportInfo
-                report.ItemName = IsStringNullOrEmpty(rdr("ItemName"), "")
-                report.InventoryUnit = IsStringNullOrEmpty(rdr("InventoryUnit"), "")
-                report.Supplier = IsStringNullOrEmpty(rdr("Supplier"), "")
-                report.SumQty = IsDoubleNullOrEmpty(rdr("SumQty"), 0)
-                report.SumCost = IsDoubleNullOrEmpty(rdr("SumCost"), 0)
+                report.ItemName = StringOrDefault(rdr("ItemName"), "")
+                report.InventoryUnit = StringOrDefault(rdr("InventoryUnit"), "")
+                report.Supplier = StringOrDefault(rdr("Supplier"), "")
+                report.SumQty = DoubleOrDefault(rdr("SumQty"), 0)
+                report.SumCost = DoubleOrDefault(rdr("SumCost"), 0)
 
                 lReports.Add(report)
             End While

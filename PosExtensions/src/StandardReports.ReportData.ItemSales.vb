@@ -24,18 +24,18 @@ Partial Public Class StandardReports
                     With newRow
                         ' A column name missing from the query throws, and that makes the whole
                         ' report return Nothing.
-                        .AisleName = DbHelpers.IsStringNullOrEmpty(sqlDataReader("AisleName"), "")
-                        .InventoryCategory = DbHelpers.IsStringNullOrEmpty(sqlDataReader("InventoryCategory"), "")
-                        .InventoryId = DbHelpers.IsIntNullOrEmpty(sqlDataReader("InventoryId"), 0)
-                        .ItemName = DbHelpers.IsStringNullOrEmpty(sqlDataReader("ItemName"), "")
-                        .InventoryUnitAbbreviation = DbHelpers.IsStringNullOrEmpty(sqlDataReader("InventoryUnitAbbreviation"), "")
+                        .AisleName = DbHelpers.StringOrDefault(sqlDataReader("AisleName"), "")
+                        .InventoryCategory = DbHelpers.StringOrDefault(sqlDataReader("InventoryCategory"), "")
+                        .InventoryId = DbHelpers.IntOrDefault(sqlDataReader("InventoryId"), 0)
+                        .ItemName = DbHelpers.StringOrDefault(sqlDataReader("ItemName"), "")
+                        .InventoryUnitAbbreviation = DbHelpers.StringOrDefault(sqlDataReader("InventoryUnitAbbreviation"), "")
                         ' The query must still return this column, because each column is read by
                         ' name.
-                        .CurrentQuantityEstimate = DbHelpers.IsDoubleNullOrEmpty(sqlDataReader("CurrentQuantityEstimate"), 0)
-                        .UnitSKU = DbHelpers.IsStringNullOrEmpty(sqlDataReader("UnitSKU"), "")
-                        .PackSKU = DbHelpers.IsStringNullOrEmpty(sqlDataReader("PackSKU"), "")
-                        .CaseSKU = DbHelpers.IsStringNullOrEmpty(sqlDataReader("CaseSKU"), "")
-                        .ReorderLevel = DbHelpers.IsDoubleNullOrEmpty(sqlDataReader("ReorderLevel"), 0)
+                        .CurrentQuantityEstimate = DbHelpers.DoubleOrDefault(sqlDataReader("CurrentQuantityEstimate"), 0)
+                        .UnitSKU = DbHelpers.StringOrDefault(sqlDataReader("UnitSKU"), "")
+                        .PackSKU = DbHelpers.StringOrDefault(sqlDataReader("PackSKU"), "")
+                        .CaseSKU = DbHelpers.StringOrDefault(sqlDataReader("CaseSKU"), "")
+                        .ReorderLevel = DbHelpers.DoubleOrDefault(sqlDataReader("ReorderLevel"), 0)
                         ' If more than one pair has the same IntegerValue, only the first one is
                         ' used.
                         Dim quanAmountRow As IntegerDoubleValuePair = quanAmount.
@@ -69,10 +69,10 @@ Partial Public Class StandardReports
                 sqlDataReader = Await sqlCommand.ExecuteReaderAsync()
                 Do While Await sqlDataReader.ReadAsync
                     Dim newRow As New BarItemSalesReportInfo
-                    newRow.MenuCategoryName = DbHelpers.IsStringNullOrEmpty(sqlDataReader("MenuCategoryName"), "")
-                    newRow.ItemName = DbHelpers.IsStringNullOrEmpty(sqlDataReader("ItemName"), "")
-                    newRow.SumOfQuantity = DbHelpers.IsDoubleNullOrEmpty(sqlDataReader("SumOfQuantity"), 0)
-                    newRow.SumOfPrice = DbHelpers.IsDoubleNullOrEmpty(sqlDataReader("SumOfPrice"), 0)
+                    newRow.MenuCategoryName = DbHelpers.StringOrDefault(sqlDataReader("MenuCategoryName"), "")
+                    newRow.ItemName = DbHelpers.StringOrDefault(sqlDataReader("ItemName"), "")
+                    newRow.SumOfQuantity = DbHelpers.DoubleOrDefault(sqlDataReader("SumOfQuantity"), 0)
+                    newRow.SumOfPrice = DbHelpers.DoubleOrDefault(sqlDataReader("SumOfPrice"), 0)
                     reportRows.Add(newRow)
                 Loop
                 sqlCommand.Dispose()
@@ -99,9 +99,9 @@ Partial Public Class StandardReports
                 sqlDataReader = Await sqlCommand.ExecuteReaderAsync()
                 Do While Await sqlDataReader.ReadAsync
                     Dim newRow As New BarModifierSalesReportInfo
-                    newRow.ItemName = DbHelpers.IsStringNullOrEmpty(sqlDataReader("ItemName"), "")
-                    newRow.SumOfQuantity = DbHelpers.IsDoubleNullOrEmpty(sqlDataReader("SumOfQuantity"), 0)
-                    newRow.SumOfPrice = DbHelpers.IsDoubleNullOrEmpty(sqlDataReader("SumOfPrice"), 0)
+                    newRow.ItemName = DbHelpers.StringOrDefault(sqlDataReader("ItemName"), "")
+                    newRow.SumOfQuantity = DbHelpers.DoubleOrDefault(sqlDataReader("SumOfQuantity"), 0)
+                    newRow.SumOfPrice = DbHelpers.DoubleOrDefault(sqlDataReader("SumOfPrice"), 0)
                     reportRows.Add(newRow)
                 Loop
                 sqlCommand.Dispose()
@@ -127,10 +127,10 @@ Partial Public Class StandardReports
                 sqlDataReader = Await sqlCommand.ExecuteReaderAsync()
                 Do While Await sqlDataReader.ReadAsync
                     Dim newRow As New RegularAndRetailItemSalesReportInfo
-                    newRow.MenuCategoryName = DbHelpers.IsStringNullOrEmpty(sqlDataReader("MenuCategoryName"), "")
-                    newRow.ItemName = DbHelpers.IsStringNullOrEmpty(sqlDataReader("ItemName"), "")
-                    newRow.SumOfQuantity = DbHelpers.IsDoubleNullOrEmpty(sqlDataReader("SumOfQuantity"), 0)
-                    newRow.SumOfPrice = DbHelpers.IsDoubleNullOrEmpty(sqlDataReader("SumOfPrice"), 0)
+                    newRow.MenuCategoryName = DbHelpers.StringOrDefault(sqlDataReader("MenuCategoryName"), "")
+                    newRow.ItemName = DbHelpers.StringOrDefault(sqlDataReader("ItemName"), "")
+                    newRow.SumOfQuantity = DbHelpers.DoubleOrDefault(sqlDataReader("SumOfQuantity"), 0)
+                    newRow.SumOfPrice = DbHelpers.DoubleOrDefault(sqlDataReader("SumOfPrice"), 0)
                     reportRows.Add(newRow)
                 Loop
                 sqlCommand.Dispose()

@@ -30,16 +30,16 @@ Partial Public Class StandardReports
             ' partial rows.
             Do While Await rdr.ReadAsync
                 Dim inv As New InventoryReceivedByCategoryReportInfo With {
-            .Supplier = IsStringNullOrEmpty(rdr("Supplier"), ""),
-            .ItemName = IsStringNullOrEmpty(rdr("ItemName"), ""),
-            .UnitCost = IsDoubleNullOrEmpty(rdr("UnitCost"), 0),
-            .QtyReceived = IsDoubleNullOrEmpty(rdr("QtyReceived"), 0),
-            .QtyRemaining = IsDoubleNullOrEmpty(rdr("QtyRemaining"), 0),
-            .UserId = IsIntNullOrEmpty(rdr("UserId"), 0),
-            .InvoiceNumber = IsStringNullOrEmpty(rdr("InvoiceNumber"), ""),
-            .TimeDateStamp = IsDateNullOrEmpty(rdr("TimeDateStamp"), Now),
-            .ReceivedBy = IsStringNullOrEmpty(rdr("ReceivedBy"), ""),
-            .InventoryUnitAbbreviation = IsStringNullOrEmpty(rdr("InventoryUnitAbbreviation"), "")
+            .Supplier = StringOrDefault(rdr("Supplier"), ""),
+            .ItemName = StringOrDefault(rdr("ItemName"), ""),
+            .UnitCost = DoubleOrDefault(rdr("UnitCost"), 0),
+            .QtyReceived = DoubleOrDefault(rdr("QtyReceived"), 0),
+            .QtyRemaining = DoubleOrDefault(rdr("QtyRemaining"), 0),
+            .UserId = IntOrDefault(rdr("UserId"), 0),
+            .InvoiceNumber = StringOrDefault(rdr("InvoiceNumber"), ""),
+            .TimeDateStamp = DateOrDefault(rdr("TimeDateStamp"), Now),
+            .ReceivedBy = StringOrDefault(rdr("ReceivedBy"), ""),
+            .InventoryUnitAbbreviation = StringOrDefault(rdr("InventoryUnitAbbreviation"), "")
             }
 
                 l.Add(inv)
@@ -77,9 +77,9 @@ Partial Public Class StandardReports
             ' The query must select ItemName, Price and PLU, or the first row read throws.
             Do While Await rdr.ReadAsync
                 Dim i As New PLUListReportInfo With {
-                    .ItemName = IsStringNullOrEmpty(rdr("ItemName"), ""),
-                    .Price = IsDoubleNullOrEmpty(rdr("Price"), 0),
-                    .PLU = IsIntNullOrEmpty(rdr("PLU"), 0)
+                    .ItemName = StringOrDefault(rdr("ItemName"), ""),
+                    .Price = DoubleOrDefault(rdr("Price"), 0),
+                    .PLU = IntOrDefault(rdr("PLU"), 0)
                     }
                 l.Add(i)
             Loop
@@ -120,15 +120,15 @@ Partial Public Class StandardReports
             ' read throws.
             Do While Await rdr.ReadAsync
                 Dim ri As New RetailItemsSummaryReportInfo With {
-            .MenuCategoryName = IsStringNullOrEmpty(rdr("MenuCategoryName"), ""),
-            .ItemName = IsStringNullOrEmpty(rdr("ItemName"), ""),
-            .Price = IsDoubleNullOrEmpty(rdr("Price"), 0),
-            .TaxRate = IsDoubleNullOrEmpty(rdr("TaxRate"), 0),
-            .Deposit = IsDoubleNullOrEmpty(rdr("Deposit"), 0),
-            .PriceByWeight = IsBoolNullOrEmpty(rdr("PriceByWeight"), False),
-            .VerifyAge = IsBoolNullOrEmpty(rdr("VerifyAge"), False),
-            .PLU = IsIntNullOrEmpty(rdr("PLU"), 0),
-            .SKU = IsStringNullOrEmpty(rdr("SKU"), "")
+            .MenuCategoryName = StringOrDefault(rdr("MenuCategoryName"), ""),
+            .ItemName = StringOrDefault(rdr("ItemName"), ""),
+            .Price = DoubleOrDefault(rdr("Price"), 0),
+            .TaxRate = DoubleOrDefault(rdr("TaxRate"), 0),
+            .Deposit = DoubleOrDefault(rdr("Deposit"), 0),
+            .PriceByWeight = BoolOrDefault(rdr("PriceByWeight"), False),
+            .VerifyAge = BoolOrDefault(rdr("VerifyAge"), False),
+            .PLU = IntOrDefault(rdr("PLU"), 0),
+            .SKU = StringOrDefault(rdr("SKU"), "")
             }
                 l.Add(ri)
             Loop

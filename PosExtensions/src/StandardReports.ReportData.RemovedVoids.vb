@@ -28,13 +28,13 @@ Partial Public Class StandardReports
             Do While Await rdr.ReadAsync()
                 Dim rii As New RemovedItemsByOrderTypeReportInfo
 
-                rii.ItemTypeDescription = IsStringNullOrEmpty(rdr.Item("ItemTypeDescription"), "")
-                rii.Price = IsDoubleNullOrEmpty(rdr.Item("Price"), 0)
-                rii.RemovedItemReason = IsStringNullOrEmpty(rdr.Item("RemovedItemReason"), "")
+                rii.ItemTypeDescription = StringOrDefault(rdr.Item("ItemTypeDescription"), "")
+                rii.Price = DoubleOrDefault(rdr.Item("Price"), 0)
+                rii.RemovedItemReason = StringOrDefault(rdr.Item("RemovedItemReason"), "")
                 ' The fallback is Now, the time the row is read, not a stored time.
-                rii.TimeDateStamp = IsDateNullOrEmpty(rdr.Item("TimeDateStamp"), Now)
-                rii.ItemName = IsStringNullOrEmpty(rdr.Item("ItemName"), "")
-                rii.OrderType = IsStringNullOrEmpty(rdr.Item("OrderType"), "")
+                rii.TimeDateStamp = DateOrDefault(rdr.Item("TimeDateStamp"), Now)
+                rii.ItemName = StringOrDefault(rdr.Item("ItemName"), "")
+                rii.OrderType = StringOrDefault(rdr.Item("OrderType"), "")
 
                 info.Add(rii)
             Loop
@@ -77,17 +77,17 @@ Partial Public Class StandardReports
 
             Do While Await rdr.ReadAsync()
                 Dim vi As New VoidsReportInfo
-                vi.VoidReason = IsStringNullOrEmpty(rdr.Item("VoidReason"), "")
-                vi.TicketId = IsIntNullOrEmpty(rdr.Item("TicketId"), 0)
-                vi.TimeDateStamp = IsDateNullOrEmpty(rdr.Item("TimeDateStamp"), Now)
+                vi.VoidReason = StringOrDefault(rdr.Item("VoidReason"), "")
+                vi.TicketId = IntOrDefault(rdr.Item("TicketId"), 0)
+                vi.TimeDateStamp = DateOrDefault(rdr.Item("TimeDateStamp"), Now)
                 ' Trim drops the joining space when a part is blank. Last "A" with an empty first
                 ' name gives "A", and both blank gives "".
-                vi.FullName = Trim(IsStringNullOrEmpty(rdr.Item("LastName"), "") & " " & IsStringNullOrEmpty(rdr.Item("FirstName"), ""))
-                vi.UserId = IsIntNullOrEmpty(rdr.Item("UserId"), 0)
-                vi.OrderType = IsStringNullOrEmpty(rdr.Item("OrderType"), "")
-                vi.TerminalId = IsIntNullOrEmpty(rdr.Item("TerminalId"), 0)
-                vi.Subtotal = IsDoubleNullOrEmpty(rdr.Item("Subtotal"), 0)
-                vi.Tax = IsDoubleNullOrEmpty(rdr.Item("Tax"), 0)
+                vi.FullName = Trim(StringOrDefault(rdr.Item("LastName"), "") & " " & StringOrDefault(rdr.Item("FirstName"), ""))
+                vi.UserId = IntOrDefault(rdr.Item("UserId"), 0)
+                vi.OrderType = StringOrDefault(rdr.Item("OrderType"), "")
+                vi.TerminalId = IntOrDefault(rdr.Item("TerminalId"), 0)
+                vi.Subtotal = DoubleOrDefault(rdr.Item("Subtotal"), 0)
+                vi.Tax = DoubleOrDefault(rdr.Item("Tax"), 0)
                 info.Add(vi)
             Loop
 
@@ -126,26 +126,26 @@ Partial Public Class StandardReports
 
             Do While Await rdr.ReadAsync()
                 Dim ci As New CreditCardTransactionsByServerReportInfo
-                ci.TicketId = IsIntNullOrEmpty(rdr.Item("TicketId"), 0)
-                ci.TicketTotal = IsDoubleNullOrEmpty(rdr.Item("TicketTotal"), 0)
-                ci.CCTransactionType = IsStringNullOrEmpty(rdr.Item("CCTransactionType"), "")
-                ci.TransactionId = IsIntNullOrEmpty(rdr.Item("TransactionId"), 0)
-                ci.TimeDateStamp = IsDateNullOrEmpty(rdr.Item("TimeDateStamp"), Now)
-                ci.TxResult = IsStringNullOrEmpty(rdr.Item("TxResult"), "")
-                ci.TxAuthNo = IsStringNullOrEmpty(rdr.Item("TxAuthNo"), "")
-                ci.TxReference = IsStringNullOrEmpty(rdr.Item("TxReference"), "")
-                ci.TxSeqNo = IsStringNullOrEmpty(rdr.Item("TxSeqNo"), "")
-                ci.Swiped = IsBoolNullOrEmpty(rdr.Item("Swiped"), False)
-                ci.CardIssuer = IsStringNullOrEmpty(rdr.Item("CardIssuer"), "")
-                ci.CardMember = IsStringNullOrEmpty(rdr.Item("CardMember"), "")
-                ci.TxAmount = IsDoubleNullOrEmpty(rdr.Item("TxAmount"), 0)
-                ci.Gratuity = IsDoubleNullOrEmpty(rdr.Item("Gratuity"), 0)
-                ci.Card4 = IsIntNullOrEmpty(rdr.Item("Card4"), 0)
-                ci.BarTabId = IsIntNullOrEmpty(rdr.Item("BarTabId"), 0)
-                ci.Void = IsIntNullOrEmpty(rdr.Item("Void"), 0)
-                ci.FirstName = IsStringNullOrEmpty(rdr.Item("FirstName"), "")
-                ci.LastName = IsStringNullOrEmpty(rdr.Item("LastName"), "")
-                ci.UserId = IsIntNullOrEmpty(rdr.Item("UserId"), 0)
+                ci.TicketId = IntOrDefault(rdr.Item("TicketId"), 0)
+                ci.TicketTotal = DoubleOrDefault(rdr.Item("TicketTotal"), 0)
+                ci.CCTransactionType = StringOrDefault(rdr.Item("CCTransactionType"), "")
+                ci.TransactionId = IntOrDefault(rdr.Item("TransactionId"), 0)
+                ci.TimeDateStamp = DateOrDefault(rdr.Item("TimeDateStamp"), Now)
+                ci.TxResult = StringOrDefault(rdr.Item("TxResult"), "")
+                ci.TxAuthNo = StringOrDefault(rdr.Item("TxAuthNo"), "")
+                ci.TxReference = StringOrDefault(rdr.Item("TxReference"), "")
+                ci.TxSeqNo = StringOrDefault(rdr.Item("TxSeqNo"), "")
+                ci.Swiped = BoolOrDefault(rdr.Item("Swiped"), False)
+                ci.CardIssuer = StringOrDefault(rdr.Item("CardIssuer"), "")
+                ci.CardMember = StringOrDefault(rdr.Item("CardMember"), "")
+                ci.TxAmount = DoubleOrDefault(rdr.Item("TxAmount"), 0)
+                ci.Gratuity = DoubleOrDefault(rdr.Item("Gratuity"), 0)
+                ci.Card4 = IntOrDefault(rdr.Item("Card4"), 0)
+                ci.BarTabId = IntOrDefault(rdr.Item("BarTabId"), 0)
+                ci.Void = IntOrDefault(rdr.Item("Void"), 0)
+                ci.FirstName = StringOrDefault(rdr.Item("FirstName"), "")
+                ci.LastName = StringOrDefault(rdr.Item("LastName"), "")
+                ci.UserId = IntOrDefault(rdr.Item("UserId"), 0)
 
 
                 info.Add(ci)

@@ -22,10 +22,10 @@ Partial Public Class StandardReports
             While Await rdr.ReadAsync
                 reportInfo = New RegularModifierSalesReportInfo
                 ' The second argument is the fallback handed to the helper for this column.
-                reportInfo.OptionalGroupDescription = IsStringNullOrEmpty(rdr.Item("OptionalGroupDescription"), "")
-                reportInfo.ItemName = IsStringNullOrEmpty(rdr.Item("ItemName"), "")
-                reportInfo.SumOfQuantity = IsDoubleNullOrEmpty(rdr.Item("SumOfQuantity"), 0.0)
-                reportInfo.SumOfPrice = IsDoubleNullOrEmpty(rdr.Item("SumOfPrice"), 0.0)
+                reportInfo.OptionalGroupDescription = StringOrDefault(rdr.Item("OptionalGroupDescription"), "")
+                reportInfo.ItemName = StringOrDefault(rdr.Item("ItemName"), "")
+                reportInfo.SumOfQuantity = DoubleOrDefault(rdr.Item("SumOfQuantity"), 0.0)
+                reportInfo.SumOfPrice = DoubleOrDefault(rdr.Item("SumOfPrice"), 0.0)
                 reportInfoList.Add(reportInfo)
             End While
             cmd.Dispose()
@@ -56,10 +56,10 @@ Partial Public Class StandardReports
             Dim reportInfo As RetailSalesByCategoryReportInfo
             While Await rdr.ReadAsync
                 reportInfo = New RetailSalesByCategoryReportInfo
-                reportInfo.MenuCategoryName = IsStringNullOrEmpty(rdr.Item("MenuCategoryName"), "")
-                reportInfo.ItemName = IsStringNullOrEmpty(rdr.Item("ItemName"), "")
-                reportInfo.SumOfQuantity = IsDoubleNullOrEmpty(rdr.Item("SumOfQuantity"), 0.0)
-                reportInfo.SumOfPrice = IsDoubleNullOrEmpty(rdr.Item("SumOfPrice"), 0.0)
+                reportInfo.MenuCategoryName = StringOrDefault(rdr.Item("MenuCategoryName"), "")
+                reportInfo.ItemName = StringOrDefault(rdr.Item("ItemName"), "")
+                reportInfo.SumOfQuantity = DoubleOrDefault(rdr.Item("SumOfQuantity"), 0.0)
+                reportInfo.SumOfPrice = DoubleOrDefault(rdr.Item("SumOfPrice"), 0.0)
                 reportInfoList.Add(reportInfo)
             End While
             cmd.Dispose()
@@ -90,15 +90,15 @@ Partial Public Class StandardReports
                 reportInfo = New SalesByHourReportInfo
                 ' The hour is read through the integer helper, so the query should return it as a
                 ' number rather than as formatted text.
-                reportInfo.SalesByHour = IsIntNullOrEmpty(rdr.Item("SalesByHour"), 0)
-                reportInfo.CountOfTicketId = IsIntNullOrEmpty(rdr.Item("CountOfTicketId"), 0)
-                reportInfo.SumOfGuests = IsIntNullOrEmpty(rdr.Item("SumOfGuests"), 0)
-                reportInfo.SumOfSubtotal = IsDoubleNullOrEmpty(rdr.Item("SumOfSubtotal"), 0.0)
-                reportInfo.TotalTax = IsDoubleNullOrEmpty(rdr.Item("TotalTax"), 0.0)
-                reportInfo.SumOfGratuityAmount = IsDoubleNullOrEmpty(rdr.Item("SumOfGratuityAmount"), 0.0)
-                reportInfo.SumOfDiscount = IsDoubleNullOrEmpty(rdr.Item("SumOfDiscount"), 0.0)
-                reportInfo.MaxOrder = IsDoubleNullOrEmpty(rdr.Item("MaxOrder"), 0.0)
-                reportInfo.MinOrder = IsDoubleNullOrEmpty(rdr.Item("MinOrder"), 0.0)
+                reportInfo.SalesByHour = IntOrDefault(rdr.Item("SalesByHour"), 0)
+                reportInfo.CountOfTicketId = IntOrDefault(rdr.Item("CountOfTicketId"), 0)
+                reportInfo.SumOfGuests = IntOrDefault(rdr.Item("SumOfGuests"), 0)
+                reportInfo.SumOfSubtotal = DoubleOrDefault(rdr.Item("SumOfSubtotal"), 0.0)
+                reportInfo.TotalTax = DoubleOrDefault(rdr.Item("TotalTax"), 0.0)
+                reportInfo.SumOfGratuityAmount = DoubleOrDefault(rdr.Item("SumOfGratuityAmount"), 0.0)
+                reportInfo.SumOfDiscount = DoubleOrDefault(rdr.Item("SumOfDiscount"), 0.0)
+                reportInfo.MaxOrder = DoubleOrDefault(rdr.Item("MaxOrder"), 0.0)
+                reportInfo.MinOrder = DoubleOrDefault(rdr.Item("MinOrder"), 0.0)
                 reportInfoList.Add(reportInfo)
             End While
             cmd.Dispose()
@@ -126,12 +126,12 @@ Partial Public Class StandardReports
             Dim reportInfo As SalesByItemTypeReportInfo
             While Await rdr.ReadAsync
                 reportInfo = New SalesByItemTypeReportInfo
-                reportInfo.ReportCaption = IsStringNullOrEmpty(rdr.Item("ReportCaption"), "")
-                reportInfo.CountOfItemName = IsIntNullOrEmpty(rdr.Item("CountOfItemName"), 0)
-                reportInfo.ItemName = IsStringNullOrEmpty(rdr.Item("ItemName"), "")
-                reportInfo.SumOfQuantity = IsDoubleNullOrEmpty(rdr.Item("SumOfQuantity"), 0.0)
-                reportInfo.SumOfPrice = IsDoubleNullOrEmpty(rdr.Item("SumOfPrice"), 0.0)
-                reportInfo.SumPriceTax = IsDoubleNullOrEmpty(rdr.Item("SumPriceTax"), 0.0)
+                reportInfo.ReportCaption = StringOrDefault(rdr.Item("ReportCaption"), "")
+                reportInfo.CountOfItemName = IntOrDefault(rdr.Item("CountOfItemName"), 0)
+                reportInfo.ItemName = StringOrDefault(rdr.Item("ItemName"), "")
+                reportInfo.SumOfQuantity = DoubleOrDefault(rdr.Item("SumOfQuantity"), 0.0)
+                reportInfo.SumOfPrice = DoubleOrDefault(rdr.Item("SumOfPrice"), 0.0)
+                reportInfo.SumPriceTax = DoubleOrDefault(rdr.Item("SumPriceTax"), 0.0)
                 reportInfoList.Add(reportInfo)
             End While
             cmd.Dispose()

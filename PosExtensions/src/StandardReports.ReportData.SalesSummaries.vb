@@ -21,15 +21,15 @@ Partial Public Class StandardReports
       Dim oReader As SqlDataReader = Await myCommand.ExecuteReaderAsync
       While Await oReader.ReadAsync
         Dim t As New SalesByOrderTypeReportInfo With {
-          .OrderType = IsStringNullOrEmpty(oReader("OrderType"), ""),
-          .CountOfTicketId = IsIntNullOrEmpty(oReader("CountOfTicketId"), 0),
-          .SumOfGuests = IsIntNullOrEmpty(oReader("SumOfGuests"), 0),
-          .SumOfSubtotal = IsDoubleNullOrEmpty(oReader("SumOfSubtotal"), 0),
-          .TotalTax = IsDoubleNullOrEmpty(oReader("TotalTax"), 0),
-          .SumOfGratuityAmount = IsDoubleNullOrEmpty(oReader("SumOfGratuityAmount"), 0),
-          .SumOfDiscount = IsDoubleNullOrEmpty(oReader("SumOfDiscount"), 0),
-          .MaxOrder = IsDoubleNullOrEmpty(oReader("MaxOrder"), 0),
-          .MinOrder = IsDoubleNullOrEmpty(oReader("MinOrder"), 0)
+          .OrderType = StringOrDefault(oReader("OrderType"), ""),
+          .CountOfTicketId = IntOrDefault(oReader("CountOfTicketId"), 0),
+          .SumOfGuests = IntOrDefault(oReader("SumOfGuests"), 0),
+          .SumOfSubtotal = DoubleOrDefault(oReader("SumOfSubtotal"), 0),
+          .TotalTax = DoubleOrDefault(oReader("TotalTax"), 0),
+          .SumOfGratuityAmount = DoubleOrDefault(oReader("SumOfGratuityAmount"), 0),
+          .SumOfDiscount = DoubleOrDefault(oReader("SumOfDiscount"), 0),
+          .MaxOrder = DoubleOrDefault(oReader("MaxOrder"), 0),
+          .MinOrder = DoubleOrDefault(oReader("MinOrder"), 0)
         }
         allinfo.Add(t)
       End While
@@ -59,15 +59,15 @@ Partial Public Class StandardReports
       Dim oReader As SqlDataReader = Await myCommand.ExecuteReaderAsync()
       While Await oReader.ReadAsync
         Dim t As New SalesByPosStationReportInfo With {
-          .TerminalId = IsIntNullOrEmpty(oReader("TerminalId"), 1),
-          .CountOfTicketId = IsIntNullOrEmpty(oReader("CountOfTicketId"), 0),
-          .SumOfGuests = IsIntNullOrEmpty(oReader("SumOfGuests"), 0),
-          .SumOfSubtotal = IsDoubleNullOrEmpty(oReader("SumOfSubtotal"), 0),
-          .TotalTax = IsDoubleNullOrEmpty(oReader("TotalTax"), 0),
-          .SumOfGratuityAmount = IsDoubleNullOrEmpty(oReader("SumOfGratuityAmount"), 0),
-          .SumOfDiscount = IsDoubleNullOrEmpty(oReader("SumOfDiscount"), 0),
-          .MaxOrder = IsDoubleNullOrEmpty(oReader("MaxOrder"), 0),
-          .MinOrder = IsDoubleNullOrEmpty(oReader("MinOrder"), 0)
+          .TerminalId = IntOrDefault(oReader("TerminalId"), 1),
+          .CountOfTicketId = IntOrDefault(oReader("CountOfTicketId"), 0),
+          .SumOfGuests = IntOrDefault(oReader("SumOfGuests"), 0),
+          .SumOfSubtotal = DoubleOrDefault(oReader("SumOfSubtotal"), 0),
+          .TotalTax = DoubleOrDefault(oReader("TotalTax"), 0),
+          .SumOfGratuityAmount = DoubleOrDefault(oReader("SumOfGratuityAmount"), 0),
+          .SumOfDiscount = DoubleOrDefault(oReader("SumOfDiscount"), 0),
+          .MaxOrder = DoubleOrDefault(oReader("MaxOrder"), 0),
+          .MinOrder = DoubleOrDefault(oReader("MinOrder"), 0)
         }
         allinfo.Add(t)
       End While
@@ -96,14 +96,14 @@ Partial Public Class StandardReports
       Dim oReader As SqlDataReader = Await myCommand.ExecuteReaderAsync()
       While Await oReader.ReadAsync
         Dim t As New SalesSubreport With {
-          .CountOfTicketId = IsIntNullOrEmpty(oReader("CountOfTicketId"), 0),
-          .SumOfGuests = IsIntNullOrEmpty(oReader("SumOfGuests"), 0),
-          .SumOfSubtotal = IsDoubleNullOrEmpty(oReader("SumOfSubtotal"), 0),
-          .TotalTax = IsDoubleNullOrEmpty(oReader("TotalTax"), 0),
-          .SumOfGratuityAmount = IsDoubleNullOrEmpty(oReader("SumOfGratuityAmount"), 0),
-          .SumOfDiscount = IsDoubleNullOrEmpty(oReader("SumOfDiscount"), 0),
-          .MaxOrder = IsDoubleNullOrEmpty(oReader("MaxOrder"), 0),
-          .MinOrder = IsDoubleNullOrEmpty(oReader("MinOrder"), 0)
+          .CountOfTicketId = IntOrDefault(oReader("CountOfTicketId"), 0),
+          .SumOfGuests = IntOrDefault(oReader("SumOfGuests"), 0),
+          .SumOfSubtotal = DoubleOrDefault(oReader("SumOfSubtotal"), 0),
+          .TotalTax = DoubleOrDefault(oReader("TotalTax"), 0),
+          .SumOfGratuityAmount = DoubleOrDefault(oReader("SumOfGratuityAmount"), 0),
+          .SumOfDiscount = DoubleOrDefault(oReader("SumOfDiscount"), 0),
+          .MaxOrder = DoubleOrDefault(oReader("MaxOrder"), 0),
+          .MinOrder = DoubleOrDefault(oReader("MinOrder"), 0)
         }
         allinfo.Add(t)
       End While

@@ -48,16 +48,16 @@ Partial Public Class StandardReports
             Do While Await reader.ReadAsync
                 Dim info As New TaxCollectedByMonthReportInfo
                 ' A null or empty value falls back to the 0 passed here, so the row is still kept.
-                info.SumTax1 = DbHelpers.IsDoubleNullOrEmpty(reader("SumTax1"), 0)
-                info.SumTax2 = DbHelpers.IsDoubleNullOrEmpty(reader("SumTax2"), 0)
-                info.SumTax3 = DbHelpers.IsDoubleNullOrEmpty(reader("SumTax3"), 0)
-                info.SumSubtotal = DbHelpers.IsDoubleNullOrEmpty(reader("SumSubtotal"), 0)
-                info.GratuitiesTotal = DbHelpers.IsDoubleNullOrEmpty(reader("GratuitiesTotal"), 0)
-                info.SurchargeTotal = DbHelpers.IsDoubleNullOrEmpty(reader("SurchargeTotal"), 0)
-                info.DiscountTotal = DbHelpers.IsDoubleNullOrEmpty(reader("DiscountTotal"), 0)
+                info.SumTax1 = DbHelpers.DoubleOrDefault(reader("SumTax1"), 0)
+                info.SumTax2 = DbHelpers.DoubleOrDefault(reader("SumTax2"), 0)
+                info.SumTax3 = DbHelpers.DoubleOrDefault(reader("SumTax3"), 0)
+                info.SumSubtotal = DbHelpers.DoubleOrDefault(reader("SumSubtotal"), 0)
+                info.GratuitiesTotal = DbHelpers.DoubleOrDefault(reader("GratuitiesTotal"), 0)
+                info.SurchargeTotal = DbHelpers.DoubleOrDefault(reader("SurchargeTotal"), 0)
+                info.DiscountTotal = DbHelpers.DoubleOrDefault(reader("DiscountTotal"), 0)
                 ' A null year or month becomes 0 rather than dropping the row.
-                info.TaxYear = DbHelpers.IsIntNullOrEmpty(reader("TaxYear"), 0)
-                info.TaxMonth = DbHelpers.IsIntNullOrEmpty(reader("TaxMonth"), 0)
+                info.TaxYear = DbHelpers.IntOrDefault(reader("TaxYear"), 0)
+                info.TaxMonth = DbHelpers.IntOrDefault(reader("TaxMonth"), 0)
                 returnValue.Add(info)
             Loop
             cmd.Dispose()
@@ -85,15 +85,15 @@ Partial Public Class StandardReports
             Dim reader = Await cmd.ExecuteReaderAsync
             Do While Await reader.ReadAsync
                 Dim info As New TaxCollectedByCalendarWeekReportInfo
-                info.SumTax1 = DbHelpers.IsDoubleNullOrEmpty(reader("SumTax1"), 0)
-                info.SumTax2 = DbHelpers.IsDoubleNullOrEmpty(reader("SumTax2"), 0)
-                info.SumTax3 = DbHelpers.IsDoubleNullOrEmpty(reader("SumTax3"), 0)
-                info.SumSubtotal = DbHelpers.IsDoubleNullOrEmpty(reader("SumSubtotal"), 0)
-                info.GratuitiesTotal = DbHelpers.IsDoubleNullOrEmpty(reader("GratuitiesTotal"), 0)
-                info.SurchargeTotal = DbHelpers.IsDoubleNullOrEmpty(reader("SurchargeTotal"), 0)
-                info.DiscountTotal = DbHelpers.IsDoubleNullOrEmpty(reader("DiscountTotal"), 0)
-                info.TaxYear = DbHelpers.IsIntNullOrEmpty(reader("TaxYear"), 0)
-                info.TaxWeek = DbHelpers.IsIntNullOrEmpty(reader("TaxWeek"), 0)
+                info.SumTax1 = DbHelpers.DoubleOrDefault(reader("SumTax1"), 0)
+                info.SumTax2 = DbHelpers.DoubleOrDefault(reader("SumTax2"), 0)
+                info.SumTax3 = DbHelpers.DoubleOrDefault(reader("SumTax3"), 0)
+                info.SumSubtotal = DbHelpers.DoubleOrDefault(reader("SumSubtotal"), 0)
+                info.GratuitiesTotal = DbHelpers.DoubleOrDefault(reader("GratuitiesTotal"), 0)
+                info.SurchargeTotal = DbHelpers.DoubleOrDefault(reader("SurchargeTotal"), 0)
+                info.DiscountTotal = DbHelpers.DoubleOrDefault(reader("DiscountTotal"), 0)
+                info.TaxYear = DbHelpers.IntOrDefault(reader("TaxYear"), 0)
+                info.TaxWeek = DbHelpers.IntOrDefault(reader("TaxWeek"), 0)
                 returnValue.Add(info)
             Loop
             cmd.Dispose()
@@ -120,17 +120,17 @@ Partial Public Class StandardReports
             Dim reader = Await cmd.ExecuteReaderAsync
             Do While Await reader.ReadAsync
                 Dim info As New TaxCollectedByBusinessDayReportInfo
-                info.SumTax1 = DbHelpers.IsDoubleNullOrEmpty(reader("SumTax1"), 0)
-                info.SumTax2 = DbHelpers.IsDoubleNullOrEmpty(reader("SumTax2"), 0)
-                info.SumTax3 = DbHelpers.IsDoubleNullOrEmpty(reader("SumTax3"), 0)
-                info.SumSubtotal = DbHelpers.IsDoubleNullOrEmpty(reader("SumSubtotal"), 0)
-                info.GratuitiesTotal = DbHelpers.IsDoubleNullOrEmpty(reader("GratuitiesTotal"), 0)
-                info.SurchargeTotal = DbHelpers.IsDoubleNullOrEmpty(reader("SurchargeTotal"), 0)
-                info.DiscountTotal = DbHelpers.IsDoubleNullOrEmpty(reader("DiscountTotal"), 0)
-                info.TaxYear = DbHelpers.IsIntNullOrEmpty(reader("TaxYear"), 0)
+                info.SumTax1 = DbHelpers.DoubleOrDefault(reader("SumTax1"), 0)
+                info.SumTax2 = DbHelpers.DoubleOrDefault(reader("SumTax2"), 0)
+                info.SumTax3 = DbHelpers.DoubleOrDefault(reader("SumTax3"), 0)
+                info.SumSubtotal = DbHelpers.DoubleOrDefault(reader("SumSubtotal"), 0)
+                info.GratuitiesTotal = DbHelpers.DoubleOrDefault(reader("GratuitiesTotal"), 0)
+                info.SurchargeTotal = DbHelpers.DoubleOrDefault(reader("SurchargeTotal"), 0)
+                info.DiscountTotal = DbHelpers.DoubleOrDefault(reader("DiscountTotal"), 0)
+                info.TaxYear = DbHelpers.IntOrDefault(reader("TaxYear"), 0)
                 ' The business day is read as text, not as a number, and a null becomes an empty
                 ' string.
-                info.TaxDay = DbHelpers.IsStringNullOrEmpty(reader("TaxDay"), "")
+                info.TaxDay = DbHelpers.StringOrDefault(reader("TaxDay"), "")
                 returnValue.Add(info)
             Loop
             cmd.Dispose()

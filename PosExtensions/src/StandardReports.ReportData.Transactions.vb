@@ -20,12 +20,12 @@ Partial Public Class StandardReports
                 Dim rq As New TransactionsSummaryReportInfo
                 ' Column names must match the query's aliases. A missing column makes the reader
                 ' indexer throw, and the whole report becomes Nothing.
-                rq.TransactionType = IsStringNullOrEmpty(data("TransactionType"), "")
-                rq.CountOfTxAmount = IsIntNullOrEmpty(data("CountOfTxAmount"), 0)
-                rq.SumOfTxAmount = IsDoubleNullOrEmpty(data("SumOfTxAmount"), 0.0)
-                rq.AvgOfTxAmount = IsDoubleNullOrEmpty(data("AvgOfTxAmount"), 0.0)
-                rq.MinOfTxAmount = IsDoubleNullOrEmpty(data("MinOfTxAmount"), 0.0)
-                rq.MaxOfTxAmount = IsDoubleNullOrEmpty(data("MaxOfTxAmount"), 0.0)
+                rq.TransactionType = StringOrDefault(data("TransactionType"), "")
+                rq.CountOfTxAmount = IntOrDefault(data("CountOfTxAmount"), 0)
+                rq.SumOfTxAmount = DoubleOrDefault(data("SumOfTxAmount"), 0.0)
+                rq.AvgOfTxAmount = DoubleOrDefault(data("AvgOfTxAmount"), 0.0)
+                rq.MinOfTxAmount = DoubleOrDefault(data("MinOfTxAmount"), 0.0)
+                rq.MaxOfTxAmount = DoubleOrDefault(data("MaxOfTxAmount"), 0.0)
                 results.Add(rq)
             End While
             cmd.Dispose()
@@ -53,19 +53,19 @@ Partial Public Class StandardReports
             data = Await cmd.ExecuteReaderAsync
             While Await data.ReadAsync
                 Dim rq As New TransactionsDetailReportInfo
-                rq.TransactionType = IsStringNullOrEmpty(data("TransactionType"), "")
-                rq.TransactionId = IsIntNullOrEmpty(data("TransactionId"), 0)
-                rq.TicketId = IsIntNullOrEmpty(data("TicketId"), 0)
-                rq.TerminalId = IsIntNullOrEmpty(data("TerminalId"), 0)
-                rq.CashDrawerId = IsIntNullOrEmpty(data("CashDrawerId"), 0)
+                rq.TransactionType = StringOrDefault(data("TransactionType"), "")
+                rq.TransactionId = IntOrDefault(data("TransactionId"), 0)
+                rq.TicketId = IntOrDefault(data("TicketId"), 0)
+                rq.TerminalId = IntOrDefault(data("TerminalId"), 0)
+                rq.CashDrawerId = IntOrDefault(data("CashDrawerId"), 0)
                 ' Now is evaluated again for each row, so a row without a stamp shows the time it
                 ' was read.
-                rq.TimeDateStamp = IsDateNullOrEmpty(data("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
-                rq.LastName = IsStringNullOrEmpty(data("LastName"), "")
-                rq.FirstName = IsStringNullOrEmpty(data("FirstName"), "")
+                rq.TimeDateStamp = DateOrDefault(data("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
+                rq.LastName = StringOrDefault(data("LastName"), "")
+                rq.FirstName = StringOrDefault(data("FirstName"), "")
                 ' Detail stores Amount as Decimal by converting the Double read. The voids report
                 ' assigns the Double directly.
-                rq.Amount = CDec(IsDoubleNullOrEmpty(data("Amount"), 0.0))
+                rq.Amount = CDec(DoubleOrDefault(data("Amount"), 0.0))
                 results.Add(rq)
             End While
             cmd.Dispose()
@@ -91,16 +91,16 @@ Partial Public Class StandardReports
             data = Await cmd.ExecuteReaderAsync
             While Await data.ReadAsync
                 Dim rq As New TransactionsVoidsReportInfo
-                rq.TransactionType = IsStringNullOrEmpty(data("TransactionType"), "")
-                rq.TransactionId = IsIntNullOrEmpty(data("TransactionId"), 0)
-                rq.TicketId = IsIntNullOrEmpty(data("TicketId"), 0)
-                rq.TerminalId = IsIntNullOrEmpty(data("TerminalId"), 0)
-                rq.CashDrawerId = IsIntNullOrEmpty(data("CashDrawerId"), 0)
-                rq.TimeDateStamp = IsDateNullOrEmpty(data("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
-                rq.LastName = IsStringNullOrEmpty(data("LastName"), "")
-                rq.FirstName = IsStringNullOrEmpty(data("FirstName"), "")
-                rq.Amount = IsDoubleNullOrEmpty(data("Amount"), 0.0)
-                rq.ExtendedInfo = IsStringNullOrEmpty(data("ExtendedInfo"), "")
+                rq.TransactionType = StringOrDefault(data("TransactionType"), "")
+                rq.TransactionId = IntOrDefault(data("TransactionId"), 0)
+                rq.TicketId = IntOrDefault(data("TicketId"), 0)
+                rq.TerminalId = IntOrDefault(data("TerminalId"), 0)
+                rq.CashDrawerId = IntOrDefault(data("CashDrawerId"), 0)
+                rq.TimeDateStamp = DateOrDefault(data("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
+                rq.LastName = StringOrDefault(data("LastName"), "")
+                rq.FirstName = StringOrDefault(data("FirstName"), "")
+                rq.Amount = DoubleOrDefault(data("Amount"), 0.0)
+                rq.ExtendedInfo = StringOrDefault(data("ExtendedInfo"), "")
                 results.Add(rq)
             End While
             cmd.Dispose()

@@ -25,17 +25,17 @@ Partial Public Class StandardReports
                 Dim data = New TransactionsLargeAmountReportInfo
                 ' The query must return every column read here by name. A missing column throws,
                 ' and the whole report comes back as Nothing rather than partial rows.
-                data.TransactionType = (IsStringNullOrEmpty(reader("TransactionType"), ""))
-                data.TransactionId = IsIntNullOrEmpty(reader("TransactionId"), 0)
-                data.TicketId = IsIntNullOrEmpty(reader("TicketId"), 0)
-                data.TerminalId = IsIntNullOrEmpty(reader("TerminalId"), 0)
-                data.CashDrawerId = IsIntNullOrEmpty(reader("CashDrawerId"), 0)
+                data.TransactionType = (StringOrDefault(reader("TransactionType"), ""))
+                data.TransactionId = IntOrDefault(reader("TransactionId"), 0)
+                data.TicketId = IntOrDefault(reader("TicketId"), 0)
+                data.TerminalId = IntOrDefault(reader("TerminalId"), 0)
+                data.CashDrawerId = IntOrDefault(reader("CashDrawerId"), 0)
                 ' A null stamp falls back to the time of the run, so such rows sort and group
                 ' under the current moment rather than a fixed date.
-                data.TimeDateStamp = IsDateNullOrEmpty(reader("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
-                data.LastName = IsStringNullOrEmpty(reader("LastName"), "")
-                data.FirstName = IsStringNullOrEmpty(reader("FirstName"), "")
-                data.Amount = IsDoubleNullOrEmpty(reader("Amount"), 0)
+                data.TimeDateStamp = DateOrDefault(reader("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
+                data.LastName = StringOrDefault(reader("LastName"), "")
+                data.FirstName = StringOrDefault(reader("FirstName"), "")
+                data.Amount = DoubleOrDefault(reader("Amount"), 0)
                 result.Add(data)
             End While
             cmd.Dispose()
@@ -65,13 +65,13 @@ Partial Public Class StandardReports
 
             While Await reader.ReadAsync
                 Dim data = New TransactionsByOrderTypeReportInfo
-                data.OrderType = IsStringNullOrEmpty(reader("OrderType"), "")
-                data.TransactionType = IsStringNullOrEmpty(reader("TransactionType"), "")
+                data.OrderType = StringOrDefault(reader("OrderType"), "")
+                data.TransactionType = StringOrDefault(reader("TransactionType"), "")
                 ' SQL SUM and COUNT columns can come back null, for example SUM over only null
                 ' values, and then read as 0 here.
-                data.CountOfTicketId = IsIntNullOrEmpty(reader("CountOfTicketId"), 0)
-                data.SumOfGuests = IsIntNullOrEmpty(reader("SumOfGuests"), 0)
-                data.SumOfAmount = IsDoubleNullOrEmpty(reader("SumOfAmount"), 0)
+                data.CountOfTicketId = IntOrDefault(reader("CountOfTicketId"), 0)
+                data.SumOfGuests = IntOrDefault(reader("SumOfGuests"), 0)
+                data.SumOfAmount = DoubleOrDefault(reader("SumOfAmount"), 0)
 
                 result.Add(data)
             End While
@@ -101,13 +101,13 @@ Partial Public Class StandardReports
 
             While Await reader.ReadAsync
                 Dim data = New PayoutsByDateReportInfo
-                data.PaidOutId = IsIntNullOrEmpty(reader("PaidOutId"), 0)
-                data.TxDate = IsDateNullOrEmpty(reader("TxDate"), Microsoft.VisualBasic.DateAndTime.Now)
-                data.Cashier = IsStringNullOrEmpty(reader("Cashier"), "")
-                data.PaidOutReason = IsStringNullOrEmpty(reader("PaidOutReason"), "")
-                data.PaidOutVendor = IsStringNullOrEmpty(reader("PaidOutVendor"), "")
-                data.PaidOutAmount = IsDoubleNullOrEmpty(reader("PaidOutAmount"), 0)
-                data.Notes = IsStringNullOrEmpty(reader("Notes"), "")
+                data.PaidOutId = IntOrDefault(reader("PaidOutId"), 0)
+                data.TxDate = DateOrDefault(reader("TxDate"), Microsoft.VisualBasic.DateAndTime.Now)
+                data.Cashier = StringOrDefault(reader("Cashier"), "")
+                data.PaidOutReason = StringOrDefault(reader("PaidOutReason"), "")
+                data.PaidOutVendor = StringOrDefault(reader("PaidOutVendor"), "")
+                data.PaidOutAmount = DoubleOrDefault(reader("PaidOutAmount"), 0)
+                data.Notes = StringOrDefault(reader("Notes"), "")
                 result.Add(data)
             End While
             cmd.Dispose()
@@ -136,16 +136,16 @@ Partial Public Class StandardReports
 
             While Await reader.ReadAsync
                 Dim data = New EmployeeActionsLogReportInfo
-                data.UserId = IsIntNullOrEmpty(reader("UserId"), 0)
-                data.LastName = IsStringNullOrEmpty(reader("LastName"), "")
-                data.FirstName = IsStringNullOrEmpty(reader("FirstName"), "")
-                data.MiddleName = IsStringNullOrEmpty(reader("MiddleName"), "")
-                data.ActionDescription = IsStringNullOrEmpty(reader("ActionDescription"), "")
-                data.TimeDateStamp = IsDateNullOrEmpty(reader("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
-                data.TicketId = IsIntNullOrEmpty(reader("TicketId"), 0)
+                data.UserId = IntOrDefault(reader("UserId"), 0)
+                data.LastName = StringOrDefault(reader("LastName"), "")
+                data.FirstName = StringOrDefault(reader("FirstName"), "")
+                data.MiddleName = StringOrDefault(reader("MiddleName"), "")
+                data.ActionDescription = StringOrDefault(reader("ActionDescription"), "")
+                data.TimeDateStamp = DateOrDefault(reader("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
+                data.TicketId = IntOrDefault(reader("TicketId"), 0)
                 ' Unlike the other ids, a missing station defaults to 1, not 0, so such actions
                 ' are reported against station 1.
-                data.PosStationId = IsIntNullOrEmpty(reader("PosStationId"), 1)
+                data.PosStationId = IntOrDefault(reader("PosStationId"), 1)
                 result.Add(data)
             End While
             cmd.Dispose()

@@ -241,13 +241,13 @@ Partial Public Class StandardReports
                     ' The indexer throws IndexOutOfRangeException if the query lacks a column
                     ' aliased exactly SaleAmount, DepositAmount, TimeDateStamp or TicketId; the
                     ' Catch then logs it and the Task yields Nothing.
-                    ri.SaleAmount = DbHelpers.IsDoubleNullOrEmpty(reader("SaleAmount"), 0)
-                    ri.DepositAmount = DbHelpers.IsDoubleNullOrEmpty(reader("DepositAmount"), 0)
+                    ri.SaleAmount = DbHelpers.DoubleOrDefault(reader("SaleAmount"), 0)
+                    ri.DepositAmount = DbHelpers.DoubleOrDefault(reader("DepositAmount"), 0)
                     ' A null date becomes the current time, so such a row prints today's date and
                     ' time instead of a blank.
-                    ri.TimeDateStamp = DbHelpers.IsDateNullOrEmpty(reader("TimeDateStamp"), Now)
+                    ri.TimeDateStamp = DbHelpers.DateOrDefault(reader("TimeDateStamp"), Now)
                     ' A null ticket becomes 0, so 0 cannot be told apart from a real ticket 0.
-                    ri.TicketId = DbHelpers.IsIntNullOrEmpty(reader("TicketId"), 0)
+                    ri.TicketId = DbHelpers.IntOrDefault(reader("TicketId"), 0)
 
                     itemList.Add(ri)
 

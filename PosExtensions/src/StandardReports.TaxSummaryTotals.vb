@@ -55,19 +55,19 @@ Partial Public Class StandardReports
             cmdSales.Parameters.AddWithValue("@EndDate", DateLiteralValue(strEndDateUS))
             dtrReader = Await cmdSales.ExecuteReaderAsync
             While Await dtrReader.ReadAsync()
-                mTaxSummaryTotals.OrderCount = IsIntNullOrEmpty(dtrReader("OrderCount"), 0)
-                mTaxSummaryTotals.GuestCount = IsIntNullOrEmpty(dtrReader("GuestCount"), 0)
-                mTaxSummaryTotals.DiscountTotal = IsDoubleNullOrEmpty(dtrReader("DiscountTotal"), 0)
-                mTaxSummaryTotals.GratuitiesTotal = IsDoubleNullOrEmpty(dtrReader("GratuityTotal"), 0)
-                mTaxSummaryTotals.SurchargeTotal = IsDoubleNullOrEmpty(dtrReader("SurchargeTotal"), 0)
-                mTaxSummaryTotals.DeliveryChargesTotal = IsDoubleNullOrEmpty(dtrReader("DeliveryChargesTotal"), 0)
+                mTaxSummaryTotals.OrderCount = IntOrDefault(dtrReader("OrderCount"), 0)
+                mTaxSummaryTotals.GuestCount = IntOrDefault(dtrReader("GuestCount"), 0)
+                mTaxSummaryTotals.DiscountTotal = DoubleOrDefault(dtrReader("DiscountTotal"), 0)
+                mTaxSummaryTotals.GratuitiesTotal = DoubleOrDefault(dtrReader("GratuityTotal"), 0)
+                mTaxSummaryTotals.SurchargeTotal = DoubleOrDefault(dtrReader("SurchargeTotal"), 0)
+                mTaxSummaryTotals.DeliveryChargesTotal = DoubleOrDefault(dtrReader("DeliveryChargesTotal"), 0)
                 ' With no tickets in range, Max and Min are NULL and both become 0 rather than a
                 ' real order amount.
-                mTaxSummaryTotals.OrderMaximum = IsDoubleNullOrEmpty(dtrReader("OrderMaximum"), 0)
-                mTaxSummaryTotals.OrderMinimum = IsDoubleNullOrEmpty(dtrReader("OrderMinimum"), 0)
-                mTaxSummaryTotals.TaxTotal = IsDoubleNullOrEmpty(dtrReader("TaxTotal"), 0)
-                mTaxSummaryTotals.BarTaxTotal = IsDoubleNullOrEmpty(dtrReader("BarTaxTotal"), 0)
-                Dim dblTotalSubtotal As Double = IsDoubleNullOrEmpty(dtrReader("TotalSubtotal"), 0)
+                mTaxSummaryTotals.OrderMaximum = DoubleOrDefault(dtrReader("OrderMaximum"), 0)
+                mTaxSummaryTotals.OrderMinimum = DoubleOrDefault(dtrReader("OrderMinimum"), 0)
+                mTaxSummaryTotals.TaxTotal = DoubleOrDefault(dtrReader("TaxTotal"), 0)
+                mTaxSummaryTotals.BarTaxTotal = DoubleOrDefault(dtrReader("BarTaxTotal"), 0)
+                Dim dblTotalSubtotal As Double = DoubleOrDefault(dtrReader("TotalSubtotal"), 0)
                 ' With VAT the tax is already inside the subtotal, so it is added only when VatTax
                 ' is False. For example, subtotal 100, tax 8, gratuities 15, surcharges 2 and
                 ' delivery 5 give 130 without VAT and 122 with VAT.
@@ -79,7 +79,7 @@ Partial Public Class StandardReports
                 mTaxSummaryTotals.TotalSalesSummaryDescription += "+" & GratuitiesText
                 mTaxSummaryTotals.TotalSalesSummaryDescription += "+" & SurchargesText
                 mTaxSummaryTotals.TotalSalesSummaryDescription += "+" & DeliveryChargesText
-                mTaxSummaryTotals.Subtotal = IsDoubleNullOrEmpty(dtrReader("TotalSubtotal"), 0)
+                mTaxSummaryTotals.Subtotal = DoubleOrDefault(dtrReader("TotalSubtotal"), 0)
                 ' This label tells readers whether Subtotal already contains tax.
                 mTaxSummaryTotals.SubtotalSummaryDescription = If(VatTax, SubtotalIncludingTaxText, SubtotalWithoutTaxText)
             End While
@@ -103,8 +103,8 @@ Partial Public Class StandardReports
             cmdSales.Parameters.AddWithValue("@EndDate", DateLiteralValue(strEndDateUS))
             dtrReader = Await cmdSales.ExecuteReaderAsync
             While Await dtrReader.ReadAsync
-                mTaxSummaryTotals.GiftCardsSoldTotal = IsDoubleNullOrEmpty(dtrReader("GiftCardsSoldTotal"), 0)
-                mTaxSummaryTotals.GiftCardsSoldCount = IsIntNullOrEmpty(dtrReader("GiftCardsSoldCount"), 0)
+                mTaxSummaryTotals.GiftCardsSoldTotal = DoubleOrDefault(dtrReader("GiftCardsSoldTotal"), 0)
+                mTaxSummaryTotals.GiftCardsSoldCount = IntOrDefault(dtrReader("GiftCardsSoldCount"), 0)
             End While
             cmdSales.Dispose()
             dtrReader.Close()
@@ -123,7 +123,7 @@ Partial Public Class StandardReports
             dtrReader = Await cmdSales.ExecuteReaderAsync
             While Await dtrReader.ReadAsync
                 ' A NULL sum, when no containers were sold, becomes 0.
-                mTaxSummaryTotals.TakeoutContainersTotal = IsDoubleNullOrEmpty(dtrReader("TakeoutContainersTotal"), 0)
+                mTaxSummaryTotals.TakeoutContainersTotal = DoubleOrDefault(dtrReader("TakeoutContainersTotal"), 0)
             End While
             cmdSales.Dispose()
             dtrReader.Close()
@@ -141,7 +141,7 @@ Partial Public Class StandardReports
             cmdSales.Parameters.AddWithValue("@EndDate", DateLiteralValue(strEndDateUS))
             dtrReader = Await cmdSales.ExecuteReaderAsync
             While Await dtrReader.ReadAsync
-                mTaxSummaryTotals.CustomerAccountPaymentsTotal = IsDoubleNullOrEmpty(dtrReader("CustomerAccountPaymentsTotal"), 0)
+                mTaxSummaryTotals.CustomerAccountPaymentsTotal = DoubleOrDefault(dtrReader("CustomerAccountPaymentsTotal"), 0)
             End While
             cmdSales.Dispose()
             dtrReader.Close()
@@ -159,7 +159,7 @@ Partial Public Class StandardReports
             cmdSales.Parameters.AddWithValue("@EndDate", DateLiteralValue(strEndDateUS))
             dtrReader = Await cmdSales.ExecuteReaderAsync
             While Await dtrReader.ReadAsync
-                mTaxSummaryTotals.BottleDepositsTotal = IsDoubleNullOrEmpty(dtrReader("BottleDepositsTotal"), 0)
+                mTaxSummaryTotals.BottleDepositsTotal = DoubleOrDefault(dtrReader("BottleDepositsTotal"), 0)
             End While
             cmdSales.Dispose()
             dtrReader.Close()
@@ -178,7 +178,7 @@ Partial Public Class StandardReports
             cmdSales.Parameters.AddWithValue("@EndDate", DateLiteralValue(strEndDateUS))
             dtrReader = Await cmdSales.ExecuteReaderAsync
             While Await dtrReader.ReadAsync
-                mTaxSummaryTotals.GiftCardsRedeemedTotal = IsDoubleNullOrEmpty(dtrReader("GiftCardsRedeemedTotal"), 0)
+                mTaxSummaryTotals.GiftCardsRedeemedTotal = DoubleOrDefault(dtrReader("GiftCardsRedeemedTotal"), 0)
             End While
             cmdSales.Dispose()
             dtrReader.Close()

@@ -50,16 +50,16 @@ Partial Public Class SummaryLists
         Dim cashDropInfo As New CashDropInfo
         i += 1
         With cashDropInfo
-          .CashDrawerIdText = DbHelpers.IsIntNullOrEmpty(sqlDr("CashDrawerId"))
-          .CashDropID = DbHelpers.IsIntNullOrEmpty(sqlDr("CashDropId"))
-          .UserId = DbHelpers.IsIntNullOrEmpty(sqlDr("UserId"))
-          .PosStationId = DbHelpers.IsIntNullOrEmpty(sqlDr("TerminalId"))
-          .CashDrawerId = DbHelpers.IsIntNullOrEmpty(sqlDr("CashDrawerId"))
-          .Amount = DbHelpers.IsDoubleNullOrEmpty(sqlDr("Amount"))
-          .DrawerReset = DbHelpers.IsBoolNullOrEmpty(sqlDr("DrawerReset"))
-          .Archived = DbHelpers.IsBoolNullOrEmpty(sqlDr("Archived"))
-          .TimeDateStamp = DbHelpers.IsDateNullOrEmpty(sqlDr("TimeDateStamp"), Now)
-          .DrawerResetId = DbHelpers.IsIntNullOrEmpty(sqlDr("DrawerResetId"))
+          .CashDrawerIdText = DbHelpers.IntOrDefault(sqlDr("CashDrawerId"))
+          .CashDropID = DbHelpers.IntOrDefault(sqlDr("CashDropId"))
+          .UserId = DbHelpers.IntOrDefault(sqlDr("UserId"))
+          .PosStationId = DbHelpers.IntOrDefault(sqlDr("TerminalId"))
+          .CashDrawerId = DbHelpers.IntOrDefault(sqlDr("CashDrawerId"))
+          .Amount = DbHelpers.DoubleOrDefault(sqlDr("Amount"))
+          .DrawerReset = DbHelpers.BoolOrDefault(sqlDr("DrawerReset"))
+          .Archived = DbHelpers.BoolOrDefault(sqlDr("Archived"))
+          .TimeDateStamp = DbHelpers.DateOrDefault(sqlDr("TimeDateStamp"), Now)
+          .DrawerResetId = DbHelpers.IntOrDefault(sqlDr("DrawerResetId"))
         End With
 
         cashDropsSummary.Data.Add(cashDropInfo)

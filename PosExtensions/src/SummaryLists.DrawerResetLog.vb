@@ -55,15 +55,15 @@ Partial Public Class SummaryLists
         Dim drawerLogInfo As New DrawerResetLogInfo
         i += 1
         With drawerLogInfo
-          .DrawerResetId = DbHelpers.IsIntNullOrEmpty(sqlDr("DrawerResetId"))
-          .TimeDateStamp = DbHelpers.IsDateNullOrEmpty(sqlDr("TimeDateStamp"), Now)
-          .TerminalId = DbHelpers.IsIntNullOrEmpty(sqlDr("TerminalId"))
-          .CashDrawerId = DbHelpers.IsIntNullOrEmpty(sqlDr("CashDrawerId"))
-          .CashInDrawer = DbHelpers.IsDoubleNullOrEmpty(sqlDr("CashInDrawer"))
-          .TicketCount = DbHelpers.IsIntNullOrEmpty(sqlDr("TicketCount"))
-          .UserId = DbHelpers.IsIntNullOrEmpty(sqlDr("UserId"))
-          .OverShortAmount = DbHelpers.IsDoubleNullOrEmpty(sqlDr("OverShortAmount"))
-          .TextReport = DbHelpers.IsStringNullOrEmpty(sqlDr("TextReport"))
+          .DrawerResetId = DbHelpers.IntOrDefault(sqlDr("DrawerResetId"))
+          .TimeDateStamp = DbHelpers.DateOrDefault(sqlDr("TimeDateStamp"), Now)
+          .TerminalId = DbHelpers.IntOrDefault(sqlDr("TerminalId"))
+          .CashDrawerId = DbHelpers.IntOrDefault(sqlDr("CashDrawerId"))
+          .CashInDrawer = DbHelpers.DoubleOrDefault(sqlDr("CashInDrawer"))
+          .TicketCount = DbHelpers.IntOrDefault(sqlDr("TicketCount"))
+          .UserId = DbHelpers.IntOrDefault(sqlDr("UserId"))
+          .OverShortAmount = DbHelpers.DoubleOrDefault(sqlDr("OverShortAmount"))
+          .TextReport = DbHelpers.StringOrDefault(sqlDr("TextReport"))
         End With
 
         drawerLogSummary.Data.Add(drawerLogInfo)

@@ -55,20 +55,20 @@ Partial Public Class SummaryLists
         i += 1
         With employeeDepositInfo
           If isDriver Then
-            .ServerDepositId = DbHelpers.IsIntNullOrEmpty(sqlDr("DriverDepositID"))
+            .ServerDepositId = DbHelpers.IntOrDefault(sqlDr("DriverDepositID"))
           Else
-            .ServerDepositId = DbHelpers.IsIntNullOrEmpty(sqlDr("ServerDepositId"))
+            .ServerDepositId = DbHelpers.IntOrDefault(sqlDr("ServerDepositId"))
           End If
 
-          .UserId = DbHelpers.IsIntNullOrEmpty(sqlDr("UserId"))
-          .PosStationId = DbHelpers.IsIntNullOrEmpty(sqlDr("TerminalId"))
-          .CashDrawerId = DbHelpers.IsIntNullOrEmpty(sqlDr("CashDrawerId"))
-          .Archived = DbHelpers.IsBoolNullOrEmpty(sqlDr("Archived"))
-          .DrawerReset = DbHelpers.IsBoolNullOrEmpty(sqlDr("DrawerReset"))
-          .Amount = DbHelpers.IsDoubleNullOrEmpty(sqlDr("Amount"))
-          .Void = DbHelpers.IsBoolNullOrEmpty(sqlDr("Void"))
-          .TimeDateStamp = DbHelpers.IsDateNullOrEmpty(sqlDr("TimeDateStamp"), Now)
-          .EndShift = DbHelpers.IsBoolNullOrEmpty(sqlDr("EndShift"))
+          .UserId = DbHelpers.IntOrDefault(sqlDr("UserId"))
+          .PosStationId = DbHelpers.IntOrDefault(sqlDr("TerminalId"))
+          .CashDrawerId = DbHelpers.IntOrDefault(sqlDr("CashDrawerId"))
+          .Archived = DbHelpers.BoolOrDefault(sqlDr("Archived"))
+          .DrawerReset = DbHelpers.BoolOrDefault(sqlDr("DrawerReset"))
+          .Amount = DbHelpers.DoubleOrDefault(sqlDr("Amount"))
+          .Void = DbHelpers.BoolOrDefault(sqlDr("Void"))
+          .TimeDateStamp = DbHelpers.DateOrDefault(sqlDr("TimeDateStamp"), Now)
+          .EndShift = DbHelpers.BoolOrDefault(sqlDr("EndShift"))
         End With
 
         EmployeeDepositsSummary.Data.Add(employeeDepositInfo)

@@ -50,16 +50,16 @@ Partial Public Class SummaryLists
         Dim endOfDaySummaryInfo As New EndOfDaySummaryInfo
         i += 1
         With endOfDaySummaryInfo
-          .LogId = DbHelpers.IsIntNullOrEmpty(sqlDr("LogId"))
-          .UserId = DbHelpers.IsIntNullOrEmpty(sqlDr("UserId"))
-          .TextReport = DbHelpers.IsStringNullOrEmpty(sqlDr("TextReport"))
-          .HistoricalNotes = DbHelpers.IsStringNullOrEmpty(sqlDr("HistoricalNotes"))
+          .LogId = DbHelpers.IntOrDefault(sqlDr("LogId"))
+          .UserId = DbHelpers.IntOrDefault(sqlDr("UserId"))
+          .TextReport = DbHelpers.StringOrDefault(sqlDr("TextReport"))
+          .HistoricalNotes = DbHelpers.StringOrDefault(sqlDr("HistoricalNotes"))
           .HistoricalNotesText = .HistoricalNotes
-          .WeatherImageId = DbHelpers.IsIntNullOrEmpty(sqlDr("WeatherImageId"))
-          .TemperatureID = DbHelpers.IsIntNullOrEmpty(sqlDr("TemperatureID"))
-          .SpecialEventId = DbHelpers.IsIntNullOrEmpty(sqlDr("SpecialEventId"))
-          .Void = DbHelpers.IsBoolNullOrEmpty(sqlDr("Void"))
-          .TimeDateStamp = DbHelpers.IsDateNullOrEmpty(sqlDr("TimeDateStamp"), Now)
+          .WeatherImageId = DbHelpers.IntOrDefault(sqlDr("WeatherImageId"))
+          .TemperatureID = DbHelpers.IntOrDefault(sqlDr("TemperatureID"))
+          .SpecialEventId = DbHelpers.IntOrDefault(sqlDr("SpecialEventId"))
+          .Void = DbHelpers.BoolOrDefault(sqlDr("Void"))
+          .TimeDateStamp = DbHelpers.DateOrDefault(sqlDr("TimeDateStamp"), Now)
         End With
 
         endOfDaySummary.Data.Add(endOfDaySummaryInfo)

@@ -45,16 +45,16 @@ Partial Public Class SummaryLists
         Dim endShiftLogInfo As New EndShiftLogInfo
         i += 1
         With endShiftLogInfo
-          .EndShiftLogID = DbHelpers.IsIntNullOrEmpty(sqlDr("EndShiftLogID"))
-          .TimeDateStamp = DbHelpers.IsDateNullOrEmpty(sqlDr("TimeDateStamp"), Now)
-          .ManagerID = DbHelpers.IsIntNullOrEmpty(sqlDr("ManagerID"))
-          .UserId = DbHelpers.IsIntNullOrEmpty(sqlDr("UserId"))
-          .IsDriver = DbHelpers.IsBoolNullOrEmpty(sqlDr("IsDriver"))
-          .TextReport = DbHelpers.IsStringNullOrEmpty(sqlDr("TextReport"), String.Empty)
-          .Archived = DbHelpers.IsBoolNullOrEmpty(sqlDr("Archived"))
-          .PosStationId = DbHelpers.IsIntNullOrEmpty(sqlDr("TerminalId"), 1)
-          .CashDrawerId = DbHelpers.IsIntNullOrEmpty(sqlDr("CashDrawerId"), 1)
-          .DepositsOffset = DbHelpers.IsDoubleNullOrEmpty(sqlDr("DepositsOffset"))
+          .EndShiftLogID = DbHelpers.IntOrDefault(sqlDr("EndShiftLogID"))
+          .TimeDateStamp = DbHelpers.DateOrDefault(sqlDr("TimeDateStamp"), Now)
+          .ManagerID = DbHelpers.IntOrDefault(sqlDr("ManagerID"))
+          .UserId = DbHelpers.IntOrDefault(sqlDr("UserId"))
+          .IsDriver = DbHelpers.BoolOrDefault(sqlDr("IsDriver"))
+          .TextReport = DbHelpers.StringOrDefault(sqlDr("TextReport"), String.Empty)
+          .Archived = DbHelpers.BoolOrDefault(sqlDr("Archived"))
+          .PosStationId = DbHelpers.IntOrDefault(sqlDr("TerminalId"), 1)
+          .CashDrawerId = DbHelpers.IntOrDefault(sqlDr("CashDrawerId"), 1)
+          .DepositsOffset = DbHelpers.DoubleOrDefault(sqlDr("DepositsOffset"))
         End With
 
         endShiftSummary.Data.Add(endShiftLogInfo)

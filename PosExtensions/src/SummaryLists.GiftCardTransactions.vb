@@ -46,15 +46,15 @@ Partial Public Class SummaryLists
         Dim giftCardInfo As New GiftCardTransaction
         i += 1
         With giftCardInfo
-          .TransactionId = DbHelpers.IsIntNullOrEmpty(sqlDr("TransactionId"))
-          .GiftCardStripe = DbHelpers.IsStringNullOrEmpty(sqlDr("GiftCardStripe"))
-          .UserId = DbHelpers.IsIntNullOrEmpty(sqlDr("UserId"))
-          .TimeDateStamp = DbHelpers.IsDateNullOrEmpty(sqlDr("TimeDateStamp"), Now)
-          .SaleAmount = DbHelpers.IsDoubleNullOrEmpty(sqlDr("SaleAmount"))
-          .AddValueAmount = DbHelpers.IsDoubleNullOrEmpty(sqlDr("AddValueAmount"))
-          .Void = DbHelpers.IsBoolNullOrEmpty(sqlDr("Void"))
-          .VoidReason = DbHelpers.IsStringNullOrEmpty(sqlDr("VoidReason"))
-          .OrderId = DbHelpers.IsIntNullOrEmpty(sqlDr("TicketId"))
+          .TransactionId = DbHelpers.IntOrDefault(sqlDr("TransactionId"))
+          .GiftCardStripe = DbHelpers.StringOrDefault(sqlDr("GiftCardStripe"))
+          .UserId = DbHelpers.IntOrDefault(sqlDr("UserId"))
+          .TimeDateStamp = DbHelpers.DateOrDefault(sqlDr("TimeDateStamp"), Now)
+          .SaleAmount = DbHelpers.DoubleOrDefault(sqlDr("SaleAmount"))
+          .AddValueAmount = DbHelpers.DoubleOrDefault(sqlDr("AddValueAmount"))
+          .Void = DbHelpers.BoolOrDefault(sqlDr("Void"))
+          .VoidReason = DbHelpers.StringOrDefault(sqlDr("VoidReason"))
+          .OrderId = DbHelpers.IntOrDefault(sqlDr("TicketId"))
         End With
 
         GiftCardSummary.Data.Add(giftCardInfo)

@@ -45,16 +45,16 @@ Partial Public Class SummaryLists
         Dim giftCardInfo As New GiftCard
         i += 1
         With giftCardInfo
-          .GiftCardID = DbHelpers.IsIntNullOrEmpty(sqlDr("GiftCardID"))
-          .GiftCardStripe = DbHelpers.IsStringNullOrEmpty(sqlDr("GiftCardStripe"))
-          .UserId = DbHelpers.IsIntNullOrEmpty(sqlDr("UserId"))
-          .Disable = DbHelpers.IsBoolNullOrEmpty(sqlDr("Disable"))
-          .TimeDateStamp = DbHelpers.IsDateNullOrEmpty(sqlDr("TimeDateStamp"), Now)
-          .Expires = DbHelpers.IsDateNullOrEmpty(sqlDr("Expires"), Now)
-          .VoidBy = DbHelpers.IsIntNullOrEmpty(sqlDr("VoidBy"))
-          .PinNumber = DbHelpers.IsIntNullOrEmpty(sqlDr("PinNumber"))
-          .VoidReason = DbHelpers.IsStringNullOrEmpty(sqlDr("VoidReason"))
-          .GiftCardTypeID = DbHelpers.IsIntNullOrEmpty(sqlDr("GiftCardTypeID"))
+          .GiftCardID = DbHelpers.IntOrDefault(sqlDr("GiftCardID"))
+          .GiftCardStripe = DbHelpers.StringOrDefault(sqlDr("GiftCardStripe"))
+          .UserId = DbHelpers.IntOrDefault(sqlDr("UserId"))
+          .Disable = DbHelpers.BoolOrDefault(sqlDr("Disable"))
+          .TimeDateStamp = DbHelpers.DateOrDefault(sqlDr("TimeDateStamp"), Now)
+          .Expires = DbHelpers.DateOrDefault(sqlDr("Expires"), Now)
+          .VoidBy = DbHelpers.IntOrDefault(sqlDr("VoidBy"))
+          .PinNumber = DbHelpers.IntOrDefault(sqlDr("PinNumber"))
+          .VoidReason = DbHelpers.StringOrDefault(sqlDr("VoidReason"))
+          .GiftCardTypeID = DbHelpers.IntOrDefault(sqlDr("GiftCardTypeID"))
         End With
 
         GiftCardSummary.Data.Add(giftCardInfo)

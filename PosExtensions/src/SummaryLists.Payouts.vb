@@ -55,18 +55,18 @@ Partial Public Class SummaryLists
         i += 1
 
         With paidOutInfo
-          .Notes = DbHelpers.IsStringNullOrEmpty(sqlDr("Notes"))
-          .PaidOutVendorId = DbHelpers.IsIntNullOrEmpty(sqlDr("PaidOutVendorId"))
-          .PaidOutReasonId = DbHelpers.IsIntNullOrEmpty(sqlDr("PaidOutReasonId"))
-          .PaidOutId = DbHelpers.IsIntNullOrEmpty(sqlDr("PaidOutID"))
-          .PaidOutAmount = DbHelpers.IsDoubleNullOrEmpty(sqlDr("PaidOutAmount"))
-          .TimeDateStamp = DbHelpers.IsDateNullOrEmpty(sqlDr("TimeDateStamp"), Now)
-          .TerminalId = DbHelpers.IsIntNullOrEmpty(sqlDr("TerminalId"), 1)
-          .CashDrawerId = DbHelpers.IsIntNullOrEmpty(sqlDr("CashDrawerId"), 1)
-          .Void = DbHelpers.IsBoolNullOrEmpty(sqlDr("Void"))
-          .UserId = DbHelpers.IsIntNullOrEmpty(sqlDr("UserId"))
-          .DrawerReset = DbHelpers.IsBoolNullOrEmpty(sqlDr("DrawerReset"))
-          .Archived = DbHelpers.IsBoolNullOrEmpty(sqlDr("Archived"))
+          .Notes = DbHelpers.StringOrDefault(sqlDr("Notes"))
+          .PaidOutVendorId = DbHelpers.IntOrDefault(sqlDr("PaidOutVendorId"))
+          .PaidOutReasonId = DbHelpers.IntOrDefault(sqlDr("PaidOutReasonId"))
+          .PaidOutId = DbHelpers.IntOrDefault(sqlDr("PaidOutID"))
+          .PaidOutAmount = DbHelpers.DoubleOrDefault(sqlDr("PaidOutAmount"))
+          .TimeDateStamp = DbHelpers.DateOrDefault(sqlDr("TimeDateStamp"), Now)
+          .TerminalId = DbHelpers.IntOrDefault(sqlDr("TerminalId"), 1)
+          .CashDrawerId = DbHelpers.IntOrDefault(sqlDr("CashDrawerId"), 1)
+          .Void = DbHelpers.BoolOrDefault(sqlDr("Void"))
+          .UserId = DbHelpers.IntOrDefault(sqlDr("UserId"))
+          .DrawerReset = DbHelpers.BoolOrDefault(sqlDr("DrawerReset"))
+          .Archived = DbHelpers.BoolOrDefault(sqlDr("Archived"))
         End With
 
         PayoutsSummary.Data.Add(paidOutInfo)

@@ -56,12 +56,12 @@ Partial Public Class SummaryLists
         Dim userAccessLogInfo As New UserAccessLogInfo
         i += 1
         With userAccessLogInfo
-          .EmployeeActionsLogID = DbHelpers.IsIntNullOrEmpty(sqlDr("EmployeeActionsLogID"))
-          .UserId = DbHelpers.IsIntNullOrEmpty(sqlDr("UserId"))
-          .ActionID = DbHelpers.IsIntNullOrEmpty(sqlDr("ActionID"))
-          .TicketId = DbHelpers.IsIntNullOrEmpty(sqlDr("TicketId"))
-          .PosStationId = DbHelpers.IsIntNullOrEmpty(sqlDr("PosStationId"))
-          .TimeDateStamp = DbHelpers.IsDateNullOrEmpty(sqlDr("TimeDateStamp"), Now)
+          .EmployeeActionsLogID = DbHelpers.IntOrDefault(sqlDr("EmployeeActionsLogID"))
+          .UserId = DbHelpers.IntOrDefault(sqlDr("UserId"))
+          .ActionID = DbHelpers.IntOrDefault(sqlDr("ActionID"))
+          .TicketId = DbHelpers.IntOrDefault(sqlDr("TicketId"))
+          .PosStationId = DbHelpers.IntOrDefault(sqlDr("PosStationId"))
+          .TimeDateStamp = DbHelpers.DateOrDefault(sqlDr("TimeDateStamp"), Now)
         End With
 
         userAccessSummary.Data.Add(userAccessLogInfo)

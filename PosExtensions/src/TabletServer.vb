@@ -18,10 +18,10 @@ Public Class TabletServer
             While Await dr.ReadAsync
                 Dim rec As New TabletServerCustomerReceipt
 
-                rec.TabletServerCustomerReceiptId = Common.DbHelpers.IsIntNullOrEmpty(dr("TabletServerCustomerReceiptId"), 0)
-                rec.TicketId = Common.DbHelpers.IsIntNullOrEmpty(dr("TicketId"), 0)
+                rec.TabletServerCustomerReceiptId = Common.DbHelpers.IntOrDefault(dr("TabletServerCustomerReceiptId"), 0)
+                rec.TicketId = Common.DbHelpers.IntOrDefault(dr("TicketId"), 0)
                 ' A null PrinterId falls back to printer 1, while the ids fall back to 0.
-                rec.PrinterId = Common.DbHelpers.IsIntNullOrEmpty(dr("PrinterId"), 1)
+                rec.PrinterId = Common.DbHelpers.IntOrDefault(dr("PrinterId"), 1)
                 receipts.Add(rec)
             End While
             ' Every row is cleared once read, so each request is returned only once; an empty read

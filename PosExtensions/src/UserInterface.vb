@@ -29,12 +29,12 @@ Public Class UserInterface
                             Dim transactionButton As New uiTransactionButton
 
                             With transactionButton
-                                .ButtonId = IsIntNullOrEmpty(reader("ButtonId"), 0)
-                                .ButtonPosition = IsIntNullOrEmpty(reader("ButtonPosition"), 1)
-                                .Description = IsStringNullOrEmpty(reader("Description"), "-")
-                                .ButtonCaption = IsStringNullOrEmpty(reader("ButtonCaption"), "-")
-                                .Disable = IsBoolNullOrEmpty(reader("Disable"), False)
-                                .ButtonImageId = IsIntNullOrEmpty(reader("ButtonImageId"), 0)
+                                .ButtonId = IntOrDefault(reader("ButtonId"), 0)
+                                .ButtonPosition = IntOrDefault(reader("ButtonPosition"), 1)
+                                .Description = StringOrDefault(reader("Description"), "-")
+                                .ButtonCaption = StringOrDefault(reader("ButtonCaption"), "-")
+                                .Disable = BoolOrDefault(reader("Disable"), False)
+                                .ButtonImageId = IntOrDefault(reader("ButtonImageId"), 0)
                             End With
 
                             'Disable Uber Eats button if required for demo purposes
@@ -103,7 +103,7 @@ Public Class UserInterface
             Dim readers = Await cmds.ExecuteReaderAsync()
             While Await readers.ReadAsync
                 ' A null Disable counts as enabled.
-                enabled = Not IsBoolNullOrEmpty(readers("Disable"), False)
+                enabled = Not BoolOrDefault(readers("Disable"), False)
             End While
             cmds.Dispose()
             readers.Close()

@@ -26,16 +26,16 @@ Partial Public Class _customerInfo
       While Await reader.ReadAsync()
         i += 1
         Dim CallerIDLogInfo As New CallerIDLogInfo
-        CallerIDLogInfo.CallerIDLogID = DbHelpers.IsIntNullOrEmpty(reader("LogId"), 0)
-        CallerIDLogInfo.CallerIdName = DbHelpers.IsStringNullOrEmpty(reader("CallerIdName"), "-")
-        CallerIDLogInfo.CallerIDLine = DbHelpers.IsIntNullOrEmpty(reader("CallerIDLine"), 1)
+        CallerIDLogInfo.CallerIDLogID = DbHelpers.IntOrDefault(reader("LogId"), 0)
+        CallerIDLogInfo.CallerIdName = DbHelpers.StringOrDefault(reader("CallerIdName"), "-")
+        CallerIDLogInfo.CallerIDLine = DbHelpers.IntOrDefault(reader("CallerIDLine"), 1)
         ' Only a non-empty phone number is formatted. Empty or null numbers show as "-".
-        CallerIDLogInfo.CallerIdPhone = If(DbHelpers.IsStringNullOrEmpty(reader("CallerIdPhone"), "").Length > 0,
+        CallerIDLogInfo.CallerIdPhone = If(DbHelpers.StringOrDefault(reader("CallerIdPhone"), "").Length > 0,
                                            FormatPhoneCallerId(CStr(reader("CallerIdPhone")), phoneFormatSettings),
                                            "-")
         ' A missing timestamp shows the current time instead.
-        Dim dTime As Date = DbHelpers.IsDateNullOrEmpty(reader("TimeDateStamp"), Now)
-        CallerIDLogInfo.CallerIDString = DbHelpers.IsStringNullOrEmpty(reader("CallerIDString"), "-")
+        Dim dTime As Date = DbHelpers.DateOrDefault(reader("TimeDateStamp"), Now)
+        CallerIDLogInfo.CallerIDString = DbHelpers.StringOrDefault(reader("CallerIDString"), "-")
         ' Shows the short date followed by a 12-hour time, so 14:07 displays as "2:07 PM".
         CallerIDLogInfo.CallerIDDateTime = dTime.ToString("d") & " " & dTime.ToString("h:mm tt")
 
@@ -71,8 +71,8 @@ Partial Public Class _customerInfo
       Dim reader As SqlDataReader = Await cmd.ExecuteReaderAsync()
 
       While Await reader.ReadAsync()
-        Dim SumOfSaleAmount As Double = DbHelpers.IsDoubleNullOrEmpty(reader("SumOfSaleAmount"), 0)
-        Dim SumOfDepositAmount As Double = DbHelpers.IsDoubleNullOrEmpty(reader("SumOfDepositAmount"), 0)
+        Dim SumOfSaleAmount As Double = DbHelpers.DoubleOrDefault(reader("SumOfSaleAmount"), 0)
+        Dim SumOfDepositAmount As Double = DbHelpers.DoubleOrDefault(reader("SumOfDepositAmount"), 0)
         ' Balance is sales minus deposits. For example, 120 in sales and 50 in deposits gives 70,
         ' and a positive value is what the customer owes.
         customerAccountBalance = SumOfSaleAmount - SumOfDepositAmount
@@ -104,22 +104,22 @@ Partial Public Class _customerInfo
       ' With no match, an empty CustomerAccount is returned rather than Nothing.
       While Await reader.ReadAsync()
         With CustomerAccountInfo
-          .CustomerAccountId = DbHelpers.IsIntNullOrEmpty(reader("CustomerAccountId"), 0)
-          .CustomerId = DbHelpers.IsIntNullOrEmpty(reader("CustomerId"), 0)
-          .Disable = DbHelpers.IsBoolNullOrEmpty(reader("Disable"), False)
-          .DisableReason = DbHelpers.IsStringNullOrEmpty(reader("DisableReason"), String.Empty)
-          .MaximumValue = DbHelpers.IsDoubleNullOrEmpty(reader("MaximumValue"), 0)
-          .DateCreated = DbHelpers.IsDateNullOrEmpty(reader("DateCreated"), Now)
+          .CustomerAccountId = DbHelpers.IntOrDefault(reader("CustomerAccountId"), 0)
+          .CustomerId = DbHelpers.IntOrDefault(reader("CustomerId"), 0)
+          .Disable = DbHelpers.BoolOrDefault(reader("Disable"), False)
+          .DisableReason = DbHelpers.StringOrDefault(reader("DisableReason"), String.Empty)
+          .MaximumValue = DbHelpers.DoubleOrDefault(reader("MaximumValue"), 0)
+          .DateCreated = DbHelpers.DateOrDefault(reader("DateCreated"), Now)
           .DateCreatedText = FormatDateTime(.DateCreated.Value, DateFormat.ShortDate)
           ' A missing expiry date falls back to the creation date, so this must follow
           ' DateCreated.
-          .DateExpires = DbHelpers.IsDateNullOrEmpty(reader("DateExpires"), .DateCreated.Value)
+          .DateExpires = DbHelpers.DateOrDefault(reader("DateExpires"), .DateCreated.Value)
           .DateExpiresText = FormatDateTime(.DateExpires.Value, DateFormat.ShortDate)
-          .RequireSwipe = DbHelpers.IsBoolNullOrEmpty(reader("RequireSwipe"), False)
-          .CardSwipe = DbHelpers.IsIntNullOrEmpty(reader("CardSwipe"), 0)
-          .CardBarcode = DbHelpers.IsStringNullOrEmpty(reader("CardBarcode"), "")
-          .UserId = DbHelpers.IsIntNullOrEmpty(reader("UserId"), 0)
-          .CardNumber = DbHelpers.IsStringNullOrEmpty(reader("CardNumber"), String.Empty)
+          .RequireSwipe = DbHelpers.BoolOrDefault(reader("RequireSwipe"), False)
+          .CardSwipe = DbHelpers.IntOrDefault(reader("CardSwipe"), 0)
+          .CardBarcode = DbHelpers.StringOrDefault(reader("CardBarcode"), "")
+          .UserId = DbHelpers.IntOrDefault(reader("UserId"), 0)
+          .CardNumber = DbHelpers.StringOrDefault(reader("CardNumber"), String.Empty)
           Dim customerAccountTransactionInfo As IEnumerable(Of CustomerAccountTransaction) =
               Await GetCustomerAccountTransactionsInfo(.CustomerAccountId, saleText, paymentText, orderText)
           .TransactionsInfo = New ObjectModel.ObservableCollection(Of CustomerAccountTransaction)(customerAccountTransactionInfo)

@@ -25,7 +25,7 @@ Partial Public Class _customerInfo
             Dim dataReader As SqlClient.SqlDataReader
             dataReader = Await cmd.ExecuteReaderAsync
             While Await dataReader.ReadAsync
-                Dim timeDateStamp As Date = Common.DbHelpers.IsDateNullOrEmpty(dataReader("TimeDateStamp"), Now)
+                Dim timeDateStamp As Date = Common.DbHelpers.DateOrDefault(dataReader("TimeDateStamp"), Now)
                 lastUse = FormatDateTime(timeDateStamp, DateFormat.ShortDate) & " " & CDate(dataReader("TimeDateStamp")).ToShortTimeString
             End While
             cmd.Dispose()

@@ -62,11 +62,11 @@ Partial Public Class _customerInfo
 
                             Dim custAcct As New CustomerAccount
 
-                            Dim fName = Common.DbHelpers.IsStringNullOrEmpty(dReader.Item("FirstName"), String.Empty)
-                            Dim lName = Common.DbHelpers.IsStringNullOrEmpty(dReader.Item("LastName"), String.Empty)
+                            Dim fName = Common.DbHelpers.StringOrDefault(dReader.Item("FirstName"), String.Empty)
+                            Dim lName = Common.DbHelpers.StringOrDefault(dReader.Item("LastName"), String.Empty)
 
-                            custAcct.CustomerAccountId = Common.DbHelpers.IsIntNullOrEmpty(dReader.Item("CustomerAccountId"), Nothing)
-                            custAcct.CustomerId = Common.DbHelpers.IsIntNullOrEmpty(dReader.Item("CustomerId"), Nothing)
+                            custAcct.CustomerAccountId = Common.DbHelpers.IntOrDefault(dReader.Item("CustomerAccountId"), Nothing)
+                            custAcct.CustomerId = Common.DbHelpers.IntOrDefault(dReader.Item("CustomerId"), Nothing)
 
                             custAcct.DefaultCustomerDetailsId = (Await DefaultCustomerDetail(custAcct.CustomerId)).CustomerDetailsId
 
@@ -75,7 +75,7 @@ Partial Public Class _customerInfo
                             ' For example: "Ann Lee [ID 42]".
                             custAcct.CustomerNameText = fName & " " & lName & " [ID " & custAcct.CustomerAccountId & "]"
 
-                            custAcct.MaximumValue = Common.DbHelpers.IsDoubleNullOrEmpty(dReader.Item("MaximumValue"), 0)
+                            custAcct.MaximumValue = Common.DbHelpers.DoubleOrDefault(dReader.Item("MaximumValue"), 0)
                             custAcct.BalanceDue = Await GetCustomerAccountBalance(custAcct.CustomerAccountId)
                             ' Remaining credit never goes negative: a 500 limit with 120 due
                             ' leaves 380, but with 650 due it leaves 0.

@@ -111,13 +111,13 @@ Partial Public Class _customerInfo
 
             While Await dRow.ReadAsync
                 Dim ci = New CustomerNameEmailInfo
-                ci.CustomerId = DbHelpers.IsIntNullOrEmpty(dRow("CustomerId"), 0)
-                ci.CustomerName = DbHelpers.IsStringNullOrEmpty(dRow("LastName"), "")
+                ci.CustomerId = DbHelpers.IntOrDefault(dRow("CustomerId"), 0)
+                ci.CustomerName = DbHelpers.StringOrDefault(dRow("LastName"), "")
                 ' The name reads "Last First"; Trim drops the joining space when either part is
                 ' empty.
                 ci.CustomerName = Trim(ci.CustomerName + " " +
-                                       DbHelpers.IsStringNullOrEmpty(dRow("FirstName"), ""))
-                ci.Email = DbHelpers.IsStringNullOrEmpty(dRow("Email"), "").ToString()
+                                       DbHelpers.StringOrDefault(dRow("FirstName"), ""))
+                ci.Email = DbHelpers.StringOrDefault(dRow("Email"), "").ToString()
                 ci.IsChecked = True
                 ci.IsOneTimeUse = False
                 ' The query already excludes null or empty emails; only addresses passing

@@ -40,23 +40,23 @@ Partial Public Class _customerInfo
       While Await Reader.ReadAsync
         Dim customerAccountInfo As New CustomerAccount
         With customerAccountInfo
-          .CustomerAccountId = Common.DbHelpers.IsIntNullOrEmpty(Reader.Item("CustomerAccountId"), 0)
+          .CustomerAccountId = Common.DbHelpers.IntOrDefault(Reader.Item("CustomerAccountId"), 0)
           .CustomerAccountIdSettleScreenText = $"ACCT #{ .CustomerAccountId}"
-          .CustomerId = Common.DbHelpers.IsIntNullOrEmpty(Reader.Item("CustomerId"), 0)
-          .Disable = Common.DbHelpers.IsBoolNullOrEmpty(Reader.Item("Disable"), False)
-          .DisableReason = Common.DbHelpers.IsStringNullOrEmpty(Reader.Item("DisableReason"), String.Empty)
-          .MaximumValue = Common.DbHelpers.IsDoubleNullOrEmpty(Reader.Item("MaximumValue"), 0)
-          .DateCreated = Common.DbHelpers.IsDateNullOrEmpty(Reader.Item("DateCreated"), Now)
+          .CustomerId = Common.DbHelpers.IntOrDefault(Reader.Item("CustomerId"), 0)
+          .Disable = Common.DbHelpers.BoolOrDefault(Reader.Item("Disable"), False)
+          .DisableReason = Common.DbHelpers.StringOrDefault(Reader.Item("DisableReason"), String.Empty)
+          .MaximumValue = Common.DbHelpers.DoubleOrDefault(Reader.Item("MaximumValue"), 0)
+          .DateCreated = Common.DbHelpers.DateOrDefault(Reader.Item("DateCreated"), Now)
           .DateCreatedText = FormatDateTime(.DateCreated.Value, DateFormat.ShortDate)
           ' A missing expiry falls back to 365 days after DateCreated, so DateCreated must be set
           ' first; when that is also null, both dates count from now.
-          .DateExpires = Common.DbHelpers.IsDateNullOrEmpty(Reader.Item("DateExpires"), DateAdd(DateInterval.Day, 365, .DateCreated.Value))
+          .DateExpires = Common.DbHelpers.DateOrDefault(Reader.Item("DateExpires"), DateAdd(DateInterval.Day, 365, .DateCreated.Value))
           .DateExpiresText = FormatDateTime(.DateExpires.Value, DateFormat.ShortDate)
-          .RequireSwipe = Common.DbHelpers.IsBoolNullOrEmpty(Reader.Item("RequireSwipe"), False)
-          .CardSwipe = Common.DbHelpers.IsIntNullOrEmpty(Reader.Item("CardSwipe"), 0)
-          .CardBarcode = Common.DbHelpers.IsStringNullOrEmpty(Reader.Item("CardBarcode"), "")
-          .UserId = Common.DbHelpers.IsIntNullOrEmpty(Reader.Item("UserId"), 0)
-          .CardNumber = Common.DbHelpers.IsStringNullOrEmpty(Reader.Item("CardNumber"), String.Empty)
+          .RequireSwipe = Common.DbHelpers.BoolOrDefault(Reader.Item("RequireSwipe"), False)
+          .CardSwipe = Common.DbHelpers.IntOrDefault(Reader.Item("CardSwipe"), 0)
+          .CardBarcode = Common.DbHelpers.StringOrDefault(Reader.Item("CardBarcode"), "")
+          .UserId = Common.DbHelpers.IntOrDefault(Reader.Item("UserId"), 0)
+          .CardNumber = Common.DbHelpers.StringOrDefault(Reader.Item("CardNumber"), String.Empty)
           Dim transactionsInfo As IEnumerable(Of CustomerAccountTransaction) _
               = Await GetCustomerAccountTransactionsInfo(.CustomerAccountId, saleText, paymentText, orderText)
           .TransactionsInfo = New ObjectModel.ObservableCollection(Of CustomerAccountTransaction)(transactionsInfo)
@@ -128,8 +128,8 @@ Partial Public Class _customerInfo
       Dim Reader = Await Command.ExecuteReaderAsync
       While Await Reader.ReadAsync
         ' When several rows match, the last one wins.
-        customerName = $"{Common.DbHelpers.IsStringNullOrEmpty(Reader.Item("FirstName"), "")} "
-        customerName = $"{customerName}{Common.DbHelpers.IsStringNullOrEmpty(Reader.Item("LastName"), "")}"
+        customerName = $"{Common.DbHelpers.StringOrDefault(Reader.Item("FirstName"), "")} "
+        customerName = $"{customerName}{Common.DbHelpers.StringOrDefault(Reader.Item("LastName"), "")}"
       End While
       Command.Dispose()
       Reader.Close()

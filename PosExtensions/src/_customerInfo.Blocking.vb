@@ -151,8 +151,8 @@ Partial Public Class _customerInfo
 
             Do While Await dr.ReadAsync
 
-                firstName = PosExtensions.Common.DbHelpers.IsStringNullOrEmpty(dr("FirstName"), String.Empty)
-                lastName = PosExtensions.Common.DbHelpers.IsStringNullOrEmpty(dr("LastName"), String.Empty)
+                firstName = PosExtensions.Common.DbHelpers.StringOrDefault(dr("FirstName"), String.Empty)
+                lastName = PosExtensions.Common.DbHelpers.StringOrDefault(dr("LastName"), String.Empty)
 
                 ' The last name is preferred and the first name is used only when it is empty.
                 ' Either is trimmed and cut to 10 characters, so "Montgomery-Smith" becomes
@@ -163,7 +163,7 @@ Partial Public Class _customerInfo
                     retStr += Left(Trim(firstName), 10) & " "
                 End If
 
-                Dim phoneNum As String = PosExtensions.Common.DbHelpers.IsStringNullOrEmpty(dr("PhoneNumber"), String.Empty)
+                Dim phoneNum As String = PosExtensions.Common.DbHelpers.StringOrDefault(dr("PhoneNumber"), String.Empty)
                 If phoneNum.Length > 0 Then
 
                     retStr += FormatPhoneCallerId(phoneNum, phoneFormatSettings) & " "

@@ -50,7 +50,7 @@ Partial Public Class _customerInfo
             Dim reader As SqlDataReader = Await cmd.ExecuteReaderAsync()
             ' If more than one row matches, the last row read wins.
             While Await reader.ReadAsync()
-                deliveryZoneId = DbHelpers.IsIntNullOrEmpty(reader("DeliveryZoneId"), 0)
+                deliveryZoneId = DbHelpers.IntOrDefault(reader("DeliveryZoneId"), 0)
             End While
             cmd.Dispose()
             reader.Close()

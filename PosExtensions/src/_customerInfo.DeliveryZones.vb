@@ -44,15 +44,15 @@ Partial Public Class _customerInfo
 
                 Dim curZone As DeliveryZone = New DeliveryZone
 
-                curZone.DeliveryZoneId = IsIntNullOrEmpty(drZones("DeliveryZoneId"), 0)
-                curZone.ButtonPosition = IsIntNullOrEmpty(drZones("ButtonPosition"), 0)
+                curZone.DeliveryZoneId = IntOrDefault(drZones("DeliveryZoneId"), 0)
+                curZone.ButtonPosition = IntOrDefault(drZones("ButtonPosition"), 0)
                 ' A blank name falls back to the id, so zone 7 shows as "ZONE 7".
-                curZone.ZoneName = IsStringNullOrEmpty(drZones("ZoneName"), "ZONE " & curZone.DeliveryZoneId.ToString)
-                curZone.ZoneDescription = IsStringNullOrEmpty(drZones("ZoneDescription"), String.Empty)
-                curZone.ZoneCharge = IsDoubleNullOrEmpty(drZones("ZoneCharge"), 0)
-                curZone.TaxRateId = IsShortNullOrEmpty(drZones("TaxRateId"), 5)
-                curZone.Disable = IsBoolNullOrEmpty(drZones("Disable"), False)
-                curZone.FreeLimit = IsDoubleNullOrEmpty(drZones("FreeLimit"), 0)
+                curZone.ZoneName = StringOrDefault(drZones("ZoneName"), "ZONE " & curZone.DeliveryZoneId.ToString)
+                curZone.ZoneDescription = StringOrDefault(drZones("ZoneDescription"), String.Empty)
+                curZone.ZoneCharge = DoubleOrDefault(drZones("ZoneCharge"), 0)
+                curZone.TaxRateId = ShortOrDefault(drZones("TaxRateId"), 5)
+                curZone.Disable = BoolOrDefault(drZones("Disable"), False)
+                curZone.FreeLimit = DoubleOrDefault(drZones("FreeLimit"), 0)
 
                 ' The display text is built from the culture's currency format, for example "North
                 ' $3.00 ($25.00 FREE)" for a 3.00 charge and a 25.00 limit.
@@ -68,7 +68,7 @@ Partial Public Class _customerInfo
 
                 If StartupParameters.IsCallCenter() = True Then
                     ' StoreId is read only in call-center mode; otherwise it keeps its default.
-                    curZone.StoreId = IsStringNullOrEmpty(drZones("StoreId"), "0")
+                    curZone.StoreId = StringOrDefault(drZones("StoreId"), "0")
                 End If
 
                 lstZones.Add(curZone)
@@ -119,8 +119,8 @@ Partial Public Class _customerInfo
             While Await drSaleAmt.ReadAsync
 
                 ' SUM with no matching rows still returns one row of NULLs, which become 0 here.
-                dblSaleTot = IsDoubleNullOrEmpty(drSaleAmt.Item("SumOfSaleAmount"), 0)
-                dblDepTot = IsDoubleNullOrEmpty(drSaleAmt.Item("SumOfDepositAmount"), 0)
+                dblSaleTot = DoubleOrDefault(drSaleAmt.Item("SumOfSaleAmount"), 0)
+                dblDepTot = DoubleOrDefault(drSaleAmt.Item("SumOfDepositAmount"), 0)
 
                 dblSaleAmount = dblSaleTot - dblDepTot
 
@@ -167,7 +167,7 @@ Partial Public Class _customerInfo
 
             While Await drTickId.ReadAsync
 
-                intTicketId = IsIntNullOrEmpty(drTickId.Item("TicketId"), 0)
+                intTicketId = IntOrDefault(drTickId.Item("TicketId"), 0)
 
             End While
 

@@ -30,19 +30,19 @@ Partial Public Class _customerInfo
                 Do While Await dr.ReadAsync
                     Dim transaction As New CustomerAccountTransaction
                     With transaction
-                        .TransactionId = DbHelpers.IsIntNullOrEmpty(dr("TransactionId"))
-                        .CustomerAccountId = DbHelpers.IsIntNullOrEmpty(dr("CustomerAccountId"))
-                        .CustomerId = DbHelpers.IsIntNullOrEmpty(dr("CustomerId"))
-                        .SaleAmount = DbHelpers.IsDoubleNullOrEmpty(dr("SaleAmount"))
-                        .DepositAmount = DbHelpers.IsDoubleNullOrEmpty(dr("DepositAmount"))
-                        .UserId = DbHelpers.IsIntNullOrEmpty(dr("UserId"))
-                        .OrderId = DbHelpers.IsIntNullOrEmpty(dr("TicketId"))
-                        .TimeDateStamp = DbHelpers.IsDateNullOrEmpty(dr("TimeDateStamp"))
+                        .TransactionId = DbHelpers.IntOrDefault(dr("TransactionId"))
+                        .CustomerAccountId = DbHelpers.IntOrDefault(dr("CustomerAccountId"))
+                        .CustomerId = DbHelpers.IntOrDefault(dr("CustomerId"))
+                        .SaleAmount = DbHelpers.DoubleOrDefault(dr("SaleAmount"))
+                        .DepositAmount = DbHelpers.DoubleOrDefault(dr("DepositAmount"))
+                        .UserId = DbHelpers.IntOrDefault(dr("UserId"))
+                        .OrderId = DbHelpers.IntOrDefault(dr("TicketId"))
+                        .TimeDateStamp = DbHelpers.DateOrDefault(dr("TimeDateStamp"))
                         ' TimeDateStamp.Value throws when the stamp is null, so the catch below
                         ' returns Nothing for the whole list rather than skipping the row.
                         .TimeDateStampText = FormatDateTime(.TimeDateStamp.Value, DateFormat.ShortDate) & " " & .TimeDateStamp.Value.ToShortTimeString
-                        .Void = DbHelpers.IsBoolNullOrEmpty(dr("Void"))
-                        .VoidReason = DbHelpers.IsStringNullOrEmpty(dr("VoidReason"))
+                        .Void = DbHelpers.BoolOrDefault(dr("Void"))
+                        .VoidReason = DbHelpers.StringOrDefault(dr("VoidReason"))
                         .TransactionTypeText = If(.SaleAmount > 0, FormatCurrency(.SaleAmount) & " " & saleText, FormatCurrency(.DepositAmount) & " " & paymentText)
                         .BackgroundColor = If(.SaleAmount > 0, "Red", "DarkGreen")
                         .OrderIdText = OrderText & " #" & .OrderId.ToString
@@ -86,8 +86,8 @@ Partial Public Class _customerInfo
             cmd.Parameters.AddWithValue("@CustomerId", customerId)
             Dim dr = Await cmd.ExecuteReaderAsync
             Do While Await dr.ReadAsync
-                sFirstName = DbHelpers.IsStringNullOrEmpty(dr("FirstName"))
-                sLastName = DbHelpers.IsStringNullOrEmpty(dr("LastName"))
+                sFirstName = DbHelpers.StringOrDefault(dr("FirstName"))
+                sLastName = DbHelpers.StringOrDefault(dr("LastName"))
                 ' Builds "Last First", and any further matching rows are appended to the same
                 ' string.
                 If Len(sLastName) > 0 Then result &= Trim(sLastName) & " "
@@ -128,8 +128,8 @@ Partial Public Class _customerInfo
             cmd.Parameters.AddWithValue("@CustomerDetailsId", customerDetailsId)
             Dim dr = Await cmd.ExecuteReaderAsync
             Do While Await dr.ReadAsync
-                sFirstName = DbHelpers.IsStringNullOrEmpty(dr("FirstName"))
-                sLastName = DbHelpers.IsStringNullOrEmpty(dr("LastName"))
+                sFirstName = DbHelpers.StringOrDefault(dr("FirstName"))
+                sLastName = DbHelpers.StringOrDefault(dr("LastName"))
                 ' Keeps at most 10 characters of the last name, or of the first name only when the
                 ' last name is empty, plus a trailing space; "Montgomery-Smith" becomes
                 ' "Montgomery ".

@@ -63,7 +63,7 @@ Partial Public Class _customerInfo
                                 ' when no ticket matches. The zero defaults stay unless the total
                                 ' is positive, and then TotalOrders is at least 1, so the average
                                 ' never divides by zero. For example, 150 over 3 orders gives 50.
-                                If IsDoubleNullOrEmpty(reader("TotalSpent"), 0) > 0 Then
+                                If DoubleOrDefault(reader("TotalSpent"), 0) > 0 Then
                                     query.TotalSpentText = FormatCurrency(reader("TotalSpent"))
                                     query.OrderCount = Convert.ToInt32(reader("TotalOrders"))
                                     query.OrderCountText = reader("TotalOrders").ToString

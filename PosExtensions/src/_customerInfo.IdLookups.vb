@@ -81,7 +81,7 @@ Partial Public Class _customerInfo
             ' If several customers share the number, the last row read wins. With no match the
             ' result stays 0.
             Do While Await dr.ReadAsync
-                customerId = IsIntNullOrEmpty(dr.Item("CustomerId"), 0)
+                customerId = IntOrDefault(dr.Item("CustomerId"), 0)
             Loop
             cmd.Dispose()
             dr.Close()

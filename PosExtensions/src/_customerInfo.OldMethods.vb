@@ -86,7 +86,7 @@ Partial Public Class _customerInfo
             Dim myReader As SqlDataReader = Await command.ExecuteReaderAsync()
             While Await myReader.ReadAsync
                 ' With Top 1 there is at most one row. With none, 0 stays.
-                deliveryZoneId = IsIntNullOrEmpty(myReader("DeliveryZoneId"), 0)
+                deliveryZoneId = IntOrDefault(myReader("DeliveryZoneId"), 0)
             End While
             command.Dispose()
             myReader.Close()

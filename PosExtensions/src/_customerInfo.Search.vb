@@ -42,16 +42,16 @@ Partial Public Class _customerInfo
             Do While Await reader.ReadAsync()
                 Dim result As New CustomerSearchResult
                 With result
-                    .CustomerDetailsId = DbHelpers.IsIntNullOrEmpty(reader("CustomerDetailsId"), 0)
-                    .FirstName = DbHelpers.IsStringNullOrEmpty(reader("FirstName"), String.Empty)
-                    .LastName = DbHelpers.IsStringNullOrEmpty(reader("LastName"), String.Empty)
+                    .CustomerDetailsId = DbHelpers.IntOrDefault(reader("CustomerDetailsId"), 0)
+                    .FirstName = DbHelpers.StringOrDefault(reader("FirstName"), String.Empty)
+                    .LastName = DbHelpers.StringOrDefault(reader("LastName"), String.Empty)
                     ' Trim removes the joining space when one part is empty, e.g. "" and
                     ' "Smith" give "Smith".
                     .FullNameText = Trim(.FirstName & " " & .LastName)
-                    .Street = DbHelpers.IsStringNullOrEmpty(reader("Street"), String.Empty)
-                    Dim phoneNumber As String = DbHelpers.IsStringNullOrEmpty(reader("PhoneNumber"), String.Empty)
+                    .Street = DbHelpers.StringOrDefault(reader("Street"), String.Empty)
+                    Dim phoneNumber As String = DbHelpers.StringOrDefault(reader("PhoneNumber"), String.Empty)
                     .PhoneNumberClean = CleanPhoneNumber(phoneNumber)
-                    Dim alternatePhone As String = DbHelpers.IsStringNullOrEmpty(reader("AlternatePhone"), String.Empty)
+                    Dim alternatePhone As String = DbHelpers.StringOrDefault(reader("AlternatePhone"), String.Empty)
                     .AlternatePhoneNumberClean = CleanPhoneNumber(alternatePhone)
                 End With
                 customers.Add(result)
@@ -90,14 +90,14 @@ Partial Public Class _customerInfo
             Do While Await reader.ReadAsync()
                 Dim result As New CustomerSearchResult
                 With result
-                    .CustomerDetailsId = DbHelpers.IsIntNullOrEmpty(reader("CustomerDetailsId"), 0)
-                    .FirstName = DbHelpers.IsStringNullOrEmpty(reader("FirstName"), String.Empty)
-                    .LastName = DbHelpers.IsStringNullOrEmpty(reader("LastName"), String.Empty)
+                    .CustomerDetailsId = DbHelpers.IntOrDefault(reader("CustomerDetailsId"), 0)
+                    .FirstName = DbHelpers.StringOrDefault(reader("FirstName"), String.Empty)
+                    .LastName = DbHelpers.StringOrDefault(reader("LastName"), String.Empty)
                     .FullNameText = Trim(.FirstName & " " & .LastName)
-                    .Street = DbHelpers.IsStringNullOrEmpty(reader("Street"), String.Empty)
-                    Dim phoneNumber As String = DbHelpers.IsStringNullOrEmpty(reader("PhoneNumber"), String.Empty)
+                    .Street = DbHelpers.StringOrDefault(reader("Street"), String.Empty)
+                    Dim phoneNumber As String = DbHelpers.StringOrDefault(reader("PhoneNumber"), String.Empty)
                     .PhoneNumberClean = CleanPhoneNumber(phoneNumber)
-                    Dim alternatePhone As String = DbHelpers.IsStringNullOrEmpty(reader("AlternatePhone"), String.Empty)
+                    Dim alternatePhone As String = DbHelpers.StringOrDefault(reader("AlternatePhone"), String.Empty)
                     .AlternatePhoneNumberClean = CleanPhoneNumber(alternatePhone)
                 End With
                 customers.Add(result)
@@ -136,15 +136,15 @@ Partial Public Class _customerInfo
             Do While Await reader.ReadAsync()
                 Dim result As New CustomerSearchResult
                 With result
-                    .CustomerDetailsId = DbHelpers.IsIntNullOrEmpty(reader("CustomerDetailsId"), 0)
-                    .FirstName = DbHelpers.IsStringNullOrEmpty(reader("FirstName"), String.Empty)
-                    .LastName = DbHelpers.IsStringNullOrEmpty(reader("LastName"), String.Empty)
+                    .CustomerDetailsId = DbHelpers.IntOrDefault(reader("CustomerDetailsId"), 0)
+                    .FirstName = DbHelpers.StringOrDefault(reader("FirstName"), String.Empty)
+                    .LastName = DbHelpers.StringOrDefault(reader("LastName"), String.Empty)
                     .FullNameText = Trim(.LastName & " " & .FirstName)
                     ' Street number and street are joined with a space, e.g. "12" and "Main
                     ' St" give "12 Main St". Trim drops the space when the number is empty.
-                    .Street = DbHelpers.IsStringNullOrEmpty(reader("StreetNumber"), String.Empty)
-                    .Street = Trim(.Street & " " & DbHelpers.IsStringNullOrEmpty(reader("Street"), String.Empty))
-                    Dim phoneNumber As String = DbHelpers.IsStringNullOrEmpty(reader("PhoneNumber"), String.Empty)
+                    .Street = DbHelpers.StringOrDefault(reader("StreetNumber"), String.Empty)
+                    .Street = Trim(.Street & " " & DbHelpers.StringOrDefault(reader("Street"), String.Empty))
+                    Dim phoneNumber As String = DbHelpers.StringOrDefault(reader("PhoneNumber"), String.Empty)
                     ' Only a non-empty number is formatted. The cleaned number is then taken
                     ' from the formatted text.
                     .PhoneNumberText = If(phoneNumber.Length > 0, FormatPhoneCallerId(Convert.ToString(reader("PhoneNumber")), phoneFormatSettings), String.Empty)

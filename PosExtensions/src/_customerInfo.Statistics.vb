@@ -91,16 +91,16 @@ Partial Public Class _customerInfo
         With info
           ' With no matching tickets the aggregates are NULL, so the dates fall back to Now and
           ' the amounts to 0.
-          .CustomerSince = DbHelpers.IsDateNullOrEmpty(dRead("CustomerSince"), Now)
-          .LastOrder = DbHelpers.IsDateNullOrEmpty(dRead("LastOrder"), Now)
-          .TotalSpent = DbHelpers.IsDoubleNullOrEmpty(dRead("TotalSpent"), 0)
-          .OrderCount = DbHelpers.IsIntNullOrEmpty(dRead("OrderCount"), 0)
+          .CustomerSince = DbHelpers.DateOrDefault(dRead("CustomerSince"), Now)
+          .LastOrder = DbHelpers.DateOrDefault(dRead("LastOrder"), Now)
+          .TotalSpent = DbHelpers.DoubleOrDefault(dRead("TotalSpent"), 0)
+          .OrderCount = DbHelpers.IntOrDefault(dRead("OrderCount"), 0)
           ' Must follow TotalSpent and OrderCount, which it reads. For example, 150 over 3 orders
           ' gives 50. It is 0 when there are no orders.
           .AverageOrder = If(.OrderCount > 0, .TotalSpent / .OrderCount, 0)
-          .MinimumOrder = DbHelpers.IsDoubleNullOrEmpty(dRead("MinimumOrder"), 0)
-          .MaximumOrder = DbHelpers.IsDoubleNullOrEmpty(dRead("MaximumOrder"), 0)
-          .LoyaltyBonus = DbHelpers.IsDoubleNullOrEmpty(dRead("SumLoyaltyCardBonus"), 0)
+          .MinimumOrder = DbHelpers.DoubleOrDefault(dRead("MinimumOrder"), 0)
+          .MaximumOrder = DbHelpers.DoubleOrDefault(dRead("MaximumOrder"), 0)
+          .LoyaltyBonus = DbHelpers.DoubleOrDefault(dRead("SumLoyaltyCardBonus"), 0)
         End With
       Loop
       sqlComm.Dispose()

@@ -196,8 +196,8 @@ Partial Public Class _customerInfo
             ' If several rows match, the last row read wins. If none match, both names stay empty
             ' and the result is a single space.
             Do While Await rdr.ReadAsync()
-                strLastName = DbHelpers.IsStringNullOrEmpty(rdr.Item("LastName"), String.Empty)
-                strFirstName = DbHelpers.IsStringNullOrEmpty(rdr.Item("FirstName"), String.Empty)
+                strLastName = DbHelpers.StringOrDefault(rdr.Item("LastName"), String.Empty)
+                strFirstName = DbHelpers.StringOrDefault(rdr.Item("FirstName"), String.Empty)
             Loop
 
             cmdSQL.Dispose()
@@ -246,15 +246,15 @@ Partial Public Class _customerInfo
 
                 'push to class, then list
                 callerObj = New CallerIDLogInfo With
-                    {.CallerIDLogID = DbHelpers.IsIntNullOrEmpty(rdr.Item("LogId"), 0),
-                        .CallerIdName = DbHelpers.IsStringNullOrEmpty(rdr.Item("CallerIdName"), "-"),
-                        .CallerIDLine = DbHelpers.IsIntNullOrEmpty(rdr.Item("CallerIDLine"), 1),
-                        .CallerIdPhone = If(DbHelpers.IsStringNullOrEmpty(rdr.Item("CallerIdPhone"), "").Length > 0, FormatPhoneCallerId(DbHelpers.IsStringNullOrEmpty(rdr.Item("CallerIdPhone"), ""), phoneFormatSettings), "-")}
+                    {.CallerIDLogID = DbHelpers.IntOrDefault(rdr.Item("LogId"), 0),
+                        .CallerIdName = DbHelpers.StringOrDefault(rdr.Item("CallerIdName"), "-"),
+                        .CallerIDLine = DbHelpers.IntOrDefault(rdr.Item("CallerIDLine"), 1),
+                        .CallerIdPhone = If(DbHelpers.StringOrDefault(rdr.Item("CallerIdPhone"), "").Length > 0, FormatPhoneCallerId(DbHelpers.StringOrDefault(rdr.Item("CallerIdPhone"), ""), phoneFormatSettings), "-")}
                 ' A missing timestamp shows as the current time, written as the culture's short
                 ' date plus a 12-hour time.
-                dTime = DbHelpers.IsDateNullOrEmpty(rdr.Item("TimeDateStamp"), Now)
+                dTime = DbHelpers.DateOrDefault(rdr.Item("TimeDateStamp"), Now)
                 With callerObj
-                    .CallerIDString = DbHelpers.IsStringNullOrEmpty(rdr.Item("CallerIDString"), "-")
+                    .CallerIDString = DbHelpers.StringOrDefault(rdr.Item("CallerIDString"), "-")
                     .CallerIDDateTime = dTime.ToString("d") & " " & dTime.ToString("h:mm tt")
                 End With
                 listCallerId.Add(callerObj)

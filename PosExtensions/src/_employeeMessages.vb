@@ -33,17 +33,17 @@ Public Class _employeeMessages
             Do While Await CurrentReader.ReadAsync
                 msg = New EmployeeMessage
                 With msg
-                    .MessageID = IsIntNullOrEmpty(CurrentReader("MessageId"))
-                    .TimeDateStamp = IsDateNullOrEmpty(CurrentReader("TimeDateStamp"), Now)
+                    .MessageID = IntOrDefault(CurrentReader("MessageId"))
+                    .TimeDateStamp = DateOrDefault(CurrentReader("TimeDateStamp"), Now)
                     .TimeDateStampText = .TimeDateStamp.ToShortDateString & " " & .TimeDateStamp.ToShortTimeString
                     ' Weekday and WeekdayName both default to Sunday as day 1, so the name matches
                     ' the date, e.g. "Tuesday 3:05 PM".
                     .TimeDateStampTextNoBreak = WeekdayName(Weekday(.TimeDateStamp)) & " " & Format(.TimeDateStamp, "h:mm tt")
-                    .SenderID = IsIntNullOrEmpty(CurrentReader("SenderId"))
-                    .RecipientID = IsIntNullOrEmpty(CurrentReader("RecipientId"))
-                    .MessageSubject = IsStringNullOrEmpty(CurrentReader("MessageSubject"), "NO SUBJECT")
-                    .MessageText = IsStringNullOrEmpty(CurrentReader("MessageText"), "NO TEXT ENTERED")
-                    .MessageRead = IsBoolNullOrEmpty(CurrentReader("MessageRead"))
+                    .SenderID = IntOrDefault(CurrentReader("SenderId"))
+                    .RecipientID = IntOrDefault(CurrentReader("RecipientId"))
+                    .MessageSubject = StringOrDefault(CurrentReader("MessageSubject"), "NO SUBJECT")
+                    .MessageText = StringOrDefault(CurrentReader("MessageText"), "NO TEXT ENTERED")
+                    .MessageRead = BoolOrDefault(CurrentReader("MessageRead"))
                     ' This is one extra awaited lookup per row, up to 20 per call.
                     .SenderName = Await UserFirstLastInitial(.SenderID)
 

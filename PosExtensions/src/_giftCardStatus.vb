@@ -36,7 +36,7 @@ Public Class _giftCardStatus
                     mySqlCommand.Parameters.AddWithValue("@GiftCardStripe", If(giftCardStripe, ""))
                     mySqlDataReader = Await mySqlCommand.ExecuteReaderAsync()
                     While Await mySqlDataReader.ReadAsync
-                        dCurrentValue = IsDoubleNullOrEmpty(mySqlDataReader("CurrentAmount"), 0)
+                        dCurrentValue = DoubleOrDefault(mySqlDataReader("CurrentAmount"), 0)
                     End While
                     mySqlDataReader.Close()
                 End Using
@@ -151,7 +151,7 @@ Public Class _giftCardStatus
                     mySqlCommand.Parameters.AddWithValue("@GiftCardStripe", If(GiftCardStripe, ""))
                     mySqlDataReader = Await mySqlCommand.ExecuteReaderAsync()
                     While Await mySqlDataReader.ReadAsync
-                        dStartAmount = IsDoubleNullOrEmpty(mySqlDataReader("AddValueAmount"), 0)
+                        dStartAmount = DoubleOrDefault(mySqlDataReader("AddValueAmount"), 0)
                     End While
                     mySqlDataReader.Close()
                 End Using
@@ -240,12 +240,12 @@ Public Class _giftCardStatus
                         If CDbl(mySqlDataReader("SaleAmount")) > 0 Then
                             '---Buying Item. sale amount > 0---
                             sRpt = sRpt & MiniReportFormat.ExpandLineRpt(" (" & iLine.ToString & ") " & Await _translations.TranStr(LormeTia.Enums.eScreenID.Common, "SALE"), CDate(mySqlDataReader("TimeDateStamp")).ToShortDateString & " " & Format(mySqlDataReader("TimeDateStamp"), "h:mm tt")) & ChrW(10)
-                            sRpt = sRpt & MiniReportFormat.ExpandLineRpt("     " & Await _translations.TranStr(LormeTia.Enums.eScreenID.Common, "ORDER") & " #" & IsIntNullOrEmpty(mySqlDataReader("TicketId"), 0), "-" & FormatCurrency(mySqlDataReader("SaleAmount"))) & ChrW(10)
+                            sRpt = sRpt & MiniReportFormat.ExpandLineRpt("     " & Await _translations.TranStr(LormeTia.Enums.eScreenID.Common, "ORDER") & " #" & IntOrDefault(mySqlDataReader("TicketId"), 0), "-" & FormatCurrency(mySqlDataReader("SaleAmount"))) & ChrW(10)
                             dTransactionTotal = dTransactionTotal - CDbl(mySqlDataReader("SaleAmount"))
                         Else
                             '---Adding value to card. Add value amount > 0---
                             sRpt = sRpt & MiniReportFormat.ExpandLineRpt(" (" & iLine.ToString & ") " & Await _translations.TranStr(LormeTia.Enums.eScreenID.Common, "ADD VALUE"), CDate(mySqlDataReader("TimeDateStamp")).ToShortDateString & " " & Format(mySqlDataReader("TimeDateStamp"), "h:mm tt")) & ChrW(10)
-                            sRpt = sRpt & MiniReportFormat.ExpandLineRpt("     " & Await _translations.TranStr(LormeTia.Enums.eScreenID.Common, "ORDER") & " #" & IsIntNullOrEmpty(mySqlDataReader("TicketId"), 0), "+" & FormatCurrency(mySqlDataReader("AddValueAmount"))) & ChrW(10)
+                            sRpt = sRpt & MiniReportFormat.ExpandLineRpt("     " & Await _translations.TranStr(LormeTia.Enums.eScreenID.Common, "ORDER") & " #" & IntOrDefault(mySqlDataReader("TicketId"), 0), "+" & FormatCurrency(mySqlDataReader("AddValueAmount"))) & ChrW(10)
                             dTransactionTotal = dTransactionTotal + CDbl(mySqlDataReader("AddValueAmount"))
                         End If
                         sRpt = sRpt & ChrW(10)

@@ -52,9 +52,9 @@ Public Class _loyalty
             ' An aggregate without GROUP BY always returns exactly one row. When no ticket
             ' matches, both sums are NULL and fall back to 0.
             While Await reader.ReadAsync
-                loyaltyCard.OrdersTotal = DbHelpers.IsDoubleNullOrEmpty(reader.Item("TotalSales"), 0)
+                loyaltyCard.OrdersTotal = DbHelpers.DoubleOrDefault(reader.Item("TotalSales"), 0)
                 loyaltyCard.OrdersTotalText = FormatCurrency(loyaltyCard.OrdersTotal)
-                loyaltyCard.MoneyAccrued = DbHelpers.IsDoubleNullOrEmpty(reader.Item("AccruedAmount"), 0)
+                loyaltyCard.MoneyAccrued = DbHelpers.DoubleOrDefault(reader.Item("AccruedAmount"), 0)
             End While
             reader.Close()
             sqlCon.Close()
@@ -76,7 +76,7 @@ Public Class _loyalty
                     .OrderId = reader.Item("TicketId")
                     .OrderIdText = "ORDER #" & .OrderId.ToString
                 End With
-                loyaltyCard.MoneyRedeemed += DbHelpers.IsDoubleNullOrEmpty(reader.Item("Amount"), 0)
+                loyaltyCard.MoneyRedeemed += DbHelpers.DoubleOrDefault(reader.Item("Amount"), 0)
                 loyaltyCard.LoyaltyCardRedeemedHistory.Add(loyaltyCardRedeemedInfo)
             End While
             reader.Close()
@@ -92,10 +92,10 @@ Public Class _loyalty
                 With loyaltyCard
                     ' If the card has no GiftCards row, DateIssued keeps the Now set above and
                     ' DateIssuedText is never assigned.
-                    .DateIssued = DbHelpers.IsDateNullOrEmpty(reader.Item("TimeDateStamp"), Now)
+                    .DateIssued = DbHelpers.DateOrDefault(reader.Item("TimeDateStamp"), Now)
                     .DateIssuedText = .DateIssued.Value.ToShortDateString
-                    .TrackData = DbHelpers.IsStringNullOrEmpty(reader.Item("GiftCardStripe"), "-")
-                    Dim userId As Int32 = DbHelpers.IsIntNullOrEmpty(reader.Item("UserId"), 0)
+                    .TrackData = DbHelpers.StringOrDefault(reader.Item("GiftCardStripe"), "-")
+                    Dim userId As Int32 = DbHelpers.IntOrDefault(reader.Item("UserId"), 0)
                     ' A null or zero user id shows "-" and skips the name lookup.
                     .SoldByUserName = If(userId > 0, Await MiscUtilities.UserFullNameFirstLast(userId), "-")
                 End With
@@ -112,8 +112,8 @@ Public Class _loyalty
             While Await reader.ReadAsync
                 ' If several customers share the card, the last row read decides the name. With
                 ' only a first name, the result keeps a trailing space, for example "Ann ".
-                If DbHelpers.IsStringNullOrEmpty(reader.Item("FirstName"), String.Empty).Length > 0 Then firstName = reader.Item("FirstName") + " "
-                If DbHelpers.IsStringNullOrEmpty(reader.Item("LastName"), String.Empty).Length > 0 Then lastName = reader.Item("LastName")
+                If DbHelpers.StringOrDefault(reader.Item("FirstName"), String.Empty).Length > 0 Then firstName = reader.Item("FirstName") + " "
+                If DbHelpers.StringOrDefault(reader.Item("LastName"), String.Empty).Length > 0 Then lastName = reader.Item("LastName")
                 loyaltyCard.CustomerName = firstName + lastName
             End While
 
@@ -177,7 +177,7 @@ Public Class _loyalty
             Dim sqlCom As SqlCommand = New SqlCommand(sql, sqlCon)
             Dim reader As SqlDataReader = Await sqlCom.ExecuteReaderAsync()
             While Await reader.ReadAsync
-                cost = DbHelpers.IsDoubleNullOrEmpty(reader.Item("TotalAmount"))
+                cost = DbHelpers.DoubleOrDefault(reader.Item("TotalAmount"))
             End While
             'cleanup
             reader.Close()
@@ -192,7 +192,7 @@ Public Class _loyalty
             sqlCom = New SqlCommand(sql, sqlCon)
             reader = Await sqlCom.ExecuteReaderAsync()
             While Await reader.ReadAsync
-                paid = DbHelpers.IsDoubleNullOrEmpty(reader.Item("TotalAmount"))
+                paid = DbHelpers.DoubleOrDefault(reader.Item("TotalAmount"))
             End While
             'cleanup
             reader.Close()
@@ -237,7 +237,7 @@ Public Class _loyalty
             While Await reader.ReadAsync
                 ' The sum is NULL when no settled ticket matches, and the helper's default is used
                 ' in that case.
-                receiptInfo.Accrued = DbHelpers.IsDoubleNullOrEmpty(reader.Item("TotalAmount"))
+                receiptInfo.Accrued = DbHelpers.DoubleOrDefault(reader.Item("TotalAmount"))
             End While
             'cleanup
             reader.Close()
@@ -251,7 +251,7 @@ Public Class _loyalty
             sqlCom = New SqlCommand(cmdText, sqlCon)
             reader = Await sqlCom.ExecuteReaderAsync()
             While Await reader.ReadAsync
-                receiptInfo.Redeemed = DbHelpers.IsDoubleNullOrEmpty(reader.Item("TotalAmount"))
+                receiptInfo.Redeemed = DbHelpers.DoubleOrDefault(reader.Item("TotalAmount"))
             End While
             'cleanup
             sqlCom.Dispose()
@@ -267,7 +267,7 @@ Public Class _loyalty
             reader = Await sqlCom.ExecuteReaderAsync()
             While Await reader.ReadAsync
                 ' If no GiftCards row exists, TrackData is left at its initial value.
-                receiptInfo.TrackData = DbHelpers.IsStringNullOrEmpty(reader.Item("GiftCardStripe"))
+                receiptInfo.TrackData = DbHelpers.StringOrDefault(reader.Item("GiftCardStripe"))
             End While
             'cleanup
             sqlCom.Dispose()

@@ -55,14 +55,14 @@ Public Class _managerReports
 
                 ' Null or empty columns fall back to 0 or False, so a row is never skipped for
                 ' missing values.
-                tmpReport.MiniReportId = DbHelpers.IsIntNullOrEmpty(dr("MiniReportId"), 0)
-                tmpReport.ReportId = DbHelpers.IsIntNullOrEmpty(dr("ReportId"), 0)
-                tmpReport.ButtonPosition = DbHelpers.IsIntNullOrEmpty(dr("ButtonPosition"), 0)
-                tmpReport.ReportName = DbHelpers.IsStringNullOrEmpty(dr("ReportName"), "REPORT NAME ERROR")
+                tmpReport.MiniReportId = DbHelpers.IntOrDefault(dr("MiniReportId"), 0)
+                tmpReport.ReportId = DbHelpers.IntOrDefault(dr("ReportId"), 0)
+                tmpReport.ButtonPosition = DbHelpers.IntOrDefault(dr("ButtonPosition"), 0)
+                tmpReport.ReportName = DbHelpers.StringOrDefault(dr("ReportName"), "REPORT NAME ERROR")
                 ' The stored name stays unchanged. Only the displayed name is replaced.
                 tmpReport.ReportName = tmpReport.ReportName.Replace("Low Inventory (Estimate)", "Inventory Low Stock")
-                tmpReport.AutoPrintEndOfDay = DbHelpers.IsBoolNullOrEmpty(dr("AutoPrintEndOfDay"), False)
-                tmpReport.Disable = DbHelpers.IsBoolNullOrEmpty(dr("Disable"), False)
+                tmpReport.AutoPrintEndOfDay = DbHelpers.BoolOrDefault(dr("AutoPrintEndOfDay"), False)
+                tmpReport.Disable = DbHelpers.BoolOrDefault(dr("Disable"), False)
 
 
                 endOfDayReportList.Add(tmpReport)
@@ -93,11 +93,11 @@ Public Class _managerReports
                 Do While Await dr.ReadAsync()
                     Dim skipAdd As Boolean = False
                     Dim tmpReport As New ManagerMiniReportInfo
-                    tmpReport.ReportId = DbHelpers.IsIntNullOrEmpty(dr("ReportId"))
-                    tmpReport.Description = DbHelpers.IsStringNullOrEmpty(dr("ReportName"), "REPORT MISSING NAME")
+                    tmpReport.ReportId = DbHelpers.IntOrDefault(dr("ReportId"))
+                    tmpReport.Description = DbHelpers.StringOrDefault(dr("ReportName"), "REPORT MISSING NAME")
                     tmpReport.Description = tmpReport.Description.Replace("Low Inventory (Estimate)", "Inventory Low Stock")
-                    tmpReport.AutoPrintEndOfDay = DbHelpers.IsBoolNullOrEmpty(dr("AutoPrintEndOfDay"))
-                    tmpReport.Disable = DbHelpers.IsBoolNullOrEmpty(dr("Disable"))
+                    tmpReport.AutoPrintEndOfDay = DbHelpers.BoolOrDefault(dr("AutoPrintEndOfDay"))
+                    tmpReport.Disable = DbHelpers.BoolOrDefault(dr("Disable"))
 
                     ' Duplicates are matched on the name after the rename above. Because rows
                     ' arrive ordered by ButtonPosition, the lowest position wins.

@@ -138,7 +138,7 @@ Public Class _miniReportHelpers
             clsData = Await clsCommand.ExecuteReaderAsync
             ' If several rows match, the last one read wins; with no row the result stays empty.
             While Await clsData.ReadAsync
-                sReturn = Common.DbHelpers.IsStringNullOrEmpty(clsData("TransactionType"), String.Empty)
+                sReturn = Common.DbHelpers.StringOrDefault(clsData("TransactionType"), String.Empty)
             End While
 
             clsData.Close()
@@ -280,7 +280,7 @@ Public Class _miniReportHelpers
             clsData = Await clsCommand.ExecuteReaderAsync
             ' The last matching row wins; no match returns an empty string.
             While Await clsData.ReadAsync
-                sReturn = Common.DbHelpers.IsStringNullOrEmpty(clsData("OrderType"), String.Empty)
+                sReturn = Common.DbHelpers.StringOrDefault(clsData("OrderType"), String.Empty)
             End While
             clsData.Close()
             clsCommand.Dispose()

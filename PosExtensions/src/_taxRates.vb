@@ -57,23 +57,23 @@ Public Class _taxRates
             Dim rdr As SqlDataReader = Await TaxRateCommand.ExecuteReaderAsync
             Do While Await rdr.ReadAsync
                 With NewTax
-                    .TaxRateId = DbHelpers.IsIntNullOrEmpty(rdr("TaxRateId"), 0)
+                    .TaxRateId = DbHelpers.IntOrDefault(rdr("TaxRateId"), 0)
 
-                    .Enabled = DbHelpers.IsBoolNullOrEmpty(rdr("Enabled"), False)
-                    .TaxName = DbHelpers.IsStringNullOrEmpty(rdr("TaxName"), String.Empty)
-                    .ShortName = DbHelpers.IsStringNullOrEmpty(rdr("ShortName"), String.Empty)
-                    .Tax1Alias = DbHelpers.IsStringNullOrEmpty(rdr("Tax1Alias"), String.Empty)
-                    .Tax1Abb = DbHelpers.IsStringNullOrEmpty(rdr("Tax1Abb"), String.Empty)
-                    .Tax1Value = DbHelpers.IsDoubleNullOrEmpty(rdr("Tax1Value"), 0)
-                    .Tax1Minimum = DbHelpers.IsDoubleNullOrEmpty(rdr("Tax1Minimum"), 0)
-                    .Tax2Alias = DbHelpers.IsStringNullOrEmpty(rdr("Tax2Alias"), String.Empty)
-                    .Tax2Abb = DbHelpers.IsStringNullOrEmpty(rdr("Tax2Abb"), String.Empty)
-                    .Tax2Value = DbHelpers.IsDoubleNullOrEmpty(rdr("Tax2Value"), 0)
-                    .Tax2Minimum = DbHelpers.IsDoubleNullOrEmpty(rdr("Tax2Minimum"), 0)
-                    .Tax3Alias = DbHelpers.IsStringNullOrEmpty(rdr("Tax3Alias"), String.Empty)
-                    .Tax3Abb = DbHelpers.IsStringNullOrEmpty(rdr("Tax3Abb"), String.Empty)
-                    .Tax3Value = DbHelpers.IsDoubleNullOrEmpty(rdr("Tax3Value"), 0)
-                    .Tax3Minimum = DbHelpers.IsDoubleNullOrEmpty(rdr("Tax3Minimum"), 0)
+                    .Enabled = DbHelpers.BoolOrDefault(rdr("Enabled"), False)
+                    .TaxName = DbHelpers.StringOrDefault(rdr("TaxName"), String.Empty)
+                    .ShortName = DbHelpers.StringOrDefault(rdr("ShortName"), String.Empty)
+                    .Tax1Alias = DbHelpers.StringOrDefault(rdr("Tax1Alias"), String.Empty)
+                    .Tax1Abb = DbHelpers.StringOrDefault(rdr("Tax1Abb"), String.Empty)
+                    .Tax1Value = DbHelpers.DoubleOrDefault(rdr("Tax1Value"), 0)
+                    .Tax1Minimum = DbHelpers.DoubleOrDefault(rdr("Tax1Minimum"), 0)
+                    .Tax2Alias = DbHelpers.StringOrDefault(rdr("Tax2Alias"), String.Empty)
+                    .Tax2Abb = DbHelpers.StringOrDefault(rdr("Tax2Abb"), String.Empty)
+                    .Tax2Value = DbHelpers.DoubleOrDefault(rdr("Tax2Value"), 0)
+                    .Tax2Minimum = DbHelpers.DoubleOrDefault(rdr("Tax2Minimum"), 0)
+                    .Tax3Alias = DbHelpers.StringOrDefault(rdr("Tax3Alias"), String.Empty)
+                    .Tax3Abb = DbHelpers.StringOrDefault(rdr("Tax3Abb"), String.Empty)
+                    .Tax3Value = DbHelpers.DoubleOrDefault(rdr("Tax3Value"), 0)
+                    .Tax3Minimum = DbHelpers.DoubleOrDefault(rdr("Tax3Minimum"), 0)
 
                 End With
             Loop
@@ -160,22 +160,22 @@ Public Class _taxRates
             Do While Await rdr.ReadAsync
                 Dim taxItem As New Tax
                 With taxItem
-                    .TaxRateId = DbHelpers.IsIntNullOrEmpty(rdr("TaxRateId"), 0)
-                    .Enabled = DbHelpers.IsBoolNullOrEmpty(rdr("Enabled"), False)
-                    .TaxName = DbHelpers.IsStringNullOrEmpty(rdr("TaxName"), String.Empty)
-                    .ShortName = DbHelpers.IsStringNullOrEmpty(rdr("ShortName"), String.Empty)
-                    .Tax1Alias = DbHelpers.IsStringNullOrEmpty(rdr("Tax1Alias"), String.Empty)
-                    .Tax1Abb = DbHelpers.IsStringNullOrEmpty(rdr("Tax1Abb"), String.Empty)
-                    .Tax1Value = DbHelpers.IsDoubleNullOrEmpty(rdr("Tax1Value"), 0)
-                    .Tax1Minimum = DbHelpers.IsDoubleNullOrEmpty(rdr("Tax1Minimum"), 0)
-                    .Tax2Alias = DbHelpers.IsStringNullOrEmpty(rdr("Tax2Alias"), String.Empty)
-                    .Tax2Abb = DbHelpers.IsStringNullOrEmpty(rdr("Tax2Abb"), String.Empty)
-                    .Tax2Value = DbHelpers.IsDoubleNullOrEmpty(rdr("Tax2Value"), 0)
-                    .Tax2Minimum = DbHelpers.IsDoubleNullOrEmpty(rdr("Tax2Minimum"), 0)
-                    .Tax3Alias = DbHelpers.IsStringNullOrEmpty(rdr("Tax3Alias"), String.Empty)
-                    .Tax3Abb = DbHelpers.IsStringNullOrEmpty(rdr("Tax3Abb"), String.Empty)
-                    .Tax3Value = DbHelpers.IsDoubleNullOrEmpty(rdr("Tax3Value"), 0)
-                    .Tax3Minimum = DbHelpers.IsDoubleNullOrEmpty(rdr("Tax3Minimum"), 0)
+                    .TaxRateId = DbHelpers.IntOrDefault(rdr("TaxRateId"), 0)
+                    .Enabled = DbHelpers.BoolOrDefault(rdr("Enabled"), False)
+                    .TaxName = DbHelpers.StringOrDefault(rdr("TaxName"), String.Empty)
+                    .ShortName = DbHelpers.StringOrDefault(rdr("ShortName"), String.Empty)
+                    .Tax1Alias = DbHelpers.StringOrDefault(rdr("Tax1Alias"), String.Empty)
+                    .Tax1Abb = DbHelpers.StringOrDefault(rdr("Tax1Abb"), String.Empty)
+                    .Tax1Value = DbHelpers.DoubleOrDefault(rdr("Tax1Value"), 0)
+                    .Tax1Minimum = DbHelpers.DoubleOrDefault(rdr("Tax1Minimum"), 0)
+                    .Tax2Alias = DbHelpers.StringOrDefault(rdr("Tax2Alias"), String.Empty)
+                    .Tax2Abb = DbHelpers.StringOrDefault(rdr("Tax2Abb"), String.Empty)
+                    .Tax2Value = DbHelpers.DoubleOrDefault(rdr("Tax2Value"), 0)
+                    .Tax2Minimum = DbHelpers.DoubleOrDefault(rdr("Tax2Minimum"), 0)
+                    .Tax3Alias = DbHelpers.StringOrDefault(rdr("Tax3Alias"), String.Empty)
+                    .Tax3Abb = DbHelpers.StringOrDefault(rdr("Tax3Abb"), String.Empty)
+                    .Tax3Value = DbHelpers.DoubleOrDefault(rdr("Tax3Value"), 0)
+                    .Tax3Minimum = DbHelpers.DoubleOrDefault(rdr("Tax3Minimum"), 0)
                     ' The parts are summed as stored. For example, values 6, 2 and 0 give a
                     ' TotalTax of 8.
                     .TotalTax = .Tax1Value + .Tax2Value + .Tax3Value

@@ -334,7 +334,7 @@ Public Class _translations
             rdr = Await cmd.ExecuteReaderAsync()
             If rdr.HasRows Then
                 While Await rdr.ReadAsync
-                    result = Common.DbHelpers.IsStringNullOrEmpty(rdr.Item(fld), englishText)
+                    result = Common.DbHelpers.StringOrDefault(rdr.Item(fld), englishText)
                     If Len(result) = 0 Then
                         result = englishText
                     End If
@@ -364,7 +364,7 @@ Public Class _translations
                     Using rdr As SqlDataReader = Await cmd.ExecuteReaderAsync
                         If rdr IsNot Nothing Then
                             While Await rdr.ReadAsync()
-                                transList.Add(New TextTranslation With {.EnglishText = Common.DbHelpers.IsStringNullOrEmpty(rdr.Item(0), ""), .ForeignText = Common.DbHelpers.IsStringNullOrEmpty(rdr.Item(1), "")})
+                                transList.Add(New TextTranslation With {.EnglishText = Common.DbHelpers.StringOrDefault(rdr.Item(0), ""), .ForeignText = Common.DbHelpers.StringOrDefault(rdr.Item(1), "")})
                             End While
                         End If
                     End Using
@@ -443,10 +443,10 @@ Public Class _translations
             While Await rdr.ReadAsync
                 With lang
                     .ID = CInt(rdr("ID"))
-                    .LanguageId = Common.DbHelpers.IsIntNullOrEmpty(rdr("LanguageId"), 0)
-                    .LanguageName = Common.DbHelpers.IsStringNullOrEmpty(rdr("LanguageName"), String.Empty)
-                    .CharacterSetId = Common.DbHelpers.IsIntNullOrEmpty(rdr("CharacterSetId"), 0)
-                    .PrintCodePage = Common.DbHelpers.IsIntNullOrEmpty(rdr("PrintCodePage"), 0)
+                    .LanguageId = Common.DbHelpers.IntOrDefault(rdr("LanguageId"), 0)
+                    .LanguageName = Common.DbHelpers.StringOrDefault(rdr("LanguageName"), String.Empty)
+                    .CharacterSetId = Common.DbHelpers.IntOrDefault(rdr("CharacterSetId"), 0)
+                    .PrintCodePage = Common.DbHelpers.IntOrDefault(rdr("PrintCodePage"), 0)
                     Dim langID As Double = CDbl(SettingsHelpers.RegistryHelpers.RegRead("GeneralSettings", "LanguageId"))
                     .IsDefault = langID = .LanguageId
                 End With
@@ -479,15 +479,15 @@ Public Class _translations
             While Await rdr.ReadAsync
                 Dim xlang As New Language
                 With xlang
-                    .ID = Common.DbHelpers.IsIntNullOrEmpty(rdr("ID"), 0)
-                    .CharacterSetId = Common.DbHelpers.IsIntNullOrEmpty(rdr("CharacterSetID"), 0)
-                    .LanguageId = Common.DbHelpers.IsIntNullOrEmpty(rdr("LanguageID"), 0)
-                    .LanguageName = Common.DbHelpers.IsStringNullOrEmpty(rdr("LanguageName"), CStr(0))
-                    .PrintCodePage = Common.DbHelpers.IsIntNullOrEmpty(rdr("PrintCodePage"), 0)
+                    .ID = Common.DbHelpers.IntOrDefault(rdr("ID"), 0)
+                    .CharacterSetId = Common.DbHelpers.IntOrDefault(rdr("CharacterSetID"), 0)
+                    .LanguageId = Common.DbHelpers.IntOrDefault(rdr("LanguageID"), 0)
+                    .LanguageName = Common.DbHelpers.StringOrDefault(rdr("LanguageName"), CStr(0))
+                    .PrintCodePage = Common.DbHelpers.IntOrDefault(rdr("PrintCodePage"), 0)
                     defLang = SettingsHelpers.RegistryHelpers.RegRead("GeneralSettings", "LanguageId")
                     If Not IsNumeric(defLang) Or defLang = CStr(0) Then defLang = CStr(1)
                     .IsDefault = .LanguageId = CInt(defLang)
-                    .IsRightToLeft = Common.DbHelpers.IsBoolNullOrEmpty(rdr("IsRightToLeft"), False)
+                    .IsRightToLeft = Common.DbHelpers.BoolOrDefault(rdr("IsRightToLeft"), False)
                 End With
                 list.Add(xlang)
             End While
@@ -516,7 +516,7 @@ Public Class _translations
                 With translation
                     .EnglishText = CStr(rdr("EnglishText"))
                     .LanguageID = languageId
-                    .TranslatedText = Common.DbHelpers.IsStringNullOrEmpty(rdr.Item(3), String.Empty)
+                    .TranslatedText = Common.DbHelpers.StringOrDefault(rdr.Item(3), String.Empty)
                     .TranslationID = CInt(rdr("ForeignLanguageId"))
                     .ScreenID = CInt(rdr("ScreenID"))
                     .ScreenIDText = mSplitString.SplitString(.ScreenID.ToString)

@@ -42,12 +42,12 @@ Partial Public Class _userAndPermissionsClasses
             While Await _reader.ReadAsync
                 Dim _tempUserAction As New UserAccessLogInfo()
                 With _tempUserAction
-                    .EmployeeActionsLogID = Common.DbHelpers.IsIntNullOrEmpty(_reader("EmployeeActionsLogID"), 0)
-                    .ActionID = Common.DbHelpers.IsIntNullOrEmpty(_reader("ActionID"), 0)
-                    .TicketId = Common.DbHelpers.IsIntNullOrEmpty(_reader("TicketId"), 0)
-                    .PosStationId = Common.DbHelpers.IsIntNullOrEmpty(_reader("PosStationId"), 0)
+                    .EmployeeActionsLogID = Common.DbHelpers.IntOrDefault(_reader("EmployeeActionsLogID"), 0)
+                    .ActionID = Common.DbHelpers.IntOrDefault(_reader("ActionID"), 0)
+                    .TicketId = Common.DbHelpers.IntOrDefault(_reader("TicketId"), 0)
+                    .PosStationId = Common.DbHelpers.IntOrDefault(_reader("PosStationId"), 0)
                     ' A null stamp falls back to the current time when the row is read.
-                    .TimeDateStamp = Common.DbHelpers.IsDateNullOrEmpty(_reader("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
+                    .TimeDateStamp = Common.DbHelpers.DateOrDefault(_reader("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
                     ' Stays Nothing when the action id is not in UserActionsList.
                     .ActionText = (From x In UserActionsList Where x.Value = .ActionID Select x.Description).FirstOrDefault
                     .DateTimeText = Microsoft.VisualBasic.Strings.FormatDateTime(.TimeDateStamp, Microsoft.VisualBasic.DateFormat.GeneralDate)

@@ -53,9 +53,9 @@ Partial Public Class _userAndPermissionsClasses
                 ' The first row's id is kept as a fallback, so a user with mappings but none
                 ' flagged default still gets a permission. A row flagged default replaces it and
                 ' ends the loop.
-                If PermissionId = Nothing Then PermissionId = DbHelpers.IsIntNullOrEmpty(Reader.Item("PermissionId"), 0)
-                If DbHelpers.IsBoolNullOrEmpty(Reader.Item("DefaultPermission"), True) = True Then
-                    PermissionId = DbHelpers.IsIntNullOrEmpty(Reader.Item("PermissionId"), 0)
+                If PermissionId = Nothing Then PermissionId = DbHelpers.IntOrDefault(Reader.Item("PermissionId"), 0)
+                If DbHelpers.BoolOrDefault(Reader.Item("DefaultPermission"), True) = True Then
+                    PermissionId = DbHelpers.IntOrDefault(Reader.Item("PermissionId"), 0)
                     Exit Do
                 End If
             Loop

@@ -22,7 +22,7 @@ Partial Public Class _userAndPermissionsClasses
             ' If several shifts for the user have no ShiftEnd, each row overwrites the last, so
             ' the last row read wins.
             Do While Await r.ReadAsync
-                output = DbHelpers.IsIntNullOrEmpty(r("CashDrawerId"), 1)
+                output = DbHelpers.IntOrDefault(r("CashDrawerId"), 1)
             Loop
             cmd.Dispose() : r.Close() : cnn.Close() : cnn.Dispose()
 
@@ -48,7 +48,7 @@ Partial Public Class _userAndPermissionsClasses
             cmd.Parameters.Add("@UserId", SqlDbType.Int).Value = UserId
             Dim r As SqlDataReader = Await cmd.ExecuteReaderAsync
             Do While Await r.ReadAsync
-                output = DbHelpers.IsBoolNullOrEmpty(r("TimeClockMandatory"), False)
+                output = DbHelpers.BoolOrDefault(r("TimeClockMandatory"), False)
             Loop
             cmd.Dispose() : r.Close() : cnn.Close() : cnn.Dispose()
 
@@ -95,15 +95,15 @@ Partial Public Class _userAndPermissionsClasses
             Do While Await rdr.ReadAsync
                 tmpItem = New PermissionMapping
                 With tmpItem
-                    .PermissionMapId = DbHelpers.IsIntNullOrEmpty(rdr("PermissionMapId"), 0)
-                    .UserId = DbHelpers.IsIntNullOrEmpty(rdr("UserId"), 0)
-                    .PermissionId = DbHelpers.IsIntNullOrEmpty(rdr("PermissionId"), 0)
+                    .PermissionMapId = DbHelpers.IntOrDefault(rdr("PermissionMapId"), 0)
+                    .UserId = DbHelpers.IntOrDefault(rdr("UserId"), 0)
+                    .PermissionId = DbHelpers.IntOrDefault(rdr("PermissionId"), 0)
                     ' A null DefaultPermission counts as True, unlike the other fields, which fall
                     ' back to 0.
-                    .DefaultPermission = DbHelpers.IsBoolNullOrEmpty(rdr("DefaultPermission"), True)
-                    .BasePay = DbHelpers.IsDoubleNullOrEmpty(rdr("BasePay"), 0)
-                    .PayType = DbHelpers.IsIntNullOrEmpty(rdr("PayType"), 0)
-                    .Salary = DbHelpers.IsDoubleNullOrEmpty(rdr("Salary"), 0)
+                    .DefaultPermission = DbHelpers.BoolOrDefault(rdr("DefaultPermission"), True)
+                    .BasePay = DbHelpers.DoubleOrDefault(rdr("BasePay"), 0)
+                    .PayType = DbHelpers.IntOrDefault(rdr("PayType"), 0)
+                    .Salary = DbHelpers.DoubleOrDefault(rdr("Salary"), 0)
                     ' This is one extra database query per mapping row.
                     .PermissionName = Await PermissionName(.PermissionId)
                 End With

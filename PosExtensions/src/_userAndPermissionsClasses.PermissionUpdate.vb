@@ -44,7 +44,7 @@ Partial Public Class _userAndPermissionsClasses
             Dim dr As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync
             ' If the user has more than one open shift, the last row read wins.
             While Await dr.ReadAsync
-                permissionId = PosExtensions.Common.DbHelpers.IsIntNullOrEmpty(dr("PermissionId"))
+                permissionId = PosExtensions.Common.DbHelpers.IntOrDefault(dr("PermissionId"))
             End While
             cmd.Dispose()
             dr.Close()

@@ -55,29 +55,29 @@ Partial Public Class _userAndPermissionsClasses
             While Await TimeSheetDr.ReadAsync()
                 ' The SQL difference is null while ShiftEnd is null, so an open shift reads as 0
                 ' hours here.
-                Dim SumHours As Double = IsDoubleNullOrEmpty(TimeSheetDr("ShiftHours"), 0)
-                Dim _clockOutTime As String = IsStringNullOrEmpty(TimeSheetDr("ShiftEnd"), "")
+                Dim SumHours As Double = DoubleOrDefault(TimeSheetDr("ShiftHours"), 0)
+                Dim _clockOutTime As String = StringOrDefault(TimeSheetDr("ShiftEnd"), "")
 
                 Dim tsg As New TimeSheet
                 With tsg
                     .UserId = User.UserId
-                    .TimeSheetID = IsIntNullOrEmpty(TimeSheetDr("TimeSheetID"), 0)
-                    .PermissionId = IsIntNullOrEmpty(TimeSheetDr("PermissionId"), 0)
+                    .TimeSheetID = IntOrDefault(TimeSheetDr("TimeSheetID"), 0)
+                    .PermissionId = IntOrDefault(TimeSheetDr("PermissionId"), 0)
                     ' A null ShiftStart falls back to the current time.
-                    .ShiftStart = IsDateNullOrEmpty(TimeSheetDr("ShiftStart"), Now)
-                    .GratuitiesCash = IsDoubleNullOrEmpty(TimeSheetDr("GratuitiesCash"), 0)
-                    .GratuitiesNonCash = IsDoubleNullOrEmpty(TimeSheetDr("GratuitiesNonCash"), 0)
-                    .UseBank = IsBoolNullOrEmpty(TimeSheetDr("UseBank"), False)
-                    .StartBank = IsDoubleNullOrEmpty(TimeSheetDr("StartBank"), 0)
-                    .EndBank = IsDoubleNullOrEmpty(TimeSheetDr("EndBank"), 0)
-                    .HouseBank = IsBoolNullOrEmpty(TimeSheetDr("HouseBank"), False)
-                    .LaborCost = IsDoubleNullOrEmpty(TimeSheetDr("LaborCost"), 0)
-                    .OTHours1 = IsDoubleNullOrEmpty(TimeSheetDr("OTHours1"), 0)
-                    .OTHours2 = IsDoubleNullOrEmpty(TimeSheetDr("OTHours2"), 0)
-                    .IsClockedOut = IsBoolNullOrEmpty(TimeSheetDr("IsClockedOut"), False)
+                    .ShiftStart = DateOrDefault(TimeSheetDr("ShiftStart"), Now)
+                    .GratuitiesCash = DoubleOrDefault(TimeSheetDr("GratuitiesCash"), 0)
+                    .GratuitiesNonCash = DoubleOrDefault(TimeSheetDr("GratuitiesNonCash"), 0)
+                    .UseBank = BoolOrDefault(TimeSheetDr("UseBank"), False)
+                    .StartBank = DoubleOrDefault(TimeSheetDr("StartBank"), 0)
+                    .EndBank = DoubleOrDefault(TimeSheetDr("EndBank"), 0)
+                    .HouseBank = BoolOrDefault(TimeSheetDr("HouseBank"), False)
+                    .LaborCost = DoubleOrDefault(TimeSheetDr("LaborCost"), 0)
+                    .OTHours1 = DoubleOrDefault(TimeSheetDr("OTHours1"), 0)
+                    .OTHours2 = DoubleOrDefault(TimeSheetDr("OTHours2"), 0)
+                    .IsClockedOut = BoolOrDefault(TimeSheetDr("IsClockedOut"), False)
                     ' An open shift is measured up to now. DateDiff counts minute boundaries, so
                     ' 8:00 to 12:30 gives 270 minutes, shown as "4.50" followed by the hours text.
-                    .DurationText = FormatNumber((DateDiff("n", TimeSheetDr("ShiftStart"), IsDateNullOrEmpty(TimeSheetDr("ShiftEnd"), Now)) / 60), 2) & " " & _hoursText
+                    .DurationText = FormatNumber((DateDiff("n", TimeSheetDr("ShiftStart"), DateOrDefault(TimeSheetDr("ShiftEnd"), Now)) / 60), 2) & " " & _hoursText
                     .ClockInText = _clockInText & ": " & CDate(.ShiftStart).ToShortDateString & " " & Format(.ShiftStart, "h:mm tt")
                     ' The clock-out time is shown only when IsClockedOut is set. Otherwise the
                     ' still-clocked-in text is used, even if ShiftEnd holds a value.
@@ -140,16 +140,16 @@ Partial Public Class _userAndPermissionsClasses
             Dim sched As SqlClient.SqlDataReader = Await scmd.ExecuteReaderAsync
             While Await sched.ReadAsync()
                 Dim schItem As New Schedule
-                schItem.ScheduleId = IsIntNullOrEmpty(sched("ScheduleId"), 0)
-                schItem.UserId = IsIntNullOrEmpty(sched("UserId"), 0)
-                schItem.SchDate = IsDateNullOrEmpty(sched("SchDate"), Now)
-                schItem.ShiftId = IsIntNullOrEmpty(sched("ShiftId"), 0)
-                schItem.PermissionId = IsIntNullOrEmpty(sched("PermissionId"), 0)
+                schItem.ScheduleId = IntOrDefault(sched("ScheduleId"), 0)
+                schItem.UserId = IntOrDefault(sched("UserId"), 0)
+                schItem.SchDate = DateOrDefault(sched("SchDate"), Now)
+                schItem.ShiftId = IntOrDefault(sched("ShiftId"), 0)
+                schItem.PermissionId = IntOrDefault(sched("PermissionId"), 0)
 
-                schItem.Notes = IsStringNullOrEmpty(sched("Notes"), "")
+                schItem.Notes = StringOrDefault(sched("Notes"), "")
                 ' Empty or null notes show the no-notes text instead of an empty label.
                 schItem.NotesText = If(Len(schItem.Notes) > 0, _notesText & ": " & schItem.Notes, _noNotesText)
-                schItem.HourlyPay = IsDoubleNullOrEmpty(sched("HourlyPay"), 0)
+                schItem.HourlyPay = DoubleOrDefault(sched("HourlyPay"), 0)
                 schItem.PermissionText = PermissionsList.Where(Function(x) x.PermissionId = schItem.PermissionId).Select(Function(x) x.Permission1).FirstOrDefault
                 Dim schshiftid As Integer = If(schItem.ShiftId, 0)
 

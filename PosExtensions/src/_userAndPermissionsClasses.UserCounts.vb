@@ -47,7 +47,7 @@ Partial Public Class _userAndPermissionsClasses
       ' Several open shifts for one user leave the last row read. With no open shift, permissionId
       ' stays 0.
       While Await dr.ReadAsync()
-        permissionId = PosExtensions.Common.DbHelpers.IsIntNullOrEmpty(dr("PermissionId"), 0)
+        permissionId = PosExtensions.Common.DbHelpers.IntOrDefault(dr("PermissionId"), 0)
       End While
 
       sqlComm.Dispose()

@@ -44,10 +44,10 @@ Public Class PriceArithmeticTests
 
     <Fact>
     Public Sub DatabaseValuesFallBackToTheirDefaults()
-        Assert.Equal(5, Common.DbHelpers.IsIntNullOrEmpty(DBNull.Value, 5))
-        Assert.Equal(0, Common.DbHelpers.IsIntNullOrEmpty(""))
-        Assert.Equal(12, Common.DbHelpers.IsIntNullOrEmpty("12"))
-        Assert.Equal("-", Common.DbHelpers.IsStringNullOrEmpty(Nothing, "-"))
+        Assert.Equal(5, Common.DbHelpers.IntOrDefault(DBNull.Value, 5))
+        Assert.Equal(0, Common.DbHelpers.IntOrDefault(""))
+        Assert.Equal(12, Common.DbHelpers.IntOrDefault("12"))
+        Assert.Equal("-", Common.DbHelpers.StringOrDefault(Nothing, "-"))
     End Sub
 
 End Class

@@ -25,7 +25,7 @@ Public Class DbHelpers
         Return returnValue
     End Function
 
-    Public Shared Function IsStringNullOrEmpty(ByVal value As Object, Optional ByVal defaultValue As String = "") As String
+    Public Shared Function StringOrDefault(ByVal value As Object, Optional ByVal defaultValue As String = "") As String
         Try
             If DBNull.Value.Equals(value) Then
                 Return defaultValue
@@ -44,7 +44,7 @@ Public Class DbHelpers
         End Try
         Return defaultValue
     End Function
-    Public Shared Function IsIntNullOrEmpty(ByVal value As Object, Optional ByVal defaultValue As Integer = Nothing) As Integer
+    Public Shared Function IntOrDefault(ByVal value As Object, Optional ByVal defaultValue As Integer = Nothing) As Integer
         Try
             If DBNull.Value.Equals(value) Then
                 Return defaultValue
@@ -62,7 +62,7 @@ Public Class DbHelpers
         End Try
         Return defaultValue
     End Function
-    Public Shared Function IsShortNullOrEmpty(ByVal value As Object, Optional ByVal defaultValue As Short = Nothing) As Short
+    Public Shared Function ShortOrDefault(ByVal value As Object, Optional ByVal defaultValue As Short = Nothing) As Short
         Try
             If DBNull.Value.Equals(value) Then
                 Return defaultValue
@@ -80,7 +80,7 @@ Public Class DbHelpers
         End Try
         Return defaultValue
     End Function
-    Public Shared Function IsDoubleNullOrEmpty(ByVal value As Object, Optional ByVal defaultValue As Double = Nothing) As Double
+    Public Shared Function DoubleOrDefault(ByVal value As Object, Optional ByVal defaultValue As Double = Nothing) As Double
         Try
             If DBNull.Value.Equals(value) Then
                 Return defaultValue
@@ -97,7 +97,7 @@ Public Class DbHelpers
         Return defaultValue
     End Function
 
-    Public Shared Function IsBoolNullOrEmpty(ByVal value As Object, Optional ByVal defaultValue As Boolean = Nothing) As Boolean
+    Public Shared Function BoolOrDefault(ByVal value As Object, Optional ByVal defaultValue As Boolean = Nothing) As Boolean
         Try
             If DBNull.Value.Equals(value) Then
                 Return defaultValue
@@ -116,7 +116,7 @@ Public Class DbHelpers
         Return defaultValue
     End Function
 
-    Public Shared Function IsDateNullOrEmpty(ByVal value As Object, Optional ByVal defaultValue As DateTime = Nothing) As DateTime
+    Public Shared Function DateOrDefault(ByVal value As Object, Optional ByVal defaultValue As DateTime = Nothing) As DateTime
         Try
             If DBNull.Value.Equals(value) Then
                 Return defaultValue

@@ -83,7 +83,7 @@ Partial Public Class InventoryHelpers
                         ' Each row is one timestamp's subtotal, so the rows are added up to get
                         ' the day's total.
                         Do While Await pRd.ReadAsync()
-                            queryTotal += DbHelpers.IsDoubleNullOrEmpty(pRd.Item("SumOfQtyUsed"), 0)
+                            queryTotal += DbHelpers.DoubleOrDefault(pRd.Item("SumOfQtyUsed"), 0)
                         Loop
                         pCmd.Dispose()
                         pRd.Close()

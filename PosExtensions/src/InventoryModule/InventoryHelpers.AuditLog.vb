@@ -85,9 +85,9 @@ Partial Public Class InventoryHelpers
             Do While Await dr.ReadAsync()
               ' Null or empty columns become 0.
               totals.Add(New InventoryUsageChartData With {
-                .InventoryItemId = DbHelpers.IsIntNullOrEmpty(dr("InventoryItemId"), 0),
-                .QuantityUsed = DbHelpers.IsDoubleNullOrEmpty(dr("SumOfQtyUsed"), 0),
-                .Cost = DbHelpers.IsDoubleNullOrEmpty(dr("SumOfCost"), 0)
+                .InventoryItemId = DbHelpers.IntOrDefault(dr("InventoryItemId"), 0),
+                .QuantityUsed = DbHelpers.DoubleOrDefault(dr("SumOfQtyUsed"), 0),
+                .Cost = DbHelpers.DoubleOrDefault(dr("SumOfCost"), 0)
               })
             Loop
             Return totals

@@ -87,7 +87,7 @@ Partial Public Class InventoryHelpers
 			Dim reader = Await cmd.ExecuteReaderAsync
 			' Sum over no matching receipts yields one row with NULL, which gives 0 here.
 			Do While Await reader.ReadAsync()
-				qtyRemaining = DbHelpers.IsDoubleNullOrEmpty(reader("RemainingQuantity"), 0)
+				qtyRemaining = DbHelpers.DoubleOrDefault(reader("RemainingQuantity"), 0)
 			Loop
 			reader.Close()
 			cmd.Dispose()
@@ -126,8 +126,8 @@ Partial Public Class InventoryHelpers
 					Using reader = Await cmd.ExecuteReaderAsync
 						'---- lookup the avg cost of all the items in stock
 						Do While Await reader.ReadAsync
-							Dim avgCost As Double = DbHelpers.IsDoubleNullOrEmpty(reader("AvgCost"), 0)
-							Dim qtyTotal As Double = DbHelpers.IsDoubleNullOrEmpty(reader("QtyTotal"), 0)
+							Dim avgCost As Double = DbHelpers.DoubleOrDefault(reader("AvgCost"), 0)
+							Dim qtyTotal As Double = DbHelpers.DoubleOrDefault(reader("QtyTotal"), 0)
 							If avgCost > 0 AndAlso qtyTotal > 0 Then
 								' Weighted average unit cost: the AvgCost column holds total stock
 								' value, not an average. Lots of 10 at 2.00 and 30 at 3.00 give

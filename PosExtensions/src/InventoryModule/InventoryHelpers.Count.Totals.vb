@@ -30,7 +30,7 @@ Namespace InventoryModule
 
                                 ' A Sum over no matching rows still yields one row, holding NULL;
                                 ' the second argument is the fallback passed for that case.
-                                Return Common.DbHelpers.IsDoubleNullOrEmpty(dri("SumOfQtyRemaining"), 0)
+                                Return Common.DbHelpers.DoubleOrDefault(dri("SumOfQtyRemaining"), 0)
                             Loop
                             comi.Dispose()
                             dri.Close()
@@ -81,7 +81,7 @@ Namespace InventoryModule
 
                                 ' Only the first row is read; a NULL Total goes through the same
                                 ' fallback as above.
-                                Return Common.DbHelpers.IsDoubleNullOrEmpty(dri("Total"), 0)
+                                Return Common.DbHelpers.DoubleOrDefault(dri("Total"), 0)
                             Loop
                             comi.Dispose()
                             dri.Close()

@@ -73,13 +73,13 @@ Namespace InventoryModule
                 Dim cmd As New SqlCommand(sql, cn)
                 dt = Await cmd.ExecuteReaderAsync
                 Do While Await dt.ReadAsync
-                    Dim ticketDetailsId As Integer = IsIntNullOrEmpty(dt("TicketDetailsId"), 0)
-                    Dim inventoryId As Integer = IsIntNullOrEmpty(dt("InventoryId"), 0)
-                    Dim qtyUsed As Double = IsDoubleNullOrEmpty(dt("QtyUsed"), 0)
-                    Dim inventoryAdjust As Double = IsDoubleNullOrEmpty(dt("InventoryAdjust"), 1)
-                    Dim chargeTakeoutContainers As Boolean = IsBoolNullOrEmpty(dt("ChargeTakeoutContainers"), True)
-                    Dim carryOutOnly As Boolean = IsBoolNullOrEmpty(dt("CarryOutOnly"), False)
-                    Dim inventoryAddedQty As Double = IsDoubleNullOrEmpty(dt("TicketDetailsInventoryAddedQty"), 0)
+                    Dim ticketDetailsId As Integer = IntOrDefault(dt("TicketDetailsId"), 0)
+                    Dim inventoryId As Integer = IntOrDefault(dt("InventoryId"), 0)
+                    Dim qtyUsed As Double = DoubleOrDefault(dt("QtyUsed"), 0)
+                    Dim inventoryAdjust As Double = DoubleOrDefault(dt("InventoryAdjust"), 1)
+                    Dim chargeTakeoutContainers As Boolean = BoolOrDefault(dt("ChargeTakeoutContainers"), True)
+                    Dim carryOutOnly As Boolean = BoolOrDefault(dt("CarryOutOnly"), False)
+                    Dim inventoryAddedQty As Double = DoubleOrDefault(dt("TicketDetailsInventoryAddedQty"), 0)
                     ' What the data service's inventory run took for the line (its InventoryAddedQty
                     ' at the assigned quantity and adjust factor, a carry-out-only item only where
                     ' the order type charges takeout containers) goes back to the item's received
@@ -142,11 +142,11 @@ Namespace InventoryModule
                 ' If no row matches, every value keeps its default and the result is 0. If several
                 ' rows match, the last one read wins.
                 Do While Await ds.ReadAsync
-                    caseCost = IsDoubleNullOrEmpty(ds("CaseCost"), 0)
+                    caseCost = DoubleOrDefault(ds("CaseCost"), 0)
                     ' Missing pack counts default to 1. With both missing, the whole case cost
                     ' becomes the unit cost.
-                    itemsPerPack = IsDoubleNullOrEmpty(ds("ItemsPerPack"), 1)
-                    packsPerCase = IsDoubleNullOrEmpty(ds("PacksPerCase"), 1)
+                    itemsPerPack = DoubleOrDefault(ds("ItemsPerPack"), 1)
+                    packsPerCase = DoubleOrDefault(ds("PacksPerCase"), 1)
                 Loop
                 Dim itemUnitCost As Double
                 ' Cost per single item is CaseCost / (ItemsPerPack * PacksPerCase). For example, a

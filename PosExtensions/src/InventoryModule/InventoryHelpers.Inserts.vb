@@ -63,7 +63,7 @@ Partial Public Class InventoryHelpers
             Dim rdr As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync
             With rdr
                 Do While Await .ReadAsync
-                    inventoryId = IsIntNullOrEmpty(!InventoryId, 0)
+                    inventoryId = IntOrDefault(!InventoryId, 0)
                 Loop
             End With
             cmd.Dispose()
@@ -166,7 +166,7 @@ Partial Public Class InventoryHelpers
             Dim inventoryUnitId As Integer = 0
             With rdr
                 Do While Await .ReadAsync
-                    inventoryUnitId = IsIntNullOrEmpty(!InventoryUnitId, 0)
+                    inventoryUnitId = IntOrDefault(!InventoryUnitId, 0)
                 Loop
             End With
             cmd.Dispose()

@@ -48,9 +48,9 @@ Partial Public Class InventoryHelpers
 
                         If dr IsNot Nothing Then
                             While Await dr.ReadAsync
-                                Dim inventoryItemId As Integer = IsIntNullOrEmpty(dr("InventoryItemId"), 0)
+                                Dim inventoryItemId As Integer = IntOrDefault(dr("InventoryItemId"), 0)
                                 ' A NULL sum becomes 0.
-                                Dim sumQtyReceived As Double = IsDoubleNullOrEmpty(dr("SumQtyRemaining"), 0)
+                                Dim sumQtyReceived As Double = DoubleOrDefault(dr("SumQtyRemaining"), 0)
                                 inventories.Add(New IntegerDoubleValuePair() With {.IntegerValue = inventoryItemId, .DoubleValue = sumQtyReceived})
                             End While
                         End If

@@ -34,16 +34,16 @@ Partial Public Class InventoryHelpers
                 tmpSupplier = New Supplier
 
                 ' A null id becomes 0, which can't be told apart from a real id of 0.
-                tmpSupplier.SupplierId = IsIntNullOrEmpty(rdr("SupplierId"), 0)
-                tmpSupplier.Supplier1 = IsStringNullOrEmpty(rdr("Supplier"), String.Empty)
-                tmpSupplier.Disable = IsBoolNullOrEmpty(rdr("Disable"), False)
-                tmpSupplier.Address = IsStringNullOrEmpty(rdr("Address"), String.Empty)
-                tmpSupplier.Phone = IsStringNullOrEmpty(rdr("Phone"), String.Empty)
-                tmpSupplier.Hours = IsStringNullOrEmpty(rdr("Hours"), String.Empty)
-                tmpSupplier.AdditionalNotes = IsStringNullOrEmpty(rdr("AdditionalNotes"), String.Empty)
+                tmpSupplier.SupplierId = IntOrDefault(rdr("SupplierId"), 0)
+                tmpSupplier.Supplier1 = StringOrDefault(rdr("Supplier"), String.Empty)
+                tmpSupplier.Disable = BoolOrDefault(rdr("Disable"), False)
+                tmpSupplier.Address = StringOrDefault(rdr("Address"), String.Empty)
+                tmpSupplier.Phone = StringOrDefault(rdr("Phone"), String.Empty)
+                tmpSupplier.Hours = StringOrDefault(rdr("Hours"), String.Empty)
+                tmpSupplier.AdditionalNotes = StringOrDefault(rdr("AdditionalNotes"), String.Empty)
                 ' A supplier with no IsPreferred value counts as preferred, but one with no
                 ' Disable value counts as enabled.
-                tmpSupplier.IsPreferred = IsBoolNullOrEmpty(rdr("IsPreferred"), True)
+                tmpSupplier.IsPreferred = BoolOrDefault(rdr("IsPreferred"), True)
 
                 lstSupplier.Add(tmpSupplier)
             End While
@@ -83,13 +83,13 @@ Partial Public Class InventoryHelpers
             While Await rdr.ReadAsync
                 tmpInventoryUnit = New InventoryUnit
 
-                tmpInventoryUnit.InventoryUnitId = IsIntNullOrEmpty(rdr("InventoryUnitId"), 0)
-                tmpInventoryUnit.InventoryUnit1 = IsStringNullOrEmpty(rdr("InventoryUnit"), String.Empty)
-                tmpInventoryUnit.InventoryUnitAbbreviation = IsStringNullOrEmpty(rdr("InventoryUnitAbbreviation"), String.Empty)
+                tmpInventoryUnit.InventoryUnitId = IntOrDefault(rdr("InventoryUnitId"), 0)
+                tmpInventoryUnit.InventoryUnit1 = StringOrDefault(rdr("InventoryUnit"), String.Empty)
+                tmpInventoryUnit.InventoryUnitAbbreviation = StringOrDefault(rdr("InventoryUnitAbbreviation"), String.Empty)
                 ' Missing pack or case descriptions fall back to "Packs" and "Cases", so callers
                 ' always get a label to show.
-                tmpInventoryUnit.PackDescription = IsStringNullOrEmpty(rdr("PackDescription"), "Packs")
-                tmpInventoryUnit.CaseDescription = IsStringNullOrEmpty(rdr("CaseDescription"), "Cases")
+                tmpInventoryUnit.PackDescription = StringOrDefault(rdr("PackDescription"), "Packs")
+                tmpInventoryUnit.CaseDescription = StringOrDefault(rdr("CaseDescription"), "Cases")
 
                 lstInventoryUnit.Add(tmpInventoryUnit)
             End While

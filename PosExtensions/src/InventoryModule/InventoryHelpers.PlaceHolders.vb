@@ -76,8 +76,8 @@ Partial Public Class InventoryHelpers
 
                         While Await daT.ReadAsync()
                             ' Null or empty names and units show as "-".
-                            Dim itemName As String = DbHelpers.IsStringNullOrEmpty(daT("ItemName"), "-")
-                            Dim inventoryUnitAbbreviation As String = DbHelpers.IsStringNullOrEmpty(daT("InventoryUnitAbbreviation"), "-")
+                            Dim itemName As String = DbHelpers.StringOrDefault(daT("ItemName"), "-")
+                            Dim inventoryUnitAbbreviation As String = DbHelpers.StringOrDefault(daT("InventoryUnitAbbreviation"), "-")
 
                             Dim initialTotal As String = FormatNumber(Await InventoryInitialTotal(daT("InventoryId"), queryDate, businessDayStartTime), 2)
                             Dim purchasesTotal As String = FormatNumber(Await InventoryReceivedTotal(daT("InventoryId"), queryDate, businessDayStartTime), 2)

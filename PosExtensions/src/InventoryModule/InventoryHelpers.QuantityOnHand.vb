@@ -36,27 +36,27 @@ Partial Public Class InventoryHelpers
                             While Await dr.ReadAsync
                                 Dim inv As New InventoryQuantityOnHand
                                 With inv
-                                    .InventoryId = DbHelpers.IsIntNullOrEmpty(dr.Item("InventoryId"), 0)
-                                    .ItemName = DbHelpers.IsStringNullOrEmpty(dr.Item("ItemName"), "ENTER A NAME")
-                                    .InventoryCategoryId = DbHelpers.IsIntNullOrEmpty(dr.Item("InventoryCategoryId"), 0)
+                                    .InventoryId = DbHelpers.IntOrDefault(dr.Item("InventoryId"), 0)
+                                    .ItemName = DbHelpers.StringOrDefault(dr.Item("ItemName"), "ENTER A NAME")
+                                    .InventoryCategoryId = DbHelpers.IntOrDefault(dr.Item("InventoryCategoryId"), 0)
                                     .CategoryName =
                                         inventoryCategories.Where(Function(s) s.InventoryCategoryId = .InventoryCategoryId).
                                             FirstOrDefault?.InventoryCategory1
-                                    .AisleId = DbHelpers.IsIntNullOrEmpty(dr.Item("AisleId"), 0)
+                                    .AisleId = DbHelpers.IntOrDefault(dr.Item("AisleId"), 0)
                                     .AisleName = inventoryAisles.Where(Function(a) a.AisleId = .AisleId).FirstOrDefault?.AisleName
-                                    .QuantityRemaining = DbHelpers.IsDoubleNullOrEmpty(dr.Item("SumOfQtyRemaining"), 0.00R)
-                                    .QuantityRemainingValue = DbHelpers.IsDoubleNullOrEmpty(dr.Item("QuantityRemainingValue"), 0.00R)
-                                    .ReorderLevel = DbHelpers.IsDoubleNullOrEmpty(dr.Item("ReorderLevel"), 0.00R)
-                                    .MaximumQuantity = DbHelpers.IsDoubleNullOrEmpty(dr.Item("MaximumQuantity"), 0.00R)
+                                    .QuantityRemaining = DbHelpers.DoubleOrDefault(dr.Item("SumOfQtyRemaining"), 0.00R)
+                                    .QuantityRemainingValue = DbHelpers.DoubleOrDefault(dr.Item("QuantityRemainingValue"), 0.00R)
+                                    .ReorderLevel = DbHelpers.DoubleOrDefault(dr.Item("ReorderLevel"), 0.00R)
+                                    .MaximumQuantity = DbHelpers.DoubleOrDefault(dr.Item("MaximumQuantity"), 0.00R)
                                     .BackgroundColor = "White"
                                     ' The warning turns red only when stock is strictly below the
                                     ' reorder level. At equal quantity, or with no level set (read
                                     ' as 0), it stays black unless stock is negative.
                                     .ForegroundColor = If(.QuantityRemaining < .ReorderLevel, "Red", "Black")
-                                    .LastCount = DbHelpers.IsDateNullOrEmpty(dr.Item("LastCount"), Now.AddDays(-2))
-                                    .CountTime = DbHelpers.IsIntNullOrEmpty(dr.Item("CountTime"), 0)
-                                    .ItemsPerPack = DbHelpers.IsIntNullOrEmpty(dr.Item("ItemsPerPack"), 0)
-                                    .PacksPerCase = DbHelpers.IsIntNullOrEmpty(dr.Item("PacksPerCase"), 0)
+                                    .LastCount = DbHelpers.DateOrDefault(dr.Item("LastCount"), Now.AddDays(-2))
+                                    .CountTime = DbHelpers.IntOrDefault(dr.Item("CountTime"), 0)
+                                    .ItemsPerPack = DbHelpers.IntOrDefault(dr.Item("ItemsPerPack"), 0)
+                                    .PacksPerCase = DbHelpers.IntOrDefault(dr.Item("PacksPerCase"), 0)
 
                                 End With
                                 inventoryList.Add(inv)
@@ -111,16 +111,16 @@ Partial Public Class InventoryHelpers
                 Dim invRec As New InventoryReceivedLogInfo()
 
                 With invRec.InventoryReceived
-                    .InventoryItemId = DbHelpers.IsIntNullOrEmpty(dr.Item("InventoryItemId"), 0)
-                    .InventoryReceivedId = DbHelpers.IsIntNullOrEmpty(dr.Item("InventoryReceivedId"), 0)
-                    .InvoiceNumber = DbHelpers.IsStringNullOrEmpty(dr.Item("InvoiceNumber"), String.Empty)
-                    .QtyReceived = DbHelpers.IsDoubleNullOrEmpty(dr.Item("QtyReceived"), 0.00R)
-                    .QtyRemaining = DbHelpers.IsDoubleNullOrEmpty(dr.Item("QtyRemaining"), 0.00R)
-                    .SupplierId = DbHelpers.IsIntNullOrEmpty(dr.Item("SupplierId"), 0)
-                    .TimeDateStamp = DbHelpers.IsDateNullOrEmpty(dr.Item("TimeDateStamp"), Now)
-                    .UnitCost = DbHelpers.IsDoubleNullOrEmpty(dr.Item("UnitCost"), 0.00R)
-                    .UserId = DbHelpers.IsIntNullOrEmpty(dr.Item("UserId"), 0)
-                    .UnitCost = DbHelpers.IsDoubleNullOrEmpty(dr.Item("UnitCost"), 0.00R)
+                    .InventoryItemId = DbHelpers.IntOrDefault(dr.Item("InventoryItemId"), 0)
+                    .InventoryReceivedId = DbHelpers.IntOrDefault(dr.Item("InventoryReceivedId"), 0)
+                    .InvoiceNumber = DbHelpers.StringOrDefault(dr.Item("InvoiceNumber"), String.Empty)
+                    .QtyReceived = DbHelpers.DoubleOrDefault(dr.Item("QtyReceived"), 0.00R)
+                    .QtyRemaining = DbHelpers.DoubleOrDefault(dr.Item("QtyRemaining"), 0.00R)
+                    .SupplierId = DbHelpers.IntOrDefault(dr.Item("SupplierId"), 0)
+                    .TimeDateStamp = DbHelpers.DateOrDefault(dr.Item("TimeDateStamp"), Now)
+                    .UnitCost = DbHelpers.DoubleOrDefault(dr.Item("UnitCost"), 0.00R)
+                    .UserId = DbHelpers.IntOrDefault(dr.Item("UserId"), 0)
+                    .UnitCost = DbHelpers.DoubleOrDefault(dr.Item("UnitCost"), 0.00R)
                     ' Cost is taken from the quantity received, not the quantity remaining. Ten
                     ' received at 1.25 gives 12.50, and a missing value counts as 0.
                     .TotalCost = .QtyReceived.GetValueOrDefault * .UnitCost.GetValueOrDefault

@@ -58,7 +58,7 @@ Namespace InventoryModule
                             With reader
                                 Do While Await .ReadAsync = True
                                     ' Sum over no matching rows yields NULL, which is read as 0.
-                                    mTotal += IsDoubleNullOrEmpty(.Item("SumOfQtyReceived"), 0)
+                                    mTotal += DoubleOrDefault(.Item("SumOfQtyReceived"), 0)
                                 Loop
                                 Call mCommand.Dispose()
                                 Call reader.Close()
@@ -90,8 +90,8 @@ Namespace InventoryModule
                 Dim mSumRemaining As Double
                 With reader
                     Do While Await .ReadAsync = True
-                        mSumRemaining = IsDoubleNullOrEmpty(.Item("SumQty"), 0)
-                        mQuery = "Update Inventory Set CurrentQuantityActual = " & Str(mSumRemaining) & " Where InventoryId = " & IsIntNullOrEmpty(.Item("InventoryItemId"), 0)
+                        mSumRemaining = DoubleOrDefault(.Item("SumQty"), 0)
+                        mQuery = "Update Inventory Set CurrentQuantityActual = " & Str(mSumRemaining) & " Where InventoryId = " & IntOrDefault(.Item("InventoryItemId"), 0)
                         Await mAdo.SqlExecuteAsync(mQuery)
                     Loop
                     Call mCommand.Dispose()

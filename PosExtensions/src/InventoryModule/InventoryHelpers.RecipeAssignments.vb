@@ -42,11 +42,11 @@ Partial Public Class InventoryHelpers
                 Dim rec As New InventoryItemAssignment
                 ' Only the ids and quantity are copied into each record; the other selected
                 ' columns are read but not stored.
-                rec.MenuRecipeId = DbHelpers.IsIntNullOrEmpty(reader("MenuRecipeId"))
-                rec.ItemTypeId = DbHelpers.IsIntNullOrEmpty(reader("ItemTypeId"))
-                rec.ItemId = DbHelpers.IsIntNullOrEmpty(reader("ItemId"))
-                rec.InventoryId = DbHelpers.IsIntNullOrEmpty(reader("InventoryId"))
-                rec.Quantity = DbHelpers.IsDoubleNullOrEmpty(reader("Quantity"))
+                rec.MenuRecipeId = DbHelpers.IntOrDefault(reader("MenuRecipeId"))
+                rec.ItemTypeId = DbHelpers.IntOrDefault(reader("ItemTypeId"))
+                rec.ItemId = DbHelpers.IntOrDefault(reader("ItemId"))
+                rec.InventoryId = DbHelpers.IntOrDefault(reader("InventoryId"))
+                rec.Quantity = DbHelpers.DoubleOrDefault(reader("Quantity"))
                 recs.Add(rec)
             Loop
 

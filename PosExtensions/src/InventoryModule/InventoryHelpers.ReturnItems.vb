@@ -36,9 +36,9 @@ Partial Public Class InventoryHelpers
                                 ' Once the whole returned quantity is placed, the method stops.
                                 If (qtyReturned - qtySpent) > 0 Then
                                     ' Get the values from the record
-                                    qtyReceived = DbHelpers.IsDoubleNullOrEmpty(reader("QtyReceived"))
-                                    qtyRemaining = DbHelpers.IsDoubleNullOrEmpty(reader("QtyRemaining"))
-                                    inventoryReceivedId = DbHelpers.IsIntNullOrEmpty(reader("InventoryReceivedId"))
+                                    qtyReceived = DbHelpers.DoubleOrDefault(reader("QtyReceived"))
+                                    qtyRemaining = DbHelpers.DoubleOrDefault(reader("QtyRemaining"))
+                                    inventoryReceivedId = DbHelpers.IntOrDefault(reader("InventoryReceivedId"))
 
                                     ' If qtyReceived is greater than currentRemaining add the entry.qtyUsed to currentRemaining
                                     ' Else if qtyReceived is less than currentRemaining set qtyRemaining to qtyReceived
@@ -106,8 +106,8 @@ Partial Public Class InventoryHelpers
                             Dim inventoryItemId As Integer = 0
                             Dim qtyUsed As Double = 0.00
                             While reader.Read()
-                                inventoryItemId = DbHelpers.IsIntNullOrEmpty(reader("InventoryItemId"))
-                                qtyUsed = DbHelpers.IsDoubleNullOrEmpty(reader("QtyUsed"))
+                                inventoryItemId = DbHelpers.IntOrDefault(reader("InventoryItemId"))
+                                qtyUsed = DbHelpers.DoubleOrDefault(reader("QtyUsed"))
 
                                 ' Update inventoryReceived with the qtyRemaining
                                 Await UpdateInventoryReceivedQtyRemaining(inventoryItemId, qtyUsed)

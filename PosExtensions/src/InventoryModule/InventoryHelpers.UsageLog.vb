@@ -40,19 +40,19 @@ Partial Public Class InventoryHelpers
             While Await dr.ReadAsync
                 Dim item As New InventoryUsageLogInfo
                 With item.InventoryUsage
-                    .InventoryUsageID = IsIntNullOrEmpty(dr("InventoryUsageID"), 0)
-                    .InventoryItemId = IsIntNullOrEmpty(dr("InventoryItemId"), 0)
-                    .OrderId = IsIntNullOrEmpty(dr("TicketId"), 0)
-                    .TicketDetailsID = IsIntNullOrEmpty(dr("TicketDetailsID"), 0)
-                    .MenuItemNameText = IsStringNullOrEmpty(dr("ItemName"))
-                    .ItemTypeId = IsIntNullOrEmpty(dr("ItemTypeId"), 0)
-                    .QtyUsed = IsDoubleNullOrEmpty(dr("QtyUsed"))
-                    .Cost = IsDoubleNullOrEmpty(dr("Cost"))
-                    .UserId = IsIntNullOrEmpty(dr("UserId"), 0)
-                    .TimeDateStamp = IsDateNullOrEmpty(dr("TimeStamp"), Now)
-                    .ItemPrice = IsDoubleNullOrEmpty(dr("Price"))
-                    .InventoryItemQty = IsDoubleNullOrEmpty(dr("QtyUsed"))
-                    .MenuItemQty = IsDoubleNullOrEmpty(dr("Quantity"))
+                    .InventoryUsageID = IntOrDefault(dr("InventoryUsageID"), 0)
+                    .InventoryItemId = IntOrDefault(dr("InventoryItemId"), 0)
+                    .OrderId = IntOrDefault(dr("TicketId"), 0)
+                    .TicketDetailsID = IntOrDefault(dr("TicketDetailsID"), 0)
+                    .MenuItemNameText = StringOrDefault(dr("ItemName"))
+                    .ItemTypeId = IntOrDefault(dr("ItemTypeId"), 0)
+                    .QtyUsed = DoubleOrDefault(dr("QtyUsed"))
+                    .Cost = DoubleOrDefault(dr("Cost"))
+                    .UserId = IntOrDefault(dr("UserId"), 0)
+                    .TimeDateStamp = DateOrDefault(dr("TimeStamp"), Now)
+                    .ItemPrice = DoubleOrDefault(dr("Price"))
+                    .InventoryItemQty = DoubleOrDefault(dr("QtyUsed"))
+                    .MenuItemQty = DoubleOrDefault(dr("Quantity"))
                 End With
 
                 inventoryUsageLog.Add(item)
@@ -81,18 +81,18 @@ Partial Public Class InventoryHelpers
             While Await dr.ReadAsync
                 Dim item As New InventoryUsageLogInfo
                 With item.InventoryUsage
-                    .InventoryUsageID = IsIntNullOrEmpty(dr("InventoryUsageID"), 0)
-                    .InventoryItemId = IsIntNullOrEmpty(dr("InventoryItemId"), 0)
+                    .InventoryUsageID = IntOrDefault(dr("InventoryUsageID"), 0)
+                    .InventoryItemId = IntOrDefault(dr("InventoryItemId"), 0)
                     .OrderId = 0
                     .TicketDetailsID = 0
                     .MenuItemNameText = "ADJUST - SHRINKAGE"
                     .ItemTypeId = 0
-                    .QtyUsed = IsDoubleNullOrEmpty(dr("QtyUsed"))
-                    .Cost = IsDoubleNullOrEmpty(dr("Cost"))
-                    .UserId = IsIntNullOrEmpty(dr("UserId"), 0)
-                    .TimeDateStamp = IsDateNullOrEmpty(dr("TimeStamp"), Now)
+                    .QtyUsed = DoubleOrDefault(dr("QtyUsed"))
+                    .Cost = DoubleOrDefault(dr("Cost"))
+                    .UserId = IntOrDefault(dr("UserId"), 0)
+                    .TimeDateStamp = DateOrDefault(dr("TimeStamp"), Now)
                     .ItemPrice = 0
-                    .InventoryItemQty = IsDoubleNullOrEmpty(dr("QtyUsed"))
+                    .InventoryItemQty = DoubleOrDefault(dr("QtyUsed"))
                     .MenuItemQty = 0
                 End With
                 ' Inserting at index 0 puts shrinkage rows ahead of the sale rows, in reverse read
@@ -132,8 +132,8 @@ Partial Public Class InventoryHelpers
                                 Dim data As New InventoryCountReportData
                                 ' A missing name or unit shows as "-". A missing unit gives
                                 ' figures like "3.00 -".
-                                data.ItemName = IsStringNullOrEmpty(dr("ItemName"), "-")
-                                data.InventoryUnit = IsStringNullOrEmpty(dr("InventoryUnitAbbreviation"), "-")
+                                data.ItemName = StringOrDefault(dr("ItemName"), "-")
+                                data.InventoryUnit = StringOrDefault(dr("InventoryUnitAbbreviation"), "-")
                                 ' Runs four awaited totals per item while this reader is open, so
                                 ' the run time grows with the item count.
                                 data.InitialQuantity = FormatNumber(Await InventoryInitialTotal(dr("InventoryId"), queryDate, businessDayStartTime), 2) & " " & data.InventoryUnit

@@ -63,11 +63,11 @@ Partial Public Class InventoryHelpers
                 Dim row As New InventoryAisle
                 ' Columns are read by name, so a missing column throws and the method returns
                 ' Nothing.
-                row.AisleId = IsIntNullOrEmpty(dr1("AisleId"))
-                row.AisleName = IsStringNullOrEmpty(dr1("AisleName"))
-                row.Disable = IsBoolNullOrEmpty(dr1("Disable"))
-                row.BackRoom = IsBoolNullOrEmpty(dr1("BackRoom"))
-                row.SortOrder = IsIntNullOrEmpty(dr1("SortOrder"))
+                row.AisleId = IntOrDefault(dr1("AisleId"))
+                row.AisleName = StringOrDefault(dr1("AisleName"))
+                row.Disable = BoolOrDefault(dr1("Disable"))
+                row.BackRoom = BoolOrDefault(dr1("BackRoom"))
+                row.SortOrder = IntOrDefault(dr1("SortOrder"))
 
                 returnRows.Add(row)
             End While
@@ -103,10 +103,10 @@ Partial Public Class InventoryHelpers
 
             While Await dr1.ReadAsync()
                 Dim row As New InventoryCategory
-                row.InventoryCategoryId = IsIntNullOrEmpty(dr1("InventoryCategoryId"))
-                row.InventoryCategory1 = IsStringNullOrEmpty(dr1("InventoryCategory"))
-                row.Markup = IsDoubleNullOrEmpty(dr1("Markup"))
-                row.Disable = IsBoolNullOrEmpty(dr1("Disable"))
+                row.InventoryCategoryId = IntOrDefault(dr1("InventoryCategoryId"))
+                row.InventoryCategory1 = StringOrDefault(dr1("InventoryCategory"))
+                row.Markup = DoubleOrDefault(dr1("Markup"))
+                row.Disable = BoolOrDefault(dr1("Disable"))
                 returnRows.Add(row)
             End While
 
@@ -147,11 +147,11 @@ Partial Public Class InventoryHelpers
             While Await dr1.ReadAsync()
                 Dim row As New InventoryItemAssignment
                 row.InventoryId = inventoryId
-                row.MenuRecipeId = PosExtensions.Common.DbHelpers.IsIntNullOrEmpty(dr1("MenuRecipeId"))
-                row.ItemId = DbHelpers.IsIntNullOrEmpty(dr1("ItemId"))
-                row.MenuRecipeId = PosExtensions.Common.DbHelpers.IsIntNullOrEmpty(dr1("MenuRecipeId"))
-                row.ItemTypeId = DbHelpers.IsIntNullOrEmpty(dr1("ItemTypeId"))
-                row.Quantity = DbHelpers.IsDoubleNullOrEmpty(dr1("Quantity"))
+                row.MenuRecipeId = PosExtensions.Common.DbHelpers.IntOrDefault(dr1("MenuRecipeId"))
+                row.ItemId = DbHelpers.IntOrDefault(dr1("ItemId"))
+                row.MenuRecipeId = PosExtensions.Common.DbHelpers.IntOrDefault(dr1("MenuRecipeId"))
+                row.ItemTypeId = DbHelpers.IntOrDefault(dr1("ItemTypeId"))
+                row.Quantity = DbHelpers.DoubleOrDefault(dr1("Quantity"))
 
                 returnRows.Add(row)
             End While

@@ -57,21 +57,21 @@ Public Class InventoryUpdateUsage
                 Using cmd = New SqlCommand(sql, conn)
                     Using reader = Await cmd.ExecuteReaderAsync()
                         Do While Await reader.ReadAsync
-                            Dim ticketId As Integer = IsIntNullOrEmpty(reader("TicketId"), 0)
-                            Dim ticketDetailsId As Integer = IsIntNullOrEmpty(reader("TicketDetailsId"), 0)
-                            Dim inventoryId As Integer = IsIntNullOrEmpty(reader("InventoryId"), 0)
-                            Dim qtyUsed As Double = IsDoubleNullOrEmpty(reader("QtyUsed"), 0)
+                            Dim ticketId As Integer = IntOrDefault(reader("TicketId"), 0)
+                            Dim ticketDetailsId As Integer = IntOrDefault(reader("TicketDetailsId"), 0)
+                            Dim inventoryId As Integer = IntOrDefault(reader("InventoryId"), 0)
+                            Dim qtyUsed As Double = DoubleOrDefault(reader("QtyUsed"), 0)
                             ' A missing adjust factor defaults to 1, so it has no effect. A factor
                             ' of 0 skips the deduction at the zero check below.
-                            Dim inventoryAdjust As Double = IsDoubleNullOrEmpty(reader("InventoryAdjust"), 1)
-                            Dim userId As Integer = IsIntNullOrEmpty(reader("UserId"), 0)
+                            Dim inventoryAdjust As Double = DoubleOrDefault(reader("InventoryAdjust"), 1)
+                            Dim userId As Integer = IntOrDefault(reader("UserId"), 0)
                             ' A NULL ChargeTakeoutContainers counts as charging, so carry-out-only
                             ' items are still deducted.
-                            Dim chargeTakeoutContainers As Boolean = IsBoolNullOrEmpty(reader("ChargeTakeoutContainers"), True)
-                            Dim carryOutOnly As Boolean = IsBoolNullOrEmpty(reader("CarryOutOnly"), False)
-                            Dim ticketDetailsQty As Double = IsDoubleNullOrEmpty(reader("TicketDetailsQty"), 0)
-                            Dim inventoryAddedQty As Double = IsDoubleNullOrEmpty(reader("TicketDetailsInventoryAddedQty"), 0)
-                            Dim prepText As String = IsStringNullOrEmpty(reader("PrepText2"), "")
+                            Dim chargeTakeoutContainers As Boolean = BoolOrDefault(reader("ChargeTakeoutContainers"), True)
+                            Dim carryOutOnly As Boolean = BoolOrDefault(reader("CarryOutOnly"), False)
+                            Dim ticketDetailsQty As Double = DoubleOrDefault(reader("TicketDetailsQty"), 0)
+                            Dim inventoryAddedQty As Double = DoubleOrDefault(reader("TicketDetailsInventoryAddedQty"), 0)
+                            Dim prepText As String = StringOrDefault(reader("PrepText2"), "")
                             ' A weight in PrepText2 replaces the assigned quantity per unit, for
                             ' example "<weight>1.25</weight>" gives 1.25. Non-numeric text keeps
                             ' the assignment quantity.
@@ -82,7 +82,7 @@ Public Class InventoryUpdateUsage
                             If qtyUsed * inventoryAdjust <> 0 Then
                                 Dim updateInventory As Boolean = InventoryUpdateRequired(chargeTakeoutContainers, carryOutOnly)
                                 If updateInventory = True Then
-                                    Dim categoryId = IsIntNullOrEmpty(reader("ItemTypeId"), 0)
+                                    Dim categoryId = IntOrDefault(reader("ItemTypeId"), 0)
                                     ' Only the not-yet-added part is deducted. For example,
                                     ' Quantity 3, InventoryAddedQty 1, QtyUsed 0.5 and adjust 1
                                     ' give (3 - 1) * 0.5 * 1 = 1.0.
@@ -142,10 +142,10 @@ Public Class InventoryUpdateUsage
                             Return Await GetDefaultUnitCost(inventoryItemId) * qtyRequired
                         End If
                         Do While Await reader.ReadAsync
-                            Dim unitCost As Double = IsDoubleNullOrEmpty(reader("UnitCost"), 0)
-                            Dim qtyRemaining As Double = IsDoubleNullOrEmpty(reader("QtyRemaining"), 0)
-                            Dim receivedId As Integer = IsIntNullOrEmpty(reader("InventoryReceivedId"), 0)
-                            Dim received As Double = IsDoubleNullOrEmpty(reader("QtyReceived"), 0)
+                            Dim unitCost As Double = DoubleOrDefault(reader("UnitCost"), 0)
+                            Dim qtyRemaining As Double = DoubleOrDefault(reader("QtyRemaining"), 0)
+                            Dim receivedId As Integer = IntOrDefault(reader("InventoryReceivedId"), 0)
+                            Dim received As Double = DoubleOrDefault(reader("QtyReceived"), 0)
 
                             ' Stops reading once the requirement is met. A zero or negative
                             ' requirement consumes no lot.
@@ -187,7 +187,7 @@ Public Class InventoryUpdateUsage
                     Using reader = Await cmd.ExecuteReaderAsync
                         If Not reader Is Nothing Then
                             Do While Await reader.ReadAsync
-                                Return IsDoubleNullOrEmpty(reader(0), 0)
+                                Return DoubleOrDefault(reader(0), 0)
                             Loop
                         End If
                     End Using

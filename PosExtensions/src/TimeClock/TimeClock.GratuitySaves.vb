@@ -140,7 +140,7 @@ Namespace TimeClock
                 While Await sqlDr.ReadAsync
                     ' Top 1 means this loop runs at most once. The id stays 0 if the table is
                     ' empty or the value is null.
-                    timeSheetId = DbHelpers.IsIntNullOrEmpty(sqlDr.Item("TimeSheetID"), 0)
+                    timeSheetId = DbHelpers.IntOrDefault(sqlDr.Item("TimeSheetID"), 0)
                 End While
 
                 'Close Connections

@@ -48,7 +48,7 @@ Partial Public Class TimeClock
             dr = Await cmd.ExecuteReaderAsync()
 
             Do While Await dr.ReadAsync()
-                totalOrdersSales = Common.DbHelpers.IsDoubleNullOrEmpty(dr("TicketTotal"), 0.0)
+                totalOrdersSales = Common.DbHelpers.DoubleOrDefault(dr("TicketTotal"), 0.0)
             Loop
 
             cmd.Dispose()
@@ -147,11 +147,11 @@ Partial Public Class TimeClock
             dr = Await cmd.ExecuteReaderAsync()
 
             Do While Await dr.ReadAsync()
-                dblHourlyPay = Common.DbHelpers.IsDoubleNullOrEmpty(dr("HourlyPay"), 0.0)
-                dtmShiftStart = Common.DbHelpers.IsDateNullOrEmpty(dr("ShiftStart"), Now)
+                dblHourlyPay = Common.DbHelpers.DoubleOrDefault(dr("HourlyPay"), 0.0)
+                dtmShiftStart = Common.DbHelpers.DateOrDefault(dr("ShiftStart"), Now)
                 ' A null ShiftEnd falls back to Now, so an open shift is costed up to the current
                 ' time.
-                dtmShiftEnd = Common.DbHelpers.IsDateNullOrEmpty(dr("ShiftEnd"), Now)
+                dtmShiftEnd = Common.DbHelpers.DateOrDefault(dr("ShiftEnd"), Now)
                 ' DateDiff with "n" counts whole minute boundaries; 9:00 to 17:30 gives 510
                 ' minutes, or 8.5 hours.
                 dblHours = DateDiff("n", dtmShiftStart, dtmShiftEnd) / 60.0

@@ -70,20 +70,20 @@ Partial Public Class TimeClock
 				' Nothing.
 				InsertScheduleCountRecord(result.SchedulePerUserShiftCount, Convert.ToInt32(reader("UserId")), Convert.ToDateTime(reader("SchDate")))
 				Dim schItem As New ScheduleGridUpdateInfo()
-				schItem.UserId = IsIntNullOrEmpty(reader("UserId"), 0)
-				schItem.ScheduleDate = IsDateNullOrEmpty(reader("SchDate"), Now)
+				schItem.UserId = IntOrDefault(reader("UserId"), 0)
+				schItem.ScheduleDate = DateOrDefault(reader("SchDate"), Now)
 				schItem.LaborCost = tmpHourlyPay
-				schItem.ScheduleId = IsIntNullOrEmpty(reader("ScheduleId"), 0)
-				schItem.ShiftId = IsIntNullOrEmpty(reader("ShiftId"), 0)
-				schItem.PermissionId = IsIntNullOrEmpty(reader("PermissionId"), 0)
+				schItem.ScheduleId = IntOrDefault(reader("ScheduleId"), 0)
+				schItem.ShiftId = IntOrDefault(reader("ShiftId"), 0)
+				schItem.PermissionId = IntOrDefault(reader("PermissionId"), 0)
 				Dim tmpSch = New Schedule
-				tmpSch.UserId = IsIntNullOrEmpty(reader("UserId"), 0)
+				tmpSch.UserId = IntOrDefault(reader("UserId"), 0)
 				tmpSch.UserNameText = usersList.Where(Function(x) x.UserId = tmpSch.UserId) _
 					.Select(Function(x) x.FullNameLastFirst).FirstOrDefault()
-				tmpSch.SchDate = IsDateNullOrEmpty(reader("SchDate"), Now)
-				tmpSch.StartTime = IsDateNullOrEmpty(reader("StartTime"), Now)
-				tmpSch.EndTime = IsDateNullOrEmpty(reader("EndTime"), Now)
-				tmpSch.HourlyPay = IsDoubleNullOrEmpty(reader("HourlyPay"), 0)
+				tmpSch.SchDate = DateOrDefault(reader("SchDate"), Now)
+				tmpSch.StartTime = DateOrDefault(reader("StartTime"), Now)
+				tmpSch.EndTime = DateOrDefault(reader("EndTime"), Now)
+				tmpSch.HourlyPay = DoubleOrDefault(reader("HourlyPay"), 0)
 				' Hours come from the minute difference, rounded to two places. For example, 100
 				' minutes becomes "1.67".
 				Dim durationText = FormatNumber(DateAndTime.DateDiff(DateInterval.Minute, tmpSch.StartTime.GetValueOrDefault(), tmpSch.EndTime.GetValueOrDefault()) / 60, 2)
@@ -94,13 +94,13 @@ Partial Public Class TimeClock
 				totalHourlyPay += tmpHourlyPay
 				totalDuration += durationText
 				tmpSch.LaborCostText = tmpSch.ShiftDurationText & If(tmpHourlyPay > 0, " x " & FormatCurrency(tmpSch.HourlyPay) & "/hr = " & FormatCurrency(tmpHourlyPay), "")
-				tmpSch.ScheduleId = IsIntNullOrEmpty(reader("ScheduleId"), 0)
+				tmpSch.ScheduleId = IntOrDefault(reader("ScheduleId"), 0)
 				tmpSch.ShiftId = 0
-				tmpSch.PermissionId = IsIntNullOrEmpty(reader("PermissionId"), 0)
+				tmpSch.PermissionId = IntOrDefault(reader("PermissionId"), 0)
 				tmpSch.PermissionText = permissionsList.Where(Function(x) x.PermissionId = tmpSch.PermissionId) _
 												.Select(Function(x) x.Permission1).FirstOrDefault()
 				tmpSch.ShiftDescriptionText = tmpText
-				tmpSch.Notes = IsStringNullOrEmpty(reader("Notes"), "")
+				tmpSch.Notes = StringOrDefault(reader("Notes"), "")
 
 				result.ScheduleList.Add(tmpSch)
 				result.ScheduleGridUpdateList.Add(schItem)

@@ -66,7 +66,7 @@ Namespace TimeClock
                     Cm.Parameters.AddWithValue("@DayOfWeek", dayOfWeek)
                     Dr = Await Cm.ExecuteReaderAsync()
                     While Await Dr.ReadAsync
-                        Dim breaks As List(Of TimeSheetBreak) = Await GetTimeSheetBreaks(DbHelpers.IsIntNullOrEmpty(Dr("TimeSheetId"), 0))
+                        Dim breaks As List(Of TimeSheetBreak) = Await GetTimeSheetBreaks(DbHelpers.IntOrDefault(Dr("TimeSheetId"), 0))
                         Dim deductBreakMinutes As Integer = 0
                         'subtract break time from shift hour total
                         For Each pi As TimeSheetBreak In breaks
@@ -141,7 +141,7 @@ Namespace TimeClock
                 Cm.Parameters.AddWithValue("@UserId", userId)
                 Dim Dr As SqlDataReader = Await Cm.ExecuteReaderAsync()
                 While Await Dr.ReadAsync
-                    tips = DbHelpers.IsDoubleNullOrEmpty(Dr("SumOfGratuityAmount"), 0)
+                    tips = DbHelpers.DoubleOrDefault(Dr("SumOfGratuityAmount"), 0)
                 End While
                 Cm.Dispose()
                 Dr.Close()

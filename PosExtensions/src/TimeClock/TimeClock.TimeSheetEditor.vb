@@ -69,7 +69,7 @@ Partial Public Class TimeClock
                 timeSheet.EndBank = Convert.ToDouble(reader("EndBank"))
                 timeSheet.HouseBank = Convert.ToBoolean(reader("HouseBank"))
                 timeSheet.LaborCost = Convert.ToDouble(reader("LaborCost"))
-                timeSheet.ThirdPartyId = DbHelpers.IsStringNullOrEmpty(reader("ThirdPartyId"))
+                timeSheet.ThirdPartyId = DbHelpers.StringOrDefault(reader("ThirdPartyId"))
                 timeSheet.OTHours1 = Convert.ToDouble(reader("OTHours1"))
                 timeSheet.OTHours2 = Convert.ToDouble(reader("OTHours2"))
                 ' An open shift is measured up to Now, so its duration grows on each load. A shift
@@ -79,7 +79,7 @@ Partial Public Class TimeClock
                 timeSheet.ClockOutText = If(DbHelpers.IsDBNullStd(reader("ShiftEnd")), stillClockedInText, clockOutText & ": " & Convert.ToDateTime(reader("ShiftEnd")).ToShortDateString & " " & Convert.ToDateTime(reader("ShiftEnd")).ToShortTimeString)
                 ' A missing ShiftEnd is stored as ShiftStart, so ClockOutText, not ShiftEnd, is
                 ' what marks an open shift.
-                timeSheet.ShiftEnd = DbHelpers.IsDateNullOrEmpty(reader("ShiftEnd"), CDate(timeSheet.ShiftStart))
+                timeSheet.ShiftEnd = DbHelpers.DateOrDefault(reader("ShiftEnd"), CDate(timeSheet.ShiftStart))
                 ' FirstOrDefault yields Nothing when the permission id is not in the list, leaving
                 ' only the duration text.
                 timeSheet.PermissionText = permissionsList.Where(Function(x) x.PermissionId = timeSheet.PermissionId).Select(Function(x) x.Permission1).FirstOrDefault & " " & timeSheet.DurationText

@@ -24,27 +24,27 @@ Partial Public Class TimeClock
             ' values.
             While Await rst.ReadAsync
                 With tm
-                    .TimeSheetID = DbHelpers.IsIntNullOrEmpty(rst("TimeSheetID"), 0)
-                    .UserId = DbHelpers.IsIntNullOrEmpty(rst("UserId"), 0)
-                    .PermissionId = DbHelpers.IsIntNullOrEmpty(rst("PermissionId"), 0)
+                    .TimeSheetID = DbHelpers.IntOrDefault(rst("TimeSheetID"), 0)
+                    .UserId = DbHelpers.IntOrDefault(rst("UserId"), 0)
+                    .PermissionId = DbHelpers.IntOrDefault(rst("PermissionId"), 0)
                     ' A null ShiftStart or ShiftEnd becomes the current local time, so a shift
                     ' with no end reads as ending now.
-                    .ShiftStart = DbHelpers.IsDateNullOrEmpty(rst("ShiftStart"), DateAndTime.Now)
-                    .ShiftEnd = DbHelpers.IsDateNullOrEmpty(rst("ShiftEnd"), DateAndTime.Now)
+                    .ShiftStart = DbHelpers.DateOrDefault(rst("ShiftStart"), DateAndTime.Now)
+                    .ShiftEnd = DbHelpers.DateOrDefault(rst("ShiftEnd"), DateAndTime.Now)
                     ' A null cash drawer falls back to drawer 1, not 0.
-                    .CashDrawerId = DbHelpers.IsIntNullOrEmpty(rst("CashDrawerId"), 1)
-                    .GratuitiesCash = DbHelpers.IsDoubleNullOrEmpty(rst("GratuitiesCash"), 0)
-                    .GratuitiesNonCash = DbHelpers.IsDoubleNullOrEmpty(rst("GratuitiesNonCash"), 0)
-                    .UseBank = DbHelpers.IsBoolNullOrEmpty(rst("UseBank"), False)
-                    .StartBank = DbHelpers.IsDoubleNullOrEmpty(rst("StartBank"), 0)
-                    .EndBank = DbHelpers.IsDoubleNullOrEmpty(rst("EndBank"), 0)
-                    .HouseBank = DbHelpers.IsBoolNullOrEmpty(rst("HouseBank"), False)
-                    .PayType = DbHelpers.IsIntNullOrEmpty(rst("PayType"), 0)
-                    .HourlyPay = DbHelpers.IsDoubleNullOrEmpty(rst("HourlyPay"), 0)
-                    .OTHours1 = DbHelpers.IsDoubleNullOrEmpty(rst("OTHours1"), 0)
-                    .OTHours2 = DbHelpers.IsDoubleNullOrEmpty(rst("OTHours2"), 0)
-                    .LaborCost = DbHelpers.IsDoubleNullOrEmpty(rst("LaborCost"), 0)
-                    .IsClockedOut = DbHelpers.IsBoolNullOrEmpty(rst("IsClockedOut"), False)
+                    .CashDrawerId = DbHelpers.IntOrDefault(rst("CashDrawerId"), 1)
+                    .GratuitiesCash = DbHelpers.DoubleOrDefault(rst("GratuitiesCash"), 0)
+                    .GratuitiesNonCash = DbHelpers.DoubleOrDefault(rst("GratuitiesNonCash"), 0)
+                    .UseBank = DbHelpers.BoolOrDefault(rst("UseBank"), False)
+                    .StartBank = DbHelpers.DoubleOrDefault(rst("StartBank"), 0)
+                    .EndBank = DbHelpers.DoubleOrDefault(rst("EndBank"), 0)
+                    .HouseBank = DbHelpers.BoolOrDefault(rst("HouseBank"), False)
+                    .PayType = DbHelpers.IntOrDefault(rst("PayType"), 0)
+                    .HourlyPay = DbHelpers.DoubleOrDefault(rst("HourlyPay"), 0)
+                    .OTHours1 = DbHelpers.DoubleOrDefault(rst("OTHours1"), 0)
+                    .OTHours2 = DbHelpers.DoubleOrDefault(rst("OTHours2"), 0)
+                    .LaborCost = DbHelpers.DoubleOrDefault(rst("LaborCost"), 0)
+                    .IsClockedOut = DbHelpers.BoolOrDefault(rst("IsClockedOut"), False)
                 End With
             End While
             sqlComm.Dispose()

@@ -153,7 +153,7 @@ Namespace Utilities
                 RS = Await cmd.ExecuteReaderAsync()
 
                 While (Await RS.ReadAsync())
-                    Id = DbHelpers.IsIntNullOrEmpty(RS.Item("SettingId"), 0)
+                    Id = DbHelpers.IntOrDefault(RS.Item("SettingId"), 0)
                 End While
 
                 cmd.Dispose()
@@ -201,7 +201,7 @@ Namespace Utilities
                 RS = Await cmd.ExecuteReaderAsync()
 
                 While (Await RS.ReadAsync())
-                    Id = DbHelpers.IsIntNullOrEmpty(RS.Item("SettingId"), 0)
+                    Id = DbHelpers.IntOrDefault(RS.Item("SettingId"), 0)
                 End While
 
                 cmd.Dispose()
@@ -283,7 +283,7 @@ Namespace Utilities
                 RS = Await cmd.ExecuteReaderAsync()
 
                 While (Await RS.ReadAsync())
-                    Id = DbHelpers.IsIntNullOrEmpty(RS.Item("SettingId"), 0)
+                    Id = DbHelpers.IntOrDefault(RS.Item("SettingId"), 0)
                 End While
 
                 cmd.Dispose()
@@ -502,7 +502,7 @@ Namespace Utilities
                 RS = Await cmd.ExecuteReaderAsync()
 
                 While (Await RS.ReadAsync())
-                    If DbHelpers.IsIntNullOrEmpty(RS.Item("TicketId"), 0) > 0 Then
+                    If DbHelpers.IntOrDefault(RS.Item("TicketId"), 0) > 0 Then
                         HasTransactions = True : Exit While
                     End If
                 End While
@@ -976,8 +976,8 @@ Namespace Utilities
                 Dim fName As String, lName As String
 
                 While (Await DBdr.ReadAsync())
-                    fName = DbHelpers.IsStringNullOrEmpty(DBdr.Item("FirstName"), String.Empty)
-                    lName = DbHelpers.IsStringNullOrEmpty(DBdr.Item("LastName"), String.Empty)
+                    fName = DbHelpers.StringOrDefault(DBdr.Item("FirstName"), String.Empty)
+                    lName = DbHelpers.StringOrDefault(DBdr.Item("LastName"), String.Empty)
                     If fName.Length > 0 Then TempStr = fName
                     If lName.Length > 0 Then TempStr &= " " & Left(lName, 1)
                 End While
@@ -1014,8 +1014,8 @@ Namespace Utilities
 
                 Dim fName As String, lName As String
                 While (Await DBdr.ReadAsync())
-                    fName = DbHelpers.IsStringNullOrEmpty(DBdr.Item("FirstName"), String.Empty)
-                    lName = DbHelpers.IsStringNullOrEmpty(DBdr.Item("LastName"), String.Empty)
+                    fName = DbHelpers.StringOrDefault(DBdr.Item("FirstName"), String.Empty)
+                    lName = DbHelpers.StringOrDefault(DBdr.Item("LastName"), String.Empty)
                     If fName.Length > 0 Then TempStr = fName
                     If lName.Length > 0 Then TempStr &= " " & lName
                 End While
@@ -1053,8 +1053,8 @@ Namespace Utilities
                 Dim fName As String, lName As String
 
                 While (Await DBdr.ReadAsync())
-                    fName = DbHelpers.IsStringNullOrEmpty(DBdr.Item("FirstName"), String.Empty)
-                    lName = DbHelpers.IsStringNullOrEmpty(DBdr.Item("LastName"), String.Empty)
+                    fName = DbHelpers.StringOrDefault(DBdr.Item("FirstName"), String.Empty)
+                    lName = DbHelpers.StringOrDefault(DBdr.Item("LastName"), String.Empty)
                     If fName.Length > 0 Then TempStr = fName
                     If lName.Length > 0 Then TempStr &= " " & lName
                 End While
@@ -1127,8 +1127,8 @@ Namespace Utilities
                 Dim fName As String, lName As String
 
                 While (Await RS.ReadAsync())
-                    fName = DbHelpers.IsStringNullOrEmpty(RS.Item("FirstName"), String.Empty)
-                    lName = DbHelpers.IsStringNullOrEmpty(RS.Item("LastName"), String.Empty)
+                    fName = DbHelpers.StringOrDefault(RS.Item("FirstName"), String.Empty)
+                    lName = DbHelpers.StringOrDefault(RS.Item("LastName"), String.Empty)
                     If fName.Length > 0 Then TempStr = fName
                     If lName.Length > 0 Then TempStr &= " " & Left(lName, 1)
                 End While

@@ -44,29 +44,29 @@ Partial Public Class DatabaseVersionCheck
 					Dim dr As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync
 					Do While Await dr.ReadAsync
 
-						Dim FirstName As String = IsStringNullOrEmpty(dr("FirstName"), "")
-						Dim LastName As String = IsStringNullOrEmpty(dr("LastName"), "")
+						Dim FirstName As String = StringOrDefault(dr("FirstName"), "")
+						Dim LastName As String = StringOrDefault(dr("LastName"), "")
 						' Apostrophes are removed from these fields. Email, ReasonBlocked and
 						' LoyaltyCardTrack instead double them and so keep them.
-						Dim UserDefinedField1 As String = IsStringNullOrEmpty(dr("UserDefinedField1"), "").Replace("'", "")
-						Dim UserDefinedField2 As String = IsStringNullOrEmpty(dr("UserDefinedField2"), "").Replace("'", "")
-						Dim UserDefinedField3 As String = IsStringNullOrEmpty(dr("UserDefinedField3"), "").Replace("'", "")
+						Dim UserDefinedField1 As String = StringOrDefault(dr("UserDefinedField1"), "").Replace("'", "")
+						Dim UserDefinedField2 As String = StringOrDefault(dr("UserDefinedField2"), "").Replace("'", "")
+						Dim UserDefinedField3 As String = StringOrDefault(dr("UserDefinedField3"), "").Replace("'", "")
 
 						Query = "Update CustomerDetails Set "
 						Query &= "LastName = '" & LastName & "', "
 						Query &= "FirstName = '" & FirstName & "', "
-						Query &= "Email = '" & IsStringNullOrEmpty(dr("EmailAddress"), "").Replace("'", "''") & "', "
+						Query &= "Email = '" & StringOrDefault(dr("EmailAddress"), "").Replace("'", "''") & "', "
 						' A null SendOffers becomes True. The other bit flags default to False.
-						Query &= "SendOffers = " & IsBoolNullOrEmpty(dr("SendOffers"), True) & ", "
-						Query &= "TaxExempt = " & IsBoolNullOrEmpty(dr("TaxExempt"), False) & ", "
+						Query &= "SendOffers = " & BoolOrDefault(dr("SendOffers"), True) & ", "
+						Query &= "TaxExempt = " & BoolOrDefault(dr("TaxExempt"), False) & ", "
 						Query &= "UserDefinedField1 = '" & UserDefinedField1 & "', "
 						Query &= "UserDefinedField2 = '" & UserDefinedField2 & "', "
 						Query &= "UserDefinedField3 = '" & UserDefinedField3 & "', "
-						Query &= "IsBlocked = " & IsBoolNullOrEmpty(dr("IsBlocked"), False) & ", "
-						Query &= "ReasonBlocked = '" & IsStringNullOrEmpty(dr("ReasonBlocked"), "").Replace("'", "''") & "', "
-						Query &= "LoyaltyCardTrack = '" & IsStringNullOrEmpty(dr("LoyaltyCardTrack"), "").Replace("'", "''") & "' "
+						Query &= "IsBlocked = " & BoolOrDefault(dr("IsBlocked"), False) & ", "
+						Query &= "ReasonBlocked = '" & StringOrDefault(dr("ReasonBlocked"), "").Replace("'", "''") & "', "
+						Query &= "LoyaltyCardTrack = '" & StringOrDefault(dr("LoyaltyCardTrack"), "").Replace("'", "''") & "' "
 						' A null CustomerId becomes 0, so that update targets CustomerId = 0.
-						Query &= "Where CustomerId = " & IsIntNullOrEmpty(dr("CustomerId"), 0)
+						Query &= "Where CustomerId = " & IntOrDefault(dr("CustomerId"), 0)
 						UpdateList.Add(Query)
 					Loop
 					dr.Close()
@@ -94,9 +94,9 @@ Partial Public Class DatabaseVersionCheck
 
 						' Accounts are repointed here, before CustomerDetails.CustomerId and the
 						' old Customers table are dropped below.
-						Dim id As Integer = Await GetNewCustomerId(IsIntNullOrEmpty(dr("CustomerId"), 0))
+						Dim id As Integer = Await GetNewCustomerId(IntOrDefault(dr("CustomerId"), 0))
 
-						Query = "Update CustomerAccounts Set CustomerId = " & id & " Where CustomerAccountId = " & IsIntNullOrEmpty(dr("CustomerAccountId"), 0)
+						Query = "Update CustomerAccounts Set CustomerId = " & id & " Where CustomerAccountId = " & IntOrDefault(dr("CustomerAccountId"), 0)
 						UpdateList.Add(Query)
 					Loop
 					dr.Close()

@@ -46,18 +46,18 @@ Partial Public Class DatabaseVersionCheck
                         ' loop moves on.
                         Try
                             ' A NULL CustomerId is stored as 0.
-                            intCustomerId = DbHelpers.IsIntNullOrEmpty(rdr("CustomerId"), 0)
-                            strDistance = DbHelpers.IsStringNullOrEmpty(rdr("Distance"), "")
-                            strDuration = DbHelpers.IsStringNullOrEmpty(rdr("Duration"), "")
-                            strGeoCode = DbHelpers.IsStringNullOrEmpty(rdr("Geocode"), "")
+                            intCustomerId = DbHelpers.IntOrDefault(rdr("CustomerId"), 0)
+                            strDistance = DbHelpers.StringOrDefault(rdr("Distance"), "")
+                            strDuration = DbHelpers.StringOrDefault(rdr("Duration"), "")
+                            strGeoCode = DbHelpers.StringOrDefault(rdr("Geocode"), "")
 
                             sql = "Insert Into CustomerDetails (CustomerId, StreetNumber, Street, Street2, City, Region, PostalCode, Notes, DeliveryZoneId, Distance, Duration, Geocode) Values( "
-                            sql = sql & intCustomerId.ToString & ", N'" & RemoveApostrophes(DbHelpers.IsStringNullOrEmpty(rdr("NumberStreet"), "")) & "', N'" & RemoveApostrophes(DbHelpers.IsStringNullOrEmpty(rdr("AddressStreet"), ""))
-                            sql = sql & "', N'" & RemoveApostrophes(DbHelpers.IsStringNullOrEmpty(rdr("AddressStreet2"), "")) & "', N'" & RemoveApostrophes(DbHelpers.IsStringNullOrEmpty(rdr("AddressCity"), "")) & "' "
-                            sql = sql & ", N'" & RemoveApostrophes(DbHelpers.IsStringNullOrEmpty(rdr("AddressRegion"), "")) & "', N'" & RemoveApostrophes(DbHelpers.IsStringNullOrEmpty(rdr("AddressPostalCode"), ""))
-                            sql = sql & "', N'" & RemoveApostrophes(DbHelpers.IsStringNullOrEmpty(rdr("AdditionalNotes"), "")) & "' "
+                            sql = sql & intCustomerId.ToString & ", N'" & RemoveApostrophes(DbHelpers.StringOrDefault(rdr("NumberStreet"), "")) & "', N'" & RemoveApostrophes(DbHelpers.StringOrDefault(rdr("AddressStreet"), ""))
+                            sql = sql & "', N'" & RemoveApostrophes(DbHelpers.StringOrDefault(rdr("AddressStreet2"), "")) & "', N'" & RemoveApostrophes(DbHelpers.StringOrDefault(rdr("AddressCity"), "")) & "' "
+                            sql = sql & ", N'" & RemoveApostrophes(DbHelpers.StringOrDefault(rdr("AddressRegion"), "")) & "', N'" & RemoveApostrophes(DbHelpers.StringOrDefault(rdr("AddressPostalCode"), ""))
+                            sql = sql & "', N'" & RemoveApostrophes(DbHelpers.StringOrDefault(rdr("AdditionalNotes"), "")) & "' "
                             ' A NULL DeliveryZoneId becomes zone 1.
-                            sql = sql & ", " & DbHelpers.IsIntNullOrEmpty(rdr("DeliveryZoneId"), 1) & ", '" & RemoveApostrophes(strDistance.ToString) & "', '" & RemoveApostrophes(strDuration.ToString) & "', '" & RemoveApostrophes(strGeoCode.ToString) & "' )"
+                            sql = sql & ", " & DbHelpers.IntOrDefault(rdr("DeliveryZoneId"), 1) & ", '" & RemoveApostrophes(strDistance.ToString) & "', '" & RemoveApostrophes(strDuration.ToString) & "', '" & RemoveApostrophes(strGeoCode.ToString) & "' )"
                             sqlList.Add(sql)
 
                         Catch ex As Exception
@@ -82,17 +82,17 @@ Partial Public Class DatabaseVersionCheck
                     Dim rdr As SqlDataReader = Await cmd.ExecuteReaderAsync()
                     While Await rdr.ReadAsync
                         Try
-                            intCustomerId = DbHelpers.IsIntNullOrEmpty(rdr("CustomerId"), 0)
-                            strDistance = DbHelpers.IsStringNullOrEmpty(rdr("Distance"), "")
-                            strDuration = DbHelpers.IsStringNullOrEmpty(rdr("Duration"), "")
-                            strGeoCode = DbHelpers.IsStringNullOrEmpty(rdr("Geocode"), "")
+                            intCustomerId = DbHelpers.IntOrDefault(rdr("CustomerId"), 0)
+                            strDistance = DbHelpers.StringOrDefault(rdr("Distance"), "")
+                            strDuration = DbHelpers.StringOrDefault(rdr("Duration"), "")
+                            strGeoCode = DbHelpers.StringOrDefault(rdr("Geocode"), "")
 
                             sql = "Insert Into CustomerDetails (CustomerId, StreetNumber, Street, Street2, City, Region, PostalCode, Notes, DeliveryZoneId, Distance, Duration, Geocode) Values( "
-                            sql = sql & intCustomerId.ToString & ", N'" & RemoveApostrophes(DbHelpers.IsStringNullOrEmpty(rdr("AlternateNumberStreet"), "")) & "', N'" & RemoveApostrophes(DbHelpers.IsStringNullOrEmpty(rdr("AlternateAddressStreet"), ""))
-                            sql = sql & "', N'" & RemoveApostrophes(DbHelpers.IsStringNullOrEmpty(rdr("AlternateAddressStreet2"), "")) & "', N'" & RemoveApostrophes(DbHelpers.IsStringNullOrEmpty(rdr("AlternateCity"), "")) & "' "
-                            sql = sql & ", N'" & RemoveApostrophes(DbHelpers.IsStringNullOrEmpty(rdr("AlternateRegion"), "")) & "', N'" & RemoveApostrophes(DbHelpers.IsStringNullOrEmpty(rdr("AlternatePostalCode"), ""))
-                            sql = sql & "', N'" & RemoveApostrophes(DbHelpers.IsStringNullOrEmpty(rdr("AdditionalNotes"), "")) & "' "
-                            sql = sql & ", " & DbHelpers.IsIntNullOrEmpty(rdr("DeliveryZoneId"), 1) & ", '" & RemoveApostrophes(strDistance.ToString) & "', '" & RemoveApostrophes(strDuration.ToString) & "', '" & RemoveApostrophes(strGeoCode.ToString) & "' )"
+                            sql = sql & intCustomerId.ToString & ", N'" & RemoveApostrophes(DbHelpers.StringOrDefault(rdr("AlternateNumberStreet"), "")) & "', N'" & RemoveApostrophes(DbHelpers.StringOrDefault(rdr("AlternateAddressStreet"), ""))
+                            sql = sql & "', N'" & RemoveApostrophes(DbHelpers.StringOrDefault(rdr("AlternateAddressStreet2"), "")) & "', N'" & RemoveApostrophes(DbHelpers.StringOrDefault(rdr("AlternateCity"), "")) & "' "
+                            sql = sql & ", N'" & RemoveApostrophes(DbHelpers.StringOrDefault(rdr("AlternateRegion"), "")) & "', N'" & RemoveApostrophes(DbHelpers.StringOrDefault(rdr("AlternatePostalCode"), ""))
+                            sql = sql & "', N'" & RemoveApostrophes(DbHelpers.StringOrDefault(rdr("AdditionalNotes"), "")) & "' "
+                            sql = sql & ", " & DbHelpers.IntOrDefault(rdr("DeliveryZoneId"), 1) & ", '" & RemoveApostrophes(strDistance.ToString) & "', '" & RemoveApostrophes(strDuration.ToString) & "', '" & RemoveApostrophes(strGeoCode.ToString) & "' )"
                             sqlList.Add(sql)
 
                         Catch ex As Exception

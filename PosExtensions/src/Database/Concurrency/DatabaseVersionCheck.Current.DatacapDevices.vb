@@ -17,7 +17,7 @@ Namespace Database.Concurrency
                             ' COUNT always returns exactly one row, so this runs once. A null
                             ' count is read as 0. The setting is only ever turned off here, never
                             ' back on.
-                            If PosExtensions.Common.DbHelpers.IsIntNullOrEmpty(rd(0), 0) = 0 Then
+                            If PosExtensions.Common.DbHelpers.IntOrDefault(rd(0), 0) = 0 Then
                                 SettingsHelpers.RegistryHelpers.RegWrite("DataService", "OnlineOrderingEnabled", "0")
                             End If
                         End While

@@ -56,7 +56,7 @@ Partial Public Class DatabaseVersionCheck
                         Dim randomIndex As Integer = generator.Next(colors.Count())
                         Dim randomItem As String = colors(randomIndex)
 
-                        sql = "Update Permissions Set ColorCode = '" & randomItem & "' Where PermissionId = " & IsIntNullOrEmpty(dr("PermissionId"), 0)
+                        sql = "Update Permissions Set ColorCode = '" & randomItem & "' Where PermissionId = " & IntOrDefault(dr("PermissionId"), 0)
                         Await mAdo.SqlExecuteAsync(sql)
                     End While
                     dr.Close()

@@ -66,7 +66,7 @@ Partial Public Class DatabaseVersionCheck
                 Using sqlCmd As New SqlCommand(query, conn)
                     Dim ccr = Await sqlCmd.ExecuteReaderAsync
                     While Await ccr.ReadAsync
-                        If PosExtensions.Common.DbHelpers.IsIntNullOrEmpty(ccr.Item(0)) Then Continue While
+                        If PosExtensions.Common.DbHelpers.IntOrDefault(ccr.Item(0)) Then Continue While
                         query = "Update LocationSettingsBoolean Set SettingValue = 0 Where SettingKey = 'CallCenterEnabled'"
                         Await mAdo.SqlExecuteAsync(query)
                     End While

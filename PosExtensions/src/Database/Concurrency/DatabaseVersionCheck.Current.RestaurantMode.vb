@@ -17,7 +17,7 @@ Partial Public Class DatabaseVersionCheck
             cn.Open()
             Dim reader As SqlClient.SqlDataReader = Await New SqlClient.SqlCommand(sql, cn).ExecuteReaderAsync()
             While Await reader.ReadAsync()
-                imageIdValue = Common.DbHelpers.IsIntNullOrEmpty(reader("ImageId"), 0)
+                imageIdValue = Common.DbHelpers.IntOrDefault(reader("ImageId"), 0)
             End While
             reader.Close()
             cn.Close()

@@ -38,7 +38,7 @@ Partial Public Class DatabaseVersionCheck
                     ' With several matching rows the last one read wins; with none the result
                     ' stays 0.
                     Do While Await dr.ReadAsync
-                        returnValue = IsIntNullOrEmpty(dr("CustomerDetailsId"), 0)
+                        returnValue = IntOrDefault(dr("CustomerDetailsId"), 0)
                     Loop
                     dr.Close()
                     Return returnValue

@@ -50,9 +50,9 @@ Partial Public Class DatabaseVersionCheck
                 Using cmd As New SqlCommand(qry, cn)
                     Dim rs As SqlDataReader = Await cmd.ExecuteReaderAsync
                     While Await rs.ReadAsync
-                        Dim customerId = DbHelpers.IsIntNullOrEmpty(rs!CustomerId, 0)
+                        Dim customerId = DbHelpers.IntOrDefault(rs!CustomerId, 0)
                         If Not lstCustomer.Contains(customerId) Then
-                            Dim dtSince = MiscUtilities.MakeUSDate(DbHelpers.IsDateNullOrEmpty(rs!TimeDateStamp, Now)).ToString
+                            Dim dtSince = MiscUtilities.MakeUSDate(DbHelpers.DateOrDefault(rs!TimeDateStamp, Now)).ToString
                             ' Only the first row read for each customer sets the date; later rows
                             ' for that customer are skipped, and a null CustomerId is treated as
                             ' 0.

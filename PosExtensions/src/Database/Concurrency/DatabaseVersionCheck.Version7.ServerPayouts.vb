@@ -67,8 +67,8 @@ Namespace Database.Concurrency
 
                         Do While Await reader.ReadAsync()
 
-                            Dim customerId As Integer = DbHelpers.IsIntNullOrEmpty(reader("CustomerId"), 0)
-                            ticketId = DbHelpers.IsIntNullOrEmpty(reader("TicketId"), 0)
+                            Dim customerId As Integer = DbHelpers.IntOrDefault(reader("CustomerId"), 0)
+                            ticketId = DbHelpers.IntOrDefault(reader("TicketId"), 0)
                             custId = Await _customerInfo.CustomerDetailsIdFromCustomerId(customerId)
 
                             Dim sqlText As String = "Update Tickets Set CustomerDetailsId = " & custId & " Where TicketId = " & ticketId.ToString()

@@ -93,9 +93,9 @@ Partial Public Class ManagerCashDrawers
             Dim rdr As SqlDataReader = Await command.ExecuteReaderAsync()
             Do While Await rdr.ReadAsync
                 ' An aggregate with no GROUP BY always returns exactly one row. Its sum is NULL
-                ' when no log rows match, so the value passes through IsDoubleNullOrEmpty with a
+                ' when no log rows match, so the value passes through DoubleOrDefault with a
                 ' 0.0 fallback.
-                depositsOffsetTotal = IsDoubleNullOrEmpty(rdr("SumOfDepositsOffset"), 0.0)
+                depositsOffsetTotal = DoubleOrDefault(rdr("SumOfDepositsOffset"), 0.0)
             Loop
 
             command.Dispose()

@@ -58,7 +58,7 @@ Namespace Manager.DrawerReset
 
                 ' The aggregate returns exactly one row, so this loop runs once.
                 While Await dataReader.ReadAsync()
-                    cashInDrawer = DbHelpers.IsDoubleNullOrEmpty(dataReader("SumOfAmount"), 0)
+                    cashInDrawer = DbHelpers.DoubleOrDefault(dataReader("SumOfAmount"), 0)
                 End While
 
                 cidCommand.Dispose()

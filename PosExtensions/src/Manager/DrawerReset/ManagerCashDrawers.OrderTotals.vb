@@ -71,7 +71,7 @@ Namespace Manager.DrawerReset
 				Do While Await dataReader.ReadAsync()
 					' SUM returns a single row, which is NULL when no tickets match, so it maps to
 					' 0.
-					totalAmount = DbHelpers.IsDoubleNullOrEmpty(dataReader.Item("TotalSales"), 0.0R)
+					totalAmount = DbHelpers.DoubleOrDefault(dataReader.Item("TotalSales"), 0.0R)
 				Loop
 
                 cmdS.Dispose()
@@ -104,7 +104,7 @@ Namespace Manager.DrawerReset
                 Dim cmdS As New SqlCommand(strSql, connection)
                 dataReader = Await cmdS.ExecuteReaderAsync()
 				Do While Await dataReader.ReadAsync()
-					totalAmount = DbHelpers.IsDoubleNullOrEmpty(dataReader.Item("TotalSales"), 0.0R)
+					totalAmount = DbHelpers.DoubleOrDefault(dataReader.Item("TotalSales"), 0.0R)
 				Loop
                 cmdS.Dispose()
                 dataReader.Close()
@@ -135,7 +135,7 @@ Namespace Manager.DrawerReset
 				Do While Await dataReader.ReadAsync()
 					' Payouts are stored as negative amounts, so one sum gives the net. For
 					' example, drops of 100 and 50 and a payout of -30 give 120.
-					totalAmount += DbHelpers.IsDoubleNullOrEmpty(dataReader.Item("Amount"), 0.0R)
+					totalAmount += DbHelpers.DoubleOrDefault(dataReader.Item("Amount"), 0.0R)
 				Loop
                 cmdS.Dispose()
                 dataReader.Close()

@@ -41,7 +41,7 @@ Partial Public Class ManagerCashDrawers
             Dim Cmd As New SqlClient.SqlCommand(sql, Cn)
             Dim Dr As SqlClient.SqlDataReader = Await Cmd.ExecuteReaderAsync()
             While Await Dr.ReadAsync()
-                resetId = PosExtensions.Common.DbHelpers.IsIntNullOrEmpty(Dr("DrawerResetId"), 0)
+                resetId = PosExtensions.Common.DbHelpers.IntOrDefault(Dr("DrawerResetId"), 0)
             End While
             Cmd.Dispose()
             Dr.Close()
@@ -93,7 +93,7 @@ Partial Public Class ManagerCashDrawers
             Dim cmd As New SqlClient.SqlCommand(sqlString, cn)
             Dim dr As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync()
             While Await dr.ReadAsync()
-                ticketsTotal = PosExtensions.Common.DbHelpers.IsDoubleNullOrEmpty(dr("TicketsTotal"), 0)
+                ticketsTotal = PosExtensions.Common.DbHelpers.DoubleOrDefault(dr("TicketsTotal"), 0)
             End While
             cmd.Dispose()
             dr.Close()
@@ -131,7 +131,7 @@ Partial Public Class ManagerCashDrawers
             Dim cmd As New SqlClient.SqlCommand(sqlString, cn)
             Dim dr As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync()
             While Await dr.ReadAsync()
-                ticketsTotal = PosExtensions.Common.DbHelpers.IsDoubleNullOrEmpty(dr("TicketsTotal"), 0)
+                ticketsTotal = PosExtensions.Common.DbHelpers.DoubleOrDefault(dr("TicketsTotal"), 0)
             End While
             cmd.Dispose()
             dr.Close()

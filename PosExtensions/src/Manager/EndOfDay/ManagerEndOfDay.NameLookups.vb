@@ -38,7 +38,7 @@ Partial Public Class ManagerEndOfDay
             While Await rdr.ReadAsync
                 ' SUM always returns one row, and it is NULL when no ticket matches, so it is
                 ' turned into 0 here.
-                SumOfRefunds = PosExtensions.Common.DbHelpers.IsDoubleNullOrEmpty(rdr("SumOfRefunds"), 0)
+                SumOfRefunds = PosExtensions.Common.DbHelpers.DoubleOrDefault(rdr("SumOfRefunds"), 0)
             End While
             Cmd.Dispose()
             rdr.Close()
@@ -71,7 +71,7 @@ Partial Public Class ManagerEndOfDay
             While Await rdr.ReadAsync
                 Dim rdrValue As Object = rdr("DiscountName")
                 Dim defaultString As String = Await _translations.TranStr(eScreenID.diGeneral, "MISC")
-                Discount = DbHelpers.IsStringNullOrEmpty(rdrValue, defaultString)
+                Discount = DbHelpers.StringOrDefault(rdrValue, defaultString)
             End While
             Cmd.Dispose()
             rdr.Close()

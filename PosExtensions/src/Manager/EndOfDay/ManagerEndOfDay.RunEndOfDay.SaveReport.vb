@@ -22,7 +22,7 @@ Namespace Manager.EndOfDay
                   Using reader = Await cmd.ExecuteReaderAsync()
                      If reader IsNot Nothing Then
                         While Await reader.ReadAsync
-                           Return IsIntNullOrEmpty(reader("LogId"))
+                           Return IntOrDefault(reader("LogId"))
                         End While
                      End If
                   End Using
@@ -71,8 +71,8 @@ Namespace Manager.EndOfDay
             Dim cmd As New SqlCommand(sql, cn)
             Dim reader As SqlDataReader = Await cmd.ExecuteReaderAsync
             While Await reader.ReadAsync
-               Dim inventoryItemId = IsIntNullOrEmpty(reader("InventoryItemId"))
-               Dim sumOfQtyRemaining = IsDoubleNullOrEmpty(reader("SumOfQtyRemaining"))
+               Dim inventoryItemId = IntOrDefault(reader("InventoryItemId"))
+               Dim sumOfQtyRemaining = DoubleOrDefault(reader("SumOfQtyRemaining"))
                sql = "Insert Into InventoryDailyTotals (InventoryItemId, Total, EndOfDayId, TimeDateStamp, IsSynced, RowGuid) Values ("
                sql &= inventoryItemId & ", " & Str(sumOfQtyRemaining) & ", " & endOfDayId & ", GetDate(), 0, NewId())"
                ' Each insert is separate and nothing wraps them in a transaction, so an error

@@ -101,7 +101,7 @@ Namespace Manager.EndOfDay
                     Do While Await dr.ReadAsync
                         ' The ungrouped SUM returns one row, which is NULL when no ticket matches,
                         ' so 0 is passed as the fallback.
-                        mySum = DbHelpers.IsDoubleNullOrEmpty(dr("SumOfDeliveryCharges"), 0)
+                        mySum = DbHelpers.DoubleOrDefault(dr("SumOfDeliveryCharges"), 0)
                     Loop
                 End If
                 ' A zero total leaves out the whole section instead of printing a zero line.
@@ -140,7 +140,7 @@ Namespace Manager.EndOfDay
                 Dim dr As SqlDataReader = Await cmd.ExecuteReaderAsync
                 If dr.HasRows Then
                     Do While Await dr.ReadAsync
-                        mySum = DbHelpers.IsDoubleNullOrEmpty(dr("SumOfGratuityAmount"), 0)
+                        mySum = DbHelpers.DoubleOrDefault(dr("SumOfGratuityAmount"), 0)
                     Loop
                 End If
                 If mySum > 0 Then

@@ -30,7 +30,7 @@ Partial Public Class ManagerEndOfDay
                 While Await PayReader.ReadAsync
                     ' SUM returns a single row, and that row is NULL when no ticket matches. The
                     ' NULL maps to 0, so the block is left out.
-                    SumOfSurchargeAmount = DbHelpers.IsDoubleNullOrEmpty(PayReader("SumOfSurchargeAmount"), 0)
+                    SumOfSurchargeAmount = DbHelpers.DoubleOrDefault(PayReader("SumOfSurchargeAmount"), 0)
                 End While
                 If (SumOfSurchargeAmount > 0) Then
                     Rpt &= vbCr & MiniReportFormat.SubreportHeader(Await _translations.TranStr(eScreenID.RptHeaders, "SURCHARGES")) & vbCr

@@ -37,7 +37,7 @@ Partial Public Class ManagerEndOfDay
 			Do While Await sqlDr.ReadAsync
 				' The query has no GROUP BY, so it returns one row; with no matching tickets the
 				' sums are NULL, read here as 0, and the section stays empty.
-				If DbHelpers.IsDoubleNullOrEmpty(sqlDr.Item("SumOfSubtotal"), 0) > 0 Then
+				If DbHelpers.DoubleOrDefault(sqlDr.Item("SumOfSubtotal"), 0) > 0 Then
 					taxCollectedStr += vbCr & SubreportHeader(Await _translations.TranStr(eScreenID.EndOfDay, "TAX COLLECTED")) & vbCr
 					If vatTax = True Then
 						taxCollectedStr += ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.EndOfDay, "SUBTOTAL (LESS TAX)"), FormatCurrency(Convert.ToDouble(sqlDr.Item("SumOfSubtotal")) -
@@ -108,16 +108,16 @@ Partial Public Class ManagerEndOfDay
 					txtType = sqlDr.Item("TransactionType")
 					' Each type adds amount plus cash discount minus card fees, with a NULL
 					' discount or fee taken as 0. Amount 200, discount 5, fees 3 adds 202.
-					totalTx += CDbl(sqlDr.Item("SumOfTxAmount")) + DbHelpers.IsDoubleNullOrEmpty(sqlDr.Item("SumOfCashDiscount"), 0) - DbHelpers.IsDoubleNullOrEmpty(sqlDr.Item("SumOfCreditCardFees"), 0)
+					totalTx += CDbl(sqlDr.Item("SumOfTxAmount")) + DbHelpers.DoubleOrDefault(sqlDr.Item("SumOfCashDiscount"), 0) - DbHelpers.DoubleOrDefault(sqlDr.Item("SumOfCreditCardFees"), 0)
 					transactionsStr += ExpandLineRpt("   " & txtType & "(" & Convert.ToString(sqlDr.Item("CountOfTxID")) & ")", FormatCurrency(sqlDr.Item("SumOfTxAmount"))) & vbCr
 					' The DBNull test comes first so that the comparison only runs on a real
 					' value; a zero sum prints no line.
 					If Not IsDBNull(sqlDr.Item("SumOfCashDiscount")) AndAlso sqlDr.Item("SumOfCashDiscount") > 0 Then
-						transactionsStr += ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.EndOfDay, "CASH DISCOUNTS"), FormatCurrency(DbHelpers.IsDoubleNullOrEmpty(sqlDr.Item("SumOfCashDiscount"), 0))) & vbCr
+						transactionsStr += ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.EndOfDay, "CASH DISCOUNTS"), FormatCurrency(DbHelpers.DoubleOrDefault(sqlDr.Item("SumOfCashDiscount"), 0))) & vbCr
 					End If
 					If Not IsDBNull(sqlDr.Item("SumOfCreditCardFees")) AndAlso sqlDr.Item("SumOfCreditCardFees") > 0 Then
 						' The minus sign matches the fees being subtracted from the total.
-						transactionsStr += ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.EndOfDay, "CREDIT CARD FEES"), "-" & FormatCurrency(DbHelpers.IsDoubleNullOrEmpty(sqlDr.Item("SumOfCreditCardFees"), 0))) & vbCr
+						transactionsStr += ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.EndOfDay, "CREDIT CARD FEES"), "-" & FormatCurrency(DbHelpers.DoubleOrDefault(sqlDr.Item("SumOfCreditCardFees"), 0))) & vbCr
 					End If
 				Loop
 				transactionsStr += ExpandLineRpt(String.Empty, "==========") & vbCr

@@ -32,7 +32,7 @@ Partial Public Class ManagerEndOfDay
 
                 ' An aggregate without GROUP BY always returns exactly one row, holding NULL when
                 ' no ticket matches, so this loop body runs once.
-                sumOfDeliveryCharges = DbHelpers.IsDoubleNullOrEmpty(reader("SumOfDeliveryCharges"), 0.0)
+                sumOfDeliveryCharges = DbHelpers.DoubleOrDefault(reader("SumOfDeliveryCharges"), 0.0)
 
             End While
 
@@ -153,7 +153,7 @@ Partial Public Class ManagerEndOfDay
 
             While Await reader.ReadAsync
 
-                sumOfGratuities = DbHelpers.IsDoubleNullOrEmpty(reader("SumOfGratuities"), 0.0)
+                sumOfGratuities = DbHelpers.DoubleOrDefault(reader("SumOfGratuities"), 0.0)
 
             End While
 
@@ -192,7 +192,7 @@ Partial Public Class ManagerEndOfDay
 
             While Await reader.ReadAsync
 
-                countOfOpenTickets = DbHelpers.IsIntNullOrEmpty(reader("CountOfTicketId"), 0)
+                countOfOpenTickets = DbHelpers.IntOrDefault(reader("CountOfTicketId"), 0)
 
             End While
 

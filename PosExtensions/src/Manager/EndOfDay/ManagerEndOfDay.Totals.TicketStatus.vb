@@ -44,7 +44,7 @@ Partial Public Class ManagerEndOfDay
       While Await count.ReadAsync
         ' SUM returns a single row, which holds NULL when no ticket matches; that case comes back
         ' as 0.0.
-        returnVal = DbHelpers.IsDoubleNullOrEmpty(count!SumOfOpenTickets, 0.0)
+        returnVal = DbHelpers.DoubleOrDefault(count!SumOfOpenTickets, 0.0)
       End While
 
       cmd.Dispose()
@@ -139,7 +139,7 @@ Partial Public Class ManagerEndOfDay
 
       While Await count.ReadAsync
         ' COUNT always yields exactly one row, so this loop runs once.
-        returnValue = DbHelpers.IsIntNullOrEmpty(count!CountOfTicketid, 0)
+        returnValue = DbHelpers.IntOrDefault(count!CountOfTicketid, 0)
       End While
 
       cmd.Dispose()

@@ -22,7 +22,7 @@ Partial Public Class ManagerEndOfDay
             Dim rdr As SqlDataReader = Await mycmd.ExecuteReaderAsync
             ' A COUNT query always returns exactly one row, so this loop runs once.
             While Await rdr.ReadAsync
-                intCount = DbHelpers.IsIntNullOrEmpty(rdr("CountOfTicketId"), 0)
+                intCount = DbHelpers.IntOrDefault(rdr("CountOfTicketId"), 0)
             End While
             mycmd.Dispose()
             rdr.Close()
@@ -56,7 +56,7 @@ Partial Public Class ManagerEndOfDay
             Dim mycmd As New SqlCommand(sql, myconn)
             Dim rdr As SqlDataReader = Await mycmd.ExecuteReaderAsync
             While Await rdr.ReadAsync
-                intCount = DbHelpers.IsIntNullOrEmpty(rdr("CountOfTransactionId"), 0)
+                intCount = DbHelpers.IntOrDefault(rdr("CountOfTransactionId"), 0)
             End While
             mycmd.Dispose()
             rdr.Close()
@@ -88,7 +88,7 @@ Partial Public Class ManagerEndOfDay
             Dim mycmd As New SqlCommand(sql, myconn)
             Dim rdr As SqlDataReader = Await mycmd.ExecuteReaderAsync
             While Await rdr.ReadAsync
-                intCount = DbHelpers.IsIntNullOrEmpty(rdr("CountOfTicketId"), 0)
+                intCount = DbHelpers.IntOrDefault(rdr("CountOfTicketId"), 0)
             End While
             mycmd.Dispose()
             rdr.Close()
@@ -131,7 +131,7 @@ Partial Public Class ManagerEndOfDay
             While Await rdr.ReadAsync
                 ' SUM over no matching rows returns NULL, so the null-aware read with default 0 is
                 ' what yields zero when nothing was voided.
-                sumVoids = DbHelpers.IsDoubleNullOrEmpty(rdr("SumOfVoids"), 0)
+                sumVoids = DbHelpers.DoubleOrDefault(rdr("SumOfVoids"), 0)
             End While
             mycmd.Dispose()
             rdr.Close()
@@ -163,7 +163,7 @@ Partial Public Class ManagerEndOfDay
             Dim mycmd As New SqlCommand(sql, myconn)
             Dim rdr As SqlDataReader = Await mycmd.ExecuteReaderAsync
             While Await rdr.ReadAsync
-                intCount = DbHelpers.IsIntNullOrEmpty(rdr("CountOfTicketId"), 0)
+                intCount = DbHelpers.IntOrDefault(rdr("CountOfTicketId"), 0)
             End While
             mycmd.Dispose()
             rdr.Close()

@@ -25,7 +25,7 @@ Partial Public Class ManagerEndOfDay
             Dim CommandCountOfReceipts As New SqlCommand(Cmd, CnRead)
             Dim RecCountOfReceipts As SqlDataReader = Await CommandCountOfReceipts.ExecuteReaderAsync
             While Await RecCountOfReceipts.ReadAsync
-                CountOfReceipts = DbHelpers.IsIntNullOrEmpty(RecCountOfReceipts("CountOfTicketId"), 0)
+                CountOfReceipts = DbHelpers.IntOrDefault(RecCountOfReceipts("CountOfTicketId"), 0)
             End While
             CommandCountOfReceipts.Dispose()
             RecCountOfReceipts.Close()
@@ -56,7 +56,7 @@ Partial Public Class ManagerEndOfDay
             Dim CommandPaidOut As New SqlCommand(Cmd, CnRead)
             Dim RecPaidOut As SqlDataReader = Await CommandPaidOut.ExecuteReaderAsync
             While Await RecPaidOut.ReadAsync
-                TotalCashPaidOut = DbHelpers.IsDoubleNullOrEmpty(RecPaidOut("SumOfPaidOutAmount"), 0)
+                TotalCashPaidOut = DbHelpers.DoubleOrDefault(RecPaidOut("SumOfPaidOutAmount"), 0)
             End While
             CommandPaidOut.Dispose()
             RecPaidOut.Close()

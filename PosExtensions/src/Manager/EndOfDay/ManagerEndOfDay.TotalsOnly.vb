@@ -67,7 +67,7 @@ Partial Public Class ManagerEndOfDay
             If dataReader.HasRows Then
 
                 While Await dataReader.ReadAsync()
-                    taxValue = DbHelpers.IsStringNullOrEmpty(dataReader(0), "TAX")
+                    taxValue = DbHelpers.StringOrDefault(dataReader(0), "TAX")
                 End While
             End If
 

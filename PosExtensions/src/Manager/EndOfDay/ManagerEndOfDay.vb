@@ -25,7 +25,7 @@ Namespace Manager.EndOfDay
                 ' An aggregate with no GROUP BY yields exactly one row, so this loop body runs
                 ' once.
                 Do While Await dr.ReadAsync
-                    retVal = Common.DbHelpers.IsDoubleNullOrEmpty(dr("SumOfSubtotal"), 0.0)
+                    retVal = Common.DbHelpers.DoubleOrDefault(dr("SumOfSubtotal"), 0.0)
                 Loop
                 command.Dispose()
                 dr.Close()
@@ -58,7 +58,7 @@ Namespace Manager.EndOfDay
                 command = New SqlCommand(sql, con)
                 dr = Await command.ExecuteReaderAsync()
                 Do While Await dr.ReadAsync
-                    retVal = Common.DbHelpers.IsDoubleNullOrEmpty(dr("SumOfSurcharges"), 0.0)
+                    retVal = Common.DbHelpers.DoubleOrDefault(dr("SumOfSurcharges"), 0.0)
                 Loop
                 command.Dispose()
                 dr.Close()
@@ -132,7 +132,7 @@ Namespace Manager.EndOfDay
                 command = New SqlCommand(sql, con)
                 dr = Await command.ExecuteReaderAsync()
                 Do While Await dr.ReadAsync
-                    retVal = Common.DbHelpers.IsDoubleNullOrEmpty(dr("SumOfTax"), 0.0)
+                    retVal = Common.DbHelpers.DoubleOrDefault(dr("SumOfTax"), 0.0)
                 Loop
                 command.Dispose()
                 dr.Close()
@@ -163,7 +163,7 @@ Namespace Manager.EndOfDay
                 command = New SqlCommand(sql, con)
                 dr = Await command.ExecuteReaderAsync()
                 Do While Await dr.ReadAsync
-                    retVal = Common.DbHelpers.IsIntNullOrEmpty(dr("CountOfTicketId"), 0)
+                    retVal = Common.DbHelpers.IntOrDefault(dr("CountOfTicketId"), 0)
                 Loop
                 command.Dispose()
                 dr.Close()
