@@ -401,14 +401,15 @@ namespace LanviVel.Views.OrderEntry
         private void SetViewModel()
         {
             // The as-cast gives null when BindingContext is not an OrderEntryViewModel, and
-            // InitView then dereferences the result.
+            // InitView then leaves the OrderTypes binding in charge.
             _viewModel = BindingContext as OrderEntryViewModel;
             InitView();
         }
 
         private void InitView()
         {
-            cvOrderTypes.ItemsSource = _viewModel.OrderTypes;
+            if (_viewModel != null)
+                cvOrderTypes.ItemsSource = _viewModel.OrderTypes;
         }
         #endregion
     
