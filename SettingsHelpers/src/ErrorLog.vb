@@ -142,6 +142,11 @@ Public Class ErrorLog
 
         Try
             Dim strPwd As String = ""
+            Dim builder As New System.Data.Common.DbConnectionStringBuilder()
+            builder.ConnectionString = strConnString
+            Dim pwd As Object = Nothing
+            If builder.TryGetValue("Password", pwd) OrElse builder.TryGetValue("Pwd", pwd) Then strPwd = CStr(pwd)
+            If strPwd.Length = 0 Then Return strConnString
             Return strConnString.Replace(strPwd, "*****")
         Catch ex As Exception
             Return String.Empty
@@ -231,13 +236,14 @@ Public Class ErrorLog
     Private Function PostError(value As String) As Boolean
         Try
             Using httpClient As New Net.Http.HttpClient()
-                Dim requestUri As New Uri("http://cloud.example/api/errorlog/saveerror?value=" & value)
+                Dim requestUri As New Uri("http://cloud.example/api/errorlog/saveerror?value=" & Uri.EscapeDataString(value))
 
-                httpClient.GetAsync(requestUri)
+                Using response As Net.Http.HttpResponseMessage = httpClient.GetAsync(requestUri).Result
+                End Using
             End Using
 
-            ' GetAsync is not awaited, so True means the request was started, not that the
-            ' endpoint accepted it.
+            ' GetAsync is waited for, so True means the endpoint answered, not that it
+            ' accepted the entry.
             Return True
         Catch ex As Exception
             Return False
