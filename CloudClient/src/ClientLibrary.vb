@@ -81,6 +81,7 @@ Public Class ClientLibrary
             client.DefaultRequestHeaders.Accept.Add(
                 New MediaTypeWithQualityHeaderValue("application/x-www-form-urlencoded"))
             Await GetApiToken()
+            Return _tokenInfo.IsValid
 
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
@@ -220,9 +221,12 @@ Public Class ClientLibrary
             Dim response As HttpResponseMessage = Await client.PostAsync(requestPath,
                     New StringContent(request, System.Text.Encoding.UTF8, "application/json"),
                     New CancellationToken()).ConfigureAwait(False)
-            ' Any non-success status raises HttpRequestException, which is reported through
-            ' ShowConnectionError and returns the exception text instead of the body.
-            response.EnsureSuccessStatusCode()
+            ' Statuses 404, 401 and 406 are handled below. Any other non-success status raises
+            ' HttpRequestException, which is reported through ShowConnectionError and returns the
+            ' exception text instead of the body.
+            If response.StatusCode <> HttpStatusCode.NotFound AndAlso response.StatusCode <> 401 AndAlso response.StatusCode <> 406 Then
+                response.EnsureSuccessStatusCode()
+            End If
 
             Dim jsonresults As String = Await response.Content.ReadAsStringAsync()
 

@@ -176,16 +176,14 @@ Public Class ClientLibraryTests
     End Function
 
     <Fact>
-    Public Async Function APostThatIsNotSuccessfulReturnsTheErrorAndShowsAConnectionError() As Task
+    Public Async Function ACardPostThatIsNotFoundReturns404AndShowsTheServiceError() As Task
         Dim client = Await SignedInClient()
         _service.Reply(CInt(HttpStatusCode.NotFound), "{""message"":""no card""}")
 
         Dim result = Await client.PostRequest(DatabaseRoutines.CloudServiceTransactionType.VerifyCard, "api/cards/verify", "{}")
 
-        Assert.DoesNotContain("Code", result)
-        Assert.Contains("404", result)
-        Assert.Equal("Cloud Service Connection Error", _notifications.Single().Title)
-        Assert.Contains(result, _notifications.Single().Message)
+        Assert.Equal("404", result)
+        Assert.Equal("Cloud Service Error", _notifications.Single().Title)
         Assert.Empty(_results)
     End Function
 
