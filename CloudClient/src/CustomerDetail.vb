@@ -85,7 +85,7 @@ Public Class CustomerDetail
 
             trimAmountString = String.Empty
             ' Keeps digits, dots and commas, so "12.5 km" becomes "12.5".
-            For i = 1 To Distance.Length
+            For i = 1 To Len(Distance)
                 If IsNumeric(Mid(Distance, i, 1)) Or Mid(Distance, i, 1) = "." Or Mid(Distance, i, 1) = "," Then
                     trimAmountString &= Mid(Distance, i, 1)
                 End If
