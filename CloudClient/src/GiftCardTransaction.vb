@@ -26,10 +26,10 @@ Public Class GiftCardTransaction
     Public Property [Void]() As Boolean = False
     Public Property VoidUserName() As String
     ''' <summary>
-    ''' Validation requires 5 to 100 characters whether or not Void is set, so an empty or missing
-    ''' reason fails.
+    ''' Validation requires 5 to 100 characters when a reason is given; a missing (Nothing) reason
+    ''' passes.
     ''' </summary>
-    <StringLength(100, MinimumLength:=5, ErrorMessage:="The void reason must be at least 5 characters long."), Required(ErrorMessage:="The void reason is required.")>
+    <StringLength(100, MinimumLength:=5, ErrorMessage:="The void reason must be at least 5 characters long.")>
     Public Property VoidReason() As String
     Public Property IpAddress() As String
     Public Property RowGuid() As Guid
