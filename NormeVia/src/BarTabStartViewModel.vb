@@ -254,8 +254,8 @@ Public Class BarTabStartViewModel
 
   ''' <summary>
   ''' This toggles rather than sets: it flips EditMode to the other field, highlights that field in
-  ''' yellow and enables letter keys only for the name. Entering limit mode always resets the limit
-  ''' to "0", so typed digits append to it.
+  ''' yellow and enables letter keys only for the name. Entering limit mode always empties the limit,
+  ''' so typed digits start a new value.
   ''' </summary>
   Private Sub SetEditMode()
     Try
@@ -267,10 +267,10 @@ Public Class BarTabStartViewModel
         EditMode = eEditMode.BarTabLimit
         LimitFieldBackground = "Yellow"
         NameFieldBackground = "White"
-        ' With a reset of "0" and the four-character cap, the largest limit that can be typed is
-        ' "0999". For example, keys 2 and 5 give "025", shown as 25.00 in the local currency.
-        BarTabLimit = 0
-        BarTabLimitDisplay = FormatCurrency(BarTabLimit)
+        ' With an empty start and the four-character cap, the largest limit that can be typed is
+        ' "9999". For example, keys 2 and 5 give "25", shown as 25.00 in the local currency.
+        BarTabLimit = ""
+        BarTabLimitDisplay = FormatCurrency(0)
       End If
       NonNumericButtonEnabled = EditMode = eEditMode.BarTabName
     Catch ex As Exception
