@@ -172,8 +172,9 @@ Partial Public Class CloudbedsViewModel
             End If
 
         Catch ex As Exception
-            ' Errors are only logged, and no void is sent for the item already posted.
+            ' Errors are logged and shown to the user, and no void is sent for the item already posted.
             WriteErrorLog(ex, "SaveRoomPost")
+            WeakReferenceMessenger.Default.Send(Of NotificationMessageInfo)(New NotificationMessageInfo With {.Message = "Posted to Cloudbeds but the local room charge could not be saved - " & ex.Message, .MessageType = NotificationMessageType.Error, .Title = "Cloudbeds Room Post Error"})
         End Try
     End Function
 
@@ -185,30 +186,30 @@ Partial Public Class CloudbedsViewModel
     Public Async Function PostCustomItem(customItem As CustomItem) As Task(Of PostCustomItemResponse)
         Try
             ''post to /postCustomItem
-            Dim client As New HttpClient()
-            Dim request As New HttpRequestMessage(HttpMethod.Post, New Uri(baseAddress & "postCustomItem"))
-            request.Headers.Add("Authorization", "Bearer " & token)
-            Dim contentString As New MultipartFormDataContent()
-            contentString.Add(New StringContent(customItem.ReservationId), "reservationID")
-            ' Items are sent twice: once as a JSON array in the "items" field and again as the
-            ' indexed fields below. Only the JSON copy carries ItemTaxes.
-            Dim itemsJson As String = JsonConvert.SerializeObject(customItem.Items.ToArray())
-            contentString.Add(New StringContent(itemsJson), "items")
-            For i = 0 To customItem.Items.Count - 1
-                contentString.Add(New StringContent(customItem.Items(i).AppItemId), "items[" + i.ToString() + "][appItemID]")
-                contentString.Add(New StringContent(customItem.Items(i).ItemQuantity.ToString()), "items[" + i.ToString() + "][itemQuantity]")
-                contentString.Add(New StringContent(customItem.Items(i).ItemPrice.ToString()), "items[" + i.ToString() + "][itemPrice]")
-                contentString.Add(New StringContent(customItem.Items(i).ItemName), "items[" + i.ToString() + "][itemName]")
-                contentString.Add(New StringContent(customItem.Items(i).ItemNote), "items[" + i.ToString() + "][itemNote]")
-            Next
-            request.Content = contentString
-            Dim response = Await client.SendAsync(request)
-            Dim responseString = Await response.Content.ReadAsStringAsync()
-            ' The request is logged before the response is parsed.
-            Dim y = Await SaveCloudbedsTransaction(JsonConvert.SerializeObject(contentString), response, responseString, "post-custom-item")
-            ' The body is parsed whatever the HTTP status, so callers go by the Success flag in
-            ' the parsed response, not by the status code.
-            Return JsonConvert.DeserializeObject(Of PostCustomItemResponse)(responseString)
+            Using client As New HttpClient(), request As New HttpRequestMessage(HttpMethod.Post, New Uri(baseAddress & "postCustomItem"))
+                request.Headers.Add("Authorization", "Bearer " & token)
+                Dim contentString As New MultipartFormDataContent()
+                contentString.Add(New StringContent(customItem.ReservationId), "reservationID")
+                ' Items are sent twice: once as a JSON array in the "items" field and again as the
+                ' indexed fields below. Only the JSON copy carries ItemTaxes.
+                Dim itemsJson As String = JsonConvert.SerializeObject(customItem.Items.ToArray())
+                contentString.Add(New StringContent(itemsJson), "items")
+                For i = 0 To customItem.Items.Count - 1
+                    contentString.Add(New StringContent(customItem.Items(i).AppItemId), "items[" + i.ToString() + "][appItemID]")
+                    contentString.Add(New StringContent(customItem.Items(i).ItemQuantity.ToString()), "items[" + i.ToString() + "][itemQuantity]")
+                    contentString.Add(New StringContent(customItem.Items(i).ItemPrice.ToString()), "items[" + i.ToString() + "][itemPrice]")
+                    contentString.Add(New StringContent(customItem.Items(i).ItemName), "items[" + i.ToString() + "][itemName]")
+                    contentString.Add(New StringContent(customItem.Items(i).ItemNote), "items[" + i.ToString() + "][itemNote]")
+                Next
+                request.Content = contentString
+                Dim response = Await client.SendAsync(request)
+                Dim responseString = Await response.Content.ReadAsStringAsync()
+                ' The request is logged before the response is parsed.
+                Dim y = Await SaveCloudbedsTransaction(JsonConvert.SerializeObject(customItem), response, responseString, "post-custom-item")
+                ' The body is parsed whatever the HTTP status, so callers go by the Success flag in
+                ' the parsed response, not by the status code.
+                Return JsonConvert.DeserializeObject(Of PostCustomItemResponse)(responseString)
+            End Using
 
         Catch ex As FileNotFoundException
             ' Only FileNotFoundException is caught here, so network and parse errors reach the
@@ -225,20 +226,20 @@ Partial Public Class CloudbedsViewModel
     Public Async Function PostAdjustment(item As postAdjustmentItemInfo) As Task(Of PostCustomItemResponse)
         Try
             ''post to /postAdjustment
-            Dim client As New HttpClient()
-            Dim request As New HttpRequestMessage(HttpMethod.Post, New Uri(baseAddress & "postAdjustment"))
-            request.Headers.Add("Authorization", "Bearer " & token)
-            Dim contentString As New MultipartFormDataContent()
-            contentString.Add(New StringContent(item.reservationId), "reservationID")
-            contentString.Add(New StringContent(item.type), "type")
-            contentString.Add(New StringContent(item.amount.ToString()), "amount")
-            contentString.Add(New StringContent(item.notes), "notes")
+            Using client As New HttpClient(), request As New HttpRequestMessage(HttpMethod.Post, New Uri(baseAddress & "postAdjustment"))
+                request.Headers.Add("Authorization", "Bearer " & token)
+                Dim contentString As New MultipartFormDataContent()
+                contentString.Add(New StringContent(item.reservationId), "reservationID")
+                contentString.Add(New StringContent(item.type), "type")
+                contentString.Add(New StringContent(item.amount.ToString()), "amount")
+                contentString.Add(New StringContent(item.notes), "notes")
 
-            request.Content = contentString
-            Dim response = Await client.SendAsync(request)
-            Dim responseString = Await response.Content.ReadAsStringAsync()
-            Dim y = Await SaveCloudbedsTransaction(JsonConvert.SerializeObject(contentString), response, responseString, "post-adjustment")
-            Return JsonConvert.DeserializeObject(Of PostCustomItemResponse)(responseString)
+                request.Content = contentString
+                Dim response = Await client.SendAsync(request)
+                Dim responseString = Await response.Content.ReadAsStringAsync()
+                Dim y = Await SaveCloudbedsTransaction(JsonConvert.SerializeObject(item), response, responseString, "post-adjustment")
+                Return JsonConvert.DeserializeObject(Of PostCustomItemResponse)(responseString)
+            End Using
 
         Catch ex As FileNotFoundException
             Return Nothing
