@@ -934,16 +934,18 @@ Partial Public Class CloudbedsViewModel
                 })
             End If
 
-            ' The please-wait panel is shown before the post, and only ShowResponse hides it.
+            ' The please-wait panel is shown before the post, and ShowResponse or the catch below hides it.
             PleaseWaitText = TT_TRANSACTIONINPROGRESS
             PleaseWaitBackground = "Yellow"
             PleaseWaitVisible = True
             ' Exceptions from the post other than FileNotFoundException end in the catch below,
-            ' which only logs.
+            ' which logs them, hides the panel and shows an error notification.
             Dim response As PostCustomItemResponse = Await PostCustomItem(customItem)
             Await ShowResponse(response)
         Catch ex As Exception
             WriteErrorLog(ex, "ProcessRoomCharge")
+            PleaseWaitVisible = False
+            WeakReferenceMessenger.Default.Send(New NotificationMessageInfo With {.Message = ex.Message, .MessageType = NotificationMessageType.Error, .Title = "Room Charge Error"})
         End Try
     End Function
 
