@@ -28,14 +28,15 @@ Public Class DateTimeSelectionViewModel
             MainButtonClickedCommand = New RelayCommand(Of Object)(AddressOf MainButtonClicked)
 
             ' Fields are set directly, so no change notifications fire until CalculateDateTime
-            ' assigns the combined value. Hour comes from Now as 0–23 while SelectedAMPM is still
-            ' 0, so for example 15 stays 3 PM.
+            ' assigns the combined value. Hour comes from Now as 0–23 and is stored as a 12-hour
+            ' button value with SelectedAMPM, so for example 15 becomes 3 PM.
             _SelectedMonth = Now.Month
-            ' This runs before the day is assigned, so _SelectedDayOfMonth is still 0 and the
-            ' same-month branch always yields the current year.
-            _SelectedYear = GetYearFromSelectedMonth()
             _SelectedDayOfMonth = Now.Day
-            _SelectedHour = Now.Hour
+            ' This runs after the day is assigned, so today in this month yields the current year.
+            _SelectedYear = GetYearFromSelectedMonth()
+            Dim CurrentHour As Integer = Now.Hour
+            _SelectedHour = If(CurrentHour Mod 12 = 0, 12, CurrentHour Mod 12)
+            _SelectedAMPM = If(CurrentHour >= 12, 1, 0)
             _SelectedMinute = Now.Minute
             CalculateDateTime()
 
@@ -304,6 +305,7 @@ Public Class DateTimeSelectionViewModel
     Private Sub MonthButtonClicked(MonthID As Integer)
         Try
             SelectedMonth = MonthID
+            SelectedYear = GetYearFromSelectedMonth()
             CalculateDateTime()
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
@@ -381,10 +383,10 @@ Public Class DateTimeSelectionViewModel
             ' gives 15. The 12 check must run before the 24 check, or noon would end up as 0.
             If NewHour = 12 Then NewHour = 0
             If NewHour = 24 Then NewHour = 12
-            ' A day past the end of the month, such as 31 in a 30-day month, makes this
-            ' constructor throw. The catch logs it, and the value and text keep their previous
-            ' state.
-            Dim NewDateTime As Date = New Date(_SelectedYear, _SelectedMonth, _SelectedDayOfMonth, NewHour, _SelectedMinute, 0, 0)
+            ' A day past the end of the month, such as 31 in a 30-day month, is built as the last
+            ' day of that month. The chosen day is kept, so a later month click can still use it.
+            Dim NewDay As Integer = Math.Min(_SelectedDayOfMonth, Date.DaysInMonth(_SelectedYear, _SelectedMonth))
+            Dim NewDateTime As Date = New Date(_SelectedYear, _SelectedMonth, NewDay, NewHour, _SelectedMinute, 0, 0)
             SelectedDateTimeValue = NewDateTime
             ' Invariant culture keeps English day and month names on every device, e.g. "Tue 5 Mar
             ' 3:07 PM". The year is not shown.
@@ -395,15 +397,15 @@ Public Class DateTimeSelectionViewModel
     End Sub
 
     ''' <summary>
-    ''' Called only from the constructor, so later month clicks keep the year chosen then. A month
+    ''' Called from the constructor and after every month click. A month
     ''' before the current one rolls to next year, and the current month rolls only if the day is
-    ''' after today. In October, March gives next year and December gives this year.
+    ''' before today. In October, March gives next year and December gives this year.
     ''' </summary>
     Private Function GetYearFromSelectedMonth() As Integer
         Try
             Dim CalculatedYear As Integer = Now.Year()
             If Now.Month = _SelectedMonth Then ' *************  this is the same month as now
-                If Now.Day >= _SelectedDayOfMonth Then
+                If _SelectedDayOfMonth >= Now.Day Then
                     CalculatedYear = Now.Year
                 Else
                     CalculatedYear = Now.Year + 1
