@@ -63,10 +63,12 @@ Partial Public Class DeliveriesViewModel
             ' The flag must be set before the text update so the button text matches it.
             OpenClosedButtonIsClosed = False
             UpdateOpenClosedButtonText()
+            Return True
         Catch ex As Exception
             ' If one setting fails, the settings after it and the button state below are not
             ' applied.
             ErrorLog.WriteErrorLog(ex)
+            Return False
         End Try
     End Function
 
@@ -103,9 +105,9 @@ Partial Public Class DeliveriesViewModel
             ' Bind list of open deliveries - Updates order summary text
             OpenDeliveries = Await Dataservice.UnsentDeliveriesList()
             For Each item In OpenDeliveries
-                ' A Geocode of Nothing is skipped. Only an empty or blank value, one containing
+                ' A Geocode of Nothing, an empty or blank value, one containing
                 ' "ERROR", or one without a comma triggers a new lookup.
-                If item.CustomerDetails.Geocode IsNot Nothing AndAlso
+                If item.CustomerDetails.Geocode Is Nothing OrElse
                         (Len(Trim(item.CustomerDetails.Geocode)) = 0 Or
                         item.CustomerDetails.Geocode.Contains("ERROR") Or
                         Not item.CustomerDetails.Geocode.Contains(",")) Then
