@@ -115,7 +115,7 @@ Partial Public Class DeliveriesViewModel
 
 
                     If Len(item.Customer.AdditionalNotes) > 0 Then
-                        underBar &= "  " & item.Customer.AdditionalNotes
+                        underBar &= "  " & item.Customer.AdditionalNotes & vbCr
                     End If
 
                     ' underBar is cleared for each order, so each block holds one order. The same
