@@ -493,6 +493,11 @@ Partial Public Class EmployeeMessagesViewModel
 
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
+            WeakReferenceMessenger.Default.Send(New NotificationMessageInfo With {
+                           .Title = "Message Status",
+                           .Message = "Message Not Sent",
+                           .MessageType = NotificationMessageType.Info})
+            Throw
         End Try
     End Function
 
