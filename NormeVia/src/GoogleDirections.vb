@@ -44,7 +44,7 @@ Public Class GoogleDirections
     Public Async Function GetDirections(ByVal apiKey As String) As Task
         Try
             ' Placeholders are filled in order: Origin, Destination, TravelMode, Language.
-            Dim url As String = String.Format(_baseUrl & "&key=" & apiKey, Origin, Destination, TravelMode, Language)
+            Dim url As String = String.Format(_baseUrl & "&key=" & apiKey, EscapeValue(Origin), EscapeValue(Destination), EscapeValue(TravelMode), EscapeValue(Language))
             ' A null or empty list adds no waypoints parameter.
             If Waypoints IsNot Nothing AndAlso Waypoints.Count > 0 Then
                 Dim waypointsText As String = ""
@@ -57,17 +57,24 @@ Public Class GoogleDirections
                 url += waypointsText
             End If
 
-            Dim _client As New HttpClient
-            Dim response As HttpResponseMessage = Await _client.GetAsync(New Uri(url))
-            Using stream As Stream = Await response.Content.ReadAsStreamAsync()
-                Using sr = New StreamReader(stream)
-                    Using reader = New JsonTextReader(sr)
-                        Dim result As GoogleDirectionsResult = serializer.Deserialize(Of GoogleDirectionsResult)(reader)
-                        RaiseEvent DirectionsComplete(result)
+            Using _client As New HttpClient
+                Using response As HttpResponseMessage = Await _client.GetAsync(New Uri(url))
+                    Using stream As Stream = Await response.Content.ReadAsStreamAsync()
+                        Using sr = New StreamReader(stream)
+                            Using reader = New JsonTextReader(sr)
+                                Dim result As GoogleDirectionsResult = serializer.Deserialize(Of GoogleDirectionsResult)(reader)
+                                RaiseEvent DirectionsComplete(result)
+                            End Using
+                        End Using
                     End Using
                 End Using
             End Using
         Catch ex As Exception
         End Try
+    End Function
+
+    Private Shared Function EscapeValue(ByVal value As String) As String
+        If value Is Nothing Then Return Nothing
+        Return Uri.EscapeDataString(value)
     End Function
 End Class
