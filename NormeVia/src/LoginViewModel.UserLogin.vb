@@ -85,6 +85,8 @@ Partial Public Class LoginViewModel
 
         Catch ex As Exception
             SettingsHelpers.ErrorLog.WriteErrorLog(ex)
+            ' A login that did not reach the main window leaves no login result behind.
+            CurrentUserStatus = Nothing
         End Try
     End Function
 End Class
