@@ -38,7 +38,7 @@ Partial Public Class LoginViewModel
                 CurrentUserStatus = Await HttpClient.UserLogin(LoginMethod.NumberPad, NumberPadText, "", "", 0, "", "", False)
                 ' Status 0 logs the user in and then announces the user id through
                 ' StandardMessages.UserLogin.
-                Select Case CurrentUserStatus.UserStatus
+                Select Case If(CurrentUserStatus?.UserStatus, 2)
                     Case 2
                         NumberPadLoginErrorVisible = True
                         NumberPadLoginErrorText = TT_INVALID + " " + TT_LOGINID
@@ -52,7 +52,7 @@ Partial Public Class LoginViewModel
                         Await UserLogin()
                         ' Sent after UserLogin completes, so receivers see the main window already
                         ' updated.
-                        WeakReferenceMessenger.Default.Send(New StandardMessages.UserLogin With {.UserId = CurrentUserStatus.UserId})
+                        If CurrentUserStatus IsNot Nothing Then WeakReferenceMessenger.Default.Send(New StandardMessages.UserLogin With {.UserId = CurrentUserStatus.UserId})
 
                 End Select
 
@@ -93,7 +93,7 @@ Partial Public Class LoginViewModel
             End If
 
             CurrentUserStatus = Await HttpClient.UserLogin(LoginMethod.Keyboard, 0, UsernameText, PasswordText, 0, "", "", False)
-            Select Case CurrentUserStatus.UserStatus
+            Select Case If(CurrentUserStatus?.UserStatus, 3)
                 Case 3
                     NumberPadLoginErrorVisible = True
                     NumberPadLoginErrorText = TT_INVALID + " " + TT_USERNAME
@@ -112,7 +112,7 @@ Partial Public Class LoginViewModel
 
                 Case 0
                     Await UserLogin()
-                    WeakReferenceMessenger.Default.Send(New StandardMessages.UserLogin With {.UserId = CurrentUserStatus.UserId})
+                    If CurrentUserStatus IsNot Nothing Then WeakReferenceMessenger.Default.Send(New StandardMessages.UserLogin With {.UserId = CurrentUserStatus.UserId})
                     ' Both fields are cleared only after the login has gone through and been
                     ' announced.
                     UsernameText = ""
