@@ -261,10 +261,10 @@ Partial Public Class ManagerViewModel
                 DrawerCountIDRowHeight = New GridLength(0, GridUnitType.Absolute)
                 DrawerCountNumberPadHeaderText = TT_ENTERTHECURRENCYTOTAL
             ElseIf DrawerCountChecksVisible Then
-                DrawerCountIDRowHeight = New GridLength(1, GridUnitType.Absolute)
+                DrawerCountIDRowHeight = New GridLength(1, GridUnitType.Star)
                 DrawerCountNumberPadHeaderText = If(DrawerCountIDSelected, TT_ENTERTHECHECKID, TT_ENTERTHECHECKAMOUNT)
             ElseIf DrawerCountGiftCertificatesVisible Then
-                DrawerCountIDRowHeight = New GridLength(1, GridUnitType.Absolute)
+                DrawerCountIDRowHeight = New GridLength(1, GridUnitType.Star)
                 DrawerCountNumberPadHeaderText = If(DrawerCountIDSelected, TT_ENTERTHEREFERENCENUMBER, TT_ENTERTHECERTIFICATEAMOUNT)
             End If
         Catch ex As Exception
