@@ -94,10 +94,9 @@ Partial Public Class ManagerViewModel
                     Else
                         CashDrawersVisible = True
                         DrawerResetReportVisible = If(Not CurrentUser.CurrentPermission.AllowViewManagerScreenTotals Or drawerResetHideTotals, False, True)
-                        ' This branch shows the hide-totals notice only when the setting is on and
-                        ' the user also lacks the permission. The CASHDRAWERS branch shows it when
-                        ' either holds.
-                        DrawerResetHideTotalsVisible = If(drawerResetHideTotals AndAlso Not CurrentUser.CurrentPermission.AllowViewManagerScreenTotals, True, False)
+                        ' This branch shows the hide-totals notice under the same condition as the
+                        ' CASHDRAWERS branch: when either holds.
+                        DrawerResetHideTotalsVisible = If(Not CurrentUser.CurrentPermission.AllowViewManagerScreenTotals Or drawerResetHideTotals, True, False)
                         _activeScreen = eScreens.CashDrawers
                     End If
 
@@ -154,7 +153,7 @@ Partial Public Class ManagerViewModel
                 Case "CANCELDRAWERCOUNT" ' POS02
                     ' Re-enters this method, so screens are hidden again and the drawer summaries
                     ' and settings are fetched anew.
-                    Await MainButtonClicked("CASHDRAWERS")
+                    Await MainButtonClicked("CASHDRAWERSAFTERRESET")
 
                 Case "PRINTDRAWERRESET"
                     CashDrawersVisible = True
@@ -211,6 +210,7 @@ Partial Public Class ManagerViewModel
                     Await RunEndOfDay()
 
                 Case "RUNENDOFDAYCANCEL"
+                    EndOfDayVisible = True
                     EndOfDayConfirmationVisible = False
 
                 Case "WEATHER1"
