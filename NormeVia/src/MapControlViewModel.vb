@@ -112,12 +112,13 @@ Partial Public Class MapControlViewModel
 #Region "Variables"
 
     ''' <summary>
-    ''' Indices run from 0 to 8. The directions handler writes leg i into these arrays and into
-    ''' TripInstructions, so one trip can have at most nine legs: eight deliveries and the return.
+    ''' Indices start at 0 with at least nine slots. The directions handler sizes these arrays and
+    ''' TripInstructions to one slot per leg, then writes leg i into them.
     ''' </summary>
     Dim wpLat((8)) As Double
     Dim wpLng((8)) As Double
     Public NewOrderInfo As New List(Of GoogleMapsOrderInfo)
+    Private WaypointOrderInfo As New List(Of GoogleMapsOrderInfo)
     Dim zoom As Integer
 
     Dim CenterLat As Double
@@ -129,7 +130,7 @@ Partial Public Class MapControlViewModel
     Public Language As String
 
     ''' <summary>
-    ''' Indices run from 0 to 8, one entry per route leg. Each entry starts with "^orderId^" so it
+    ''' Indices start at 0, one entry per route leg. Each entry starts with "^orderId^" so it
     ''' can be found later by order id. For example, "^42^..." belongs to order 42.
     ''' </summary>
     Public TripInstructions(8) As String
@@ -286,7 +287,7 @@ Partial Public Class MapControlViewModel
     Public Function GetTripInstruction(ByVal strOrderId As String) As String
         Try
 
-            For i As Integer = 0 To 8
+            For i As Integer = 0 To UBound(TripInstructions)
                 If ExtractOrderId(TripInstructions(i)) = strOrderId Then
                     ' Only the "^id^" marker is removed, so the rest of the leg text comes back
                     ' unchanged.
@@ -718,7 +719,11 @@ Partial Public Class MapControlViewModel
             MapType = "roadmap"
             MapTypeText = "ROADMAP"
 
-            For i As Integer = 0 To 8
+            Dim legSlots As Integer = Math.Max(9, result.routes(0).legs.Count)
+            ReDim wpLat(legSlots - 1)
+            ReDim wpLng(legSlots - 1)
+            ReDim TripInstructions(legSlots - 1)
+            For i As Integer = 0 To UBound(TripInstructions)
                 TripInstructions(i) = ""
 
             Next
@@ -784,22 +789,21 @@ Partial Public Class MapControlViewModel
 
                         Else
 
-                            ' Preconditions: waypoint_order(i) indexes both NewOrderInfo and
+                            ' Preconditions: waypoint_order(i) indexes both WaypointOrderInfo and
                             ' googleDirections.Waypoints, so the two lists must hold the same
-                            ' orders in the same order. StartNewMap leaves out orders without a
-                            ' usable geocode from Waypoints, but NewOrderInfo keeps them, so every
-                            ' order needs a usable geocode for the indices to line up.
-                            OrderIdFromWayPointOrder &= NewOrderInfo(.waypoint_order(i)).OrderId.ToString & ","
+                            ' orders in the same order. StartNewMap fills both together from the
+                            ' orders that have a usable geocode, so the indices line up.
+                            OrderIdFromWayPointOrder &= WaypointOrderInfo(.waypoint_order(i)).OrderId.ToString & ","
 
-                            TripInstructions(i) &= "^" & NewOrderInfo(.waypoint_order(i)).OrderId.ToString & "^"
+                            TripInstructions(i) &= "^" & WaypointOrderInfo(.waypoint_order(i)).OrderId.ToString & "^"
 
-                            sInfo &= "<Font Color = 'Blue'><B>STOP #" & (i + 1).ToString & ":</B></Font> <Font Color = 'Red'><B>" & googleDirections.Waypoints(.waypoint_order(i)).ToString & " " & NewOrderInfo(.waypoint_order(i)).CustomerName.ToString & "</B></Font><BR/>"
+                            sInfo &= "<Font Color = 'Blue'><B>STOP #" & (i + 1).ToString & ":</B></Font> <Font Color = 'Red'><B>" & googleDirections.Waypoints(.waypoint_order(i)).ToString & " " & WaypointOrderInfo(.waypoint_order(i)).CustomerName.ToString & "</B></Font><BR/>"
 
 
-                            sTripSummary = " DELIVERY #" & (i + 1).ToString & " (ORDER #" & NewOrderInfo(.waypoint_order(i)).OrderId.ToString & "  " & FormatCurrency(NewOrderInfo(.waypoint_order(i)).OrderTotal) & ")"
+                            sTripSummary = " DELIVERY #" & (i + 1).ToString & " (ORDER #" & WaypointOrderInfo(.waypoint_order(i)).OrderId.ToString & "  " & FormatCurrency(WaypointOrderInfo(.waypoint_order(i)).OrderTotal) & ")"
                             LineItemMarkup &= mMarkup.MarkupText(mMarkup.MarkupTextAlign.muTxtCenter, mMarkup.MarkupVerticalAlign.muVaCenter, 0, 5, 0, 3, 0, 1, 1, mMarkup.MarkupFontWeight.muFwBold, 12, "Blue", sTripSummary) & vbCrLf
 
-                            sTripSummary = NewOrderInfo(.waypoint_order(i)).CustomerName.ToString & " " & NewOrderInfo(.waypoint_order(i)).Phone.ToString
+                            sTripSummary = WaypointOrderInfo(.waypoint_order(i)).CustomerName.ToString & " " & WaypointOrderInfo(.waypoint_order(i)).Phone.ToString
                             LineItemMarkup &= mMarkup.MarkupText(mMarkup.MarkupTextAlign.muTxtCenter, mMarkup.MarkupVerticalAlign.muVaCenter, 0, 5, 0, 0, 0, 1, 1, mMarkup.MarkupFontWeight.muFwBold, 11, "Red", sTripSummary) & vbCrLf
                             sTripSummary = googleDirections.Waypoints(.waypoint_order(i)).ToString
                             LineItemMarkup &= mMarkup.MarkupText(mMarkup.MarkupTextAlign.muTxtCenter, mMarkup.MarkupVerticalAlign.muVaCenter, 0, 2, 0, 3, 0, 1, 1, mMarkup.MarkupFontWeight.muFwBold, 11, "Red", sTripSummary) & vbCrLf
@@ -835,6 +839,7 @@ Partial Public Class MapControlViewModel
                         Dim strStreetView As String = "http://maps.googleapis.com/maps/api/streetview?size=640x640&location=" & result.routes(0).legs(i).end_location.lat & "," & result.routes(0).legs(i).end_location.lng & "&sensor=false"
 
                         minutesTripTotal += minutesThisLeg
+                        sTripSummary = minutesThisLeg.ToString & " min"
 
                         LineItemMarkup &= "<Border Background='Yellow' CornerRadius='7' Margin='5' Padding='5'  VerticalAlignment='Center'>"
                         LineItemMarkup &= mMarkup.MarkupText(mMarkup.MarkupTextAlign.muTxtCenter, mMarkup.MarkupVerticalAlign.muVaCenter, 0, 0, 0, 0, 0, 1, 1, mMarkup.MarkupFontWeight.muFwBold, 12, "Black", sTripSummary) & vbCrLf
@@ -1068,6 +1073,7 @@ Partial Public Class MapControlViewModel
     Public Async Function StartNewMap() As Task
         Try
             Dim waypoints As New List(Of String)
+            Dim waypointOrders As New List(Of GoogleMapsOrderInfo)
 
             ' The trip is a round trip: it starts and ends at the configured start address.
             googleDirections.Origin = DeliveryMapSettings.GoogleMapsStartAddressCoordinates
@@ -1078,10 +1084,12 @@ Partial Public Class MapControlViewModel
                 ' in a "lat,lng" pair, are sent as waypoints.
                 If Len(Trim(orderInfo.Geocode)) > 0 AndAlso Not orderInfo.Geocode.Contains("ERROR") AndAlso orderInfo.Geocode.Contains(",") Then
                     waypoints.Add(orderInfo.Geocode)
+                    waypointOrders.Add(orderInfo)
                 End If
             Next
 
             googleDirections.Waypoints = waypoints
+            WaypointOrderInfo = waypointOrders
             googleDirections.OptimizeWaypoints = OptimizeRoute
             googleDirections.TravelMode = TravelMode
             googleDirections.Language = Language
