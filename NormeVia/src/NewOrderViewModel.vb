@@ -170,8 +170,7 @@ Public Class NewOrderViewModel
     Function OrderTypeSelectedMaui(orderTypeId As Integer) As Boolean
         Try
             Dim orderTypeSelected = OrderTypesListEnabled.Where(Function(x) x.OrderTypeId = orderTypeId).FirstOrDefault
-            Me.OrderTypeSelected(orderTypeSelected)
-            OrderTypeSelectedMaui = True
+            OrderTypeSelectedMaui = Me.OrderTypeSelected(orderTypeSelected)
         Catch ex As Exception
             SettingsHelpers.ErrorLog.WriteErrorLog(ex)
             OrderTypeSelectedMaui = False
