@@ -10,7 +10,9 @@ Partial Public Class OnScreenKeyboardViewModel
 
     Private Async Function ItemEntered() As Task
         Try
-            ItemName = ApplyWordFilter(ItemName, Dataservice.WordFilters).Replace("'", "`")
+            If OnScreenKeyboardType <> eOnScreenKeyboardType.LoginPassword Then
+                ItemName = ApplyWordFilter(ItemName, Dataservice.WordFilters).Replace("'", "`")
+            End If
             Dim price As Double = If(IsNumeric(ItemPriceText), CDbl(ItemPriceText), 0)
             Select Case OnScreenKeyboardType
                 Case eOnScreenKeyboardType.BlockCustomer
