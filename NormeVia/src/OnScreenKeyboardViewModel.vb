@@ -489,7 +489,7 @@ Partial Public Class OnScreenKeyboardViewModel
             Next
             TaxRates = New ObservableCollection(Of Tax)(oTemp)
             oTemp = Nothing
-            SelectedTaxRateID = If(Me.TaxRates.Where(Function(x) x.TaxRateId = eTaxRateId.NonTaxable).Count = _defaultMiscItemTaxRateId, _defaultMiscItemTaxRateId, 1)
+            SelectedTaxRateID = If(Me.TaxRates.Where(Function(x) x.TaxRateId = _defaultMiscItemTaxRateId).Count > 0, _defaultMiscItemTaxRateId, 1)
 
 
         Catch ex As Exception
