@@ -117,9 +117,14 @@ Public Class OnScreenNumberPadViewModel
 
                 Case "0", "1", "2", "3", "4", "5", "6", "7", "8", "9", "."
 
-                    ' The check runs before appending, so Amount can reach one character more than
+                    ' Only one decimal point is allowed, and none while the decimal key is disabled.
+                    If id = "." AndAlso (Not Me.DecimalPointEnabled OrElse Me.Amount.Contains(".")) Then
+                        Exit Sub
+                    End If
+
+                    ' The check runs before appending, so Amount stays within
                     ' NumberPadInputLimit.
-                    If Me.Amount.Length > NumberPadInputLimit Then
+                    If Me.Amount.Length >= NumberPadInputLimit Then
                         Exit Sub
                     End If
 
