@@ -27,6 +27,7 @@ Partial Public Class PayoutViewModel
     Private _currentUserId As Integer
     Private _cashDrawerId As Integer
     Private _numberPadInputLimit As Integer
+    Private _savingPayout As Boolean
 
 
     Private _serverGratuityPayoutReasonId As Integer
@@ -286,6 +287,10 @@ Partial Public Class PayoutViewModel
                     End If
 
                 Case "100"
+                    If _savingPayout Then Exit Select
+                    _savingPayout = True
+                    SavePayoutButtonEnabled = False
+                    Try
 
                     ' CDbl only runs on an amount that already passed IsNumeric, because Save
                     ' stays disabled until then.
@@ -308,6 +313,10 @@ Partial Public Class PayoutViewModel
                                               Await Dataservice.GetLocalTranslation("DRAWER OPEN", 99), False)
 
                     ServiceReferences.MainWindowRef.PayoutVisible = False
+                    Finally
+                        _savingPayout = False
+                        SetSavePayoutButton()
+                    End Try
 
                 Case "99"
                     'CL = Clear        
