@@ -231,6 +231,14 @@ Partial Public Class PermissionOverrideViewModel
             If NumberPadText IsNot Nothing AndAlso IsNumeric(NumberPadText) Then
                 OverrideUserStatus = Await HttpClient.UserLogin(LoginMethod.Number, CInt(NumberPadText), "", "", 0, "", "", False)
 
+                If OverrideUserStatus Is Nothing Then
+                    NumberPadLoginErrorVisible = True
+                    NumberPadLoginErrorText = TT_INVALID & " " & TT_LOGINID
+                    NumberPadText = ""
+
+                    Return
+                End If
+
                 Select Case OverrideUserStatus.UserStatus
                     Case UserStatus.LoginId
                         NumberPadLoginErrorVisible = True
