@@ -600,9 +600,8 @@ Partial Public Class PermissionOverrideViewModel
             Dim userPermissionMappings As List(Of PermissionMapping)
             Dim userHasPermission As Boolean = False
             Dim user As User = Await Dataservice.HttpClient.UserById(OverrideUserStatus.UserId)
-            ' A mapping without a UserId throws here. The whole check then ends in the Catch, with
-            ' no grant and no log entry.
-            userPermissionMappings = (From x As PermissionMapping In Dataservice.PermissionMapListAll Where x.UserId.Value = OverrideUserStatus.UserId).ToList
+            ' A mapping without a UserId is skipped, as it belongs to no user.
+            userPermissionMappings = (From x As PermissionMapping In Dataservice.PermissionMapListAll Where x.UserId.HasValue AndAlso x.UserId.Value = OverrideUserStatus.UserId).ToList
 
 
             ' A user with no mappings is denied without scanning the permissions list.
@@ -659,6 +658,9 @@ Partial Public Class PermissionOverrideViewModel
             ' A failed save is only logged. It neither blocks nor reverses a grant already set
             ' above.
             Dim result As Boolean = Await HttpClient.SavePermissionOverridesLogEntry(poLog)
+            If Not result Then
+                ErrorLog.WriteErrorLog(New Exception("Permission override log entry was not saved."))
+            End If
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
         End Try
