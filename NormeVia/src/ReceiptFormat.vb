@@ -41,9 +41,9 @@ Module ReceiptFormat
         ' A closing marker also ends the last line.
         sb.Append(breakChar)
 
-        For x = 0 To sb.Length - 1
-            If sb.Chars(x) = breakChar AndAlso sb.Chars(x + 1) <> "*" Then
-                sb.Replace(breakChar, breakChar & Space(3))
+        For x = sb.Length - 1 To 0 Step -1
+            If x + breakChar.Length < sb.Length AndAlso sb.ToString(x, breakChar.Length) = breakChar AndAlso sb.Chars(x + breakChar.Length) <> "*"c Then
+                sb.Insert(x + breakChar.Length, Space(3))
             End If
         Next
         sb.Replace("xxxxx", vbCrLf)
