@@ -139,7 +139,7 @@ Partial Public Class Repository
 
                 Dim printJob As New TabletServerPrintJob
 
-                printJob.DocumentName = "Signature Slip"
+                printJob.DocumentName = jobName
                 ' Each job is saved as not yet printed.
                 printJob.IsPrinted = False
                 printJob.PrinterId = GetTabletReceiptPrinterId()

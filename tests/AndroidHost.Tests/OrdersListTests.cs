@@ -128,7 +128,7 @@ namespace AndroidHost.Tests
             Assert.Contains("Wings", receipt);
             Assert.Matches(@"Total: +\S*11\.86", receipt);
             Assert.Contains("REPRINT", Printed("Prep-Order-1"));
-            Assert.Contains("COPY", Printed("Signature-Slip"));
+            Assert.Contains("COPY", Printed("Signature-Slip*"));
         }
 
         [Fact]

@@ -70,7 +70,7 @@ namespace AndroidHost.Tests
         void ArchiveEarlierCardTransactions() => service.Client.SQLExecute("UPDATE CreditCardTransactions SET Archived = 1").Wait();
 
         /// <summary>The signature slips printed so far, each as the printer stand-in wrote it.</summary>
-        string[] Slips() => Directory.GetFiles(Path.Combine(service.Folder, "Printers"), "*Signature-Slip_*").Select(File.ReadAllText).ToArray();
+        string[] Slips() => Directory.GetFiles(Path.Combine(service.Folder, "Printers"), "*Signature-Slip*_*").Select(File.ReadAllText).ToArray();
 
         static string After(string screen, string command) => screen.Substring(screen.LastIndexOf("> " + command));
 
