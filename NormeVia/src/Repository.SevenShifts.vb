@@ -109,6 +109,11 @@ Implements IRepository
             If SevenShiftsSettings.SevenShiftsEnabled = True Then
                 Dim ord As Ticket = Await OrderEntry.GetOrder(orderId)
 
+                ' Without a stored ThirdPartyId no receipt exists, so there is nothing to void.
+                If ord.ThirdPartyId Is Nothing OrElse ord.ThirdPartyId = String.Empty Then
+                    Exit Function
+                End If
+
                 Dim transactionType As String = "void receipt"
 
                 Dim req As PosExtensions.SevenShifts.Models.SevenShiftsReceipt.Rootobject = SevenShiftsApi.CreateReceipt(ord, Nothing, vatTax)
