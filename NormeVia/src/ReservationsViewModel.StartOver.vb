@@ -118,7 +118,7 @@ Partial Public Class ReservationsViewModel
                 Case Enums.ReservationDateMode.Reservation
 
                     SelectedReservation.ReservationDate = updateReservationDateMessage.ReservationDate
-                    SelectedReservation.TimeDateStamp = Now
+                    If SelectedReservation.ReservationId = 0 Then SelectedReservation.TimeDateStamp = Now
                     If SelectedReservation.ReservationId > 0 Then
 
                         Await HttpClient.SaveReservation(SelectedReservation)
@@ -139,7 +139,7 @@ Partial Public Class ReservationsViewModel
     Private Async Function UpdateReservationTable(reservationUpdateTableMessage As ReservationUpdateTableMessage) As Task
         Try
             SelectedReservation.SeatingChartId = reservationUpdateTableMessage.SeatingChartId
-            SelectedReservation.TimeDateStamp = Now
+            If SelectedReservation.ReservationId = 0 Then SelectedReservation.TimeDateStamp = Now
             SetReservationText(SelectedReservation)
             If SelectedReservation.ReservationId > 0 Then
 
