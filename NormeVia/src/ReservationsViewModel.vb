@@ -840,7 +840,7 @@ Partial Public Class ReservationsViewModel
                 Case "100"
                     ' An empty entry fails IsNumeric and shows the error. The check also applies
                     ' to phone and pager entries.
-                    If Not IsNumeric(NumberPadText) OrElse NumberPadText = "0" Then
+                    If Not IsNumeric(NumberPadText) OrElse (NumberPadText = "0" AndAlso _numberPadType <> NumberPadType.Children) Then
                         GuestCountChangeErrorVisible = True
                         Return
                     Else
@@ -877,8 +877,9 @@ Partial Public Class ReservationsViewModel
 
                     NumberPadText = NumberPadText & buttonId.ToString
                     ' A leading zero is dropped on every press, so pressing 0 and then 5 gives
-                    ' "5", and no entry, including a phone number, can start with 0.
-                    If Left(NumberPadText, 1) = "0" Then
+                    ' "5", and no entry, including a phone number, can start with 0; a lone 0 is
+                    ' kept only for the children count.
+                    If Left(NumberPadText, 1) = "0" AndAlso Not (_numberPadType = NumberPadType.Children AndAlso Len(NumberPadText) = 1) Then
                         NumberPadText = Right(NumberPadText, Len(NumberPadText) - 1)
                     End If
 
