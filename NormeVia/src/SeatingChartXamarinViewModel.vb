@@ -663,7 +663,7 @@ End Class
 
                 ' Only non-image rows of the room are read. Image-only buttons keep the fill
                 ' colour set when they were built.
-                Dim dSeatingChartDetails = Dataservice.SeatingChartDetails.Where(Function(x) x.RoomID = roomId AndAlso Not x.ImageOnly).ToList()
+                Dim dSeatingChartDetails = Dataservice.SeatingChartDetails.Where(Function(x) x.RoomID = roomId AndAlso Not x.ImageOnly.GetValueOrDefault).ToList()
                 For Each sBtn In XamarinSeatingChart
                     Dim sDetails = dSeatingChartDetails.Where(Function(x) x.SeatingChartId = sBtn.SeatingChartId)
                     ' Buttons from other rooms find no row here, so tblStatus is its type's
@@ -702,13 +702,13 @@ End Class
                     Case 0
                         TableStatusVisible = False
                     Case 1, 2, 3, 4, 5
-                        ' A different room rebuilds ActiveSeatingChartDetails. The same room skips
-                        ' the rebuild but is still refreshed.
+                        ' ActiveSeatingChartDetails is rebuilt for the room, whether or not it
+                        ' was already selected, and the room is then refreshed.
                         If SelectedRoomId <> seatingChartId Then
                             'Change room
                             SelectedRoomId = seatingChartId
-                            ActiveSeatingChartDetails = New ObservableCollection(Of SeatingChartDetail)(Dataservice.SeatingChartDetails.Where(Function(x) x.RoomID = seatingChartId))
                         End If
+                        ActiveSeatingChartDetails = New ObservableCollection(Of SeatingChartDetail)(Dataservice.SeatingChartDetails.Where(Function(x) x.RoomID = seatingChartId))
 
                         Await RefreshXamarinSeatingChart(seatingChartId)
                     Case 2000
