@@ -29,6 +29,11 @@ Public Class SettingsEditorViewModel
     ''' </summary>
     Private isLoading As Boolean
 
+    ''' <summary>
+    ''' True while ResetPreferences runs, so a load that fails during it does not reset again.
+    ''' </summary>
+    Private isResetting As Boolean
+
 
 #Region "Properties"
 
@@ -574,6 +579,7 @@ Public Class SettingsEditorViewModel
     ''' </summary>
     Private Sub ResetPreferences()
         Try
+            isResetting = True
             Preferences.Set("TabletId", "51")
             Preferences.Set("TabletReceiptPrinterId", "1")
             Preferences.Set("PrepPrintersAllowOverride", "0")
@@ -592,6 +598,8 @@ Public Class SettingsEditorViewModel
             LoadSettings()
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex, NameOf(ResetPreferences))
+        Finally
+            isResetting = False
         End Try
     End Sub
 
@@ -625,10 +633,10 @@ Public Class SettingsEditorViewModel
             Preferences.Set("PREPPRINTER10", CStr(SelectedPrepPrinter10))
             Preferences.Set("PREPPRINTER11", CStr(SelectedPrepPrinter11))
             Preferences.Set("PREPPRINTER12", CStr(SelectedPrepPrinter12))
-            ' DefaultLanguage, SelectedCreditCardInterface and SelectedCreditCardTransactionType
+            ' SelectedCreditCardInterface and SelectedCreditCardTransactionType
             ' are read without a null check. If one is Nothing, the exception ends the save there
             ' and every later value is not written.
-            Preferences.Set("DefaultLanguageId", CStr(DefaultLanguage.Value))
+            If DefaultLanguage IsNot Nothing Then Preferences.Set("DefaultLanguageId", CStr(DefaultLanguage.Value))
 
             Dataservice.HttpClient.SaveBoolean("OrderEntryScreenTabletSettleButton", SettleButtonVisible)
             ' Besides saving it on the server, the value is pushed straight into the order entry
@@ -694,6 +702,7 @@ Public Class SettingsEditorViewModel
             DataServiceReceiptPrinters = New ObservableCollection(Of DataServiceReceiptPrinter)(serviceList)
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex, NameOf(GetDataServiceReceiptPrinters))
+            DataServiceReceiptPrinters = New ObservableCollection(Of DataServiceReceiptPrinter)
         End Try
     End Function
 
@@ -845,7 +854,7 @@ Public Class SettingsEditorViewModel
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex, NameOf(LoadSettings))
             isLoading = False
-            ResetPreferences()
+            If Not isResetting Then ResetPreferences()
         End Try
     End Sub
 
