@@ -49,6 +49,7 @@ Partial Public Class TimeClockViewModel
             ' The cash drawers button is shown exactly when the AssignCashDrawers setting is on.
             CashDrawersButtonVisible = If(assignCashDrawers, True, False)
             ClockInOutButtonIcon = "M20.834,8.037L9.641,14.5c-1.43,0.824-1.43,2.175,0,3l11.193,6.463c1.429,0.826,2.598,0.15,2.598-1.5V9.537C23.432,7.887,22.263,7.211,20.834,8.037z"
+            Return True
         Catch ex As Exception
             WriteErrorLog(ex)
         End Try
