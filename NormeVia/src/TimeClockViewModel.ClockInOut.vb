@@ -42,10 +42,10 @@ Partial Public Class TimeClockViewModel
 
                 Dim permissionClockOut As Boolean? = Dataservice.PermissionsListAll.Where(Function(x) PermissionConstants.AllowClockOutWithoutApproval = x.PermissionId).Select(Function(x) x.IsAssigned).FirstOrDefault()
                 ' Not on a Boolean? keeps Nothing as Nothing, and an If treats Nothing as False.
-                ' Only an assigned value of False leads straight to ClockOut. An assigned True, or
+                ' Only an assigned value of True leads straight to ClockOut. An assigned False, or
                 ' no permission row at all, opens the cash tips declaration instead.
                 permissionClockOut = Not permissionClockOut
-                If permissionClockOut = True Then
+                If permissionClockOut = False Then
                     Await ClockOut()
                 Else
                     ' The minimum cash tips amount is pre-filled only when both settings are on.
