@@ -125,9 +125,9 @@ Inherits ViewModels.Base.BaseViewModel
 
         Try
 
-            For Each cart As Cart In carts
+            Dim value As String = ""
 
-                Dim value As String = ""
+            For Each cart As Cart In carts
 
                 Dim items As List(Of UberEatsOrdersListInfo.Item) = cart.items
 
@@ -153,9 +153,9 @@ Inherits ViewModels.Base.BaseViewModel
 
                 Next
 
-                Return value
-
             Next
+
+            Return value
 
         Catch ex As Exception
             ex.WriteErrorLog
