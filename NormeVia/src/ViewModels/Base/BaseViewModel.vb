@@ -259,7 +259,7 @@ Namespace ViewModels.Base
         Public Function LoyaltyCardIsValid(trackData As String, merchantId As String) As Boolean
             Try
 
-                Dim result As Task(Of String) = Dataservice.CloudServiceClient.GetRequest("/api/loyaltycardisvalid?trackData=" & trackData & "&merchantId=" & merchantId)
+                Dim result As Task(Of String) = Dataservice.CloudServiceClient.GetRequest("/api/loyaltycardisvalid?trackData=" & Uri.EscapeDataString(If(trackData, String.Empty)) & "&merchantId=" & Uri.EscapeDataString(If(merchantId, String.Empty)))
                 ' Reading Result blocks the calling thread until the request finishes. A failed
                 ' request throws here, wrapped by the task, and ends up in the catch.
                 Dim x As String = result.Result
@@ -494,9 +494,8 @@ Namespace ViewModels.Base
 
                 WeakReferenceMessenger.Default.Register(Of LormeTia.RefreshCurrentUserMessage)(Me, Sub(r, x) RefreshCurrentUser())
 
-                ' Raises only CurrentUser. RefreshCurrentUser raises both CurrentUser and
-                ' CurrentPermission.
-                WeakReferenceMessenger.Default.Register(Of LormeTia.UserPermissionUpdatedDataserviceMessage)(Me, Sub(r, x) OnPropertyChanged(NameOf(CurrentUser)))
+                ' RefreshCurrentUser raises both CurrentUser and CurrentPermission.
+                WeakReferenceMessenger.Default.Register(Of LormeTia.UserPermissionUpdatedDataserviceMessage)(Me, Sub(r, x) RefreshCurrentUser())
 
                 WeakReferenceMessenger.Default.Register(Of LormeTia.BaseViewModelSetupMessage)(Me, Sub() OnBaseViewModelSetup())
 
