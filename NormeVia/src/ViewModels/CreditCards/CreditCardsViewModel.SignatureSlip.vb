@@ -92,8 +92,8 @@ Namespace ViewModels.CreditCards
                 ResponseFieldValue5 = ccTrans.TimeDateStamp.ToString
                 ResponseFieldText6 = "AUTHORIZED AMOUNT"
                 ResponseFieldValue6 = FormatCurrency(ccTrans.TxAmount)
-                ResponseFieldText6 = "GRATUITY"
-                ResponseFieldValue6 = FormatCurrency(ccTrans.Gratuity)
+                ResponseFieldText7 = "GRATUITY"
+                ResponseFieldValue7 = FormatCurrency(ccTrans.Gratuity)
                 ccTrans = Nothing
                 ResponseIconData = ResponseIconPrinter
                 ResponseButtonsVisible = False
