@@ -58,8 +58,9 @@ Partial Public Class CreditCardsViewModel
             IDEntryConfirmationTopHeaderText = "BATCH SETTLEMENT"
             IDEntryConfirmationCenterText = "BATCH SETTLEMENT"
             ConfirmationProcessButtonText = "SETTLE BATCH"
-            IDEntryConfirmationVisible = True
-            BatchSummaryVisible = True
+            IDEntryConfirmationVisible = False
+            BatchSummaryVisible = False
+            ResponseVisible = True
             PleaseWaitVisible = False
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
