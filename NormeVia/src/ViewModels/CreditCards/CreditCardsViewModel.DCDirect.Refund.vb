@@ -162,11 +162,13 @@ Partial Public Class CreditCardsViewModel
                 Await Dataservice.SqlExecute(cmd)
 
                 ' BankCheckNumber is matched against the original card's last four digits.
-                cmd = "Update Transactions Set Void = 1 Where TicketId = " +
-                    CLng(Val(dcDirectResponse.InvoiceNo)).ToString + " And BankCheckNumber = " +
-                    ccTransaction.Card4.ToString
+                If Not String.IsNullOrEmpty(ccTransaction.Card4) Then
+                    cmd = "Update Transactions Set Void = 1 Where TicketId = " +
+                        CLng(Val(dcDirectResponse.InvoiceNo)).ToString + " And BankCheckNumber = " +
+                        ccTransaction.Card4.ToString
 
-                Await Dataservice.SqlExecute(cmd)
+                    Await Dataservice.SqlExecute(cmd)
+                End If
 
                 ' The refund is saved only after both void updates. A failure here or in printing
                 ' lands in the Catch with the originals already voided.
@@ -191,6 +193,12 @@ Partial Public Class CreditCardsViewModel
 
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
+            TransactionResultHeaderText = "ERROR"
+            ResponseFieldValue1 = "ERROR"
+            ResponseButtonsVisible = False
+            ResponseIconData = ResponseIconError
+            ResultsBackgroundColor = "Red"
+            ResultsForegroundColor = "White"
             IDEntryConfirmationVisible = False
             PleaseWaitVisible = False
             ResponseVisible = True
