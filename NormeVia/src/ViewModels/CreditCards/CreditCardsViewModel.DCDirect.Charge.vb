@@ -43,6 +43,7 @@ Partial Public Class CreditCardsViewModel
 
                 If .IsBarTab And DCDirectBarTabMethod() = "0" Then
                     ChargeAmount = 0
+                    CCFee = 0
                 End If
 
                 .MerchantId = DCDirectMerchantId()
@@ -66,7 +67,6 @@ Partial Public Class CreditCardsViewModel
                 .GratuitySuggestionsTag = If(CCProcessingMethod() = CCTransMethod.Heartland, SuggestivePromptTag(ChargeAmount), String.Empty)
                 .AmountTax = FormatNumber(CurrentOrder.Tax, 2).ToString()
 
-                .SequenceNo = String.Empty
                 .AuthCode = String.Empty
                 .AcqRefData = String.Empty
                 .AVSAddress = String.Empty
@@ -88,6 +88,8 @@ Partial Public Class CreditCardsViewModel
             ' With no reply there is no database record, no log entry and no pad reset.
             If ProcessDCDirectTransactionResponse Is Nothing Then ' Connection Failed
 
+                PleaseWaitVisible = False
+                ResponseVisible = True
                 ResponseButtonsVisible = False
 
                 ResponseIconData = ResponseIconError
@@ -341,7 +343,6 @@ Partial Public Class CreditCardsViewModel
 
                         ' An aborted transaction hides the response panel instead of showing it.
                         If ProcessDCDirectTransactionResponse.TextResponse = "ABORTED" Then
-                            ProcessDCDirectTransactionResponse = Nothing
                             ResponseVisible = False
 
                         Else
