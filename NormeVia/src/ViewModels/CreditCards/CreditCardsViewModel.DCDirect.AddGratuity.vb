@@ -202,7 +202,7 @@ Partial Public Class CreditCardsViewModel
                 Else
                     ' An adjustment adds no transaction row. The existing type 2 row is matched by
                     ' ticket, card last four and reference, with quotes doubled.
-                    Await Dataservice.SqlExecute("Update Transactions Set GratuityAmount = " & ChargeAmount.ToString & " Where TicketId = " & CurrentOrder.OrderId.ToString & " And TransactionTypeId = 2 And BankCheckNumber = " & creditCardTransaction.Card4 & " And ExtendedInfo = '" & If(creditCardTransaction.TxReference, String.Empty).Replace("'", "''") & "'")
+                    Await Dataservice.SqlExecute("Update Transactions Set GratuityAmount = " & Str(ChargeAmount) & " Where TicketId = " & CurrentOrder.OrderId.ToString & " And TransactionTypeId = 2 And BankCheckNumber = " & creditCardTransaction.Card4 & " And ExtendedInfo = '" & If(creditCardTransaction.TxReference, String.Empty).Replace("'", "''") & "'")
                 End If
                 If DataCapRequest.IsBarTab AndAlso Not DataCapRequest.IsZeroAuthSale Then
                     ' A blank card member falls back to "CARD " and the last four digits of the
@@ -239,7 +239,6 @@ Partial Public Class CreditCardsViewModel
             ResponseVisible = True
             ' An aborted exchange hides the response panel.
             If response.TextResponse = "ABORTED" Then
-                dcDirectResponse = Nothing
                 ResponseVisible = False
             Else
                 ResponseVisible = True
@@ -256,6 +255,7 @@ Partial Public Class CreditCardsViewModel
                 .XmlRequest = dcDirectResponse.XMLRequest,
                 .XmlResponse = dcDirectResponse.XMLResponse
             })
+            If dcDirectResponse.TextResponse = "ABORTED" Then dcDirectResponse = Nothing
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
             PleaseWaitVisible = False
