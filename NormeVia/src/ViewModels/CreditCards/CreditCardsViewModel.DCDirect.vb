@@ -145,8 +145,10 @@ Partial Public Class CreditCardsViewModel
           Await Dataservice.SqlExecute(SQL)
           SQL = "Update CreditCardTransactions Set Gratuity = 0, Captured = 0 Where TicketId = " & CCTrans.OrderId.ToString & " And TransactionTypeId = 4 And TxAuthNo = '" & Replace(CCTrans.TxAuthNo, "'", "''") & "'"
           Await Dataservice.SqlExecute(SQL)
-          SQL = "Update Transactions Set Void = 1 Where TicketId = " & CCTrans.OrderId.ToString & " And BankCheckNumber = " & CCTrans.Card4
-          Await Dataservice.SqlExecute(SQL)
+          If Not String.IsNullOrEmpty(CCTrans.Card4) Then
+            SQL = "Update Transactions Set Void = 1 Where TicketId = " & CCTrans.OrderId.ToString & " And BankCheckNumber = " & CCTrans.Card4
+            Await Dataservice.SqlExecute(SQL)
+          End If
           ' The customer receipt is triggered only when the order status update succeeds. The slip
           ' prints either way.
           If Await HttpClient.SetOrderStatus(CurrentOrder) = True Then
