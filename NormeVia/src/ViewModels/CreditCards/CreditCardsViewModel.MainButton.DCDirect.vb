@@ -322,8 +322,9 @@ Partial Public Class CreditCardsViewModel
                 Case 509 ' Process refund simulating a void transaction (swipe a card)
 
                     ' ManagerFunction is left as set by 502, so the later 402 click still routes
-                    ' to the refund. The transaction list is not refreshed here.
+                    ' to the refund. The transaction list is refreshed here.
                     refundMethod = eRefundMethod.CTroutD
+                    GetCurrentTransactionsList()
                     IDEntryNumberPadText = String.Empty
                     IDEntryMiddleText = "SELECT THE TRANSACTION TO REFUND OR USE THE NUMBERPAD TO ENTER THE TRANSACTION ID"
                     IDEntryConfirmationTopHeaderText = TT_REFUND
