@@ -13,6 +13,8 @@ Partial Public Class CustomerInfoViewModel
             ' update still needs the deleted id.
             Dim deleteCustomerDetailsId = SelectedCustomerDetail.CustomerDetailsId
             Dim cd = SelectedCustomer.CustomerDetails.Where(Function(x) x.CustomerDetailsId = deleteCustomerDetailsId).FirstOrDefault
+            ' Tickets need another address to move to, so the only address is kept.
+            If Not SelectedCustomer.CustomerDetails.Any(Function(x) x.CustomerDetailsId <> deleteCustomerDetailsId) Then Return
             SelectedCustomer.CustomerDetails.Remove(cd)
             Dim query = "Delete From CustomerDetails Where CustomerDetailsId = " & deleteCustomerDetailsId
             Await Dataservice.SqlExecute(query)
