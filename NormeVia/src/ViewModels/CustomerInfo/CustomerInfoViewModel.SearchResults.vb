@@ -23,9 +23,8 @@ Namespace ViewModels.CustomerInfo
                             .CustomerDetailsId = SelectedCustomerDetail.CustomerDetailsId
                             .OrderTypeId = OrderTypeId 'Maybe a different order type was selected from after the customer was entered
                             .CalledFromOrderEntryScreen = CalledFromOrderEntryScreen 'If true, it will add an order
-                            ' .Value throws when TaxExempt has no value. In that case no message
-                            ' is sent.
-                            .TaxExempt = SelectedCustomer.TaxExempt.Value
+                            ' An empty TaxExempt is sent as not exempt.
+                            .TaxExempt = SelectedCustomer.TaxExempt.GetValueOrDefault()
                             .DeliveryZoneId = SelectedCustomerDetail.DeliveryZoneId
                             .LoyaltyCardId = If(IsNumeric(SelectedCustomer.LoyaltyCardId), CInt(SelectedCustomer.LoyaltyCardId), 0)
                             .IsFromCustomerAccountButton = IsFromCustomerAccountButton
