@@ -187,7 +187,7 @@ Namespace ViewModels.CustomerInfo
                 _OrderTypeId = orderTypeId
                 ' If this line throws, the steps below do not run and the error is only logged, so
                 ' the button state and text keep their previous values.
-                CustomerAccountsButtonPermission = CurrentUser.CurrentPermission.AllowHouseAccounts.Value
+                CustomerAccountsButtonPermission = CurrentUser.CurrentPermission.AllowHouseAccounts.GetValueOrDefault
                 ' The button shows only when it is enabled and the user has the permission.
                 ' GetValueOrDefault makes an unset permission hide the button.
                 CustomerAccountsButtonVisible = (CustomerAccountsButtonEnabled AndAlso CurrentUser.CurrentPermission.AllowHouseAccounts.GetValueOrDefault)
