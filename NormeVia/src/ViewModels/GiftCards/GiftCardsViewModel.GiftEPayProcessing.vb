@@ -106,7 +106,7 @@ Partial Public Class GiftCardsViewModel
                 .StartAmount = _activeCard.GiftCardAddValueTotal.GetValueOrDefault
                 .RemainingAmount = _activeCard.GiftCardAvailableBalance.GetValueOrDefault
 
-                .StartAmountText = FormatCurrency(_activeCard.GiftCardSalesTotal)
+                .StartAmountText = FormatCurrency(_activeCard.GiftCardAddValueTotal)
                 .SalesTotalText = FormatCurrency(_activeCard.GiftCardSalesTotal)
                 .AddValueTotalText = FormatCurrency(_activeCard.GiftCardAddValueTotal)
 
@@ -208,13 +208,13 @@ Partial Public Class GiftCardsViewModel
 
                         Await SaveGiftEPayVoidReload(response)
 
-                    ElseIf _GiftEPayTranCode = eGIFTePayTranCode.VOID_RELOAD Then
+                    ElseIf _GiftEPayTranCode = eGIFTePayTranCode.VOID_SALE Then
 
                         Await SaveGiftEPayVoidSale(response)
 
                     ElseIf _GiftEPayTranCode <> eGIFTePayTranCode.ACTIVATE And _
-                           _GiftEPayTranCode = eGIFTePayTranCode.VOID_SALE And _
-                           _GiftEPayTranCode = eGIFTePayTranCode.VOID_RELOAD Then
+                           _GiftEPayTranCode <> eGIFTePayTranCode.VOID_SALE And _
+                           _GiftEPayTranCode <> eGIFTePayTranCode.VOID_RELOAD Then
 
                         Await SaveGiftEPayResponse(response)
 
