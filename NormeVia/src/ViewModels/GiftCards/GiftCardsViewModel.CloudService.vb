@@ -63,11 +63,18 @@ Partial Public Class GiftCardsViewModel
     End Function
 
     ''' <summary>
-    ''' Same save-and-reload steps as activation, without the numeric check; any failure, including
-    ''' from CDbl, is only logged.
+    ''' Same numeric check and save-and-reload steps as activation; any other failure is only
+    ''' logged.
     ''' </summary>
     Private Async Function AddValueGiftCardCloud() As Task
         Try
+
+            ' Keeps CDbl(AmountText) below from throwing on empty or non-numeric input.
+            If IsNumeric(AmountText) = False Then
+                WeakReferenceMessenger.Default.Send(New NotificationMessageInfo With {.Title = "Add Value Gift Card Error", .Message = "Enter the gift card amount and try again.", .MessageType = NotificationMessageType.ErrorMessage})
+
+                Exit Function
+            End If
 
             Dim NewGiftCard As New GiftCard
             With NewGiftCard
