@@ -202,7 +202,7 @@ Public Class InventoryCountEditorPageViewModel
                         Await HttpClient.SaveInventoryAuditLogInfo(auditEntry)
                     Else
                         'Reset to zero when nothing is in inventory
-                        adjustCostPrice = SelectedItem.QuantityRemainingValue / resetToZeroadjustment
+                        adjustCostPrice = If(resetToZeroadjustment <> 0, SelectedItem.QuantityRemainingValue / resetToZeroadjustment, 0)
                         Dim reason As String = "Reset to zero. Quantity adjustment: " & resetToZeroadjustment
 
                         'Mark the inventory as counted this way.
@@ -214,7 +214,7 @@ Public Class InventoryCountEditorPageViewModel
                         Dim receivedReasonText As String = If(SelectedItem.InventoryAdjustReasonId > 0, InventoryAdjustReasons.Where(Function(x) x.InventoryAdjustReasonId = SelectedItem.InventoryAdjustReasonId).FirstOrDefault.InventoryAdjustReason1, "OVERAGE")
                         Await HttpClient.AddInventoryReceivedEntry(SelectedItem.InventoryId, resetToZeroadjustment, 0, adjustCostPrice, userId, 0, receivedReasonText)
                         'Audit Log entry
-                        auditEntry = InventoryHelpers.FormatAuditLogInfo(SelectedItem.InventoryId, resetToZeroadjustment * -1, "InventoryReceived", "AndroidApp", "SaveInventoryCount", CurrentUser.UserId, reason & ". Save inventory received entry for reset to zero overage.")
+                        auditEntry = InventoryHelpers.FormatAuditLogInfo(SelectedItem.InventoryId, resetToZeroadjustment, "InventoryReceived", "AndroidApp", "SaveInventoryCount", CurrentUser.UserId, reason & ". Save inventory received entry for reset to zero overage.")
                         Await HttpClient.SaveInventoryAuditLogInfo(auditEntry)
                     End If
                 End If
