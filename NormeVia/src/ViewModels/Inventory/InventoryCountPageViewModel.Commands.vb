@@ -186,9 +186,8 @@ Namespace ViewModels.Inventory
           newlist.Add(item)
         Next
 
-        ' A Nothing name makes this comparison throw. The exception is swallowed and the in-use
-        ' list keeps its previous value.
-        newlist.Sort(Function(xx, yy) xx.InventoryCategory1.CompareTo(yy.InventoryCategory1))
+        ' A Nothing name sorts before any other name.
+        newlist.Sort(Function(xx, yy) String.Compare(xx.InventoryCategory1, yy.InventoryCategory1))
 
         For Each ii In newlist
           list2.Add(ii)
@@ -198,6 +197,7 @@ Namespace ViewModels.Inventory
         InventoryCategoriesInUseList = New ObservableCollection(Of InventoryCategory)(list2)
         list2 = Nothing
       Catch ex As Exception
+        ErrorLog.WriteErrorLog(ex)
       End Try
     End Sub
 
