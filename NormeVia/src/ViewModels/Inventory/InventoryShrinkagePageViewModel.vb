@@ -517,7 +517,7 @@ jmp:
                 Next
 
                 ' Only the in-use entries are sorted, so "All Categories" stays at the top.
-                tempListIds.Sort(Function(xx, yy) xx.InventoryCategory1.CompareTo(yy.InventoryCategory1))
+                tempListIds.Sort(Function(xx, yy) String.Compare(xx.InventoryCategory1, yy.InventoryCategory1))
                 For Each m In tempListIds
                     tempListNames.Add(m)
                 Next
@@ -525,6 +525,7 @@ jmp:
                 tempListNames = Nothing
 
             Catch ex As Exception
+                ex.WriteErrorLog(NameOf(GetCategoriesInUse))
             End Try
         End Sub
 
@@ -617,9 +618,11 @@ jmp:
                 ' Set last so that its FilterList call sees every list loaded. The first entry is
                 ' the "All Categories" item added at index 0 above.
                 SelectedInventoryCategory = (From x In InventoryCategoriesList).FirstOrDefault()
+                Return True
             Catch ex As Exception
                 ex.WriteErrorLog(NameOf(InitialSetup))
             End Try
+            Return False
 
 
         End Function
@@ -659,9 +662,9 @@ jmp:
                     i.PhysicalCountUnit = 0
                     i.PhysicalCountPack = 0
                     i.PhysicalCountCase = 0
-                    i.PhysicalCountUnitName = InventoryUnitsList.FirstOrDefault(Function(x) x.InventoryUnitId = invUnitID).InventoryUnit1
-                    i.PhysicalCountPackName = InventoryUnitsList.FirstOrDefault(Function(x) x.InventoryUnitId = invUnitID).PackDescription
-                    i.PhysicalCountCaseName = InventoryUnitsList.FirstOrDefault(Function(x) x.InventoryUnitId = invUnitID).CaseDescription
+                    i.PhysicalCountUnitName = InventoryUnitsList.FirstOrDefault(Function(x) x.InventoryUnitId = invUnitID)?.InventoryUnit1
+                    i.PhysicalCountPackName = InventoryUnitsList.FirstOrDefault(Function(x) x.InventoryUnitId = invUnitID)?.PackDescription
+                    i.PhysicalCountCaseName = InventoryUnitsList.FirstOrDefault(Function(x) x.InventoryUnitId = invUnitID)?.CaseDescription
 
                     ' Count times other than 0, 1 and 2 get no text.
                     Select Case i.CountTime
