@@ -663,9 +663,10 @@ Partial Public Class OrderEntryViewModel
             result = amountWithTax / divisor
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex, "CalculateAmountBeforeTax", "C:\Users\PosUser\Desktop\Zenvinia\.Net Projects\PosViewModelsShared\ViewModels\OrderEntry\OrderEntryViewModel.Recall.vb", 149)
+            Throw
         End Try
-        ' After an exception, result keeps its default of 0, so callers get 0 instead of the
-        ' amount they passed in.
+        ' An exception is logged and then passed on to the caller, so no made-up amount is
+        ' returned.
         Return result
     End Function
 
@@ -675,9 +676,12 @@ Partial Public Class OrderEntryViewModel
     ''' </summary>
     Private Function GetRegularItemPriceFromPriceRule(item As RegularMenu, priceRuleId As Integer) As Double
         Try
-            ' FirstOrDefault yields Nothing when no rule has this id, so the PriceMethod read
-            ' below throws and the catch returns 0.
+            ' FirstOrDefault yields Nothing when no rule has this id, and the item then keeps its
+            ' own price.
             Dim priceRule As PriceRule = Dataservice.PriceRules.Where(Function(x) x.Id = priceRuleId).FirstOrDefault()
+            If priceRule Is Nothing Then
+                Return item.Price.GetValueOrDefault()
+            End If
             ' PriceMethod 0 means the rule's Price is an absolute price that replaces the item's
             ' price outright.
             If priceRule.PriceMethod = 0 Then
@@ -689,8 +693,7 @@ Partial Public Class OrderEntryViewModel
             Return item.Price.GetValueOrDefault() - item.Price.GetValueOrDefault() * priceRule.Price * 0.01
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex, "GetRegularItemPriceFromPriceRule", "C:\Users\PosUser\Desktop\Zenvinia\.Net Projects\PosViewModelsShared\ViewModels\OrderEntry\OrderEntryViewModel.RegularMenuItems.vb", 52)
-            ' Every failure, including an unknown rule id, is logged and comes back as a price of
-            ' 0, not as an exception.
+            ' Any other failure is logged and comes back as a price of 0, not as an exception.
             Return 0
         End Try
     End Function
