@@ -93,7 +93,7 @@ Partial Public Class OrderEntryViewModel
                         ' and a 10.00 discount, it gives 0.10 * 40.00 = 4.00.
                         orderInfo.SurchargeAmount = If(Not surchargeDeductDiscounts, orderTypeItem.SurchargeAmount * orderInfo.Subtotal, orderTypeItem.SurchargeAmount * (orderInfo.Subtotal - orderInfo.Discount))
                     End If
-                    orderInfo.SurchargeText &= " (" & CStr(100 * orderTypeItem.SurchargeAmount.GetValueOrDefault()) & "%)"
+                    If orderTypeItem.SurchargeType <> 1 Then orderInfo.SurchargeText &= " (" & CStr(100 * orderTypeItem.SurchargeAmount.GetValueOrDefault()) & "%)"
                     ' Surcharge tax is added on top of Tax1-3, so those must already hold this
                     ' ticket's item tax. Running this twice without recomputing them counts the
                     ' surcharge tax twice.
