@@ -40,9 +40,9 @@ Namespace ViewModels.OrderEntry
                                     End If
                                 End If
                             ElseIf discountAssignment.ItemType = 1 Then  'if assignment is a specific "Group"
-                                ' If tic.ItemType has no value, .Value throws and the whole search
-                                ' returns an empty string.
-                                Dim foundGroupId As Integer = MenuCategoryIdFromMenuItemId(tic.ItemId.GetValueOrDefault, tic.ItemType.Value)
+                                ' If tic.ItemType has no value, this item never matches and the
+                                ' search moves on.
+                                Dim foundGroupId As Integer = MenuCategoryIdFromMenuItemId(tic.ItemId.GetValueOrDefault, tic.ItemType.GetValueOrDefault)
                                 If tic.ItemType = discountAssignment.MenuType And foundGroupId = discountAssignment.ItemId Then
                                     Return tic.OrderItemGuid
                                 End If
