@@ -74,8 +74,8 @@ Partial Public Class OrderEntryViewModel
             Dim currentDate As Date = Now.ToShortDateString
             Dim beginDate As Date = discount.StartDate.Value.ToShortDateString
             Dim endDate As Date = discount.EndDate.Value.ToShortDateString
-            Dim beginTime As TimeSpan
-            Dim endTime As TimeSpan
+            Dim beginTime As TimeSpan = discount.StartTime.GetValueOrDefault.TimeOfDay
+            Dim endTime As TimeSpan = discount.EndTime.GetValueOrDefault.TimeOfDay
 
             'Check Day(s) Valid
             'Sunday
@@ -180,7 +180,7 @@ Partial Public Class OrderEntryViewModel
                 ' Equal begin and end times leave the time window unchecked.
                 If beginTime <> endTime Then
                     If Not MiscUtilities.IsInTimeRange(beginTime, endTime) Then
-                        DiscountErrorDescription = "DISCOUNT ONLY VALID FROM " & Format(beginTime, "h:mm tt") & " AND " & Format(endTime, "h:mm tt")
+                        DiscountErrorDescription = "DISCOUNT ONLY VALID FROM " & Format(Today.Add(beginTime), "h:mm tt") & " AND " & Format(Today.Add(endTime), "h:mm tt")
                         If isSkuScan Then WeakReferenceMessenger.Default.Send(New NotificationMessageInfo() With {.Message = DiscountErrorDescription, .MessageType = NotificationMessageType.Error, .Title = "Discount Error"})
                         Return False
                     End If
