@@ -342,11 +342,9 @@ Partial Public Class OrderEntryViewModel
             ' 10000 is used when no limit is configured.
             Dim MenuItemButtons As Integer = If(menuItemButtonsLimit = 0, 10000, menuItemButtonsLimit)
 
-            ' Take runs before the time-range filter, so the cap counts items that are out of
-            ' hours. With a limit of 10 and 3 of the first 10 out of range, 7 buttons show even if
-            ' later items are in range.
+            ' The time-range filter runs before Take, so the cap counts only in-range items.
             Dim BarMenu = (From x In barMenuItems
-                           Where x.MenuCategoryId.HasValue AndAlso x.MenuCategoryId.Value = SelectedMenuCategoryId
+                           Where x.MenuCategoryId.HasValue AndAlso x.MenuCategoryId.Value = SelectedMenuCategoryId AndAlso MiscUtilities.IsInTimeRange(x.TimeSpanOn, x.TimeSpanOff) = True
                            ).Take(MenuItemButtons)
 
             Dim BarMenuItemList As New List(Of BarMenu)
