@@ -34,8 +34,14 @@ Partial Public Class OrderEntryViewModel
                 .PrepPrinterString = "0000000000"
                 .LabelPrinterString = "00000"
             End With
-            ' Each call adds a new GuestCheck for the current guest, so the list can hold several
-            ' checks with the same GuestID.
+            ' The line is added to the current guest's existing GuestCheck; a new GuestCheck is
+            ' created only when the guest has none in the list.
+            For Each existingGC As GuestCheck In GuestCheckList
+                If existingGC.GuestID = CurrentOrderInfo.CurrentGuestId Then
+                    existingGC.OrderItems.Add(comboDiscountQty)
+                    Return
+                End If
+            Next
             Dim newGC As New GuestCheck
             newGC.GuestID = CurrentOrderInfo.CurrentGuestId
             newGC.OrderItems.Add(comboDiscountQty)
