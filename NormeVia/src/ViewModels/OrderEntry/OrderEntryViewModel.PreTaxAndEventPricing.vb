@@ -223,7 +223,7 @@ Partial Public Class OrderEntryViewModel
 
             For Each ep As EventPricing In Dataservice.EventPricing
                 ' Both ends of the window are inclusive, and the first matching event wins.
-                If ep.StartDateTime <= Now AndAlso ep.FinishDateTime >= Now Then
+                If ep.Disable = False AndAlso ep.StartDateTime <= Now AndAlso ep.FinishDateTime >= Now Then
                     Return ep.EventId
                 End If
             Next
