@@ -69,7 +69,7 @@ Partial Public Class OrderEntryViewModel : Inherits BaseViewModel
                     item.dnButtonBackground = "Red"
                 Else
                     item.dnButtonBackground = item.OriginaldnButtonBackground
-                    item.dnButtonForeground = item.dnButtonForeground
+                    item.dnButtonForeground = item.OriginaldnButtonForeground
                 End If
             Next
         Catch ex As Exception
