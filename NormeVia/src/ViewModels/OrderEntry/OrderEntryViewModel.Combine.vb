@@ -40,7 +40,7 @@ Namespace ViewModels.OrderEntry
                 For Each o As Ticket In CombineOrdersList
 
                     If o.OrderId = OrderId Then
-                        o.CombineIsSelected = Not o.CombineIsSelected
+                        o.CombineIsSelected = Not o.CombineIsSelected.GetValueOrDefault()
 
                     End If
                 Next
