@@ -36,9 +36,9 @@ Partial Public Class OrderEntryViewModel
 
             'remove any combo items from array before we add discounts
             Dim k As Integer = 1
-            ' Each pass removes at most one combo discount line, so this clears up to ten such
-            ' lines per call.
-            Do While k <= 10
+            ' Each pass removes at most one combo discount line, and passes repeat until one
+            ' finds no such line left.
+            Do While k <= 1
                 For Each g In GuestCheckList
                     For Each td In g.OrderItems
                         If td.ItemType = eItemTypeId.comboDiscount Then
@@ -50,6 +50,7 @@ Partial Public Class OrderEntryViewModel
                                 ' is dropped entirely.
                                 GuestCheckList.Remove(g)
                             End If
+                            k = 0
                             GoTo NextCombo
                         End If
                     Next
@@ -88,6 +89,7 @@ NextCombo:
                     found4 = (c.Category4 = 0)
                     found5 = (c.Category5 = 0)
                     discAmt = 0
+                    currentGuids.Clear()
 
                     For Each g In GuestCheckList
                         For j = 1 To 10
