@@ -68,9 +68,9 @@ Partial Public Class OrderEntryViewModel : Inherits BaseViewModel
             For Each DiscountAssign As DiscountAssignment In CurrentDiscountAssignment
                 x += 1
                 MenuItemGuid = MenuAssignmentExistsGetGuid(DiscountAssign)
-                ' MaxCount restarts at ItemsPerTicket for every assignment, so after the loop it
-                ' reflects only the last assignment's items.
-                MaxCount = CurrentDiscount.ItemsPerTicket.GetValueOrDefault()
+                ' MaxCount starts at ItemsPerTicket on the first assignment, so after the loop it
+                ' holds the smallest count across all assignments' items.
+                If x = 1 Then MaxCount = CurrentDiscount.ItemsPerTicket.GetValueOrDefault()
                 If (DiscountAssign.Mandatory = True) Then
                     If (MenuItemGuid = String.Empty) Then
                         ' An assignment whose lookup returns an empty guid ends the search with
@@ -157,11 +157,10 @@ Partial Public Class OrderEntryViewModel : Inherits BaseViewModel
                         Else
                             'Percent Discount
                             Dim CurrentPcntAmount As Double = 0
-                            ' The percent amount uses TempCount, the count from the last matching
-                            ' order line found above, not MaxCount. For example, TempCount 2 at
-                            ' price 5.00 with Amount 10 gives 2 * 5.00 * 10 * 0.01 = 1.00, added
-                            ' once for each stored item.
-                            CurrentPcntAmount = (TempCount * Me.OrderItemPriceEachFromOrderItemGuid(ItemGuids(Ix))) * CurrentDiscount.Amount * 0.01
+                            ' The percent amount uses MaxCount, the allowed count across all
+                            ' parts. For example, MaxCount 2 at price 5.00 with Amount 10 gives
+                            ' 2 * 5.00 * 10 * 0.01 = 1.00, added once for each stored item.
+                            CurrentPcntAmount = (MaxCount * Me.OrderItemPriceEachFromOrderItemGuid(ItemGuids(Ix))) * CurrentDiscount.Amount * 0.01
                             For Each Disc As Discount In _DiscountsCurrentList
                                 If Disc.CurrentDiscountGuid = currentDiscountGUID Then
                                     Disc.CurrentDiscountAmount += CurrentPcntAmount
