@@ -25,11 +25,11 @@ Partial Public Class OrderEntryViewModel
                         ' costs one round trip per item.
                         Dim recipeQuantity As Double = Await Me.HttpClient.GetInventoryItemQuantityRemaining(menu.Recipe.First.InventoryId.Value)
 
-                        ' CInt rounds to the nearest whole number, with halves going to even. So
-                        ' 10 / 4 = 2.5 shows 2 and 11 / 4 = 2.75 shows 3. A recipe quantity of
+                        ' Math.Floor drops any partial portion, so 10 / 4 = 2.5 shows 2 and
+                        ' 11 / 4 = 2.75 shows 2. A recipe quantity of
                         ' zero gives Infinity, which CInt cannot convert. The exception ends the
                         ' loop, so later items keep their old text.
-                        menu.QuantityInStockDisplay = CInt(recipeQuantity / menu.Recipe.First.Quantity.Value) & " " & TT_INSTOCK
+                        menu.QuantityInStockDisplay = CInt(Math.Floor(recipeQuantity / menu.Recipe.First.Quantity.Value)) & " " & TT_INSTOCK
 
                     Else
                         menu.QuantityInStockDisplay = String.Empty 'Don't display for items with more than 1 ingredient.
@@ -40,7 +40,7 @@ Partial Public Class OrderEntryViewModel
                     If menu.Recipe.Count = 1 Then
                         Dim recipeQuantity As Double = Await Me.HttpClient.GetInventoryItemQuantityRemaining(menu.Recipe.First.InventoryId.Value)
 
-                        menu.QuantityInStockDisplay = CInt(recipeQuantity / menu.Recipe.First.Quantity.Value) & " " & TT_INSTOCK
+                        menu.QuantityInStockDisplay = CInt(Math.Floor(recipeQuantity / menu.Recipe.First.Quantity.Value)) & " " & TT_INSTOCK
 
                     Else
                         menu.QuantityInStockDisplay = String.Empty 'Don't display for items with more than 1 ingredient.
@@ -166,12 +166,13 @@ Partial Public Class OrderEntryViewModel
                         disc = Me.DiscountOneTimePercentage(Await (DiscountOneTimePercentageAmount()))
                     Else
                         ' If no entry in DiscountsAllList has this id, disc is Nothing and the
-                        ' next line throws. The catch then only logs it, and DiscountsCurrentList
-                        ' keeps its old contents.
+                        ' id is skipped.
                         disc = DiscountsAllList.Where(Function(x) x.DiscountId = item).FirstOrDefault
                     End If
-                    disc.CurrentDiscountGuid = Guid.NewGuid.ToString
-                    discountsList.Add(disc)
+                    If disc IsNot Nothing Then
+                        disc.CurrentDiscountGuid = Guid.NewGuid.ToString
+                        discountsList.Add(disc)
+                    End If
                 End If
             Next
 
