@@ -29,14 +29,15 @@ Partial Public Class OrderEntryViewModel
                     ' Read again for each item, so it includes items discounted earlier in this
                     ' loop.
                     discountsApplied = GetExistingDiscountsApplied(currentDiscountGuid)
-                    ' Only these types set catId; any other type keeps the value from the previous
-                    ' item, or 0 before any.
+                    ' Only these types set catId; any other type gets 0.
                     If td.ItemType = eItemTypeId.Modifier Or
                        td.ItemType = eItemTypeId.Void Then
                         catId = 1
                     ElseIf td.ItemType = eItemTypeId.BulkComboItem Or
                        td.ItemType = eItemTypeId.BulkItem Then
                         catId = 3
+                    Else
+                        catId = 0
                     End If
 
                     assignedQty = CInt(td.Qty)
@@ -45,7 +46,7 @@ Partial Public Class OrderEntryViewModel
                     ' ItemsPerTicket 4, count 3, nothing applied before and Qty 2, this gives 1.
                     If assignedQty + currentDiscount.CurrentDiscountItemCount > currentDiscount.ItemsPerTicket - discountsApplied Then
 
-                        assignedQty = currentDiscount.ItemsPerTicket - currentDiscount.CurrentDiscountItemCount
+                        assignedQty = Math.Min(assignedQty, CInt(currentDiscount.ItemsPerTicket - currentDiscount.CurrentDiscountItemCount))
                         ' strick the amount to use 
                     End If
                     ' A trim can leave zero or less, and such items get nothing.
@@ -79,7 +80,7 @@ Partial Public Class OrderEntryViewModel
                             End If
                         ElseIf a.ItemId = 0 Then           ' its a menu type
 
-                            If catId = a.MenuType Then
+                            If catId = a.MenuType AndAlso td.ExcludeFromDiscounts <> True Then
                                 ' Pulls the count back to the limit before this item's quantity is
                                 ' added on top.
                                 If currentDiscount.CurrentDiscountItemCount > currentDiscount.ItemsPerTicket Then ' then all are qty, do not apply this discount
