@@ -169,6 +169,16 @@ Partial Public Class OrderEntryViewModel
         End Try
     End Function
 
+    Private Function DiscountCopy(source As Discount) As Discount
+        Dim _copy As New Discount
+        For Each _property In GetType(Discount).GetProperties()
+            If _property.CanRead AndAlso _property.CanWrite AndAlso _property.GetIndexParameters().Length = 0 Then
+                _property.SetValue(_copy, _property.GetValue(source))
+            End If
+        Next
+        Return _copy
+    End Function
+
     Private Sub DiscountAddButtonClicked(ByVal discountId As Integer, Optional ByVal isSkuScan As Boolean = False)
         Try
             DiscountSelectedErrorVisible = False
@@ -207,10 +217,11 @@ Partial Public Class OrderEntryViewModel
                     End If
                     ' Each addition gets a new guid. Removal and lookup match on this guid, not on
                     ' DiscountId.
-                    _discount.CurrentDiscountGuid = Guid.NewGuid().ToString
-                    _discount.UserId = CurrentUser.UserId
-                    ' Every entry in DiscountsAllList with this id is added.
-                    DiscountsCurrentList.Add(_discount)
+                    Dim _added As Discount = DiscountCopy(_discount)
+                    _added.CurrentDiscountGuid = Guid.NewGuid().ToString
+                    _added.UserId = CurrentUser.UserId
+                    ' A copy of every entry in DiscountsAllList with this id is added.
+                    DiscountsCurrentList.Add(_added)
                     OnPropertyChanged("DiscountsCurrentList")
                     If isSkuScan Then
                         WeakReferenceMessenger.Default.Send(New NotificationMessageInfo With {.Title = "Discount Added", .Message = _discount.DiscountName + " added to discounts list", .MessageType = NotificationMessageType.Success})
@@ -394,9 +405,9 @@ Partial Public Class OrderEntryViewModel
     Private Function GetVatTaxAdjustmentFromAmount(amount As Double, taxRate As Double) As Double
         Try
             If VatTax AndAlso amount > 0 Then
-                ' Worked example: amount 12 and taxRate 20 give 12 * (20 / 120) * 100 = 200.
+                ' Worked example: amount 12 and taxRate 20 give 12 * (20 / 120) = 2.
                 ' Returns zero when VatTax is off or the amount is zero or negative.
-                Return amount * (taxRate / (100.0 + taxRate)) * 100
+                Return amount * (taxRate / (100.0 + taxRate))
             Else
                 Return 0.0
             End If
