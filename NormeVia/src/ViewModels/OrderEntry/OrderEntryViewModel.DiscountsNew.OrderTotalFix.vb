@@ -139,8 +139,8 @@ Namespace ViewModels.OrderEntry
                                             taxableTotal(taxNumber) += item.Qty * modifier.PriceEach
                                         Next
 
-                                        itemsSold(taxNumber) -= item.LineItemDiscountAmount
-                                        itemsSold(taxNumber) -= item.PreTaxDiscountAmount
+                                        taxableTotal(taxNumber) -= item.LineItemDiscountAmount
+                                        taxableTotal(taxNumber) -= item.PreTaxDiscountAmount
                                     End If
 
                                 Else
