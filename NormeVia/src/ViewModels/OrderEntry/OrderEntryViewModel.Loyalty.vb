@@ -79,7 +79,7 @@ Partial Public Class OrderEntryViewModel
                             card.CustomerName = customerName
                             card.CustomerId = 0
                             card.PosStationId = MiscUtilities.GetPosStationId()
-                            card.CustomerName = Left(CurrentOrderInfo.Customer.FullNameText, 50)
+                            card.CustomerName = Left(customerName, 50)
                             ' A never-expiring card gets an expiry 5000 days from now. Otherwise
                             ' the GiftCardValidDays setting sets the expiry.
                             card.Expires = If(giftCardsNeverExpire = True, DateAdd(DateInterval.Day, 5000, Now), DateAdd(DateInterval.Day, validDays, Now))
