@@ -57,6 +57,7 @@ Partial Public Class OrderEntryViewModel : Inherits BaseViewModel
 
         Catch ex As Exception
             WriteErrorLog(ex)
+            WeakReferenceMessenger.Default.Send(New XamarinSnackBarMessage With {.Text = $"{TT_SETTLEORDER} {TT_STATUS}: {ex.Message}", .TextColor = "white", .BackgroundColor = "red"})
         End Try
     End Function
 
