@@ -62,10 +62,10 @@ Partial Public Class OrderEntryViewModel
 		Try
 			Dim rBin As String = ""
 
-			' Character x is "1" when any entry has PrepPrinterId x, whatever its IsSelected; ids
+			' Character x is "1" when a selected entry has PrepPrinterId x; selected ids
 			' 1 and 3 give "101000000000". Id 0 and ids above 12 leave no mark.
 			For x As Integer = 1 To 12
-				Dim count = Aggregate p In Me.MiscPrepPrinters Where p.PrepPrinterId = x Into printerCount = Count()
+				Dim count = Aggregate p In Me.MiscPrepPrinters Where p.PrepPrinterId = x AndAlso p.IsSelected Into printerCount = Count()
 				rBin &= If(count > 0, "1", "0")
 			Next
 
