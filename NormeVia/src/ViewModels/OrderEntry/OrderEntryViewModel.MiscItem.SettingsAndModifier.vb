@@ -209,9 +209,9 @@ Partial Public Class OrderEntryViewModel
                 .RevenueCenterId = modifier.RevenueCenterId
             End With
 
-            ' The bar-tab check uses the base Price, not the level price on td. When it fails, td
+            ' The bar-tab check uses the charged total on td. When it fails, td
             ' is dropped before anything is added to the order.
-            If BarTabIsOverLimit(modifier.Price.GetValueOrDefault, eItemTypeId.Modifier, optionalId) Then
+            If BarTabIsOverLimit(td.PriceTotal, eItemTypeId.Modifier, optionalId) Then
                 GetTotals(CurrentOrderInfo, GuestCheckList)
                 Return True
             End If
@@ -229,7 +229,7 @@ Partial Public Class OrderEntryViewModel
             VerifyModifierGroupSelection()
 
             ' send values to 2nd pole display if its enabled
-            PoleDisplayOutput(Right(td.ItemName, Len(td.ItemName) - 2), CStr(FormatCurrency(td.PriceTotal)), False)
+            PoleDisplayOutput(td.ItemName, CStr(FormatCurrency(td.PriceTotal)), False)
 
             Return True
 
