@@ -57,8 +57,8 @@ Partial Public Class OrderEntryViewModel
                     Dim dItem = (From x In DiscountsAllList Where x.DiscountId = discount.DiscountId).FirstOrDefault()
                     ' For list discounts the entry from DiscountsAllList replaces the object built
                     ' above, so the log's amount, item count and user are not carried over. An id
-                    ' missing from that list gives Nothing here.
-                    discount = dItem
+                    ' missing from that list gives Nothing here, and the object built above is kept.
+                    If dItem IsNot Nothing Then discount = dItem
                 End If
                 ' A discount id already on the list is not added again, so repeated log rows for
                 ' one id give one entry.
