@@ -99,10 +99,10 @@ Partial Public Class OrderEntryViewModel
                     End If
                     isGuestIdFound = False
 
-                    ' GuestId is nullable, and comparing Nothing is never true, so each item
-                    ' without a guest gets its own check with GuestID 0.
+                    ' GuestId is nullable, and items without a guest are grouped in the check
+                    ' with GuestID 0.
                     For Each gc As GuestCheck In guestChecks
-                        If gc.GuestID = tdl.GuestId Then
+                        If gc.GuestID = tdl.GuestId.GetValueOrDefault() Then
                             gc.OrderItems.Add(tdl)
                             isGuestIdFound = True
                             Exit For
