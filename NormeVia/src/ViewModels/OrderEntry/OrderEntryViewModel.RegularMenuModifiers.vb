@@ -143,12 +143,12 @@ Partial Public Class OrderEntryViewModel
                     End If
                 Next
             Next
-            ' Once the allowance would be exceeded, the whole qtyToAdd is charged. Example: with 2
-            ' included, 1 already selected, qtyToAdd 2 and price 1.50, the charge is 3.00, not
-            ' 1.50.
+            ' Once the allowance would be exceeded, only the part of qtyToAdd above the unused
+            ' allowance is charged. Example: with 2 included, 1 already selected, qtyToAdd 2 and
+            ' price 1.50, the charge is 1.50, not 3.00.
             If (includedQtyModifierSelected + qtyToAdd) > includedQtyAllowed Then
                 Dim temp As Double = includedQtyAllowed - includedQtyModifierSelected
-                If temp > qtyToAdd Then
+                If temp > 0 Then
                     priceDifference = modifierPrice * Math.Abs(temp - qtyToAdd)
                 Else
                     priceDifference = modifierPrice * Math.Abs(qtyToAdd)
