@@ -34,7 +34,7 @@ Namespace ViewModels.OrderEntry
         End Function
 
         ''' <summary>
-        ''' Returns the item first, then each modifier. An exception is logged and not rethrown, and
+        ''' Returns the item first, then each modifier. An exception is logged and rethrown, and
         ''' it skips the modifiers not yet returned.
         ''' </summary>
         Private Async Function ReturnItemsToInventory() As Task
@@ -45,6 +45,7 @@ Namespace ViewModels.OrderEntry
                 Next
             Catch ex As Exception
                 WriteErrorLog(ex)
+                Throw
             End Try
         End Function
 
