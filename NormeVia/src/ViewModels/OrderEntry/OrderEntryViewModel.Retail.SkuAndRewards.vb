@@ -35,8 +35,8 @@ Namespace ViewModels.OrderEntry
                 Else
                     upc = barcodeScan
                 End If
-                ' Despite the setting's name, this removes the final character of upc.
-                If trimBarcodeLeadingDigit Then upc = Strings.Left(upc, Strings.Len(upc) - 1)
+                ' Removes the first character of upc.
+                If trimBarcodeLeadingDigit Then upc = Strings.Right(upc, Strings.Len(upc) - 1)
                 ' If trimming leaves nothing, the scan is dropped without any notification.
                 If Strings.Len(upc) < 1 Then Return
                 RetailLastBarcodeScanned = $"{TT_LASTBARCODESCANNED}: {upc}"
@@ -129,7 +129,7 @@ Namespace ViewModels.OrderEntry
 
         Private Async Function RewardsCardLookup(message As StandardMessages.RewardsCardLookupMessage) As Task
             Try
-                Dim searchString As String = "?searchType=" & message.SearchType & "&searchText=" & message.SearchText
+                Dim searchString As String = "?searchType=" & message.SearchType & "&searchText=" & System.Uri.EscapeDataString(If(message.SearchText, String.Empty))
                 searchString &= "&merchantId=" & Dataservice.MerchantId
                 Dim json As String = Await Dataservice.CloudServiceClient.GetRequest("api/rewards/cardidlookup" & searchString)
                 ' An empty response means no card matched.
