@@ -140,7 +140,7 @@ Partial Public Class OrderEntryViewModel
                 For Each orderItem In guestCheck.OrderItems
                     Await HttpClient.ReturnItemsToInventory(orderItem.TicketDetailsId, True, CurrentOrderInfo.TicketId)
                     For Each modifier In orderItem.Modifiers
-                        Await HttpClient.ReturnItemsToInventory(orderItem.TicketDetailsId, True, CurrentOrderInfo.TicketId)
+                        Await HttpClient.ReturnItemsToInventory(modifier.TicketDetailsId, True, CurrentOrderInfo.TicketId)
                     Next
 
 
