@@ -108,7 +108,8 @@ Partial Public Class OrderEntryViewModel
                 Await RecallOrder(recalledOrderId, recallIsReorder)
             Else
                 ' Starts the Guest's Selection dialog for those order types that have the ShowGuestSelect option
-                If CurrentOrderInfo.OrderType.ShowGuestSelect = True Then
+                Dim guestSelectOrderType = If(Dataservice.OrderTypes.Where(Function(ot) ot.OrderTypeId = CurrentOrderInfo.OrderTypeId).FirstOrDefault(), Dataservice.OrderTypes.FirstOrDefault())
+                If guestSelectOrderType IsNot Nothing AndAlso guestSelectOrderType.ShowGuestSelect = True Then
                     DisplayGuestsPopup = True
                 End If
             End If
