@@ -131,7 +131,7 @@ Namespace ViewModels.Settle
 
                         ChangeDueCashDiscountText = $"{TT_CHANGEDUEINCLUDES} {FormatCurrency(cashDiscountAmount)} {TT_CASHDISCOUNT}"
 
-                        If (amountForeignTendered - amountDueToPayOrder + cashDiscountAmount) > 0 Then
+                        If (amountForeignTendered - amountDueToPayOrder) > 0 Then
                             ChangeDueCompleteText = $"{TT_CHANGEDUE} {FormatCurrency(amountForeignTendered - amountDueToPayOrder)}"
                         Else
                             ChangeDueCompleteText = TT_NOCHANGEDUE
