@@ -67,9 +67,9 @@ Namespace ViewModels.Settle
                 Return flag
             Catch ex As Exception
                 SettingsHelpers.ErrorLog.WriteErrorLog(ex, "AmountTenderedVerify")
-                ' An exception here is logged and treated as passing, and the error label keeps
-                ' its previous state.
-                Return True
+                ' An exception here is logged and treated as failing, and the error label is shown.
+                AmountTenderedErrorVisible = True
+                Return False
             End Try
         End Function
 
