@@ -44,9 +44,9 @@ Namespace ViewModels.Settle
                 _AmountTenderedText = FormatCurrency(OrderAmountDbl)
                 AmountTenderedCompleteText = TT_AMOUNTTENDERED & " " & _AmountTenderedText.ToString
 
-                ' Change is measured on the full total, tip included, against the balance due.
-                If CDbl(ChequeTotalText) - CurrentOrder.BalanceDue > 0 Then
-                    ChangeDueCompleteText = TT_CHANGEDUE & " " & FormatCurrency(CDbl(ChequeTotalText) - CurrentOrder.BalanceDue).ToString
+                ' Change is measured on the cheque amount, tip excluded, against the balance due.
+                If ChequeAmountDbl - CurrentOrder.BalanceDue > 0 Then
+                    ChangeDueCompleteText = TT_CHANGEDUE & " " & FormatCurrency(ChequeAmountDbl - CurrentOrder.BalanceDue).ToString
                     ChangeDueBackground = "Red"
                 Else
                     ChangeDueCompleteText = TT_NOCHANGEDUE
