@@ -16,8 +16,8 @@ Partial Public Class SettleScreenViewModel
     'if an error occured we do not save the transaction in our DB
     Private Async Function GiftCardCloudServiceTransactionResponse(card As CloudClient.Card, giftTransaction As CloudClient.GiftCardTransaction, loyaltyTransaction As CloudClient.LoyaltyCardTransaction) As Task
 
-        ' Any exception is only logged. Fields set before the failure keep their values, and the
-        ' wait and response panels are left as they were.
+        ' Any exception is logged. Fields set before the failure keep their values, the wait panel
+        ' is hidden and the response panel is shown with the error message.
         Try
 
             ' When the settle screen is hidden, the response is dropped. Nothing is shown or
@@ -125,6 +125,9 @@ Partial Public Class SettleScreenViewModel
             End If
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
+            TransactionResultHeaderText = ex.Message
+            PleaseWaitVisible = False
+            ResponseVisible = True
         End Try
     End Function
 
