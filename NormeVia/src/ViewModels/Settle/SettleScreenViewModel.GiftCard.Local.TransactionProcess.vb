@@ -38,7 +38,7 @@ Partial Public Class SettleScreenViewModel
             ' so the card save must come first.
             Dim SavedTransactionObject = Await HttpClient.SaveTransaction(SelectedTransactionType.TransactionTypeId,
                                                               paidamount,
-                                                              Double.Parse(_AmountTenderedText, System.Globalization.NumberStyles.Currency), SagainID,
+                                                              paidamount, SagainID,
                                                               0.0,
                                                               CurrentOrder, CurrentUser.CashDrawerAssignment, AutoSettleFractionalBalance, AutoSettleOrdersWithNoTransactions, 0, 0.0, 0.0)
 
