@@ -80,7 +80,7 @@ Partial Public Class SettleScreenViewModel
 
                 Dim cashPaymentDiscountApplied As Boolean?
                 Dim discount As Boolean = If(cashPaymentDiscountApplied, True)
-                If discount AndAlso (Await Me.GetNumericSetting("CashPaymentDiscount") > 0) AndAlso cashPaymentDiscountApplied.HasValue Then
+                If discount AndAlso (Await Me.GetNumericSetting("CashPaymentDiscount") > 0) Then
                     Me.BalanceDueCashDiscount = FormatCurrency(.BalanceDue - Me.CashDiscountAmount) & " " & Me.TT_CASH & " (" & Await Me.GetNumericSetting("CashPaymentDiscount") & "% " & Me.TT_DISCOUNT & " = " & FormatCurrency(Me.CashDiscountAmount) & ")"
                 Else
                     Me.BalanceDueCashDiscount = String.Empty
