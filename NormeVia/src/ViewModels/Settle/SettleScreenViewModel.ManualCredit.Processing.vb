@@ -134,11 +134,14 @@ Partial Public Class SettleScreenViewModel
             Else ' Number padd buttons 0 to 9.
                 Select Case Me._manualCreditMode
                     Case eSettleScreenManualCreditMode.AuthCode
-                        Me.CreditManualAuthCodeText = Me.CreditManualAuthCodeText & buttonId.ToString
+                        Dim authCodeValue As Integer = 0
+                        If Integer.TryParse(Me.CreditManualAuthCodeText & buttonId.ToString, authCodeValue) Then
+                            Me.CreditManualAuthCodeText = Me.CreditManualAuthCodeText & buttonId.ToString
+                        End If
                     Case eSettleScreenManualCreditMode.Gratuity
                         Dim displayAmount As String = String.Empty
                         ' The gratuity and total fields stop taking digits at
-                        ' _numberPadInputLimit. The auth code has no such limit.
+                        ' _numberPadInputLimit. The auth code stops once it would not fit an Integer.
                         If Len(Me.CreditManualGratuityText) < Me._numberPadInputLimit Then ' limit length
 
                             displayAmount = Me.CreditManualGratuityText & buttonId.ToString
@@ -209,6 +212,11 @@ Partial Public Class SettleScreenViewModel
             ' total of 50.00 with gratuity 8.00 gives 42.00. An empty or non-numeric total makes
             ' CDbl throw, so the catch logs it and nothing is saved.
             grandTotal = CDbl(Me.CreditManualTotalText) - gratuity
+            If grandTotal < 0 Then
+                Me.FinishUpVisible = False
+                Me.ManualCreditAmountErrorVisible = True
+                Exit Try
+            End If
 
             Me.AmountTenderedCompleteText = Me.TT_CHARGEAMOUNT & " " & FormatCurrency(CDbl(Me.CreditManualTotalText).ToString, , TriState.UseDefault, TriState.UseDefault, TriState.UseDefault)
             Me.ChangeDueCompleteText = Me.TT_TRANSACTIONSAVED
@@ -244,7 +252,7 @@ Partial Public Class SettleScreenViewModel
 
             WeakReferenceMessenger.Default.Send(New GetOrdersMessage())
 
-            Me.PoleDisplayOutput(Me.SelectedTransactionType.TransactionType1, FormatCurrency(CDbl(Me.CreditManualTotalText) + gratuity, , TriState.UseDefault, TriState.UseDefault, TriState.UseDefault), False)
+            Me.PoleDisplayOutput(Me.SelectedTransactionType.TransactionType1, FormatCurrency(CDbl(Me.CreditManualTotalText), , TriState.UseDefault, TriState.UseDefault, TriState.UseDefault), False)
 
         Catch ex As Exception
 
