@@ -644,17 +644,16 @@ Public Class WebOrderStatusViewModel
             ' A ticket with no customer id asks for customer 0.
             ticket.Customer = Await Dataservice.GetCustomer(ticket.CustomerDetailsId.GetValueOrDefault(), False)
             Dim orderTypes = Dataservice.OrderTypes.Where(Function(x) x.OrderTypeId = ticket.OrderTypeId.GetValueOrDefault()).FirstOrDefault()
-            ticket.OrderTypeText = orderTypes.OrderType1
+            ticket.OrderTypeText = orderTypes?.OrderType1
 
-            ' With no customer on the ticket, SendEmailButtonEnabled keeps whatever value it had
-            ' before.
-            If ticket.Customer IsNot Nothing Then SendEmailButtonEnabled = IsValidEmail(ticket.Customer.Email)
+            ' With no customer on the ticket, SendEmailButtonEnabled is set to False.
+            SendEmailButtonEnabled = ticket.Customer IsNot Nothing AndAlso IsValidEmail(ticket.Customer.Email)
 
             ' The payment method is looked up only for settled orders, taking the first
             ' transaction with this order id.
             If ticket.Settled.GetValueOrDefault Then
                 Dim transactions = Await HttpClient.OrderTransactions(ticket.OrderId.GetValueOrDefault())
-                ticket.WebPaymentMethod = transactions.Where(Function(x) x.OrderId = ticket.OrderId.GetValueOrDefault()).FirstOrDefault().ExtendedInfo
+                ticket.WebPaymentMethod = transactions.Where(Function(x) x.OrderId = ticket.OrderId.GetValueOrDefault()).FirstOrDefault()?.ExtendedInfo
             End If
 
         Catch ex As Exception
