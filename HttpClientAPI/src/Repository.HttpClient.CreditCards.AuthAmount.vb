@@ -10,7 +10,7 @@ Partial Public Class Repository
 
     Public Async Function GetDatacapPostAuthAmountFromAuthNumber(ByVal authNumber As String) As Task(Of Double)
         Try
-            Dim response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "creditcards/getdatacappostauthamountfromauthnumber?authNumber=" & authNumber)
+            Dim response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "creditcards/getdatacappostauthamountfromauthnumber?authNumber=" & System.Net.WebUtility.UrlEncode(authNumber))
             response.EnsureSuccessStatusCode()
             Using stream As Stream = Await response.Content.ReadAsStreamAsync()
                 Using reader As StreamReader = New StreamReader(stream)
