@@ -12,7 +12,7 @@ Partial Public Class Repository
     Public Async Function AdjustByRecordNoTransaction(ByVal txReference As String, ByVal ticketId As Integer) As Task(Of CreditCardTransaction)
         Try
             'api/creditcards/AdjustByRecordNoTransaction(string txReference, int ticketId)
-            Dim queryString As String = "txReference=" & txReference
+            Dim queryString As String = "txReference=" & Uri.EscapeDataString(If(txReference, String.Empty))
             queryString &= "&ticketId=" & ticketId
 
             ' The route segment comes from NameOf, so renaming this function changes the URL it
