@@ -10,8 +10,8 @@ Partial Public Class Repository
         Try
             Dim body As String
             body = "orderId=" & orderId
-            body += "&txAuthNo=" + txAuthNo
-            body += "&originalRecordNumber=" + originalRecordNumber
+            body += "&txAuthNo=" + System.Net.WebUtility.UrlEncode(txAuthNo)
+            body += "&originalRecordNumber=" + System.Net.WebUtility.UrlEncode(originalRecordNumber)
             Dim response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress + "creditcards/DatacapGetPostAuthRecordNumber?" + body)
             response.EnsureSuccessStatusCode()
 
