@@ -16,8 +16,8 @@ Partial Public Class Repository
                                                         originalRecordNumber As String) As Task(Of String)
         Try
             Dim qs As String = "orderId=" & orderId
-            qs &= "&txAuthNo=" & txAuthNo
-            qs &= "&originalRecordNumber=" & originalRecordNumber
+            qs &= "&txAuthNo=" & System.Uri.EscapeDataString(If(txAuthNo, String.Empty))
+            qs &= "&originalRecordNumber=" & System.Uri.EscapeDataString(If(originalRecordNumber, String.Empty))
 
             Dim response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "creditcards/DatacapGetPostAuthReferenceNumber?" & qs)
             response.EnsureSuccessStatusCode()
