@@ -56,7 +56,7 @@ Partial Public Class Repository
     ''' </summary>
     Public Async Function CustomerAccountsListByName(query As String) As Task(Of IEnumerable(Of CustomerAccount))
         Try
-            Dim searchQuery = "query=" & query
+            Dim searchQuery = "query=" & Uri.EscapeDataString(If(query, ""))
             Dim response = Await Me.HttpClient.GetAsync(baseAddress & "customeraccounts/CustomerAccountsListByName?" & searchQuery)
             response.EnsureSuccessStatusCode()
             Using stream = Await response.Content.ReadAsStreamAsync()
@@ -76,10 +76,10 @@ Partial Public Class Repository
     ''' </summary>
     Public Async Function GetCustomerAccountsList(saleText As String, paymentText As String, orderText As String, availableText As String, Optional isBackOffice As Boolean = False) As Task(Of IEnumerable(Of CustomerAccount))
         Try
-            Dim query = "saleText=" & saleText
-            query += "&paymenttext=" & paymentText
-            query += "&orderText=" & orderText
-            query += "&availableText=" & availableText
+            Dim query = "saleText=" & Uri.EscapeDataString(If(saleText, ""))
+            query += "&paymenttext=" & Uri.EscapeDataString(If(paymentText, ""))
+            query += "&orderText=" & Uri.EscapeDataString(If(orderText, ""))
+            query += "&availableText=" & Uri.EscapeDataString(If(availableText, ""))
             query += "&isbackoffice=" & isBackOffice
             Dim response = Await Me.HttpClient.GetAsync(baseAddress & "customeraccounts/getcustomeraccountslist?" & query)
             response.EnsureSuccessStatusCode()
