@@ -1,3 +1,4 @@
+Imports System.Globalization
 Imports System.IO
 Imports System.Net.Http
 Imports System.Net.Http.Headers
@@ -98,10 +99,10 @@ Partial Public Class Repository
     Public Async Function CustomerAccountTransactions(customerAccountId As Integer, transactionsStartDate As Date, transactionsEndDate As Date) As Task(Of IEnumerable(Of CustomerAccountTransaction))
         Try
             Dim queryString As String = "customerAccountId=" & customerAccountId
-            ' Each date is appended with Visual Basic's default Date-to-String conversion, so the
+            ' Each date is appended as an escaped, culture-invariant ISO 8601 string, so the
             ' service must parse that format.
-            queryString &= "&transactionsStartDate=" & transactionsStartDate
-            queryString &= "&transactionsEndDate=" & transactionsEndDate
+            queryString &= "&transactionsStartDate=" & Uri.EscapeDataString(transactionsStartDate.ToString("yyyy-MM-ddTHH:mm:ss.fffffff", CultureInfo.InvariantCulture))
+            queryString &= "&transactionsEndDate=" & Uri.EscapeDataString(transactionsEndDate.ToString("yyyy-MM-ddTHH:mm:ss.fffffff", CultureInfo.InvariantCulture))
 
             Using response = Await HttpClient.GetAsync(BaseAddress & "customeraccounts/CustomerAccountTransactions?" & queryString)
                 response.EnsureSuccessStatusCode()
