@@ -34,13 +34,13 @@ Partial Public Class Repository
     Public Async Function GetCustomerByPhone(phone As String, vatTax As Boolean, deliveryMapDistanceLimit As Integer, includeSalesData As Boolean, saleText As String, paymentText As String, orderText As String) As Task(Of Customer)
         Try
             ' Booleans concatenate as "True" or "False", and the Integer as its plain digits.
-            Dim parameters As String = "phone=" & phone
+            Dim parameters As String = "phone=" & System.Net.WebUtility.UrlEncode(phone)
             parameters = parameters & "&vatTax=" & vatTax
             parameters = parameters & "&deliveryMapDistanceLimit=" & deliveryMapDistanceLimit
             parameters = parameters & "&includeSalesData=" & includeSalesData
-            parameters = parameters & "&saleText=" & saleText
-            parameters = parameters & "&paymentText=" & paymentText
-            parameters = parameters & "&orderText=" & orderText
+            parameters = parameters & "&saleText=" & System.Net.WebUtility.UrlEncode(saleText)
+            parameters = parameters & "&paymentText=" & System.Net.WebUtility.UrlEncode(paymentText)
+            parameters = parameters & "&orderText=" & System.Net.WebUtility.UrlEncode(orderText)
 
             Dim response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "customers/GetCustomerByPhone?" & parameters)
             response.EnsureSuccessStatusCode()
