@@ -13,18 +13,19 @@ Partial Public Class Repository
             Dim paramString As String = $"userId={userId}"
             paramString &= $"&posStationId={posStationId}"
 
-            Dim response = Await HttpClient.GetAsync(BaseAddress & "customers/GetNewOrderIdByUser?" & paramString)
+            Using response = Await HttpClient.GetAsync(BaseAddress & "customers/GetNewOrderIdByUser?" & paramString)
 
-            ' Throws on any non-2xx status, so server errors are logged by the Catch and the
-            ' neutral value is returned.
-            response.EnsureSuccessStatusCode()
+                ' Throws on any non-2xx status, so server errors are logged by the Catch and the
+                ' neutral value is returned.
+                response.EnsureSuccessStatusCode()
 
-            Using stream = Await response.Content.ReadAsStreamAsync
-                Using sr As New IO.StreamReader(stream)
-                    Using reader As New JsonTextReader(sr)
-                        ' Returning inside the Using blocks still disposes the reader, the
-                        ' StreamReader and the stream.
-                        Return serializer.Deserialize(Of Integer)(reader)
+                Using stream = Await response.Content.ReadAsStreamAsync
+                    Using sr As New IO.StreamReader(stream)
+                        Using reader As New JsonTextReader(sr)
+                            ' Returning inside the Using blocks still disposes the reader, the
+                            ' StreamReader and the stream.
+                            Return serializer.Deserialize(Of Integer)(reader)
+                        End Using
                     End Using
                 End Using
             End Using
