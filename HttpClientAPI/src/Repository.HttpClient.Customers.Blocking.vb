@@ -23,16 +23,17 @@ Partial Public Class Repository
             Query &= "&paymentText=" & Net.WebUtility.UrlEncode(paymentText)
             Query &= "&orderText=" & Net.WebUtility.UrlEncode(ordertext)
 
-            Dim response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "customers/getcustomer?" & Query)
-            ' This throws on any status outside 2xx, and the Catch turns that into the default
-            ' result.
-            response.EnsureSuccessStatusCode()
+            Using response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "customers/getcustomer?" & Query)
+                ' This throws on any status outside 2xx, and the Catch turns that into the default
+                ' result.
+                response.EnsureSuccessStatusCode()
 
 
-            Using s As IO.Stream = Await response.Content.ReadAsStreamAsync
-                Using sr As New IO.StreamReader(s)
-                    Using reader As New JsonTextReader(sr)
-                        Return serializer.Deserialize(Of Customer)(reader)
+                Using s As IO.Stream = Await response.Content.ReadAsStreamAsync
+                    Using sr As New IO.StreamReader(s)
+                        Using reader As New JsonTextReader(sr)
+                            Return serializer.Deserialize(Of Customer)(reader)
+                        End Using
                     End Using
                 End Using
             End Using
@@ -56,12 +57,13 @@ Partial Public Class Repository
             query &= "&saleText=" & Net.WebUtility.UrlEncode(saleText)
             query &= "&paymentText=" & Net.WebUtility.UrlEncode(paymentText)
             query &= "&orderText=" & Net.WebUtility.UrlEncode(orderText)
-            Dim response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "customers/GetCustomer?" & query)
-            response.EnsureSuccessStatusCode()
-            Using s As IO.Stream = Await response.Content.ReadAsStreamAsync
-                Using sr As New IO.StreamReader(s)
-                    Using reader As New JsonTextReader(sr)
-                        Return serializer.Deserialize(Of Customer)(reader)
+            Using response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "customers/GetCustomer?" & query)
+                response.EnsureSuccessStatusCode()
+                Using s As IO.Stream = Await response.Content.ReadAsStreamAsync
+                    Using sr As New IO.StreamReader(s)
+                        Using reader As New JsonTextReader(sr)
+                            Return serializer.Deserialize(Of Customer)(reader)
+                        End Using
                     End Using
                 End Using
             End Using
@@ -82,12 +84,13 @@ Partial Public Class Repository
             Dim query As String
             query = "customerId=" & customerId
             query &= "&reason=" & Net.WebUtility.UrlEncode(reason)
-            Dim response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "customers/BlockCustomer?" & query)
-            response.EnsureSuccessStatusCode()
-            Using s As IO.Stream = Await response.Content.ReadAsStreamAsync
-                Using sr As New IO.StreamReader(s)
-                    Using reader As New JsonTextReader(sr)
-                        Return serializer.Deserialize(Of Boolean)(reader)
+            Using response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "customers/BlockCustomer?" & query)
+                response.EnsureSuccessStatusCode()
+                Using s As IO.Stream = Await response.Content.ReadAsStreamAsync
+                    Using sr As New IO.StreamReader(s)
+                        Using reader As New JsonTextReader(sr)
+                            Return serializer.Deserialize(Of Boolean)(reader)
+                        End Using
                     End Using
                 End Using
             End Using
@@ -106,12 +109,13 @@ Partial Public Class Repository
         Try
             Dim query As String
             query = "customerId=" & customerId
-            Dim response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "customers/UnblockCustomer?" & query)
-            response.EnsureSuccessStatusCode()
-            Using s As IO.Stream = Await response.Content.ReadAsStreamAsync
-                Using sr As New IO.StreamReader(s)
-                    Using reader As New JsonTextReader(sr)
-                        Return serializer.Deserialize(Of Boolean)(reader)
+            Using response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "customers/UnblockCustomer?" & query)
+                response.EnsureSuccessStatusCode()
+                Using s As IO.Stream = Await response.Content.ReadAsStreamAsync
+                    Using sr As New IO.StreamReader(s)
+                        Using reader As New JsonTextReader(sr)
+                            Return serializer.Deserialize(Of Boolean)(reader)
+                        End Using
                     End Using
                 End Using
             End Using
