@@ -9,7 +9,7 @@ Partial Public Class Repository
 
 
     Public Async Function GetCustomersListSearchResultsByNameAndPhone(searchQuery As String) As Task(Of IEnumerable(Of CustomerSearchResult))
-        Dim parameters As String = "searchQuery=" + searchQuery
+        Dim parameters As String = "searchQuery=" + Uri.EscapeDataString(If(searchQuery, String.Empty))
         Try
             ' The path segment comes from NameOf, so renaming this method changes the
             ' requested endpoint, and the new name must match the server route.
