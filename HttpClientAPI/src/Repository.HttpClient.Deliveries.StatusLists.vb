@@ -77,10 +77,10 @@ Partial Public Class Repository
         Try
             Dim parameters As String = "vatTax=" & vatTax
             parameters &= "&deliveryAlertMinutes=" & deliveryAlertMinutes
-            parameters &= "&dueText=" & dueText
-            parameters &= "&orderText=" & orderText
-            parameters &= "&hoursText=" & hoursText
-            parameters &= "&daysText=" & daysText
+            parameters &= "&dueText=" & Uri.EscapeDataString(If(dueText, String.Empty))
+            parameters &= "&orderText=" & Uri.EscapeDataString(If(orderText, String.Empty))
+            parameters &= "&hoursText=" & Uri.EscapeDataString(If(hoursText, String.Empty))
+            parameters &= "&daysText=" & Uri.EscapeDataString(If(daysText, String.Empty))
             parameters &= "&deliveryMapDistanceLimit=" & deliveryMapDistanceLimit
             Using response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress + "deliveries/UnsentDeliveriesList?" + parameters)
                 response.EnsureSuccessStatusCode()
@@ -114,10 +114,10 @@ Partial Public Class Repository
             parameters &= "&deliveryAlertMinutes=" & deliveryAlertMinutes
             parameters &= "&driverID=" & driverID
             parameters &= "&isClosed=" & isClosed
-            parameters &= "&balanceDueText=" & balanceDueText
-            parameters &= "&orderText=" & orderText
-            parameters &= "&hoursText=" & hoursText
-            parameters &= "&daysText=" & daysText
+            parameters &= "&balanceDueText=" & Uri.EscapeDataString(If(balanceDueText, String.Empty))
+            parameters &= "&orderText=" & Uri.EscapeDataString(If(orderText, String.Empty))
+            parameters &= "&hoursText=" & Uri.EscapeDataString(If(hoursText, String.Empty))
+            parameters &= "&daysText=" & Uri.EscapeDataString(If(daysText, String.Empty))
             parameters &= "&deliveryMapDistanceLimit=" & deliveryMapDistanceLimit
             parameters &= "&deliveryCheckInSettleButton=" & deliveryCheckInSettleButton
             parameters &= "&deliveryCheckInSettleCashButton=" & deliveryCheckInSettleCashButton
