@@ -92,7 +92,7 @@ Partial Public Class Repository
         Try
 
             ' Boolean flags are sent as the words True and False.
-            Dim arguments As String = "orderId=" & orderId : arguments += "&userId=" & userId : arguments += "&vatTax=" & vatTax : arguments += "&autoSettleFractionalBalance=" & autoSettleFractionalBalance : arguments += "&autoSettleOrdersWithNoTransactions=" & autoSettleOrdersWithNoTransactions : arguments += "&posStationId=" & posStationId : arguments += "&cashDiscountRate=" & cashDiscountRate
+            Dim arguments As String = "orderId=" & orderId : arguments += "&userId=" & userId : arguments += "&vatTax=" & vatTax : arguments += "&autoSettleFractionalBalance=" & autoSettleFractionalBalance : arguments += "&autoSettleOrdersWithNoTransactions=" & autoSettleOrdersWithNoTransactions : arguments += "&posStationId=" & posStationId : arguments += "&cashDiscountRate=" & cashDiscountRate.ToString(System.Globalization.CultureInfo.InvariantCulture)
             Dim response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress + "deliveries/CheckInAndSettleDeliveryCash?" + arguments)
             response.EnsureSuccessStatusCode()
 
