@@ -12,16 +12,17 @@ Partial Public Class Repository
     ''' </summary>
     Public Async Function GetDeliveryAppRegistrations() As Task(Of IEnumerable(Of DeliveryAppRegistration))
         Try
-            Dim response = Await Me.HttpClient.GetAsync(Me.BaseAddress & "deliveries/" & GetAsyncMethodName("GetDeliveryAppRegistrations"))
-            ' Throws before the body is read, so an error response is never parsed as
-            ' registrations.
-            response.EnsureSuccessStatusCode()
-            Using stream = Await response.Content.ReadAsStreamAsync()
-                Using streemReader As New StreamReader(stream)
-                    Using jsonTextReader As New JsonTextReader(streemReader)
+            Using response = Await Me.HttpClient.GetAsync(Me.BaseAddress & "deliveries/" & GetAsyncMethodName("GetDeliveryAppRegistrations"))
+                ' Throws before the body is read, so an error response is never parsed as
+                ' registrations.
+                response.EnsureSuccessStatusCode()
+                Using stream = Await response.Content.ReadAsStreamAsync()
+                    Using streemReader As New StreamReader(stream)
+                        Using jsonTextReader As New JsonTextReader(streemReader)
 
-                        Return Me.serializer.Deserialize(Of IEnumerable(Of DeliveryAppRegistration))(jsonTextReader)
+                            Return Me.serializer.Deserialize(Of IEnumerable(Of DeliveryAppRegistration))(jsonTextReader)
 
+                        End Using
                     End Using
                 End Using
             End Using
@@ -38,14 +39,16 @@ Partial Public Class Repository
     ''' </summary>
     Public Async Function SaveDeliveryAppRegistration(deliveryAppRegistration As DeliveryAppRegistration) As Task(Of Integer)
         Dim json = JsonConvert.SerializeObject(deliveryAppRegistration)
-        Dim content = New StringContent(json, Encoding.UTF8, "application/json")
-        Dim response = Await Me.HttpClient.PostAsync(Me.BaseAddress & "deliveries/" & GetAsyncMethodName("SaveDeliveryAppRegistration"), content)
-        response.EnsureSuccessStatusCode()
+        Using content As New StringContent(json, Encoding.UTF8, "application/json")
+            Using response = Await Me.HttpClient.PostAsync(Me.BaseAddress & "deliveries/" & GetAsyncMethodName("SaveDeliveryAppRegistration"), content)
+                response.EnsureSuccessStatusCode()
 
-        Using stream = Await response.Content.ReadAsStreamAsync()
-            Using streemReader As New StreamReader(stream)
-                Using jsonTextReader As New JsonTextReader(streemReader)
-                    Return Me.serializer.Deserialize(Of Integer)(jsonTextReader)
+                Using stream = Await response.Content.ReadAsStreamAsync()
+                    Using streemReader As New StreamReader(stream)
+                        Using jsonTextReader As New JsonTextReader(streemReader)
+                            Return Me.serializer.Deserialize(Of Integer)(jsonTextReader)
+                        End Using
+                    End Using
                 End Using
             End Using
         End Using
@@ -57,14 +60,16 @@ Partial Public Class Repository
     ''' </summary>
     Public Async Function SaveDeliveryAppTransfer(deliveryAppTransfer As DeliveryAppTransfer) As Task(Of Integer)
         Dim json = JsonConvert.SerializeObject(deliveryAppTransfer)
-        Dim content = New StringContent(json, Encoding.UTF8, "application/json")
-        Dim response = Await Me.HttpClient.PostAsync(Me.BaseAddress & "deliveries/" & GetAsyncMethodName("SaveDeliveryAppTransfer"), content)
-        response.EnsureSuccessStatusCode()
+        Using content As New StringContent(json, Encoding.UTF8, "application/json")
+            Using response = Await Me.HttpClient.PostAsync(Me.BaseAddress & "deliveries/" & GetAsyncMethodName("SaveDeliveryAppTransfer"), content)
+                response.EnsureSuccessStatusCode()
 
-        Using stream = Await response.Content.ReadAsStreamAsync()
-            Using streemReader As New StreamReader(stream)
-                Using jsonTextReader As New JsonTextReader(streemReader)
-                    Return Me.serializer.Deserialize(Of Integer)(jsonTextReader)
+                Using stream = Await response.Content.ReadAsStreamAsync()
+                    Using streemReader As New StreamReader(stream)
+                        Using jsonTextReader As New JsonTextReader(streemReader)
+                            Return Me.serializer.Deserialize(Of Integer)(jsonTextReader)
+                        End Using
+                    End Using
                 End Using
             End Using
         End Using
