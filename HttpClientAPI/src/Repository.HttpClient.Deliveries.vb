@@ -61,11 +61,11 @@ Partial Public Class Repository
             getstring = getstring & "&driverPermissionId=" & driverPermissionId
             getstring = getstring & "&vatTax=" & vatTax
             ' The label texts go out under upper-case keys that differ from the parameter names.
-            getstring = getstring & "&OUTText=" & outText
-            getstring = getstring & "&ORDERSTHISTRIPText=" & ordersThisTripText
-            getstring = getstring & "&ORDERSTODAYText=" & ordersTodayText
-            getstring = getstring & "&AVERAGEORDERText=" & averageOrderText
-            getstring = getstring & "&AVERAGEDURATIONText=" & averageDurationText
+            getstring = getstring & "&OUTText=" & System.Net.WebUtility.UrlEncode(outText)
+            getstring = getstring & "&ORDERSTHISTRIPText=" & System.Net.WebUtility.UrlEncode(ordersThisTripText)
+            getstring = getstring & "&ORDERSTODAYText=" & System.Net.WebUtility.UrlEncode(ordersTodayText)
+            getstring = getstring & "&AVERAGEORDERText=" & System.Net.WebUtility.UrlEncode(averageOrderText)
+            getstring = getstring & "&AVERAGEDURATIONText=" & System.Net.WebUtility.UrlEncode(averageDurationText)
             Using response = Await HttpClient.GetAsync(BaseAddress & "deliveries/" &
                                         NameOf(DriversList) & "?" & getstring).ConfigureAwait(False)
                 response.EnsureSuccessStatusCode()
@@ -110,7 +110,7 @@ Partial Public Class Repository
             getstring = getstring & "&autoSettleOrdersWithNoTransactions=" & autoSettleOrdersWithNoTransactions
             ' The station id comes from this POS station, not from the caller.
             getstring = getstring & "&posStationId=" & MiscUtilities.GetPosStationId
-            getstring = getstring & "&cashDiscountRate=" & cashDiscountRate
+            getstring = getstring & "&cashDiscountRate=" & cashDiscountRate.ToString(System.Globalization.CultureInfo.InvariantCulture)
             Using response = Await HttpClient.GetAsync(BaseAddress & "deliveries/" &
                                         NameOf(CheckInAndSettleDeliveryCash) & "?" & getstring).ConfigureAwait(False)
                 response.EnsureSuccessStatusCode()
