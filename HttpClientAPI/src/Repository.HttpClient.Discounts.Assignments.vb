@@ -5,6 +5,7 @@ Imports System.Net.Http
 Imports System.Text
 Imports SettingsHelpers
 Imports System.IO
+Imports System.Globalization
 
 Partial Public Class Repository
 
@@ -85,9 +86,9 @@ Partial Public Class Repository
     Public Async Function VerifyOneTimeFixedDiscount(amount As Double) As Task(Of Discount)
 
         Try
-            ' The Double becomes text with the current culture and is not URL-escaped, so 12.5 is
-            ' sent as "12,5" where comma is the decimal separator.
-            Dim parameters As String = "amount=" & amount
+            ' The Double becomes text with the invariant culture and is URL-escaped, so 12.5 is
+            ' sent as "12.5" whatever the current decimal separator.
+            Dim parameters As String = "amount=" & Uri.EscapeDataString(amount.ToString(CultureInfo.InvariantCulture))
             Dim response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "discounts/" & GetAsyncMethodName("VerifyOneTimeFixedDiscount") & "?" & parameters)
             response.EnsureSuccessStatusCode
             Using stream As Stream = Await response.Content.ReadAsStreamAsync
