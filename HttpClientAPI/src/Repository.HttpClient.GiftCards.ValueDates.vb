@@ -9,7 +9,7 @@ Partial Public Class Repository
                                              isCurrentlyDisabled As Boolean) As Task(Of Boolean)
         Try
             Dim query As String = ""
-            query = "cardTrack=" & cardTrack
+            query = "cardTrack=" & Uri.EscapeDataString(If(cardTrack, ""))
             ' VB's & renders the Boolean as "True" or "False", so a disabled card sends
             ' "cardTrack=<track>&isCurrentlyDisabled=True".
             query = query & "&isCurrentlyDisabled=" & isCurrentlyDisabled
@@ -36,7 +36,7 @@ Partial Public Class Repository
     Public Async Function GetGiftCardAddValueTotalLocal(giftCardStripe As String) As Task(Of Double)
         Try
             Dim query As String = ""
-            query = "giftCardStripe=" & giftCardStripe
+            query = "giftCardStripe=" & Uri.EscapeDataString(If(giftCardStripe, ""))
             Using response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "giftcards/GetGiftCardAddValueTotalLocal?" & query)
                 response.EnsureSuccessStatusCode()
                 Using stream As IO.Stream = Await response.Content.ReadAsStreamAsync()
@@ -57,7 +57,7 @@ Partial Public Class Repository
     Public Async Function GetGiftCardCurrentValueLocal(giftCardStripe As String) As Task(Of Double)
         Try
             Dim query As String = ""
-            query = "giftCardStripe=" & giftCardStripe
+            query = "giftCardStripe=" & Uri.EscapeDataString(If(giftCardStripe, ""))
 
 
             Using response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "giftcards/GetGiftCardCurrentValueLocal?" & query)
@@ -82,7 +82,7 @@ Partial Public Class Repository
     Public Async Function GetGiftCardDateExpires(giftCardStripe As String) As Task(Of String)
         Try
             Dim query As String = ""
-            query = "giftCardStripe=" & giftCardStripe
+            query = "giftCardStripe=" & Uri.EscapeDataString(If(giftCardStripe, ""))
             Using response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "giftcards/GetGiftCardDateExpires?" & query)
                 response.EnsureSuccessStatusCode()
                 Using stream As IO.Stream = Await response.Content.ReadAsStreamAsync()
@@ -105,7 +105,7 @@ Partial Public Class Repository
     Public Async Function GetGiftCardDateIssued(giftCardStripe As String) As Task(Of String)
         Try
             Dim query As String
-            query = "giftCardStripe=" & giftCardStripe
+            query = "giftCardStripe=" & Uri.EscapeDataString(If(giftCardStripe, ""))
             Using response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "giftcards/GetGiftCardDateIssued?" & query)
                 response.EnsureSuccessStatusCode()
                 Using stream As IO.Stream = Await response.Content.ReadAsStreamAsync()
