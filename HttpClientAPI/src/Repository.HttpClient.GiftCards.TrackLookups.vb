@@ -15,9 +15,8 @@ Partial Public Class Repository
 
         Try
 
-            ' The stripe is appended as-is, without URL encoding, so it must not contain
-            ' characters such as &, = or + that would change the query.
-            Dim query As String = "giftCardStripe=" & giftCardStripe
+            ' The stripe is URL encoded, so characters such as &, = or + do not change the query.
+            Dim query As String = "giftCardStripe=" & Uri.EscapeDataString(If(giftCardStripe, ""))
             Dim response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "giftcards/GetGiftCardID?" & query)
 
             ' Throws on any non-2xx status, so the error is logged and the default returned.
@@ -50,9 +49,8 @@ Partial Public Class Repository
 
         Try
 
-            ' The track text is appended without URL encoding, so an & inside it would split the
-            ' query.
-            Dim query As String = "cardTrack=" & cardTrack
+            ' The track text is URL encoded, so an & inside it does not split the query.
+            Dim query As String = "cardTrack=" & Uri.EscapeDataString(If(cardTrack, ""))
             ' The Boolean converts to "True" or "False", giving for example
             ' "cardTrack=X&neverExpires=True".
             query = query & "&neverExpires=" & neverExpires
@@ -86,7 +84,7 @@ Partial Public Class Repository
 
         Try
 
-            Dim query As String = "giftCardStripe=" & giftCardStripe
+            Dim query As String = "giftCardStripe=" & Uri.EscapeDataString(If(giftCardStripe, ""))
             Dim response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "giftcards/GetGiftCardSalesTotalLocal?" & query)
 
             response.EnsureSuccessStatusCode()
@@ -117,7 +115,7 @@ Partial Public Class Repository
 
         Try
 
-            Dim query As String = "giftCardStripe=" & giftCardStripe
+            Dim query As String = "giftCardStripe=" & Uri.EscapeDataString(If(giftCardStripe, ""))
             Dim response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "giftcards/GetGiftCardStartValueLocal?" & query)
 
             response.EnsureSuccessStatusCode()
