@@ -57,7 +57,7 @@ Partial Public Class Repository
             ' query parameters.
             Dim command = "cardTrack=" & HttpUtility.UrlEncode(cardTrack)
             command += "&userId=" & userId
-            command += "&amount=" & amount
+            command += "&amount=" & amount.ToString(System.Globalization.CultureInfo.InvariantCulture)
             command += "&posStationId=" & Utilities.MiscUtilities.GetPosStationId()
 
             Dim response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress + "giftcards/GiftCardAddValueAndReturnOrderId?" & command)
