@@ -15,7 +15,7 @@ Partial Public Class Repository
         Try
 
             Dim query As String = ""
-            query = query & "trackData=" & trackData
+            query = query & "trackData=" & System.Net.WebUtility.UrlEncode(trackData)
 
             Using response As HttpResponseMessage = Await HttpClient.GetAsync(baseAddress & "giftcards/GetGiftCard?" & query)
                 ' A non-success status throws here, so it goes to the Catch and returns the logged
@@ -57,7 +57,7 @@ Partial Public Class Repository
             query = query & "giftCardStripe=" & giftCardStripe
             query = query & "&orderId=" & orderId
             query = query & "&cashierId=" & cashierId
-            query = query & "&saleAmount=" & saleAmount
+            query = query & "&saleAmount=" & saleAmount.ToString(Globalization.CultureInfo.InvariantCulture)
 
             Using response As HttpResponseMessage = Await HttpClient.GetAsync(baseAddress & "giftcards/SaveGiftCardTransaction?" & query)
                 response.EnsureSuccessStatusCode()
@@ -128,7 +128,7 @@ Partial Public Class Repository
             Dim query As String = ""
             query = query & "transactionId=" & transactionId
             query = query & "&orderId=" & orderId
-            query = query & "&amount=" & amount
+            query = query & "&amount=" & amount.ToString(Globalization.CultureInfo.InvariantCulture)
             query = query & "&vatTax=" & vatTax
             query = query & "&autoSettleFractionalBalance=" & autoSettleFractionalBalance
             query = query & "&autoSettleOrdersWithNoTransactions=" & autoSettleOrdersWithNoTransactions
