@@ -62,9 +62,9 @@ Partial Public Class Repository
         Try
             Dim query = "balance=" & balance
             query &= "&amount=" & amount
-            query &= "&giftCardStripe=" & giftCardStripe
-            query &= "&responseCode=" & responseCode
-            query &= "&reference=" & reference
+            query &= "&giftCardStripe=" & Uri.EscapeDataString(If(giftCardStripe, String.Empty))
+            query &= "&responseCode=" & Uri.EscapeDataString(If(responseCode, String.Empty))
+            query &= "&reference=" & Uri.EscapeDataString(If(reference, String.Empty))
             ' The enum is appended as its underlying numeric value, not its name.
             query &= "&tranCode=" & tranCode
             Dim response = Await Me.HttpClient.GetAsync(BaseAddress & "giftcards/PrintGIFTePayBalance?" & query)
