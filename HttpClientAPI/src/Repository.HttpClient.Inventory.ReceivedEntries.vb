@@ -1,3 +1,4 @@
+Imports System.Globalization
 Imports System.IO
 Imports System.Net.Http
 Imports System.Runtime.CompilerServices
@@ -24,12 +25,12 @@ Partial Public Class Repository
         Try
 
             Dim query As String = "inventoryItemId=" & inventoryItemId
-            query &= "&qtyReceived=" & qtyReceived
-            query &= "&qtyRemaining=" & qtyRemaining
-            query &= "&unitCost=" & unitCost
+            query &= "&qtyReceived=" & qtyReceived.ToString(CultureInfo.InvariantCulture)
+            query &= "&qtyRemaining=" & qtyRemaining.ToString(CultureInfo.InvariantCulture)
+            query &= "&unitCost=" & unitCost.ToString(CultureInfo.InvariantCulture)
             query &= "&userId=" & userId
             query &= "&supplierId=" & supplierId
-            query &= "&invoiceNumber=" & invoiceNumber
+            query &= "&invoiceNumber=" & Uri.EscapeDataString(If(invoiceNumber, String.Empty))
 
             Using response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "inventory/" & GetAsyncMethodName() & "?" & query)
 
@@ -125,7 +126,7 @@ Partial Public Class Repository
 
             'https://localhost:44363/api/inventory/InventoryItemFromSku?barcode=7344700432851
 
-            Dim query As String = "barcode=" & barcode
+            Dim query As String = "barcode=" & Uri.EscapeDataString(If(barcode, String.Empty))
 
             Using response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "inventory/" & GetAsyncMethodName() & "?" & query)
 
