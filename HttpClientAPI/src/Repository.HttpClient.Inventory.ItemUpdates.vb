@@ -18,7 +18,7 @@ Partial Public Class Repository
 
 			Dim responseMessage As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "inventory/" & GetAsyncMethodName() & "?" & parameters)
 
-			' A non-success status throws here, so it is logged and the default value is returned
+			' A non-success status throws here, so it is logged and passed on to the caller
 			' without reading the body.
 			responseMessage.EnsureSuccessStatusCode()
 
@@ -33,13 +33,12 @@ Partial Public Class Repository
 
 			End Using
 		Catch ex As Exception
-			' Every exception ends here, including network errors and bad JSON, and none reaches
-			' the caller.
+			' Every exception ends here, including network errors and bad JSON, and is logged
+			' before it reaches the caller.
 			WriteErrorLog(ex)
 
-			' Nothing in a Boolean function returns False, so a failed request looks the same as
-			' an entry that does not exist.
-			Return Nothing
+			' A failed request is passed on, so it is not taken for an entry that does not exist.
+			Throw
 		End Try
 
 	End Function
