@@ -78,9 +78,9 @@ Partial Public Class Repository
             End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
-            ' The check cannot tell a failed call from "not found": both return False, so a caller
-            ' may treat a duplicate name as free.
-            Return False
+            ' A failed call is passed on to the caller rather than reported as "not found", so a
+            ' name is never treated as free when the check could not be made.
+            Throw
         End Try
 
     End Function
