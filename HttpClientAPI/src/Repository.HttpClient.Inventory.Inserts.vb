@@ -15,7 +15,7 @@ Partial Public Class Repository
             queryStr = "inventoryItemId=" & inventoryItemId
             queryStr += "&itemId=" & itemId
             queryStr += "&itemTypeId=" & itemTypeId
-            queryStr += "&quantity=" & quantity
+            queryStr += "&quantity=" & quantity.ToString(System.Globalization.CultureInfo.InvariantCulture)
             Dim response = Await HttpClient.GetAsync(BaseAddress & "inventory/InsertInventoryRecipe?" & queryStr)
             ' A non-success status throws here, so it ends in the Catch and the default return.
             response.EnsureSuccessStatusCode()
