@@ -1,5 +1,6 @@
 Imports LormeTia
 Imports System.IO
+Imports System.Globalization
 Imports Newtonsoft.Json
 Imports System.Net.Http
 Imports SettingsHelpers
@@ -36,10 +37,10 @@ Partial Public Class Repository
     Public Async Function GetInventoryReceivedLog(startDate As Date, endDate As Date, queryType As Enums.InventoryReceivedLogType, Optional inventoryId As Integer = 0) As Task(Of IEnumerable(Of InventoryReceivedLogInfo))
         Try
 
-            ' CStr formats dates with the current culture, so the query text follows the client's
-            ' regional settings.
-            Dim stringParameters = "startDate=" & CStr(startDate)
-            stringParameters &= "&endDate=" & CStr(endDate)
+            ' Dates are formatted with the invariant culture, so the query text does not depend on
+            ' the client's regional settings.
+            Dim stringParameters = "startDate=" & Uri.EscapeDataString(startDate.ToString("s", CultureInfo.InvariantCulture))
+            stringParameters &= "&endDate=" & Uri.EscapeDataString(endDate.ToString("s", CultureInfo.InvariantCulture))
             ' The enum goes out as its integer value, so renumbering or reordering its members
             ' changes what the server receives.
             stringParameters &= "&queryType=" & CStr(CInt(queryType))
@@ -71,8 +72,8 @@ Partial Public Class Repository
     Public Async Function GetInventoryUsageLog(startDate As Date, endDate As Date, Optional inventoryId As Integer = 0) As Task(Of IEnumerable(Of InventoryUsageLogInfo))
         Try
 
-            Dim stringParameters = "startDate=" & CStr(startDate)
-            stringParameters &= "&endDate=" & CStr(endDate)
+            Dim stringParameters = "startDate=" & Uri.EscapeDataString(startDate.ToString("s", CultureInfo.InvariantCulture))
+            stringParameters &= "&endDate=" & Uri.EscapeDataString(endDate.ToString("s", CultureInfo.InvariantCulture))
             stringParameters &= "&inventoryId=" & inventoryId
 
             Dim response = Await Me.HttpClient.GetAsync(Me.BaseAddress & "inventory/" & GetAsyncMethodName() & "?" & stringParameters)
