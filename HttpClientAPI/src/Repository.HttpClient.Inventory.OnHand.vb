@@ -99,8 +99,8 @@ Partial Public Class Repository
     Async Function InventoryCountReport(queryDate As Date, businessDayStartTime As Date) As Task(Of String)
         Try
             Dim parameters As String = ""
-            parameters += "queryDate=" & queryDate
-            parameters += "&businessDayStartTime=" & businessDayStartTime
+            parameters += "queryDate=" & Uri.EscapeDataString(queryDate.ToString("s", System.Globalization.CultureInfo.InvariantCulture))
+            parameters += "&businessDayStartTime=" & Uri.EscapeDataString(businessDayStartTime.ToString("s", System.Globalization.CultureInfo.InvariantCulture))
             Dim response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "inventory/InventoryCountReport?" & parameters)
             response.EnsureSuccessStatusCode()
             Using stream As Stream = Await response.Content.ReadAsStreamAsync
