@@ -1,3 +1,4 @@
+Imports System.Globalization
 Imports System.IO
 Imports System.Net.Http
 Imports LormeTia
@@ -20,9 +21,9 @@ Partial Public Class Repository
             Dim params As String = "itemTypeId=" & itemTypeId
             params &= "&menuItemId=" & menuItemId
             params &= "&inventoryItemId=" & inventoryItemId
-            ' A Double joined with & takes the current culture's format, so 1.5 is sent as "1,5"
-            ' under a comma-decimal culture.
-            params &= "&quantity=" & quantity
+            ' A Double is formatted with the invariant culture, so 1.5 is sent as "1.5" whatever
+            ' the current culture.
+            params &= "&quantity=" & quantity.ToString(CultureInfo.InvariantCulture)
 
             ' Integer values need no URL escaping because they hold only digits and a minus sign.
             Using response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "inventory/" & GetAsyncMethodName() & "?" & params)
@@ -97,9 +98,9 @@ Partial Public Class Repository
 
             Dim params As String = "ticketDetailsId=" & ticketDetailsId
             params &= "&inventoryItemId=" & inventoryItemId
-            ' qtyUsed and itemCost are formatted by culture in the same way as quantity above.
-            params &= "&qtyUsed=" & qtyUsed
-            params &= "&itemCost=" & itemCost
+            ' qtyUsed and itemCost are formatted with the invariant culture in the same way as quantity above.
+            params &= "&qtyUsed=" & qtyUsed.ToString(CultureInfo.InvariantCulture)
+            params &= "&itemCost=" & itemCost.ToString(CultureInfo.InvariantCulture)
             params &= "&userId=" & userId
 
             Using response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "inventory/" & GetAsyncMethodName() & "?" & params)
