@@ -11,10 +11,10 @@ Partial Public Class Repository
         ' either a refused sale or an unreachable service.
         Dim retVal As Boolean
         Try
-            Dim httpParams As String = "cardTrack=" & cardTrack
+            Dim httpParams As String = "cardTrack=" & System.Uri.EscapeDataString(If(cardTrack, String.Empty))
             httpParams += "&orderId=" & orderId
             httpParams += "&cashierId=" & cashierId
-            httpParams += "&saleAmount=" & saleAmount
+            httpParams += "&saleAmount=" & saleAmount.ToString(System.Globalization.CultureInfo.InvariantCulture)
             httpParams += "&posStationId=" & posStationId
 
 
