@@ -13,8 +13,8 @@ Partial Public Class Repository
     ''' status codes reach the caller as exceptions rather than as False.
     ''' </summary>
     Public Async Function SevenShiftsUnsentOrders(startDate As date, endDate As Date, maxCount As Integer) As Task(Of IEnumerable(Of Integer))
-        Dim parameters As String = "startDate=" & startDate
-        parameters &= "&endDate=" & endDate
+        Dim parameters As String = "startDate=" & Uri.EscapeDataString(startDate.ToString("s", System.Globalization.CultureInfo.InvariantCulture))
+        parameters &= "&endDate=" & Uri.EscapeDataString(endDate.ToString("s", System.Globalization.CultureInfo.InvariantCulture))
         parameters &= "&maxCount=" & maxCount
         ' ConfigureAwait(False) means the code after each Await does not return to the caller's
         ' synchronization context.
