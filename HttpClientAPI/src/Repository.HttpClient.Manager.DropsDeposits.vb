@@ -34,8 +34,8 @@ Partial Public Class Repository
     ''' parse errors reach the caller as exceptions.
     ''' </summary>
     Public Async Function SevenShiftsUnsentTimeSheetEntriesCount(startDate As DateTime, endDate As DateTime) As Task(Of Integer)
-        Dim queryStringParams = "startDate=" & startDate
-        queryStringParams &= "&endDate=" & endDate
+        Dim queryStringParams = "startDate=" & Uri.EscapeDataString(startDate.ToString("s", Globalization.CultureInfo.InvariantCulture))
+        queryStringParams &= "&endDate=" & Uri.EscapeDataString(endDate.ToString("s", Globalization.CultureInfo.InvariantCulture))
         Dim response As HttpResponseMessage = Await HttpClient.GetAsync($"{BaseAddress}sevenshifts/{GetAsyncMethodName()}?{queryStringParams}")
         ' Throws on any non-2xx status, so the body is only read from a successful reply.
         response.EnsureSuccessStatusCode()
