@@ -90,7 +90,7 @@ Partial Public Class Repository
         Try
             Dim appVersion As String = "isApp=" & isApp
             Dim response As Net.Http.HttpResponseMessage =
-                Await httpClient.GetAsync($"{baseAddress}menu/barmenu")
+                Await httpClient.GetAsync($"{baseAddress}menu/barmenu?{appVersion}")
 
             response.EnsureSuccessStatusCode()
             Using fs As Stream =
