@@ -103,8 +103,8 @@ Partial Public Class Repository
 
         Try
 
-            Dim parameterString As String = "cardMember=" & cardMember
-            parameterString += "&amount=" & amount
+            Dim parameterString As String = "cardMember=" & If(cardMember Is Nothing, cardMember, Uri.EscapeDataString(cardMember))
+            parameterString += "&amount=" & amount.ToString(System.Globalization.CultureInfo.InvariantCulture)
             parameterString += "&ccTransactionId=" & ccTransactionId
             parameterString += "&orderId=" & orderId
 
