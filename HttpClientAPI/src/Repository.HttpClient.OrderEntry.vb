@@ -29,12 +29,12 @@ Partial Public Class Repository
     Public Async Function SplitEvenRoundingErrorFix(ByVal orderId As Integer, ByVal subtotal As Double, ByVal totalDue As Double,
                                                     ByVal splitEvenOrderCount As Double) As Task(Of Boolean)
         Try
-            ' Values go into the query unencoded, and a Double is turned to text with the current
-            ' culture, so 12.5 may be sent as "12,5" on some machines.
+            ' Values go into the query unencoded, and a Double is turned to text with the invariant
+            ' culture, so 12.5 is always sent as "12.5".
             Dim parameters As String = "orderId=" & orderId
-            parameters &= "&subtotal=" & subtotal
-            parameters &= "&totalDue=" & totalDue
-            parameters &= "&splitEvenOrderCount=" & splitEvenOrderCount
+            parameters &= "&subtotal=" & subtotal.ToString(System.Globalization.CultureInfo.InvariantCulture)
+            parameters &= "&totalDue=" & totalDue.ToString(System.Globalization.CultureInfo.InvariantCulture)
+            parameters &= "&splitEvenOrderCount=" & splitEvenOrderCount.ToString(System.Globalization.CultureInfo.InvariantCulture)
 
             ' The request looks like orderId=42&subtotal=10&totalDue=10.8&splitEvenOrderCount=3.
             ' False means either the server answered false or the call failed.
