@@ -8,8 +8,8 @@ Imports SettingsHelpers
 Partial Public Class Repository
 
     ''' <summary>
-    ''' Any failure, including a non-success status, is logged and returns 0, so callers cannot tell
-    ''' a zero balance from a failed call.
+    ''' Any failure, including a non-success status, is logged and rethrown, so callers never mistake
+    ''' a failed call for a zero balance.
     ''' </summary>
     Public Async Function BalanceDue(orderId As Integer, vatTax As Boolean) As Task(Of Double)
 
@@ -42,13 +42,13 @@ Partial Public Class Repository
 
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
-            Return 0D
+            Throw
         End Try
 
     End Function
 
     ''' <summary>
-    ''' Keyed by ticket id and follows the same rule as BalanceDue, so 0 may mean no tax or a failed
+    ''' Keyed by ticket id; any failure is logged and returns 0, so 0 may mean no tax or a failed
     ''' call.
     ''' </summary>
     Public Async Function GetTicketTaxTotal(ticketId As Integer) As Task(Of Double)
@@ -83,7 +83,7 @@ Partial Public Class Repository
     End Function
 
     ''' <summary>
-    ''' Takes an order id and VAT flag like BalanceDue and shares its rule of returning 0 on
+    ''' Takes an order id and VAT flag like BalanceDue but returns 0 on
     ''' failure.
     ''' </summary>
     Public Async Function GetTicketTotal(orderId As Integer, vatTax As Boolean) As Task(Of Double)
