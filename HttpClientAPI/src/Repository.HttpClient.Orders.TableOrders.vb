@@ -50,16 +50,15 @@ Partial Public Class Repository
             End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
-            ' The failure default is 1, so callers cannot tell a failed call from a real maximum
-            ' guest number of 1.
-            Return 1
+            ' A failed call is logged and passed on to the caller.
+            Throw
         End Try
     End Function
 
     Public Async Function RoundOrderTotal(orderId As Integer, roundFactor As Double) As Task(Of Double)
         Try
             Dim httpParams = "orderId=" & orderId
-            httpParams &= "&roundFactor=" & roundFactor
+            httpParams &= "&roundFactor=" & roundFactor.ToString(System.Globalization.CultureInfo.InvariantCulture)
 
             Dim response = Await HttpClient.GetAsync(BaseAddress & "orders/RoundOrderTotal?" & httpParams)
             response.EnsureSuccessStatusCode()
@@ -73,8 +72,8 @@ Partial Public Class Repository
             End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
-            ' A failed call returns 0, the same value as a real zero total.
-            Return 0R
+            ' A failed call is logged and passed on to the caller.
+            Throw
         End Try
     End Function
 
@@ -95,8 +94,8 @@ Partial Public Class Repository
             End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
-            ' A failed call returns 0, the same value as a settled ticket.
-            Return 0R
+            ' A failed call is logged and passed on to the caller.
+            Throw
         End Try
     End Function
 
@@ -116,8 +115,8 @@ Partial Public Class Repository
             End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
-            ' A failed call reports the drawer as neither reset nor archived.
-            Return False
+            ' A failed call is logged and passed on to the caller.
+            Throw
         End Try
     End Function
 End Class
