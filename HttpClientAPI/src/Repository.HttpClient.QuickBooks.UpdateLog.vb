@@ -25,9 +25,9 @@ Partial Public Class Repository
             End Using
         Catch ex As Exception
             Call ErrorLog.WriteErrorLog(ex, "QbMostRecentUpdateBusinessDay")
-            ' On failure this returns the current local date and time, so a failed call reads as a
-            ' sync that just happened.
-            Return Now
+            ' On failure this returns the date the service itself gives when no sync has run, so a
+            ' failed call reads as no recent sync.
+            Return New Date(2025, 1, 1)
         End Try
     End Function
 
