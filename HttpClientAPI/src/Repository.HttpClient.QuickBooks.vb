@@ -6,7 +6,7 @@ Partial Public Class Repository
 
 
     ''' <summary>
-    ''' Returns 0 after logging any failure, so a failed call looks the same as a real zero total.
+    ''' Logs any failure and then rethrows it to the caller.
     ''' </summary>
     Public Async Function GetItemSalesTotal(itemTypeId As Integer, dtStartBusinessDay As Date, dtEndBusinessDay As Date, includeArchivedOrders As Boolean) As Task(Of Double)
 
@@ -21,7 +21,7 @@ Partial Public Class Repository
             ' The Boolean is sent as "True" or "False".
             params = params & "&includeArchivedOrders=" & includeArchivedOrders
             Dim response As Net.Http.HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "quickbooks/" & GetAsyncMethodName("GetItemSalesTotal") & "?" & params)
-            ' A non-success status throws here and ends in the catch, which returns 0.
+            ' A non-success status throws here and ends in the catch, which logs and rethrows.
             response.EnsureSuccessStatusCode()
             Using stream As Stream = Await response.Content.ReadAsStreamAsync()
                 Using sr = New StreamReader(stream)
@@ -32,7 +32,7 @@ Partial Public Class Repository
             End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
-            ret = 0
+            Throw
         End Try
 
         Return ret
@@ -40,7 +40,7 @@ Partial Public Class Repository
     End Function
 
     ''' <summary>
-    ''' Like GetItemSalesTotal, 0 is returned after any logged failure.
+    ''' Like GetItemSalesTotal, any failure is logged and rethrown.
     ''' </summary>
     Public Async Function GetSalesTaxTotal(lSalesTaxId As Integer, dtStartBusinessDay As Date, dtEndBusinessDay As Date, includeArchivedOrders As Boolean) As Task(Of Double)
 
@@ -62,7 +62,7 @@ Partial Public Class Repository
             End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
-            ret = 0
+            Throw
         End Try
 
         Return ret
@@ -71,7 +71,7 @@ Partial Public Class Repository
 
     ''' <summary>
     ''' There is no item type or tax id here, only the business-day range and the archived-orders
-    ''' flag. Failure also returns 0.
+    ''' flag. Failure is also logged and rethrown.
     ''' </summary>
     Public Async Function GetDiscountTotal(dtStartBusinessDay As Date, dtEndBusinessDay As Date, includeArchivedOrders As Boolean) As Task(Of Double)
 
@@ -92,7 +92,7 @@ Partial Public Class Repository
             End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
-            ret = 0
+            Throw
         End Try
 
         Return ret
