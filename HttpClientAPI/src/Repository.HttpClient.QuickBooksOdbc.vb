@@ -33,9 +33,9 @@ Partial Public Class Repository
             End Using
 
         Catch ex As Exception
-            ' With no Return here, the function ends with False, the Boolean default, so a failed
-            ' lookup reads the same as not existing.
+            ' The error is logged and rethrown, so a failed lookup is not read as not existing.
             ErrorLog.WriteErrorLog(ex)
+            Throw
         End Try
 
     End Function
