@@ -12,7 +12,7 @@ Partial Public Class Repository
 
         Try
 
-            Dim request As String = "sql=" & sql
+            Dim request As String = "sql=" & Uri.EscapeDataString(sql)
 
             Dim response As Net.Http.HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "reports/" & GetAsyncMethodName() & "?" & request)
             response.EnsureSuccessStatusCode()
@@ -38,7 +38,7 @@ Partial Public Class Repository
     Public Async Function InventoryUsageSummaryReport(ByVal sql As String) As Task(Of IEnumerable(Of LormeTia.InventoryUsageSummaryReportInfo))
 
         Try
-            Dim request As String = "sql=" & sql
+            Dim request As String = "sql=" & Uri.EscapeDataString(sql)
 
             Dim response As Net.Http.HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "reports/" & GetAsyncMethodName() & "?" & request)
             response.EnsureSuccessStatusCode()
@@ -63,7 +63,7 @@ Partial Public Class Repository
     Public Async Function InventoryUsageBySupplierReport(ByVal sql As String) As Task(Of IEnumerable(Of LormeTia.InventoryUsageBySupplierReportInfo))
 
         Try
-            Dim request As String = "sql=" & sql
+            Dim request As String = "sql=" & Uri.EscapeDataString(sql)
 
             Dim response As Net.Http.HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "reports/" & GetAsyncMethodName() & "?" & request)
             response.EnsureSuccessStatusCode()
@@ -88,7 +88,7 @@ Partial Public Class Repository
     Public Async Function InventoryUsageByCategoryReport(ByVal sql As String) As Task(Of IEnumerable(Of LormeTia.InventoryUsageByCategoryReportInfo))
 
         Try
-            Dim request As String = "sql=" & sql
+            Dim request As String = "sql=" & Uri.EscapeDataString(sql)
 
             Dim response As Net.Http.HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "reports/" & GetAsyncMethodName() & "?" & request)
             response.EnsureSuccessStatusCode()
