@@ -12,7 +12,7 @@ Partial Public Class Repository
         Dim response As HttpResponseMessage
         Dim items As IEnumerable(Of InventoryUsageByWeekdayReportInfo)
         Try
-            url = "sql=" & sql
+            url = "sql=" & System.Uri.EscapeDataString(sql)
             response = Await httpClient.GetAsync(baseAddress & "reports/" & GetAsyncMethodName("InventoryUsageByWeekdayReport") & "?" & url).ConfigureAwait(False)
             response.EnsureSuccessStatusCode()
             Using stream As Stream = Await response.Content.ReadAsStreamAsync,
@@ -31,7 +31,7 @@ Partial Public Class Repository
         Dim response As HttpResponseMessage
         Dim items As IEnumerable(Of InventoryReceivedBySupplierReportInfo)
         Try
-            url = "sql=" & sql
+            url = "sql=" & System.Uri.EscapeDataString(sql)
             response = Await httpClient.GetAsync(baseAddress & "reports/" & GetAsyncMethodName("InventoryReceivedBySupplierReport") & "?" & url).ConfigureAwait(False)
             response.EnsureSuccessStatusCode()
             Using stream As Stream = Await response.Content.ReadAsStreamAsync,
@@ -50,7 +50,7 @@ Partial Public Class Repository
         Dim response As HttpResponseMessage
         Dim items As IEnumerable(Of InventoryReceivedByCategoryReportInfo)
         Try
-            url = "sql=" & sql
+            url = "sql=" & System.Uri.EscapeDataString(sql)
             response = Await httpClient.GetAsync(baseAddress & "reports/" & GetAsyncMethodName("InventoryReceivedByCategoryReport") & "?" & url).ConfigureAwait(False)
             response.EnsureSuccessStatusCode()
             Using stream As Stream = Await response.Content.ReadAsStreamAsync,
@@ -89,7 +89,7 @@ Partial Public Class Repository
         Dim response As HttpResponseMessage
         Dim items As IEnumerable(Of PayoutsByDateReportInfo)
         Try
-            url = "sql=" & sql
+            url = "sql=" & System.Uri.EscapeDataString(sql)
             response = Await httpClient.GetAsync(baseAddress & "reports/" & GetAsyncMethodName("PayoutsByDateReport") & "?" & url).ConfigureAwait(False)
             response.EnsureSuccessStatusCode()
             Using stream As Stream = Await response.Content.ReadAsStreamAsync,
