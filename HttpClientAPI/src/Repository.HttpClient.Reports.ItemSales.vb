@@ -8,7 +8,7 @@ Partial Public Class Repository
 
     Public Async Function BarItemSalesReport(sql As String) As Task(Of IEnumerable(Of BarItemSalesReportInfo))
         Try
-            Dim queryString As String = "sql=" & sql
+            Dim queryString As String = "sql=" & Uri.EscapeDataString(sql)
             Dim response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "reports/" & GetAsyncMethodName() & "?" & queryString)
             response.EnsureSuccessStatusCode()
 
@@ -28,7 +28,7 @@ Partial Public Class Repository
 
     Public Async Function BarModifierSalesReport(sql As String) As Task(Of IEnumerable(Of BarModifierSalesReportInfo))
         Try
-            Dim queryString As String = "sql=" & sql
+            Dim queryString As String = "sql=" & Uri.EscapeDataString(sql)
             Dim response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "reports/" & GetAsyncMethodName() & "?" & queryString)
             response.EnsureSuccessStatusCode()
 
@@ -48,7 +48,7 @@ Partial Public Class Repository
 
     Public Async Function RegularAndRetailItemSalesReport(sql As String) As Task(Of IEnumerable(Of RegularAndRetailItemSalesReportInfo))
         Try
-            Dim queryString As String = "sql=" & sql
+            Dim queryString As String = "sql=" & Uri.EscapeDataString(sql)
             Dim response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "reports/" & GetAsyncMethodName() & "?" & queryString)
             response.EnsureSuccessStatusCode()
 
@@ -68,7 +68,7 @@ Partial Public Class Repository
 
     Public Async Function RegularModifierSalesReport(sql As String) As Task(Of IEnumerable(Of RegularModifierSalesReportInfo))
         Try
-            Dim queryString As String = "sql=" & sql
+            Dim queryString As String = "sql=" & Uri.EscapeDataString(sql)
             Dim response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "reports/" & GetAsyncMethodName() & "?" & queryString)
             response.EnsureSuccessStatusCode()
 
