@@ -10,7 +10,7 @@ Partial Public Class Repository
     Public Async Function RetailSalesByCategoryReport(sql As String) As Task(Of IEnumerable(Of RetailSalesByCategoryReportInfo))
 
         Try
-            Dim query$ = "sql=" + sql
+            Dim query$ = "sql=" + Uri.EscapeDataString(sql)
             Using responseMessage = Await HttpClient.GetAsync(BaseAddress + "reports/" + GetAsyncMethodName() + "?" + query)
                 responseMessage.EnsureSuccessStatusCode()
                 Using stream = Await responseMessage.Content.ReadAsStreamAsync()
@@ -31,7 +31,7 @@ Partial Public Class Repository
     Public Async Function SalesByHourReport(sql As String) As Task(Of IEnumerable(Of SalesByHourReportInfo))
 
         Try
-            Dim query$ = "sql=" + sql
+            Dim query$ = "sql=" + Uri.EscapeDataString(sql)
             Using responseMessage = Await HttpClient.GetAsync(BaseAddress + "reports/" + GetAsyncMethodName() + "?" + query)
                 responseMessage.EnsureSuccessStatusCode()
                 Using stream = Await responseMessage.Content.ReadAsStreamAsync()
@@ -52,7 +52,7 @@ Partial Public Class Repository
     Public Async Function SalesByItemTypeReport(sql As String) As Task(Of IEnumerable(Of SalesByItemTypeReportInfo))
 
         Try
-            Dim query$ = "sql=" + sql
+            Dim query$ = "sql=" + Uri.EscapeDataString(sql)
             Using responseMessage = Await HttpClient.GetAsync(BaseAddress + "reports/" + GetAsyncMethodName() + "?" + query)
                 responseMessage.EnsureSuccessStatusCode()
                 Using stream = Await responseMessage.Content.ReadAsStreamAsync()
@@ -73,7 +73,7 @@ Partial Public Class Repository
     Public Async Function SalesByOrderTypeReport(sql As String) As Task(Of IEnumerable(Of SalesByOrderTypeReportInfo))
 
         Try
-            Dim query$ = "sql=" + sql
+            Dim query$ = "sql=" + Uri.EscapeDataString(sql)
             Using responseMessage = Await HttpClient.GetAsync(BaseAddress + "reports/" + GetAsyncMethodName() + "?" + query)
                 responseMessage.EnsureSuccessStatusCode()
                 Using stream = Await responseMessage.Content.ReadAsStreamAsync()
@@ -94,7 +94,7 @@ Partial Public Class Repository
     Public Async Function SalesByPosStationReport(sql As String) As Task(Of IEnumerable(Of SalesByPosStationReportInfo))
 
         Try
-            Dim query$ = "sql=" + sql
+            Dim query$ = "sql=" + Uri.EscapeDataString(sql)
             Using responseMessage = Await HttpClient.GetAsync(BaseAddress + "reports/" + GetAsyncMethodName() + "?" + query)
                 responseMessage.EnsureSuccessStatusCode()
                 Using stream = Await responseMessage.Content.ReadAsStreamAsync()
