@@ -17,7 +17,7 @@ Partial Public Class Repository
     Public Async Function SalesSubreport(sql As String) As Task(Of IEnumerable(Of SalesSubreport))
         Try
 
-            Dim getParams = $"sql={sql}"
+            Dim getParams = $"sql={System.Uri.EscapeDataString(If(sql, String.Empty))}"
 
 
             Using httpResponseMessage = Await HttpClient.GetAsync($"{BaseAddress}reports/{GetAsyncMethodName("SalesSubreport")}?{getParams}")
@@ -42,13 +42,13 @@ Partial Public Class Repository
             Dim getParams = $"strStartDate={strStartDate}"
             getParams = $"{getParams}&strEndDate={strEndDate}"
             getParams = $"{getParams}&vatTax={vatTax}"
-            getParams = $"{getParams}&subtotalText={subtotalText}"
-            getParams = $"{getParams}&taxTotalText={taxTotalText}"
-            getParams = $"{getParams}&gratuitiesText={gratuitiesText}"
-            getParams = $"{getParams}&surchargesText={surchargesText}"
-            getParams = $"{getParams}&deliveryChargesText={deliveryChargesText}"
-            getParams = $"{getParams}&subtotalIncludingTaxText={subtotalIncludingTaxText}"
-            getParams = $"{getParams}&subtotalWithoutTaxText={subtotalWithoutTaxText}"
+            getParams = $"{getParams}&subtotalText={System.Uri.EscapeDataString(If(subtotalText, String.Empty))}"
+            getParams = $"{getParams}&taxTotalText={System.Uri.EscapeDataString(If(taxTotalText, String.Empty))}"
+            getParams = $"{getParams}&gratuitiesText={System.Uri.EscapeDataString(If(gratuitiesText, String.Empty))}"
+            getParams = $"{getParams}&surchargesText={System.Uri.EscapeDataString(If(surchargesText, String.Empty))}"
+            getParams = $"{getParams}&deliveryChargesText={System.Uri.EscapeDataString(If(deliveryChargesText, String.Empty))}"
+            getParams = $"{getParams}&subtotalIncludingTaxText={System.Uri.EscapeDataString(If(subtotalIncludingTaxText, String.Empty))}"
+            getParams = $"{getParams}&subtotalWithoutTaxText={System.Uri.EscapeDataString(If(subtotalWithoutTaxText, String.Empty))}"
 
 
             Using httpResponseMessage = Await HttpClient.GetAsync($"{BaseAddress}reports/TaxSummaryTotals?{getParams}")
