@@ -12,13 +12,14 @@ Partial Public Class Repository
             Dim data As String = ""
             data = "queryDate=" & queryDate
             data += "&businessDayStartTime=" & businessDayStartTime
-            Dim result As HttpResponseMessage = Await Me.HttpClient.GetAsync(Me.BaseAddress & "reports/InventoryDailyTotalsReport?" & data)
-            result.EnsureSuccessStatusCode()
-            Using responseStream As Stream = Await result.Content.ReadAsStreamAsync
-                Using sr As New StreamReader(responseStream)
-                    Using reader As New JsonTextReader(sr)
-                        Dim response = Me.serializer.Deserialize(Of IEnumerable(Of InventoryCountReportData))(reader)
-                        Return response
+            Using result As HttpResponseMessage = Await Me.HttpClient.GetAsync(Me.BaseAddress & "reports/InventoryDailyTotalsReport?" & data)
+                result.EnsureSuccessStatusCode()
+                Using responseStream As Stream = Await result.Content.ReadAsStreamAsync
+                    Using sr As New StreamReader(responseStream)
+                        Using reader As New JsonTextReader(sr)
+                            Dim response = Me.serializer.Deserialize(Of IEnumerable(Of InventoryCountReportData))(reader)
+                            Return response
+                        End Using
                     End Using
                 End Using
             End Using
@@ -31,7 +32,7 @@ Partial Public Class Repository
     Public Async Function DeliveriesReport(sql As String) As Task(Of IEnumerable(Of DeliveriesReportInfo))
         Try
             Dim data As String = ""
-            data = "sql=" & sql
+            data = "sql=" & Uri.EscapeDataString(sql)
             Dim result As HttpResponseMessage = Await Me.HttpClient.GetAsync(Me.BaseAddress & "reports/" & GetAsyncMethodName("DeliveriesReport") & "?" & data)
             result.EnsureSuccessStatusCode()
             Using responseStream As Stream = Await result.Content.ReadAsStreamAsync
