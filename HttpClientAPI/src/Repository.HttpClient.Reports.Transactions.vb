@@ -8,7 +8,7 @@ Partial Public Class Repository
 
     Public Async Function TransactionsDetailReport(sql As String) As Task(Of IEnumerable(Of TransactionsDetailReportInfo))
         Try
-            Dim qs As String = "sql=" & sql
+            Dim qs As String = "sql=" & Uri.EscapeDataString(sql)
             Dim response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "reports/" & GetAsyncMethodName("TransactionsDetailReport") & "?" & qs)
             response.EnsureSuccessStatusCode()
             Using stream1 As Stream = Await response.Content.ReadAsStreamAsync
@@ -27,7 +27,7 @@ Partial Public Class Repository
 
     Public Async Function TransactionsVoidsReport(sql As String) As Task(Of IEnumerable(Of TransactionsVoidsReportInfo))
         Try
-            Dim qs As String = "sql=" & sql
+            Dim qs As String = "sql=" & Uri.EscapeDataString(sql)
             Dim response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "reports/" & GetAsyncMethodName("TransactionsVoidsReport") & "?" & qs)
             response.EnsureSuccessStatusCode()
             Using stream1 As Stream = Await response.Content.ReadAsStreamAsync
@@ -46,7 +46,7 @@ Partial Public Class Repository
 
     Public Async Function TransactionsLargeAmountReport(sql As String) As Task(Of IEnumerable(Of TransactionsLargeAmountReportInfo))
         Try
-            Dim qs As String = "sql=" & sql
+            Dim qs As String = "sql=" & Uri.EscapeDataString(sql)
             Dim response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "reports/" & GetAsyncMethodName("TransactionsLargeAmountReport") & "?" & qs)
             response.EnsureSuccessStatusCode()
             Using stream1 As Stream = Await response.Content.ReadAsStreamAsync
@@ -65,7 +65,7 @@ Partial Public Class Repository
 
     Public Async Function TransactionsByOrderTypeReport(sql As String) As Task(Of IEnumerable(Of TransactionsByOrderTypeReportInfo))
         Try
-            Dim qs As String = "sql=" & sql
+            Dim qs As String = "sql=" & Uri.EscapeDataString(sql)
             Dim response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "reports/" & GetAsyncMethodName("TransactionsByOrderTypeReport") & "?" & qs)
             response.EnsureSuccessStatusCode()
             Using stream1 As Stream = Await response.Content.ReadAsStreamAsync
@@ -84,7 +84,7 @@ Partial Public Class Repository
 
     Public Async Function EmployeeActionsLogReport(sql As String) As Task(Of IEnumerable(Of EmployeeActionsLogReportInfo))
         Try
-            Dim qs As String = "sql=" & sql
+            Dim qs As String = "sql=" & Uri.EscapeDataString(sql)
             Dim response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "reports/" & GetAsyncMethodName("EmployeeActionsLogReport") & "?" & qs)
             response.EnsureSuccessStatusCode()
             Using stream1 As Stream = Await response.Content.ReadAsStreamAsync
