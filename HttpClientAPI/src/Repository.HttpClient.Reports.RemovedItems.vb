@@ -8,7 +8,7 @@ Partial Public Class Repository
         Dim Response As Net.Http.HttpResponseMessage
 
         Dim ListOfObjects As IEnumerable(Of EmployeesSummaryReportInfo)
-        Dim Sqlstring As String = "sql=" & sql
+        Dim Sqlstring As String = "sql=" & Uri.EscapeDataString(sql)
 
         Try
             Response = Await HttpClient.GetAsync(BaseAddress & "reports/" & GetAsyncMethodName(NameOf(EmployeesSummaryReport)) & "?" & Sqlstring)
@@ -32,7 +32,7 @@ Partial Public Class Repository
         Dim Response As Net.Http.HttpResponseMessage
 
         Dim ListOfObjects As IEnumerable(Of RemovedItemsByUserReportInfo)
-        Dim Sqlstring As String = "sql=" & sql
+        Dim Sqlstring As String = "sql=" & Uri.EscapeDataString(sql)
 
         Try
             Response = Await HttpClient.GetAsync(BaseAddress & "reports/" & GetAsyncMethodName(NameOf(RemovedItemsByUserReport)) & "?" & Sqlstring)
@@ -56,7 +56,7 @@ Partial Public Class Repository
         Dim Response As Net.Http.HttpResponseMessage
 
         Dim ListOfObjects As IEnumerable(Of RemovedItemsByOrderTypeReportInfo)
-        Dim Sqlstring As String = "sql=" & sql
+        Dim Sqlstring As String = "sql=" & Uri.EscapeDataString(sql)
 
         Try
             Response = Await HttpClient.GetAsync(BaseAddress & "reports/" & GetAsyncMethodName(NameOf(RemovedItemsByOrderTypeReport)) & "?" & Sqlstring)
@@ -80,7 +80,7 @@ Partial Public Class Repository
         Dim Response As Net.Http.HttpResponseMessage
 
         Dim ListOfObjects As IEnumerable(Of CreditCardTransactionsByServerReportInfo)
-        Dim Sqlstring As String = "sql=" & sql
+        Dim Sqlstring As String = "sql=" & Uri.EscapeDataString(sql)
 
         Try
             Response = Await HttpClient.GetAsync(BaseAddress & "reports/" & GetAsyncMethodName(NameOf(CreditCardTransactionsByServerReport)) & "?" & Sqlstring)
