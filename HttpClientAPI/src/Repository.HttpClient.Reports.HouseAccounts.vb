@@ -12,7 +12,7 @@ Partial Public Class Repository
 #Region "Reports"
     Public Async Function HouseAccountSummaryReport(sql As String) As Task(Of IEnumerable(Of HouseAccountSummaryReportInfo))
         Try
-            Dim query As String = "sql=" & sql
+            Dim query As String = "sql=" & Uri.EscapeDataString(sql)
             Dim data = Await HttpClient.GetAsync(BaseAddress & "reports/" & GetAsyncMethodName() & "?" & query)
             data.EnsureSuccessStatusCode()
             Using stream As Stream = Await data.Content.ReadAsStreamAsync(),
@@ -28,7 +28,7 @@ Partial Public Class Repository
 
     Public Async Function HouseAccountSummaryBalanceDueReport(sql As String) As Task(Of IEnumerable(Of HouseAccountSummaryBalanceDueReportInfo))
         Try
-            Dim query As String = "sql=" & sql
+            Dim query As String = "sql=" & Uri.EscapeDataString(sql)
             Dim data = Await HttpClient.GetAsync(BaseAddress & "reports/" & GetAsyncMethodName() & "?" & query)
             data.EnsureSuccessStatusCode()
             Using stream As Stream = Await data.Content.ReadAsStreamAsync(),
@@ -44,7 +44,7 @@ Partial Public Class Repository
 
     Public Async Function HouseAccountTransactionsReport(sql As String) As Task(Of IEnumerable(Of HouseAccountTransactionsReportInfo))
         Try
-            Dim query As String = "sql=" & sql
+            Dim query As String = "sql=" & Uri.EscapeDataString(sql)
             Dim data = Await HttpClient.GetAsync(BaseAddress & "reports/" & GetAsyncMethodName() & "?" & query)
             data.EnsureSuccessStatusCode()
             Using stream As Stream = Await data.Content.ReadAsStreamAsync(),
@@ -60,7 +60,7 @@ Partial Public Class Repository
 
     Public Async Function GiftCardSummaryAllReport(sql As String) As Task(Of IEnumerable(Of GiftCardSummaryAllReportInfo))
         Try
-            Dim query As String = "sql=" & sql
+            Dim query As String = "sql=" & Uri.EscapeDataString(sql)
             Dim data = Await HttpClient.GetAsync(BaseAddress & "reports/" & GetAsyncMethodName() & "?" & query)
             data.EnsureSuccessStatusCode()
             Using stream As Stream = Await data.Content.ReadAsStreamAsync(),
