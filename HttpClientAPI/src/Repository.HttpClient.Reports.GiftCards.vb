@@ -13,7 +13,7 @@ Partial Public Class Repository
     'GiftCardSummaryActiveReport
     Public Async Function GiftCardSummaryActiveReport(sql As String) As Task(Of IEnumerable(Of GiftCardSummaryActiveReportInfo))
         Try
-            Dim qs As String = "sql=" & sql
+            Dim qs As String = "sql=" & Uri.EscapeDataString(sql)
             Dim response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "reports/" & GetAsyncMethodName("GiftCardSummaryActiveReport") & "?" & qs)
             response.EnsureSuccessStatusCode()
             Using stream As Stream = Await response.Content.ReadAsStreamAsync()
@@ -31,7 +31,7 @@ Partial Public Class Repository
     'GiftCardTransactionsReport
     Public Async Function GiftCardTransactionsReport(sql As String) As Task(Of IEnumerable(Of GiftCardTransactionsReportInfo))
         Try
-            Dim qs As String = "sql=" & sql
+            Dim qs As String = "sql=" & Uri.EscapeDataString(sql)
             Dim response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "reports/" & GetAsyncMethodName("GiftCardTransactionsReport") & "?" & qs)
             response.EnsureSuccessStatusCode()
             Using stream As Stream = Await response.Content.ReadAsStreamAsync()
@@ -49,7 +49,7 @@ Partial Public Class Repository
     'GiftCardTransactionsVoidsReport
     Public Async Function GiftCardTransactionsVoidsReport(sql As String) As Task(Of IEnumerable(Of GiftCardTransactionsVoidsReportInfo))
         Try
-            Dim qs As String = "sql=" & sql
+            Dim qs As String = "sql=" & Uri.EscapeDataString(sql)
             Dim response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "reports/" & GetAsyncMethodName("GiftCardTransactionsVoidsReport") & "?" & qs)
             response.EnsureSuccessStatusCode()
             Using stream As Stream = Await response.Content.ReadAsStreamAsync()
@@ -67,7 +67,7 @@ Partial Public Class Repository
     'PLUListReport
     Public Async Function PLUListReport(sql As String) As Task(Of IEnumerable(Of PLUListReportInfo))
         Try
-            Dim qs As String = "sql=" & sql
+            Dim qs As String = "sql=" & Uri.EscapeDataString(sql)
             Dim response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "reports/" & GetAsyncMethodName("PLUListReport") & "?" & qs)
             response.EnsureSuccessStatusCode()
             Using stream As Stream = Await response.Content.ReadAsStreamAsync()
