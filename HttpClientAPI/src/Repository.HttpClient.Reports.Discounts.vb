@@ -9,14 +9,15 @@ Partial Public Class Repository
     Public Async Function RetailItemsSummaryReport(sql As String) As Task(Of IEnumerable(Of RetailItemsSummaryReportInfo))
         Dim res As IEnumerable(Of RetailItemsSummaryReportInfo)
         Try
-            Dim queryString = "sql=" & sql
-            Dim response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "reports/" & GetAsyncMethodName(NameOf(RetailItemsSummaryReport)) & "?" & queryString)
+            Dim queryString = "sql=" & Uri.EscapeDataString(sql)
+            Using response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "reports/" & GetAsyncMethodName(NameOf(RetailItemsSummaryReport)) & "?" & queryString)
 
-            response.EnsureSuccessStatusCode()
-            Using stream As Stream = Await response.Content.ReadAsStreamAsync()
-                Using sr As New StreamReader(stream)
-                    Using reader As New JsonTextReader(sr)
-                        res = serializer.Deserialize(Of IEnumerable(Of RetailItemsSummaryReportInfo))(reader)
+                response.EnsureSuccessStatusCode()
+                Using stream As Stream = Await response.Content.ReadAsStreamAsync()
+                    Using sr As New StreamReader(stream)
+                        Using reader As New JsonTextReader(sr)
+                            res = serializer.Deserialize(Of IEnumerable(Of RetailItemsSummaryReportInfo))(reader)
+                        End Using
                     End Using
                 End Using
             End Using
@@ -30,7 +31,7 @@ Partial Public Class Repository
     Public Async Function InventoryPhysicalCountReport(sql As String) As Task(Of IEnumerable(Of InventoryPhysicalCountReportInfo))
         Dim res As IEnumerable(Of InventoryPhysicalCountReportInfo)
         Try
-            Dim queryString = "sql=" & sql
+            Dim queryString = "sql=" & Uri.EscapeDataString(sql)
             Dim response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "reports/" & GetAsyncMethodName(NameOf(InventoryPhysicalCountReport)) & "?" & queryString)
 
             response.EnsureSuccessStatusCode()
@@ -51,7 +52,7 @@ Partial Public Class Repository
     Public Async Function DiscountDefinitionsReport(sql As String) As Task(Of IEnumerable(Of DiscountDefinitionsReportInfo))
         Dim res As IEnumerable(Of DiscountDefinitionsReportInfo)
         Try
-            Dim queryString = "sql=" & sql
+            Dim queryString = "sql=" & Uri.EscapeDataString(sql)
             Dim response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "reports/" & GetAsyncMethodName(NameOf(DiscountDefinitionsReport)) & "?" & queryString)
 
             response.EnsureSuccessStatusCode()
@@ -72,7 +73,7 @@ Partial Public Class Repository
     Public Async Function DiscountDetailsReport(sql As String) As Task(Of IEnumerable(Of DiscountDetailsReportInfo))
         Dim res As IEnumerable(Of DiscountDetailsReportInfo)
         Try
-            Dim queryString = "sql=" & sql
+            Dim queryString = "sql=" & Uri.EscapeDataString(sql)
             Dim response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "reports/" & GetAsyncMethodName(NameOf(DiscountDetailsReport)) & "?" & queryString)
 
             response.EnsureSuccessStatusCode()
@@ -93,7 +94,7 @@ Partial Public Class Repository
     Public Async Function OneTimeDiscountsReport(sql As String) As Task(Of IEnumerable(Of OneTimeDiscountsReportInfo))
         Dim res As IEnumerable(Of OneTimeDiscountsReportInfo)
         Try
-            Dim queryString = "sql=" & sql
+            Dim queryString = "sql=" & Uri.EscapeDataString(sql)
             Dim response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "reports/" & GetAsyncMethodName(NameOf(OneTimeDiscountsReport)) & "?" & queryString)
 
             response.EnsureSuccessStatusCode()
