@@ -10,7 +10,7 @@ Partial Public Class Repository
 
         Try
 
-            Dim args As String = $"sql=" & sql
+            Dim args As String = $"sql=" & Uri.EscapeDataString(If(sql, String.Empty))
 
             Dim response As Net.Http.HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & $"reports/{GetAsyncMethodName("DiscountSummaryReport")}?" & args)
 
@@ -39,7 +39,7 @@ Partial Public Class Repository
 
         Try
 
-            Dim args As String = $"sql=" & sql
+            Dim args As String = $"sql=" & Uri.EscapeDataString(If(sql, String.Empty))
 
             Dim response As Net.Http.HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & $"reports/{GetAsyncMethodName("OrderItemDiscountsReport")}?" & args)
 
@@ -68,7 +68,7 @@ Partial Public Class Repository
 
         Try
 
-            Dim args As String = $"sql=" & sql
+            Dim args As String = $"sql=" & Uri.EscapeDataString(If(sql, String.Empty))
 
             Dim response As Net.Http.HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & $"reports/{GetAsyncMethodName("VoidsReport")}?" & args)
 
@@ -97,7 +97,7 @@ Partial Public Class Repository
 
         Try
 
-            Dim args As String = $"sql=" & sql
+            Dim args As String = $"sql=" & Uri.EscapeDataString(If(sql, String.Empty))
 
             Dim response As Net.Http.HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & $"reports/{GetAsyncMethodName("NonCashGratuitiesReport")}?" & args)
 
@@ -126,7 +126,7 @@ Partial Public Class Repository
 
         Try
 
-            Dim args As String = $"sql=" & sql
+            Dim args As String = $"sql=" & Uri.EscapeDataString(If(sql, String.Empty))
 
             Dim response As Net.Http.HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & $"reports/{GetAsyncMethodName("EmployeeHoursReport")}?" & args)
 
