@@ -12,10 +12,10 @@ Partial Public Class Repository
             strQueryString &= "&orderId=" & orderId
             strQueryString &= "&serverId=" & serverId
             strQueryString &= "&cashierId=" & cashierId
-            strQueryString &= "&amount=" & amount
-            strQueryString &= "&gratuity=" & gratuity
-            strQueryString &= "&roomNum=" & roomNum
-            strQueryString &= "&folio=" & folio
+            strQueryString &= "&amount=" & amount.ToString(Globalization.CultureInfo.InvariantCulture)
+            strQueryString &= "&gratuity=" & gratuity.ToString(Globalization.CultureInfo.InvariantCulture)
+            strQueryString &= "&roomNum=" & Uri.EscapeDataString(If(roomNum, ""))
+            strQueryString &= "&folio=" & Uri.EscapeDataString(If(folio, ""))
 
             Dim _response = Await HttpClient.GetAsync(BaseAddress & "roomcharge/cloudbedssignatureslip?" & strQueryString)
             ' A non-success status throws here and lands in the catch, so HTTP errors and network
@@ -46,12 +46,12 @@ Partial Public Class Repository
         Try
             Dim strQueryString As String
             strQueryString = "orderId=" & orderId
-            strQueryString &= "&roomNumber=" & roomNumber
-            strQueryString &= "&folio=" & folio
+            strQueryString &= "&roomNumber=" & Uri.EscapeDataString(If(roomNumber, ""))
+            strQueryString &= "&folio=" & Uri.EscapeDataString(If(folio, ""))
             strQueryString &= "&folioNumber=" & folioNumber
-            strQueryString &= "&amount=" & amount
-            strQueryString &= "&gratuityAmount=" & gratuityAmount
-            strQueryString &= "&pmsResponse=" & pmsResponse
+            strQueryString &= "&amount=" & amount.ToString(Globalization.CultureInfo.InvariantCulture)
+            strQueryString &= "&gratuityAmount=" & gratuityAmount.ToString(Globalization.CultureInfo.InvariantCulture)
+            strQueryString &= "&pmsResponse=" & Uri.EscapeDataString(If(pmsResponse, ""))
             strQueryString &= "&pmsSent=" & pmsSent
             strQueryString &= "&userId=" & userId
             strQueryString &= "&posStationId=" & PosExtensions.Utilities.MiscUtilities.GetPosStationId()
@@ -87,10 +87,10 @@ Partial Public Class Repository
             strQueryString &= "&orderId=" & orderId
             strQueryString &= "&serverId=" & serverId
             strQueryString &= "&cashierId=" & cashierId
-            strQueryString &= "&amount=" & amount
-            strQueryString &= "&gratuity=" & gratuity
-            strQueryString &= "&roomNum=" & roomNum
-            strQueryString &= "&folio=" & folio
+            strQueryString &= "&amount=" & amount.ToString(Globalization.CultureInfo.InvariantCulture)
+            strQueryString &= "&gratuity=" & gratuity.ToString(Globalization.CultureInfo.InvariantCulture)
+            strQueryString &= "&roomNum=" & Uri.EscapeDataString(If(roomNum, ""))
+            strQueryString &= "&folio=" & Uri.EscapeDataString(If(folio, ""))
 
             Dim _response = Await HttpClient.GetAsync(BaseAddress & "roomcharge/PrintPmsSignatureSlip?" & strQueryString)
             _response.EnsureSuccessStatusCode()
