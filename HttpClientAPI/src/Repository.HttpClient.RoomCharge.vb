@@ -24,10 +24,10 @@ Partial Public Class Repository
             querystring &= "&roomNumber=" & Uri.EscapeDataString(If(roomNumber, String.Empty))
             querystring &= "&folio=" & Uri.EscapeDataString(If(folio, String.Empty))
             querystring &= "&folioNumber=" & folioNumber
-            ' Doubles are formatted by the current culture, so 12.5 is sent as 12,5 under a
-            ' comma-decimal culture.
-            querystring &= "&amount=" & amount
-            querystring &= "&gratuityAmount=" & gratuityAmount
+            ' Doubles are formatted with the invariant culture, so 12.5 is sent as 12.5 under any
+            ' culture.
+            querystring &= "&amount=" & amount.ToString(System.Globalization.CultureInfo.InvariantCulture)
+            querystring &= "&gratuityAmount=" & gratuityAmount.ToString(System.Globalization.CultureInfo.InvariantCulture)
             querystring &= "&pmsResponse=" & Uri.EscapeDataString(If(pmsResponse, String.Empty))
             querystring &= "&pmsSent=" & Uri.EscapeDataString(If(pmsSent, String.Empty))
             querystring &= "&userId=" & userId
