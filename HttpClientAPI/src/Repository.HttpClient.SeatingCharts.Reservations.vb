@@ -40,10 +40,10 @@ Partial Public Class Repository
 
             ' The & operator turns the enum into its numeric value, not its member name.
             Dim getParams As String = "reservationType=" & reservationType
-            ' The dates become current-culture text and are not URL-encoded, so the service must
-            ' parse that same format.
-            getParams &= "&startDate=" & startDate
-            getParams &= "&endDate=" & endDate
+            ' The dates become invariant sortable text (yyyy-MM-ddTHH:mm:ss), which needs no
+            ' URL-encoding and reads the same in any culture.
+            getParams &= "&startDate=" & startDate.ToString("s", System.Globalization.CultureInfo.InvariantCulture)
+            getParams &= "&endDate=" & endDate.ToString("s", System.Globalization.CultureInfo.InvariantCulture)
             Dim response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "seatingcharts/GetReservations?" + getParams)
             response.EnsureSuccessStatusCode()
             Using stream As IO.Stream = Await response.Content.ReadAsStreamAsync()
