@@ -1,6 +1,7 @@
 Imports LormeTia
 Imports Newtonsoft.Json
 Imports SettingsHelpers
+Imports System.Globalization
 Imports System.IO
 Imports System.Net.Http
 Imports System.Text
@@ -35,13 +36,13 @@ Partial Public Class Repository
 
     Public Async Function UpdateSeatingChartPositionXY(seatingChartDetailsId As Integer, positionX As Double, positionY As Double, width As Double, height As Double) As Task(Of Boolean)
         Try
-            ' Sent as a GET query string. Each Double is converted to text with the current
-            ' culture, so the decimal separator follows the machine's number format.
+            ' Sent as a GET query string. Each Double is converted to text with the invariant
+            ' culture, so the decimal separator does not depend on the machine's number format.
             Dim qsStr = "seatingChartDetailsId=" & seatingChartDetailsId
-            qsStr &= "&positionX=" & positionX
-            qsStr &= "&positionY=" & positionY
-            qsStr &= "&width=" & width
-            qsStr &= "&height=" & height
+            qsStr &= "&positionX=" & positionX.ToString(CultureInfo.InvariantCulture)
+            qsStr &= "&positionY=" & positionY.ToString(CultureInfo.InvariantCulture)
+            qsStr &= "&width=" & width.ToString(CultureInfo.InvariantCulture)
+            qsStr &= "&height=" & height.ToString(CultureInfo.InvariantCulture)
             Dim responseMessage As HttpResponseMessage = Await HttpClient.GetAsync($"{BaseAddress}seatingcharts/UpdateSeatingChartPositionXY?{qsStr}")
             responseMessage.EnsureSuccessStatusCode
             Using responseStream As Stream = Await responseMessage.Content.ReadAsStreamAsync
