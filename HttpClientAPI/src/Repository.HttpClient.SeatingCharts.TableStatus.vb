@@ -105,9 +105,9 @@ Partial Public Class Repository
             End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
-            ' Any failure reports the table as not in use, the same as a genuine "not in use"
-            ' answer.
-            Return False
+            ' Any failure reports the table as in use, so a table whose state is unknown is
+            ' treated as occupied.
+            Return True
         End Try
     End Function
 
