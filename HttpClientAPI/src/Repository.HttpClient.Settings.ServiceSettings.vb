@@ -108,7 +108,7 @@ Partial Public Class Repository
         Dim Result As Double
         Try
             Dim params As String = "settingKey=" & settingKey
-            ' defaultValue goes to the service only. It does not affect what this method returns
+            ' defaultValue goes to the service. It is also what this method returns
             ' when the request fails.
             params &= "&defaultValue=" & defaultValue
             Dim response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "settings/" & GetAsyncMethodName() & "?" & params)
@@ -122,9 +122,8 @@ Partial Public Class Repository
             End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
-            ' Nothing on a Double is 0.0, so any failure returns 0 even when a different
-            ' defaultValue was passed.
-            Result = Nothing
+            ' On any failure the caller's defaultValue is returned.
+            Result = defaultValue
         End Try
         Return Result
     End Function
