@@ -44,7 +44,7 @@ Partial Public Class Repository
     Public Async Function SaveSignatureSlip(orderId As Integer, signatureSlip As String) As Task(Of Boolean)
         Try
             Dim stringData As String = "orderId=" & orderId
-            stringData &= "&signatureSlip=" & signatureSlip
+            stringData &= "&signatureSlip=" & System.Net.WebUtility.UrlEncode(signatureSlip)
 
             Dim response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "creditcards/SaveSignatureSlip?" & stringData)
 
@@ -70,8 +70,8 @@ Partial Public Class Repository
     ''' </summary>
     Public Async Function StringSetting(settingKey As String, Optional defaultValue As String = "") As Task(Of String)
         Try
-            Dim stringData As String = "settingKey=" & settingKey
-            stringData &= "&defaultValue=" & defaultValue
+            Dim stringData As String = "settingKey=" & System.Net.WebUtility.UrlEncode(settingKey)
+            stringData &= "&defaultValue=" & System.Net.WebUtility.UrlEncode(defaultValue)
 
             Dim response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "settings/" & GetAsyncMethodName("StringSetting") & "?" & stringData)
 
