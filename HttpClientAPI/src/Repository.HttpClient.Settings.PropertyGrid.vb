@@ -37,7 +37,7 @@ Partial Public Class Repository
         Try
             Dim parameters = "itemType=" & CInt(itemType)
             parameters += "&itemId=" & itemId
-            parameters += "&vectorImage=" & vectorImage
+            parameters += "&vectorImage=" & Uri.EscapeDataString(If(vectorImage, String.Empty))
             Dim response = Await HttpClient.GetAsync(BaseAddress & "settings/" & GetAsyncMethodName() & "?" & parameters)
             ' A non-success status throws here, so it is handled like a network error.
             response.EnsureSuccessStatusCode()
