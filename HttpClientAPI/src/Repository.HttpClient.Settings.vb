@@ -99,12 +99,12 @@ Partial Public Class Repository
     End Function
 
     ''' <summary>
-    ''' Same contract as SaveBoolean. The Double becomes query text through VB's &amp; conversion.
+    ''' Same contract as SaveBoolean. The Double becomes query text in invariant-culture form.
     ''' </summary>
     Public Async Function SaveNumeric(settingName As String, settingValue As Double) As Task(Of Boolean)
         Try
             Dim properties As String = "settingName=" & settingName
-            properties &= "&SettingValue=" & settingValue
+            properties &= "&SettingValue=" & settingValue.ToString(System.Globalization.CultureInfo.InvariantCulture)
             Dim Response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "settings/savenumeric?" & properties)
             Response.EnsureSuccessStatusCode()
             Using Stream As IO.Stream = Await Response.Content.ReadAsStreamAsync
