@@ -1,4 +1,5 @@
 Imports System.Threading.Tasks
+Imports System.Globalization
 Imports LormeTia
 Imports SettingsHelpers
 Imports System.IO
@@ -11,10 +12,10 @@ Partial Public Class Repository
     ''' </summary>
     Public Async Function GetSmsLog(startDate As DateTime, endDate As DateTime) As Task(Of IEnumerable(Of SmsLogInfo))
         Try
-            ' The dates go in through VB's default Date-to-String conversion, so the server has to
-            ' parse that text form.
-            Dim query = "startDate=" & startDate
-            query += "&endDate=" & endDate
+            ' The dates go in as invariant sortable text, escaped for the query string, so the server
+            ' parses the same form whatever the client culture.
+            Dim query = "startDate=" & Uri.EscapeDataString(startDate.ToString("s", CultureInfo.InvariantCulture))
+            query += "&endDate=" & Uri.EscapeDataString(endDate.ToString("s", CultureInfo.InvariantCulture))
 
             Dim response = Await Me.HttpClient.GetAsync(baseAddress & "sms/" & GetAsyncMethodName(NameOf(GetSmsLog)) & "?" & query)
             ' A non-success status throws here and ends in the catch below.
