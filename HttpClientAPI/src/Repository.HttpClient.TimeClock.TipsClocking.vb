@@ -83,7 +83,7 @@ Partial Public Class Repository
     Public Async Function ClockOut(userId As Integer, bankAmount As Double) As Task(Of Integer)
         Try
             Dim queryString As String = "userId=" & userId
-            queryString &= "&bankAmount=" & bankAmount
+            queryString &= "&bankAmount=" & Uri.EscapeDataString(bankAmount.ToString(System.Globalization.CultureInfo.InvariantCulture))
             Dim response = Await HttpClient.GetAsync(Me.BaseAddress & "timeclock/ClockOut?" & queryString)
             response.EnsureSuccessStatusCode()
             Using stream = Await response.Content.ReadAsStreamAsync
