@@ -1,3 +1,4 @@
+Imports System.Globalization
 Imports System.IO
 Imports System.Net.Http
 Imports System.Text
@@ -65,12 +66,12 @@ Partial Public Class Repository
 
 
             Dim paramString As String = "timeSheetId=" & timeSheetId
-            ' Doubles are turned into text with the current culture, so 1.5 may be sent as "1,5"
-            ' and none of the values are URL-encoded.
-            paramString &= "&overtimeHours1=" & overtimeHours1
-            paramString &= "&overtimeHoursRate1=" & overtimeHoursRate1
-            paramString &= "&overtimeHours2=" & overtimeHours2
-            paramString &= "&overtimeHoursRate2=" & overtimeHoursRate2
+            ' Doubles are turned into text with the invariant culture, so 1.5 is sent as "1.5",
+            ' and the values are URL-encoded.
+            paramString &= "&overtimeHours1=" & Uri.EscapeDataString(overtimeHours1.ToString(CultureInfo.InvariantCulture))
+            paramString &= "&overtimeHoursRate1=" & Uri.EscapeDataString(overtimeHoursRate1.ToString(CultureInfo.InvariantCulture))
+            paramString &= "&overtimeHours2=" & Uri.EscapeDataString(overtimeHours2.ToString(CultureInfo.InvariantCulture))
+            paramString &= "&overtimeHoursRate2=" & Uri.EscapeDataString(overtimeHoursRate2.ToString(CultureInfo.InvariantCulture))
 
             Dim response = Await HttpClient.GetAsync(BaseAddress & "timeclock/" & GetAsyncMethodName & "?" & paramString)
             response.EnsureSuccessStatusCode()
