@@ -169,6 +169,22 @@ Public Class SettleScreenViewModelTests
     End Function
 
     <Fact>
+    Public Async Function GiftCard_PaysPartOfTheBalanceWithTheAmountTendered() As Task
+        Await Service.Client.SaveNewGiftCardAndReturnOrderId(New GiftCard With {.GiftCardStripe = "6602", .UserId = 1, .GiftCardTypeID = Enums.eGiftCardTypeID.GiftCardOnly, .Expires = Now.AddYears(1)}, 20)
+        Dim settle = Await OrderOnTheSettleScreen()
+        Dim orderId = settle.CurrentOrder.OrderId.Value, due = settle.CurrentOrder.BalanceDue.Value
+
+        settle.PaymentMethodSelectedCommand.Execute(CInt(Enums.PaymentMethods.GiftCard))
+        Press(settle.IDEntryNumberPadCommand, 6, 6, 0, 2, 100)
+        Await Until(Function() settle.PaymentDetailsRow1DetailsText = "6602" AndAlso Math.Abs(settle.GiftCardMaximumAmountTendered - due) < 0.005)
+        Press(settle.AmountTenderedNumberPadButtonCommand, 99, 4, 0, 0, 100) ' 4.00 of the balance offered
+
+        Await Until(Function() Math.Abs(settle.CurrentOrder.BalanceDue.Value - (due - 4)) < 0.005)
+        Assert.Equal(4.0, CDbl(Payment(orderId, 4, "Amount")), 2)
+        Assert.Equal(4.0, CDbl(Payment(orderId, 4, "AmountTendered")), 2)
+    End Function
+
+    <Fact>
     Public Async Function LoyaltyCard_RedeemsWhatItEarned() As Task
         Dim cardId = Await Service.Client.SaveNewLoyaltyCard("5505", 1, 0)
         Scalar("Update Tickets Set Settled = 1, LoyaltyCardId = @p0, LoyaltyCardBonus = 3 Where TicketId = @p1", cardId, Await NewOrder())
