@@ -146,12 +146,12 @@ Partial Public Class OrderEntryViewModel
                 End If
             End If
 
-            Dim lDiscountsStartTime As TimeSpan
-            Dim lDiscountEndTime As TimeSpan
+            Dim lDiscountsStartTime As TimeSpan = lDiscount.StartTime.GetValueOrDefault.TimeOfDay
+            Dim lDiscountEndTime As TimeSpan = lDiscount.EndTime.GetValueOrDefault.TimeOfDay
 
             If lDiscount.RestrictTime = True Then
                 If lDiscountsStartTime <> lDiscountEndTime AndAlso IsInTimeRange(lDiscountsStartTime, lDiscountEndTime) = False Then
-                    DiscountErrorDescription = "DISCOUNT ONLY VALID FROM " + Strings.Format(lDiscountsStartTime, "h:mm tt") + " AND " + Strings.Format(lDiscountEndTime, "h:mm tt")
+                    DiscountErrorDescription = "DISCOUNT ONLY VALID FROM " + Strings.Format(Today.Add(lDiscountsStartTime), "h:mm tt") + " AND " + Strings.Format(Today.Add(lDiscountEndTime), "h:mm tt")
                     Return False
                 End If
             End If
