@@ -36,13 +36,14 @@ Partial Public Class OrderEntryViewModel
                 ' Only items whose PreTaxDiscountAmount is still zero and that are not marked for
                 ' removal are considered.
                 For Each orderItem As TicketDetail In chk.OrderItems.Where(Function(x) x.PreTaxDiscountAmount = 0 AndAlso x.MarkedForRemoval = False)
-                    ' ItemType 1 and 8 map to MenuType 1, and 3 and 9 map to MenuType 3.
-                    ' itemMenuType is not reset per item, so other item types keep the previous
-                    ' item's value, which is 0 before any match.
+                    ' ItemType 1 and 8 map to MenuType 1, and 3 and 9 map to MenuType 3; any other
+                    ' item type gets 0.
                     If orderItem.ItemType = eItemTypeId.RegularItem OrElse orderItem.ItemType = eItemTypeId.RegularModifier Then
                         itemMenuType = 1
                     ElseIf orderItem.ItemType = eItemTypeId.BarItem OrElse orderItem.ItemType = eItemTypeId.BarModifier Then
                         itemMenuType = 3
+                    Else
+                        itemMenuType = 0
                     End If
 
                     discountItemCount = CInt(orderItem.Qty)
