@@ -91,7 +91,7 @@ Partial Public Class OrderEntryViewModel
                             orderItem.PreTaxDiscountType = discount.Calculation
                         End If
                     ElseIf discountAssignment.ItemId = 0 Then
-                        If itemMenuType = discountAssignment.MenuType Then
+                        If itemMenuType = discountAssignment.MenuType AndAlso orderItem.ExcludeFromDiscounts = False Then
                             ' The counter is pulled back to ItemsPerTicket before this item's
                             ' count is added. The clamp is skipped when ItemsPerTicket is Nothing.
                             If discount.CurrentDiscountItemCount > discount.ItemsPerTicket Then
