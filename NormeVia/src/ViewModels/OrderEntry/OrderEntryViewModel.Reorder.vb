@@ -33,9 +33,8 @@ Partial Public Class OrderEntryViewModel
             ' A limit of 0 means effectively unlimited: up to 10000 items are taken.
             Dim menuItemButtonsToLoan = If(menuItemButtonsLimit = 0, 10000, menuItemButtonsLimit)
 
-            ' Take runs before the time-range check, so fewer buttons than the limit can appear
-            ' when items are outside their hours.
-            Dim regularMenuItemsSelectedToLoad = RegularMenuItems.Where(Function(x) x.MenuCategoryId = SelectedMenuCategoryId AndAlso RegularMenuWeekdayConverter(x)).Take(menuItemButtonsToLoan)
+            ' The time-range check runs before Take, so the cap counts only in-range items.
+            Dim regularMenuItemsSelectedToLoad = RegularMenuItems.Where(Function(x) x.MenuCategoryId = SelectedMenuCategoryId AndAlso RegularMenuWeekdayConverter(x) AndAlso IsInTimeRange(x.TimeSpanOn, x.TimeSpanOff)).Take(menuItemButtonsToLoan)
             Dim finalListOfMenuItems = New List(Of RegularMenu)
             If MenuItemCountersEnabled Then
                 Await GetMenuItemCounters()
