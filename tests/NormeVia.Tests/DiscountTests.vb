@@ -89,4 +89,21 @@ Public Class DiscountTests
         Assert.Equal(55, entry.CurrentOrderInfo.OrderTotal.Value, 2)
     End Sub
 
+    <Fact>
+    Public Sub ListedDiscountWithATimeWindow_IsRefusedOutsideIt()
+        Dim entry = Screen({Line(1, 40)})
+        entry.DiscountsAllList = New ObservableCollection(Of Discount) From {
+            New Discount With {.DiscountId = 8, .DiscountName = "LUNCH", .Calculation = 1, .Amount = 10, .PreTax = False,
+                .MenuItemAssignment = False, .AllowOtherDiscounts = True, .IdenticalDiscountsPerTicket = 1, .Disable = False,
+                .StartDate = Today, .EndDate = Today, .RestrictTime = True, .StartTime = Now.AddHours(1), .EndTime = Now.AddHours(2),
+                .OrderMinimum = 0, .OrderTypeId = 0, .ExcludeBarItems = False,
+                .Day1 = True, .Day2 = True, .Day3 = True, .Day4 = True, .Day5 = True, .Day6 = True, .Day7 = True}}
+
+        entry.DiscountAddCommand.Execute(8)
+
+        Assert.Equal(0, entry.DiscountsCurrentList.Count)
+        Assert.StartsWith("DISCOUNT ONLY VALID FROM ", entry.DiscountErrorDescription)
+        Assert.Equal(0, entry.CurrentOrderInfo.Discount.GetValueOrDefault(), 2)
+    End Sub
+
 End Class
