@@ -106,4 +106,25 @@ Public Class DiscountTests
         Assert.Equal(0, entry.CurrentOrderInfo.Discount.GetValueOrDefault(), 2)
     End Sub
 
+    <Fact>
+    Public Sub ListedDiscountAddedTwice_IsTwoEntries_AndRemovingOneKeepsTheOther()
+        Dim entry = Screen({Line(1, 40)})
+        Dim listed = New Discount With {.DiscountId = 9, .DiscountName = "TWO OFF", .Calculation = 0, .Amount = 2, .PreTax = False,
+                .MenuItemAssignment = False, .AllowOtherDiscounts = True, .IdenticalDiscountsPerTicket = 2, .Disable = False,
+                .StartDate = Today, .EndDate = Today, .RestrictTime = False, .OrderMinimum = 0, .OrderTypeId = 0, .ExcludeBarItems = False,
+                .Day1 = True, .Day2 = True, .Day3 = True, .Day4 = True, .Day5 = True, .Day6 = True, .Day7 = True}
+        entry.DiscountsAllList = New ObservableCollection(Of Discount) From {listed}
+
+        entry.DiscountAddCommand.Execute(9)
+        entry.DiscountAddCommand.Execute(9)
+
+        Assert.Equal(2, entry.DiscountsCurrentList.Count)
+        Assert.NotEqual(entry.DiscountsCurrentList(0).CurrentDiscountGuid, entry.DiscountsCurrentList(1).CurrentDiscountGuid)
+        Assert.Equal(4, entry.CurrentOrderInfo.Discount.Value, 2)
+
+        entry.DiscountRemoveCommand.Execute(entry.DiscountsCurrentList(0).CurrentDiscountGuid)
+        Assert.Equal(1, entry.DiscountsCurrentList.Count)
+        Assert.Equal(2, entry.CurrentOrderInfo.Discount.Value, 2)
+    End Sub
+
 End Class
