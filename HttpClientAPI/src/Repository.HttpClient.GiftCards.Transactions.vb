@@ -54,7 +54,7 @@ Partial Public Class Repository
 
 
             Dim query As String = ""
-            query = query & "giftCardStripe=" & giftCardStripe
+            query = query & "giftCardStripe=" & System.Net.WebUtility.UrlEncode(giftCardStripe)
             query = query & "&orderId=" & orderId
             query = query & "&cashierId=" & cashierId
             query = query & "&saleAmount=" & saleAmount.ToString(Globalization.CultureInfo.InvariantCulture)
@@ -90,7 +90,7 @@ Partial Public Class Repository
         Try
 
             Dim query As String = ""
-            query = query & "giftCardStripe=" & giftCardStripe
+            query = query & "giftCardStripe=" & System.Net.WebUtility.UrlEncode(giftCardStripe)
             ' Concatenating a Boolean writes "True" or "False", for example
             ' giftCardsNeverExpire=True.
             query = query & "&giftCardsNeverExpire=" & giftCardsNeverExpire
