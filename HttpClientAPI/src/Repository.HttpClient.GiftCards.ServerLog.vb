@@ -60,8 +60,8 @@ Partial Public Class Repository
     ''' </summary>
     Public Async Function PrintGIFTePayBalance(balance As Double, amount As Double, giftCardStripe As String, responseCode As String, reference As String, tranCode As Enums.eGIFTePayTranCode) As Task(Of Boolean)
         Try
-            Dim query = "balance=" & balance
-            query &= "&amount=" & amount
+            Dim query = "balance=" & balance.ToString(Globalization.CultureInfo.InvariantCulture)
+            query &= "&amount=" & amount.ToString(Globalization.CultureInfo.InvariantCulture)
             query &= "&giftCardStripe=" & Uri.EscapeDataString(If(giftCardStripe, String.Empty))
             query &= "&responseCode=" & Uri.EscapeDataString(If(responseCode, String.Empty))
             query &= "&reference=" & Uri.EscapeDataString(If(reference, String.Empty))
