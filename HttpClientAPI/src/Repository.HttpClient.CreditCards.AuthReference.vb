@@ -17,7 +17,7 @@ Partial Public Class Repository
 
     Public Async Function GetDatacapPostAuthReferenceNumberFromAuthNumber(authNumber As String) As Task(Of String)
         Try
-            Dim getParams = $"authNumber={authNumber}"
+            Dim getParams = $"authNumber={System.Net.WebUtility.UrlEncode(authNumber)}"
             Using httpResponseMessage = Await HttpClient.GetAsync($"{BaseAddress}creditcards/GetDatacapPostAuthReferenceNumberFromAuthNumber?{getParams}")
                 httpResponseMessage.EnsureSuccessStatusCode()
                 Using stream = Await httpResponseMessage.Content.ReadAsStreamAsync()
