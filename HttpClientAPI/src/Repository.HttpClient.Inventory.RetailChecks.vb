@@ -104,7 +104,7 @@ Partial Public Class Repository
     Public Async Function VerifyRetailInventory(regularItem As RegularMenu, quantity As Double) As Task(Of VerifyRetailInventoryResult)
         Try
             Dim queryString = "itemId=" & regularItem.RegularItemId
-            queryString &= "&quantity=" & quantity
+            queryString &= "&quantity=" & quantity.ToString(System.Globalization.CultureInfo.InvariantCulture)
             Dim response = Await HttpClient.GetAsync(BaseAddress & "inventory/VerifyRetailInventory?" & queryString)
             response.EnsureSuccessStatusCode()
             Using stream = Await response.Content.ReadAsStreamAsync()
@@ -127,7 +127,7 @@ Partial Public Class Repository
     Public Async Function VerifyRetailItemRecipeInventory(itemId As Integer, quantity As Double) As Task(Of VerifyRetailInventoryResult)
         Try
             Dim queryString = "itemId=" & itemId
-            queryString &= "&quantity=" & quantity
+            queryString &= "&quantity=" & quantity.ToString(System.Globalization.CultureInfo.InvariantCulture)
             Dim response = Await HttpClient.GetAsync(BaseAddress & "inventory/VerifyRetailItemRecipeInventory?" & queryString)
             response.EnsureSuccessStatusCode()
             Using stream = Await response.Content.ReadAsStreamAsync()
