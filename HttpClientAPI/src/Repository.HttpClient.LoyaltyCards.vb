@@ -20,10 +20,10 @@ Partial Public Class Repository
                      loyaltyCardId As Integer,
                      vatTax As Boolean) As Task(Of LoyaltyCard)
       Try
-         ' Concatenation sends the enum's numeric value, the Double in the current culture's
-         ' format (2.5 may become "2,5"), and the Boolean as True or False.
+         ' Concatenation sends the enum's numeric value, the Double in the invariant format
+         ' (2.5 as "2.5"), and the Boolean as True or False.
          Dim urlParams = "loyaltyCardMethod=" & loyaltyCardMethod
-         urlParams += "&loyaltyCardAmountBonus=" & loyaltyCardAmountBonus
+         urlParams += "&loyaltyCardAmountBonus=" & loyaltyCardAmountBonus.ToString(System.Globalization.CultureInfo.InvariantCulture)
          urlParams += "&loyaltyCardId=" & loyaltyCardId
          urlParams += "&vatTax=" & vatTax
 
