@@ -65,6 +65,29 @@ Public Class RepositoryTests
     End Function
 
     <Fact>
+    Public Async Function AGiftCardSaleAmountGoesOutInTheInvariantFormat() As Task
+        _service.Reply(200, "17")
+        ' A device set to a comma-decimal culture (as de-DE): 12.5 is written "12,5" there.
+        Dim commaCulture = CType(Globalization.CultureInfo.InvariantCulture.Clone(), Globalization.CultureInfo)
+        commaCulture.NumberFormat.NumberDecimalSeparator = ","
+        Dim before = Globalization.CultureInfo.CurrentCulture
+        Dim saleId As Integer
+        Globalization.CultureInfo.CurrentCulture = commaCulture
+        Try
+            saleId = Await _client.SaveGiftCardTransaction("6035551234", 42, 2, 12.5)
+        Finally
+            Globalization.CultureInfo.CurrentCulture = before
+        End Try
+
+        Dim request = _service.Requests.Single()
+        Assert.StartsWith("/api/giftcards/SaveGiftCardTransaction?", request.PathAndQuery)
+        Dim query = Web.HttpUtility.ParseQueryString(New Uri("http://127.0.0.1" & request.PathAndQuery).Query)
+        Assert.Equal("12.5", query("saleAmount"))
+        Assert.Equal("42", query("orderId"))
+        Assert.Equal(17, saleId)
+    End Function
+
+    <Fact>
     Public Async Function AFailedCallReturnsTheMethodsFallback() As Task
         _service.Reply(500, "")
 
