@@ -88,6 +88,20 @@ Public Class RepositoryTests
     End Function
 
     <Fact>
+    Public Async Function AnAccountNameWithAnAmpersandReachesTheServiceWhole() As Task
+        _service.Reply(200, "[]")
+
+        Dim accounts = Await _client.CustomerAccountsListByName("smith & sons")
+
+        Dim request = _service.Requests.Single()
+        Assert.StartsWith("/api/customeraccounts/CustomerAccountsListByName?", request.PathAndQuery)
+        Dim query = Web.HttpUtility.ParseQueryString(New Uri("http://127.0.0.1" & request.PathAndQuery).Query)
+        Assert.Equal("smith & sons", query("query"))
+        Assert.Equal(1, query.Count)
+        Assert.NotNull(accounts)
+    End Function
+
+    <Fact>
     Public Async Function AFailedCallReturnsTheMethodsFallback() As Task
         _service.Reply(500, "")
 
