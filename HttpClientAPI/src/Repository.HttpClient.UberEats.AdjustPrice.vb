@@ -16,8 +16,8 @@ Partial Public Class Repository
             ' The description is escaped, and Nothing is sent as an empty value.
             Dim getstring As String =
                 "orderId=" & orderId &
-                "&amount=" & amount &
-                "&taxRate=" & taxRate &
+                "&amount=" & amount.ToString(Globalization.CultureInfo.InvariantCulture) &
+                "&taxRate=" & taxRate.ToString(Globalization.CultureInfo.InvariantCulture) &
                 "&reasonCode=" & reasonCode &
                 "&reasonDescription=" & Uri.EscapeDataString(If(reasonDescription, String.Empty))
 
