@@ -139,11 +139,11 @@ Partial Public Class OrderEntryViewModel
 
         Try
             Dim query As String
-            query = trackData &
-                                    "&merchantId=" & merchantId &
-                                    "&storeid=" & storeId &
-                                    "&posUserName=" & posUserName &
-                                    "&posStationId=" & posStationId
+            query = Uri.EscapeDataString(If(trackData, String.Empty)) &
+                                    "&merchantId=" & Uri.EscapeDataString(If(merchantId, String.Empty)) &
+                                    "&storeid=" & Uri.EscapeDataString(If(storeId, String.Empty)) &
+                                    "&posUserName=" & Uri.EscapeDataString(If(posUserName, String.Empty)) &
+                                    "&posStationId=" & Uri.EscapeDataString(If(posStationId, String.Empty))
 
             Dim loyaltyResult = Await Dataservice.CloudServiceClient.GetRequest("/api/loyaltycardactivate?trackData=" & query)
 
