@@ -169,16 +169,6 @@ Partial Public Class OrderEntryViewModel
         End Try
     End Function
 
-    Private Function DiscountCopy(source As Discount) As Discount
-        Dim _copy As New Discount
-        For Each _property In GetType(Discount).GetProperties()
-            If _property.CanRead AndAlso _property.CanWrite AndAlso _property.GetIndexParameters().Length = 0 Then
-                _property.SetValue(_copy, _property.GetValue(source))
-            End If
-        Next
-        Return _copy
-    End Function
-
     Private Sub DiscountAddButtonClicked(ByVal discountId As Integer, Optional ByVal isSkuScan As Boolean = False)
         Try
             DiscountSelectedErrorVisible = False
@@ -217,7 +207,7 @@ Partial Public Class OrderEntryViewModel
                     End If
                     ' Each addition gets a new guid. Removal and lookup match on this guid, not on
                     ' DiscountId.
-                    Dim _added As Discount = DiscountCopy(_discount)
+                    Dim _added As Discount = DeepClone(_discount)
                     _added.CurrentDiscountGuid = Guid.NewGuid().ToString
                     _added.UserId = CurrentUser.UserId
                     ' A copy of every entry in DiscountsAllList with this id is added.
