@@ -44,7 +44,7 @@ Public Class GoogleDirections
     Public Async Function GetDirections(ByVal apiKey As String) As Task
         Try
             ' Placeholders are filled in order: Origin, Destination, TravelMode, Language.
-            Dim url As String = String.Format(_baseUrl & "&key=" & apiKey, EscapeValue(Origin), EscapeValue(Destination), EscapeValue(TravelMode), EscapeValue(Language))
+            Dim url As String = String.Format(_baseUrl & "&key=" & apiKey, Uri.EscapeDataString(If(Origin, String.Empty)), Uri.EscapeDataString(If(Destination, String.Empty)), Uri.EscapeDataString(If(TravelMode, String.Empty)), Uri.EscapeDataString(If(Language, String.Empty)))
             ' A null or empty list adds no waypoints parameter.
             If Waypoints IsNot Nothing AndAlso Waypoints.Count > 0 Then
                 Dim waypointsText As String = ""
@@ -71,10 +71,5 @@ Public Class GoogleDirections
             End Using
         Catch ex As Exception
         End Try
-    End Function
-
-    Private Shared Function EscapeValue(ByVal value As String) As String
-        If value Is Nothing Then Return Nothing
-        Return Uri.EscapeDataString(value)
     End Function
 End Class
