@@ -255,7 +255,6 @@ Partial Public Class CreditCardsViewModel
                 .XmlRequest = dcDirectResponse.XMLRequest,
                 .XmlResponse = dcDirectResponse.XMLResponse
             })
-            If dcDirectResponse.TextResponse = "ABORTED" Then dcDirectResponse = Nothing
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
             PleaseWaitVisible = False
