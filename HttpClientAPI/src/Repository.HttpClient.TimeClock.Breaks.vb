@@ -83,7 +83,7 @@ Partial Public Class Repository
             End Using
         Catch ex As Exception
             WriteErrorLog(ex)
-            Return False
+            Return Nothing
         End Try
 
     End Function
