@@ -8,7 +8,7 @@ Partial Public Class Repository
                                                externalId As String, acceptedBy As String) As Task(Of String)
         Dim result As String
         Try
-            Dim urlParams As String = "uberEatsOrderId=" & uberEatsOrderId & "&minutes=" & minutes & "&externalId=" & externalId & "&acceptedBy=" & acceptedBy
+            Dim urlParams As String = "uberEatsOrderId=" & uberEatsOrderId & "&minutes=" & minutes & "&externalId=" & System.Uri.EscapeDataString(If(externalId, String.Empty)) & "&acceptedBy=" & System.Uri.EscapeDataString(If(acceptedBy, String.Empty))
             Dim response As HttpResponseMessage = Await HttpClient.
                 GetAsync(BaseAddress &
                          "ubereats/" & GetAsyncMethodName("UberEatsAcceptOrder") &
