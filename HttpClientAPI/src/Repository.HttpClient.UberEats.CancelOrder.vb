@@ -15,7 +15,7 @@ Partial Public Class Repository
     Public Async Function UberEatsCancelOrder(orderId As String, reasonInfo As String, denyOrderType As String, clientErrorCode As String) As Task(Of String)
         Try
             Dim queryString As String = "orderId=" & orderId
-            queryString &= "&reasonInfo=" & reasonInfo
+            queryString &= "&reasonInfo=" & Uri.EscapeDataString(If(reasonInfo, ""))
             queryString &= "&denyOrderType=" & denyOrderType
             queryString &= "&clientErrorCode=" & clientErrorCode
 
