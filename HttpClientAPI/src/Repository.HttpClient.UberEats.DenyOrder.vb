@@ -10,7 +10,7 @@ Partial Public Class Repository
     ''' </summary>
     Public Async Function UberEatsDenyOrder(orderId As String, reasonInfo As String, denyOrderType As String, clientErrorCode As String) As Task(Of String)
         Dim parameters As String = "orderId=" + orderId
-        parameters += "&reasonInfo=" + reasonInfo
+        parameters += "&reasonInfo=" + System.Uri.EscapeDataString(If(reasonInfo, ""))
         parameters += "&denyOrderType=" + denyOrderType
         parameters += "&clientErrorCode=" + clientErrorCode
 
