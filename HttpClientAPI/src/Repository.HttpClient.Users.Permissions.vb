@@ -82,8 +82,8 @@ Partial Public Class Repository
             End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
-            ' Any failure, including a server error, reports the login number as free.
-            Return False
+            ' Any failure, including a server error, reports the login number as in use.
+            Return True
         End Try
     End Function
 
