@@ -71,8 +71,8 @@ Partial Public Class Repository
 
         Catch ex As Exception
             SettingsHelpers.ErrorLog.WriteErrorLog(ex, NameOf(UserTimeClockMandatory), "C:\Users\PosUser\Desktop\Amigo9\.Net Projects\HttpClientAPIShared\Classes\Repository.HttpClient.Users.vb", 162)
-            ' A failed call reads the same as "not mandatory".
-            Return False
+            ' A failed call reads the same as "mandatory".
+            Return True
         End Try
 
     End Function
