@@ -42,9 +42,9 @@ Partial Public Class Repository
             End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
-            ' On failure this returns the local clock, not server time, so callers comparing
-            ' against server time get no signal that the call failed.
-            Return Now
+            ' On failure the error is logged and passed on to the caller, since the local
+            ' clock is not server time.
+            Throw
         End Try
     End Function
 
@@ -103,9 +103,9 @@ Partial Public Class Repository
             End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
-            ' Zero also means "no late receipts", so a failed call looks like a quiet tablet
-            ' server.
-            Return 0
+            ' Zero means "no late receipts", so a failed call is logged and passed on to the
+            ' caller instead.
+            Throw
         End Try
     End Function
 
