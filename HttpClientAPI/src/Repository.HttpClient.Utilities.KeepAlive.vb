@@ -52,8 +52,8 @@ Partial Public Class Repository
 
         Try
 
-            Dim _request As String = "reportName=" & reportName
-            _request &= "&line2=" & line2
+            Dim _request As String = "reportName=" & System.Uri.EscapeDataString(If(reportName, ""))
+            _request &= "&line2=" & System.Uri.EscapeDataString(If(line2, ""))
 
             Using _response = Await HttpClient.GetAsync(
                                                 BaseAddress & "utilities/" & GetAsyncMethodName & "?" & _request)
