@@ -18,14 +18,15 @@ Partial Public Class Repository
 
             ' NameOf ties the URL path to the method name, so renaming this method changes the
             ' endpoint it calls.
-            Dim response = Await HttpClient.GetAsync($"{BaseAddress}utilities/{NameOf(DatabaseUpdateRequired)}?{requestUri}")
+            Using response = Await HttpClient.GetAsync($"{BaseAddress}utilities/{NameOf(DatabaseUpdateRequired)}?{requestUri}")
 
-            response.EnsureSuccessStatusCode()
+                response.EnsureSuccessStatusCode()
 
-            Using stream = Await response.Content.ReadAsStreamAsync()
-                Using reader = New StreamReader(stream)
-                    Using jsonReader = New JsonTextReader(reader)
-                        Return serializer.Deserialize(Of Boolean)(jsonReader)
+                Using stream = Await response.Content.ReadAsStreamAsync()
+                    Using reader = New StreamReader(stream)
+                        Using jsonReader = New JsonTextReader(reader)
+                            Return serializer.Deserialize(Of Boolean)(jsonReader)
+                        End Using
                     End Using
                 End Using
             End Using
@@ -41,14 +42,15 @@ Partial Public Class Repository
         Try
             Dim requestUri = $"orderId={orderId}"
 
-            Dim response = Await HttpClient.GetAsync($"{BaseAddress}utilities/{NameOf(GetSeatingChartId)}?{requestUri}")
+            Using response = Await HttpClient.GetAsync($"{BaseAddress}utilities/{NameOf(GetSeatingChartId)}?{requestUri}")
 
-            response.EnsureSuccessStatusCode()
+                response.EnsureSuccessStatusCode()
 
-            Using stream = Await response.Content.ReadAsStreamAsync()
-                Using reader = New StreamReader(stream)
-                    Using jsonReader = New JsonTextReader(reader)
-                        Return serializer.Deserialize(Of Integer)(jsonReader)
+                Using stream = Await response.Content.ReadAsStreamAsync()
+                    Using reader = New StreamReader(stream)
+                        Using jsonReader = New JsonTextReader(reader)
+                            Return serializer.Deserialize(Of Integer)(jsonReader)
+                        End Using
                     End Using
                 End Using
             End Using
@@ -68,14 +70,15 @@ Partial Public Class Repository
 
             ' This route segment passes through GetAsyncMethodName, unlike the other calls, which
             ' use NameOf directly.
-            Dim response = Await HttpClient.GetAsync($"{BaseAddress}utilities/{GetAsyncMethodName(NameOf(VoidReasonFromId))}?{requestUri}")
+            Using response = Await HttpClient.GetAsync($"{BaseAddress}utilities/{GetAsyncMethodName(NameOf(VoidReasonFromId))}?{requestUri}")
 
-            response.EnsureSuccessStatusCode()
+                response.EnsureSuccessStatusCode()
 
-            Using stream = Await response.Content.ReadAsStreamAsync()
-                Using reader = New StreamReader(stream)
-                    Using jsonReader = New JsonTextReader(reader)
-                        Return serializer.Deserialize(Of String)(jsonReader)
+                Using stream = Await response.Content.ReadAsStreamAsync()
+                    Using reader = New StreamReader(stream)
+                        Using jsonReader = New JsonTextReader(reader)
+                            Return serializer.Deserialize(Of String)(jsonReader)
+                        End Using
                     End Using
                 End Using
             End Using
@@ -98,14 +101,15 @@ Partial Public Class Repository
             requestUri += $"&posStationId={posStationId}"
 
             ' Every query value is an Integer, so the string needs no URL encoding.
-            Dim response = Await HttpClient.GetAsync($"{BaseAddress}utilities/{NameOf(LogUserAction)}?{requestUri}")
+            Using response = Await HttpClient.GetAsync($"{BaseAddress}utilities/{NameOf(LogUserAction)}?{requestUri}")
 
-            response.EnsureSuccessStatusCode()
+                response.EnsureSuccessStatusCode()
 
-            Using stream = Await response.Content.ReadAsStreamAsync()
-                Using reader = New StreamReader(stream)
-                    Using jsonReader = New JsonTextReader(reader)
-                        Return serializer.Deserialize(Of Boolean)(jsonReader)
+                Using stream = Await response.Content.ReadAsStreamAsync()
+                    Using reader = New StreamReader(stream)
+                        Using jsonReader = New JsonTextReader(reader)
+                            Return serializer.Deserialize(Of Boolean)(jsonReader)
+                        End Using
                     End Using
                 End Using
             End Using
@@ -120,16 +124,18 @@ Partial Public Class Repository
         Try
             Dim json As String = JsonConvert.SerializeObject(textMessage)
 
-            Dim stringContent = New StringContent(json, Encoding.UTF8, "application/json")
+            Using stringContent = New StringContent(json, Encoding.UTF8, "application/json")
 
-            Dim response = Await HttpClient.PostAsync($"{BaseAddress}utilities/{NameOf(SaveTextMessage)}", stringContent)
+                Using response = Await HttpClient.PostAsync($"{BaseAddress}utilities/{NameOf(SaveTextMessage)}", stringContent)
 
-            response.EnsureSuccessStatusCode()
+                    response.EnsureSuccessStatusCode()
 
-            Using stream = Await response.Content.ReadAsStreamAsync()
-                Using reader = New StreamReader(stream)
-                    Using jsonReader = New JsonTextReader(reader)
-                        Return serializer.Deserialize(Of Integer)(jsonReader)
+                    Using stream = Await response.Content.ReadAsStreamAsync()
+                        Using reader = New StreamReader(stream)
+                            Using jsonReader = New JsonTextReader(reader)
+                                Return serializer.Deserialize(Of Integer)(jsonReader)
+                            End Using
+                        End Using
                     End Using
                 End Using
             End Using
