@@ -40,46 +40,49 @@ Public Class ButtonSettings
             End Select
 
 
-            Dim oConn As New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-            oConn.Open()
-            Dim oCmd As New SqlClient.SqlCommand(sSql, oConn)
-            oCmd.Parameters.AddWithValue("@itemId", itemId)
+            Using oConn As New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+                oConn.Open()
+                Using oCmd As New SqlClient.SqlCommand(sSql, oConn)
+                    oCmd.Parameters.AddWithValue("@itemId", itemId)
 
-            Dim oReader As SqlClient.SqlDataReader = Await oCmd.ExecuteReaderAsync
-            ' Every matching row overwrites the same object, so if more than one row matches, the
-            ' last row read wins.
-            Do While Await oReader.ReadAsync = True
+                    Using oReader As SqlClient.SqlDataReader = Await oCmd.ExecuteReaderAsync
+                        ' Every matching row overwrites the same object, so if more than one row matches, the
+                        ' last row read wins.
+                        Do While Await oReader.ReadAsync = True
 
-                '99 percent of the time ButtonImageSettings should be used for the image.  dnButtonImagePathFill exists to support some unique categories
-                oButtonSettings.dnButtonBackground = If(Not Common.DbHelpers.IsDBNullStd(oReader.Item("dnButtonBackground")), oReader.Item("dnButtonBackground"), "Blue")
-                oButtonSettings.dnButtonForeground = If(Not Common.DbHelpers.IsDBNullStd(oReader.Item("dnButtonForeground")), oReader.Item("dnButtonForeground"), "White")
-                oButtonSettings.dnImageType = If(Not Common.DbHelpers.IsDBNullStd(oReader.Item("dnImageType")), oReader.Item("dnImageType"), 0)
-                oButtonSettings.dnImagePathId = If(Not Common.DbHelpers.IsDBNullStd(oReader.Item("dnImagePathId")), oReader.Item("dnImagePathId"), 0)
-                oButtonSettings.dnImageFill = If(Not Common.DbHelpers.IsDBNullStd(oReader.Item("dnButtonImagePathFill")), oReader.Item("dnButtonImagePathFill"), "White")
-                oButtonSettings.ButtonText = If(Not Common.DbHelpers.IsDBNullStd(oReader.Item("ButtonText")), oReader.Item("ButtonText"), "")
-                ' This check has to stay in step with the modifier group query. Reading
-                ' BitmapImage or VectorImage from that result would throw, because those columns
-                ' are not selected.
-                If itemType <> LormeTia.Enums.eItemTypeId.ModifierGroup Then
-                    oButtonSettings.BitmapImage = If(Not Common.DbHelpers.IsDBNullStd(oReader.Item("BitmapImage")), oReader.Item("BitmapImage"), Nothing)
-                    oButtonSettings.VectorImage = If(Not Common.DbHelpers.IsDBNullStd(oReader.Item("VectorImage")), oReader.Item("VectorImage"), "")
-                Else
-                    oButtonSettings.BitmapImage = Nothing
-                    oButtonSettings.VectorImage = Nothing
-                End If
-                ' Modifier groups have no image columns, so the image type choice is turned off
-                ' for them.
-                If itemType = LormeTia.Enums.eItemTypeId.ModifierGroup Then
-                    oButtonSettings.ImageTypeComboEnabled = False
-                Else
-                    oButtonSettings.ImageTypeComboEnabled = True
-                End If
+                            '99 percent of the time ButtonImageSettings should be used for the image.  dnButtonImagePathFill exists to support some unique categories
+                            oButtonSettings.dnButtonBackground = If(Not Common.DbHelpers.IsDBNullStd(oReader.Item("dnButtonBackground")), oReader.Item("dnButtonBackground"), "Blue")
+                            oButtonSettings.dnButtonForeground = If(Not Common.DbHelpers.IsDBNullStd(oReader.Item("dnButtonForeground")), oReader.Item("dnButtonForeground"), "White")
+                            oButtonSettings.dnImageType = If(Not Common.DbHelpers.IsDBNullStd(oReader.Item("dnImageType")), oReader.Item("dnImageType"), 0)
+                            oButtonSettings.dnImagePathId = If(Not Common.DbHelpers.IsDBNullStd(oReader.Item("dnImagePathId")), oReader.Item("dnImagePathId"), 0)
+                            oButtonSettings.dnImageFill = If(Not Common.DbHelpers.IsDBNullStd(oReader.Item("dnButtonImagePathFill")), oReader.Item("dnButtonImagePathFill"), "White")
+                            oButtonSettings.ButtonText = If(Not Common.DbHelpers.IsDBNullStd(oReader.Item("ButtonText")), oReader.Item("ButtonText"), "")
+                            ' This check has to stay in step with the modifier group query. Reading
+                            ' BitmapImage or VectorImage from that result would throw, because those columns
+                            ' are not selected.
+                            If itemType <> LormeTia.Enums.eItemTypeId.ModifierGroup Then
+                                oButtonSettings.BitmapImage = If(Not Common.DbHelpers.IsDBNullStd(oReader.Item("BitmapImage")), oReader.Item("BitmapImage"), Nothing)
+                                oButtonSettings.VectorImage = If(Not Common.DbHelpers.IsDBNullStd(oReader.Item("VectorImage")), oReader.Item("VectorImage"), "")
+                            Else
+                                oButtonSettings.BitmapImage = Nothing
+                                oButtonSettings.VectorImage = Nothing
+                            End If
+                            ' Modifier groups have no image columns, so the image type choice is turned off
+                            ' for them.
+                            If itemType = LormeTia.Enums.eItemTypeId.ModifierGroup Then
+                                oButtonSettings.ImageTypeComboEnabled = False
+                            Else
+                                oButtonSettings.ImageTypeComboEnabled = True
+                            End If
 
-            Loop
-            oCmd.Dispose()
-            oReader.Close()
-            oConn.Close()
-            oConn.Dispose()
+                        Loop
+                        oCmd.Dispose()
+                        oReader.Close()
+                        oConn.Close()
+                        oConn.Dispose()
+                    End Using
+                End Using
+            End Using
             Return oButtonSettings
 
 
