@@ -18,22 +18,25 @@ Public Class CallCenterGetOrderNotes
       ' Only notes not yet marked received for this call-center ticket are read, so each note is
       ' copied once.
       sql = "Select Note, PrinterId, Id From OrderNotes Where IsReceived = 0 And Ticketid = " & callCenterorderId
-      Dim conn As New SqlClient.SqlConnection(ConnStringCallCenter)
-      conn.Open()
-      Dim cmd As New SqlClient.SqlCommand(sql, conn)
-      Dim dr As SqlClient.SqlDataReader = cmd.ExecuteReader
-      Do While dr.Read
-        Dim order As New OrderNote
-        order.Note = StringOrDefault(dr.Item("Note"), "")
-        order.Id = IntOrDefault(dr.Item("Id"), 0)
-        order.PrinterId = IntOrDefault(dr.Item("PrinterId"), 0)
-        lst.Add(order)
-        ordernotes.Add(order)
-      Loop
-      dr.Close()
-      conn.Close()
-      conn.Dispose()
-      cmd.Dispose()
+      Using conn As New SqlClient.SqlConnection(ConnStringCallCenter)
+        conn.Open()
+        Using cmd As New SqlClient.SqlCommand(sql, conn)
+          Using dr As SqlClient.SqlDataReader = cmd.ExecuteReader
+            Do While dr.Read
+              Dim order As New OrderNote
+              order.Note = StringOrDefault(dr.Item("Note"), "")
+              order.Id = IntOrDefault(dr.Item("Id"), 0)
+              order.PrinterId = IntOrDefault(dr.Item("PrinterId"), 0)
+              lst.Add(order)
+              ordernotes.Add(order)
+            Loop
+            dr.Close()
+          End Using
+          conn.Close()
+          conn.Dispose()
+          cmd.Dispose()
+        End Using
+      End Using
       'Save in posADO
       For Each note In lst
         ' Single quotes are doubled so the note fits inside the N'...' literal; a null note is
