@@ -227,6 +227,7 @@ Public Class CallCenterPrepTicketPrint
                             didHeader = True
                         End If
 
+                        oneSpace = l.ItemName
                         ppStr += PrepPrinterFormat.PrintRemoteMenuItem(l.ItemQty.ToString(), oneSpace, False, l.PrinterId, prnt)
 
                         If Len(l.ItemNotes) > 0 Then
@@ -235,7 +236,7 @@ Public Class CallCenterPrepTicketPrint
 
                         If Not l.Modifiers Is Nothing Then
                             For Each mdfs In l.Modifiers
-                                oneSpace = CleanSpecialChars(oneSpace)
+                                oneSpace = CleanSpecialChars(mdfs.ItemName)
                                 ppStr += PrepPrinterFormat.PrintRemoteMenuItem(l.ItemQty.ToString(), oneSpace, True, l.PrinterId, prnt)
                             Next
                         End If
@@ -305,31 +306,34 @@ Public Class CallCenterPrepTicketPrint
 
             sql = "Select PrepTicketId, PrepText, PrepPrinterId From PrepTickets Where TicketId = " & orderId.ToString
             If remotePrinterId <> 0 Then sql &= " And PrepPrinterId = " & remotePrinterId.ToString
-            If isCallCenter Then sql = Replace(sql, "PrepTicketid", "Id")
-            Dim sqlCString As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
-            sqlCString.Open()
-            Dim sqlComm As New SqlClient.SqlCommand(DatabaseRoutines.CleanSql(sql), sqlCString)
-            Dim records As SqlClient.SqlDataReader = Await sqlComm.ExecuteReaderAsync
-            While Await records.ReadAsync
-                If PrepPrinterHelpers.PrepPrinterEnabled(records("PrepPrinterId")) Then
-                    ' Terminals up to 20 send the job directly and increment ReprintCount on that
-                    ' log row. Other terminals mark the rows with -1, as tablets do.
-                    If orderInfo.TerminalId <= 20 Then
-                        ServerPrinter.SendPrintJob(PrepPrinterHelpers.PrepPrinterName(records("PrepPrinterId")), PrepPrinterFormat.PrintRemoteBlockCenter("REPRINT", records("PrepPrinterId")) & records("PrepText"), "Prep Order " & orderId, False, records("PrepPrinterId"), False)
+            If isCallCenter Then sql = Replace(sql, "PrepTicketId", "Id As PrepTicketId")
+            Using sqlCString As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
+                sqlCString.Open()
+                Using sqlComm As New SqlClient.SqlCommand(DatabaseRoutines.CleanSql(sql), sqlCString)
+                    Using records As SqlClient.SqlDataReader = Await sqlComm.ExecuteReaderAsync
+                        While Await records.ReadAsync
+                            If PrepPrinterHelpers.PrepPrinterEnabled(records("PrepPrinterId")) Then
+                                ' Terminals up to 20 send the job directly and increment ReprintCount on that
+                                ' log row. Other terminals mark the rows with -1, as tablets do.
+                                If orderInfo.TerminalId <= 20 Then
+                                    ServerPrinter.SendPrintJob(PrepPrinterHelpers.PrepPrinterName(records("PrepPrinterId")), PrepPrinterFormat.PrintRemoteBlockCenter("REPRINT", records("PrepPrinterId")) & records("PrepText"), "Prep Order " & orderId, False, records("PrepPrinterId"), False)
 
-                        sql = "Update PrepTicketLog Set [ReprintCount] = [ReprintCount]+1 Where PrepTicketId = " & records("PrepTicketId").ToString
-                        Await SqlExecuteAsync(sql)
-                    Else
-                        sql = "Update PrepTicketLog Set ReprintCount=-1 Where TicketId = " & orderId
-                        If remotePrinterId <> 0 Then sql &= " And PrepPrinterId = " & remotePrinterId
-                        Await SqlExecuteAsync(sql)
-                    End If
-                End If
-            End While
-            sqlComm.Dispose()
-            records.Close()
-            sqlCString.Close()
-            sqlCString.Dispose()
+                                    sql = "Update PrepTicketLog Set [ReprintCount] = [ReprintCount]+1 Where PrepTicketId = " & records("PrepTicketId").ToString
+                                    Await SqlExecuteAsync(sql)
+                                Else
+                                    sql = "Update PrepTicketLog Set ReprintCount=-1 Where TicketId = " & orderId
+                                    If remotePrinterId <> 0 Then sql &= " And PrepPrinterId = " & remotePrinterId
+                                    Await SqlExecuteAsync(sql)
+                                End If
+                            End If
+                        End While
+                        sqlComm.Dispose()
+                        records.Close()
+                        sqlCString.Close()
+                        sqlCString.Dispose()
+                    End Using
+                End Using
+            End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex, NameOf(ReprintPrepTickets))
         End Try
