@@ -70,6 +70,8 @@ Public Class CallCenterSettings
                 Await DatabaseRoutines.SaveBool("CallCenterEnabled", .Enabled)
 
                 Await DatabaseRoutines.SaveString("CloudServiceUserName", .UserName)
+                Await DatabaseRoutines.SaveString("CloudServicePassword", StringEncryptionHelpers.Encrypt(.Password, "<encryption-key>"))
+                Await DatabaseRoutines.SaveString("StoreId", .StoreId)
                 Await DatabaseRoutines.SaveString("MerchantId", .MerchantId)
                 Await DatabaseRoutines.SaveString("CallCenterServiceURL", .Url)
                 Await DatabaseRoutines.SaveBool("CallCenterAutoPrintReceipt", .AutoPrintReceipt)
