@@ -29,32 +29,39 @@ Public Class ChartData
                     sql = sql.Replace("+ Tax1 + Tax2 + Tax3", "")
                 End If
 
+                If ReportsIncludeGratuities = False Then
+                    sql = sql.Replace("+ GratuityAmount", "")
+                End If
+
                 ' Each day opens and closes its own connection, so a range of N days makes N+1
                 ' round trips.
-                Dim conn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
-                conn.Open()
-                Dim cmd As New SqlClient.SqlCommand(sql, conn)
-                cmd.Parameters.AddWithValue("@StartTime", startTime)
-                cmd.Parameters.AddWithValue("@EndTime", endTime)
-                Dim dt As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync()
-                While Await dt.ReadAsync
-                    Dim LastSaleNode As New ChartSalesByDayInfo
-                    With LastSaleNode
-                        ' The "m" format is the culture's month/day pattern, e.g. "March 5"
-                        ' under en-US.
-                        .BusinessDate = (Now.AddDays(-i)).ToString("m")
-                        .TotalSales = FormatNumber(Common.DbHelpers.DoubleOrDefault(dt("TotalAmount"), 0), 2)
-                        .OrderCount = Common.DbHelpers.IntOrDefault(dt("OrderCount"), 1)
-                        .GuestCount = Common.DbHelpers.IntOrDefault(dt("GuestCount"), 1)
-                        .OrderAverage = FormatNumber(.TotalSales / .OrderCount, 2)
-                        .GuestAverage = FormatNumber(.TotalSales / .GuestCount, 2)
-                    End With
-                    s1.Add(LastSaleNode)
-                End While
-                cmd.Dispose()
-                dt.Close()
-                conn.Close()
-                conn.Dispose()
+                Using conn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
+                    conn.Open()
+                    Using cmd As New SqlClient.SqlCommand(sql, conn)
+                        cmd.Parameters.AddWithValue("@StartTime", startTime)
+                        cmd.Parameters.AddWithValue("@EndTime", endTime)
+                        Using dt As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync()
+                            While Await dt.ReadAsync
+                                Dim LastSaleNode As New ChartSalesByDayInfo
+                                With LastSaleNode
+                                    ' The "m" format is the culture's month/day pattern, e.g. "March 5"
+                                    ' under en-US.
+                                    .BusinessDate = (Now.AddDays(-i)).ToString("m")
+                                    .TotalSales = FormatNumber(Common.DbHelpers.DoubleOrDefault(dt("TotalAmount"), 0), 2)
+                                    .OrderCount = Common.DbHelpers.IntOrDefault(dt("OrderCount"), 1)
+                                    .GuestCount = Common.DbHelpers.IntOrDefault(dt("GuestCount"), 1)
+                                    .OrderAverage = FormatNumber(If(.OrderCount = 0, 0, .TotalSales / .OrderCount), 2)
+                                    .GuestAverage = FormatNumber(.TotalSales / .GuestCount, 2)
+                                End With
+                                s1.Add(LastSaleNode)
+                            End While
+                            cmd.Dispose()
+                            dt.Close()
+                            conn.Close()
+                            conn.Dispose()
+                        End Using
+                    End Using
+                End Using
 
             Next
 
@@ -91,34 +98,37 @@ Public Class ChartData
                 sql = sql.Replace("+Tickets.GratuityAmount", "")
             End If
 
-            Dim conn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
-            conn.Open()
-            Dim cmd As New SqlClient.SqlCommand(sql, conn)
+            Using conn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
+                conn.Open()
+                Using cmd As New SqlClient.SqlCommand(sql, conn)
 
-            Dim dt As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync()
-            While Await dt.ReadAsync
-                Dim LastSaleNode As New ChartSalesByOrderTypeInfo
-                With LastSaleNode
-                    .TotalSales = Common.DbHelpers.DoubleOrDefault(dt("TotalSales"), 0)
-                    ' The label carries the amount, e.g. "Dine In ($1,250.00)".
-                    .OrderType = Common.DbHelpers.StringOrDefault(dt("OrderType"), "-") & " (" & FormatCurrency(.TotalSales) & ")"
-                    total += .TotalSales
-                    .GuestCount = Common.DbHelpers.IntOrDefault(dt("GuestCount"), 0)
-                    .OrderCount = Common.DbHelpers.IntOrDefault(dt("OrderCount"), 0)
-                End With
-                s2.Add(LastSaleNode)
-            End While
-            ' Shares need the grand total, so they are computed only after every row has been
-            ' read. CInt rounds to the nearest integer with ties to even, so three equal types
-            ' each get 33 and the shares add up to 99. If there are rows but the total is 0,
-            ' 0/0 gives NaN, CInt throws, and the method returns Nothing.
-            For Each lastsale As ChartSalesByOrderTypeInfo In s2
-                lastsale.PercentText = CInt(lastsale.TotalSales / total * 100)
-            Next
-            cmd.Dispose()
-            dt.Close()
-            conn.Close()
-            conn.Dispose()
+                    Using dt As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync()
+                        While Await dt.ReadAsync
+                            Dim LastSaleNode As New ChartSalesByOrderTypeInfo
+                            With LastSaleNode
+                                .TotalSales = Common.DbHelpers.DoubleOrDefault(dt("TotalSales"), 0)
+                                ' The label carries the amount, e.g. "Dine In ($1,250.00)".
+                                .OrderType = Common.DbHelpers.StringOrDefault(dt("OrderType"), "-") & " (" & FormatCurrency(.TotalSales) & ")"
+                                total += .TotalSales
+                                .GuestCount = Common.DbHelpers.IntOrDefault(dt("GuestCount"), 0)
+                                .OrderCount = Common.DbHelpers.IntOrDefault(dt("OrderCount"), 0)
+                            End With
+                            s2.Add(LastSaleNode)
+                        End While
+                        ' Shares need the grand total, so they are computed only after every row has been
+                        ' read. CInt rounds to the nearest integer with ties to even, so three equal types
+                        ' each get 33 and the shares add up to 99. If there are rows but the total is 0,
+                        ' 0/0 gives NaN, CInt throws, and the method returns Nothing.
+                        For Each lastsale As ChartSalesByOrderTypeInfo In s2
+                            lastsale.PercentText = CInt(lastsale.TotalSales / total * 100)
+                        Next
+                        cmd.Dispose()
+                        dt.Close()
+                        conn.Close()
+                        conn.Dispose()
+                    End Using
+                End Using
+            End Using
 
             Return s2
         Catch ex As Exception
