@@ -64,30 +64,36 @@ Public Class CloudbedsSignatureSlip
                 'Lookup the data from the roomCharges table to get a sig slip
                 strSQL = "Select * From RoomCharges Where RoomChargeId = " & roomChargeId
                 conn = New SqlConnection(ConnectionString.ConnString(False))
-                conn.Open()
-                cmd = New SqlCommand(strSQL, conn)
-                rs = Await cmd.ExecuteReaderAsync
+                Using conn
+                    conn.Open()
+                    cmd = New SqlCommand(strSQL, conn)
+                    Using cmd
+                        rs = Await cmd.ExecuteReaderAsync
+                        Using rs
 
-                ' If several rows match, the last one read wins. If none match, the result stays
-                ' empty and nothing prints.
-                While Await rs.ReadAsync
-                    ' The server comes from the order's user, while the cashier is the user who
-                    ' posted the charge.
-                    retStr = Await CloudbedsSignatureSlip.FormatRoomChargeSignatureSlip(Convert.ToInt32(rs("RoomChargeId")),
-                                                                      Convert.ToInt32(rs("TicketId")),
-                                                                      Await PosExtensions.Utilities.MiscUtilities.UserIdFromOrderId(Convert.ToInt32(rs("TicketId"))),
-                                                                      Convert.ToInt32(rs("UserId")),
-                                                                      Convert.ToString(rs("Folio")),
-                                                                      Convert.ToString(rs("RoomNum")),
-                                                                      Convert.ToDateTime(rs("TimeDateStamp")),
-                                                                      Convert.ToDouble(rs("TxAmount")),
-                                                                      Convert.ToDouble(rs("GratuityAmount")))
-                End While
+                            ' If several rows match, the last one read wins. If none match, the result stays
+                            ' empty and nothing prints.
+                            While Await rs.ReadAsync
+                                ' The server comes from the order's user, while the cashier is the user who
+                                ' posted the charge.
+                                retStr = Await CloudbedsSignatureSlip.FormatRoomChargeSignatureSlip(Convert.ToInt32(rs("RoomChargeId")),
+                                                                                  Convert.ToInt32(rs("TicketId")),
+                                                                                  Await PosExtensions.Utilities.MiscUtilities.UserIdFromOrderId(Convert.ToInt32(rs("TicketId"))),
+                                                                                  Convert.ToInt32(rs("UserId")),
+                                                                                  Convert.ToString(rs("Folio")),
+                                                                                  Convert.ToString(rs("RoomNum")),
+                                                                                  Convert.ToDateTime(rs("TimeDateStamp")),
+                                                                                  Convert.ToDouble(rs("TxAmount")),
+                                                                                  Convert.ToDouble(rs("GratuityAmount")))
+                            End While
 
-                cmd.Dispose()
-                rs.Close()
-                conn.Close()
-                conn.Dispose()
+                            cmd.Dispose()
+                            rs.Close()
+                            conn.Close()
+                            conn.Dispose()
+                        End Using
+                    End Using
+                End Using
             Else
                 ' A pending charge has no stored row, so the caller's values and the current time
                 ' are printed instead.
