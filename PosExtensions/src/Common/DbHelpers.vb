@@ -141,6 +141,10 @@ Public Class DbHelpers
                 If String.IsNullOrEmpty(Convert.ToString(value)) Then
                     Return defaultValue
                 Else
+                    If TypeOf value Is TimeSpan Then
+                        Dim ts As TimeSpan = DirectCast(value, TimeSpan)
+                        Return New TimeSpan(ts.Hours, ts.Minutes, ts.Seconds)
+                    End If
                     Dim tp As DateTime = Convert.ToDateTime(value)
                     ' The date and fractional seconds are dropped: 14:05:09.750 gives 14:05:09.
                     Return New TimeSpan(tp.Hour, tp.Minute, tp.Second)
