@@ -529,7 +529,7 @@ Partial Public Class CreditCardSignatureSlip
             If cSettings.SignatureSlipPrintCashierName Then StrBuild &= vbCrLf & "CASHIER:          " & Await MiscUtilities.UserFirstLastInitial(Await CreditCards.ccUserIdFromTransactionId(transactionId, True))
             If cSettings.SignatureSlipPrintTicketNumber Then StrBuild &= vbCrLf & "ORDER ID:         " & txTicketNo
             ' Only the last four digits are printed; the rest of the account is always masked.
-            If cSettings.SignatureSlipPrintCardNumber Then StrBuild &= vbCrLf & "ACCOUNT:          XXXXXXXXXXXX" & Right(Convert.ToString(txCard4), 4)
+            If cSettings.SignatureSlipPrintCardNumber Then StrBuild &= vbCrLf & "ACCOUNT:          XXXXXXXXXXXX" & Right(txCard4.ToString("D4"), 4)
             If cSettings.SignatureSlipPrintSwipeType Then StrBuild &= vbCrLf & "ENTRY TYPE:       " & txReadType
             If cSettings.SignatureSlipPrintCardIssuer Then StrBuild &= vbCrLf & "CARD ISSUER:      " & txCardIssuer
             If Len(Trim(txCardMember)) > 0 Then
@@ -543,7 +543,7 @@ Partial Public Class CreditCardSignatureSlip
                 If cSettings.RemotePrintBarTabName Then
                     Dim RemoteBarTabName As String = Trim(Await OrderEntry.GetBarTabName(Await OrderEntry.GetBarTabId(barTabId)))
                     If Len(RemoteBarTabName) > 0 Then
-                        StrBuild &= vbCrLf & "TABLE:            " & Await OrderEntry.GetSeatingChartNameFromId(tableId)
+                        StrBuild &= vbCrLf & "TABLE:            " & RemoteBarTabName
                     End If
                 End If
 
@@ -772,7 +772,7 @@ Partial Public Class CreditCardSignatureSlip
                 If cSettings.RemotePrintBarTabName Then
                     Dim RemoteBarTabName As String = Trim(Await OrderEntry.GetBarTabName(Await OrderEntry.GetBarTabId(barTabId)))
                     If Len(RemoteBarTabName) > 0 Then
-                        strBuilder &= vbCrLf & "TABLE: " & Await OrderEntry.GetSeatingChartNameFromId(tableId)
+                        strBuilder &= vbCrLf & "TABLE: " & RemoteBarTabName
                     End If
                 End If
             End If
