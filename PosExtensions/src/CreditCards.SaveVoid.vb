@@ -101,7 +101,7 @@ Partial Public Class CreditCards
             If creditCardTransaction.TransactionTypeId = 1 Or creditCardTransaction.TransactionTypeId = 13 Or creditCardTransaction.TransactionTypeId = 41 Then
                 Await mAdo.SqlExecuteAsync("Update CreditCardTransactions Set Void = 1 Where TransactionId = " & creditCardTransaction.TransactionId.ToString)
             End If
-            Await mAdo.SqlExecuteAsync("Update Transactions Set Void = 1 Where TransactionTypeId=2 And (Amount = " & creditCardTransaction.TxAmount.ToString & " Or GratuityAmount=" & creditCardTransaction.Gratuity.ToString & ") And TicketId = " & creditCardTransaction.OrderId.ToString)
+            Await mAdo.SqlExecuteAsync("Update Transactions Set Void = 1 Where TransactionTypeId=2 And (Amount = " & creditCardTransaction.TxAmount.ToString & If(creditCardTransaction.Gratuity <> 0, " Or GratuityAmount=" & creditCardTransaction.Gratuity.ToString, "") & ") And TicketId = " & creditCardTransaction.OrderId.ToString)
 
             Await mAdo.SqlExecuteAsync("Update CreditCardTransactions Set Captured = 0 Where TransactionTypeId = 4 And Card4 = " & creditCardTransaction.Card4.ToString & " And TicketId = " & creditCardTransaction.OrderId.ToString & " And TxAmount= " & creditCardTransaction.TxAmount.ToString)
 
