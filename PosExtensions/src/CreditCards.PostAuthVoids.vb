@@ -73,18 +73,24 @@ Partial Public Class CreditCards
                 sql &= "ON Tickets.TicketId = CreditCardTransactions.TicketId Where CreditCardTransactions.TransactionId = " & transactionId
             End If
             cnn = New SqlConnection(ConnectionString.ConnString)
-            cnn.Open()
-            cmd = New SqlCommand(sql, cnn)
-            rdr = Await cmd.ExecuteReaderAsync
-            Do While Await rdr.ReadAsync
-                ' Each row overwrites retVal, so the last row read wins. The result is 0 when
-                ' nothing matches or on error.
-                retVal = rdr.Item("UserId")
-            Loop
-            cmd.Dispose()
-            rdr.Close()
-            cnn.Close()
-            cnn.Dispose()
+            Using cnn
+                cnn.Open()
+                cmd = New SqlCommand(sql, cnn)
+                Using cmd
+                    rdr = Await cmd.ExecuteReaderAsync
+                    Using rdr
+                        Do While Await rdr.ReadAsync
+                            ' Each row overwrites retVal, so the last row read wins. The result is 0 when
+                            ' nothing matches or on error.
+                            retVal = rdr.Item("UserId")
+                        Loop
+                        cmd.Dispose()
+                        rdr.Close()
+                        cnn.Close()
+                        cnn.Dispose()
+                    End Using
+                End Using
+            End Using
             Return retVal
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex, "ccUserIdFromTransactionId")
@@ -101,19 +107,25 @@ Partial Public Class CreditCards
             Dim rt As Double = 0
             sql = "Select TxAmount From CreditCardTransactions Where TicketId = " & orderId & " And Card4 = " & card4 & " Order By TransactionId Asc"
             cnn = New SqlConnection(ConnectionString.ConnString)
-            cnn.Open()
-            cmd = New SqlCommand(sql, cnn)
-            rdr = Await cmd.ExecuteReaderAsync
-            ' Rows arrive in ascending TransactionId order and each overwrites rt, so the amount
-            ' returned comes from this card's highest TransactionId. The result is 0 when none
-            ' match.
-            Do While Await rdr.ReadAsync
-                rt = rdr.Item("TxAmount")
-            Loop
-            cmd.Dispose()
-            rdr.Close()
-            cnn.Close()
-            cnn.Dispose()
+            Using cnn
+                cnn.Open()
+                cmd = New SqlCommand(sql, cnn)
+                Using cmd
+                    rdr = Await cmd.ExecuteReaderAsync
+                    Using rdr
+                        ' Rows arrive in ascending TransactionId order and each overwrites rt, so the amount
+                        ' returned comes from this card's highest TransactionId. The result is 0 when none
+                        ' match.
+                        Do While Await rdr.ReadAsync
+                            rt = rdr.Item("TxAmount")
+                        Loop
+                        cmd.Dispose()
+                        rdr.Close()
+                        cnn.Close()
+                        cnn.Dispose()
+                    End Using
+                End Using
+            End Using
             Return rt
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex, "GetOriginalAmountDatacap")
