@@ -31,7 +31,7 @@ Partial Public Class CreditCards
 
             SqlText += "WHERE (CreditCardTransactions.Archived = 0) AND (CreditCardTransactions.Void = 0)  AND (CreditCardTransactions.UserId <> 0)  AND "
             SqlText += "(CreditCardTransactions.TransactionTypeId = 4 OR "
-            SqlText += "CreditCardTransactions.TransactionTypeId = 1)Or (CreditCardTransactions.TransactionTypeId = 2) "
+            SqlText += "CreditCardTransactions.TransactionTypeId = 1 Or CreditCardTransactions.TransactionTypeId = 2) "
             SqlText += "Order By CreditCardTransactions.TransactionId Desc" ''Sql modified for now to show all,  not just true balance on credit card
             ' This Replace only works while its search text matches the WHERE clause character for
             ' character. If that clause is reworded, the user filter is silently dropped and every
@@ -66,7 +66,7 @@ Partial Public Class CreditCards
 
                             ' Bar tab rows are labelled "BAR TAB" instead of the transaction type
                             ' name. The label is cut to 12 characters.
-                            .TransactionTypeAndAmountText = Left(If(.BarTabId = 0, .TransactionTypeText, "BAR TAB"), 12) & PadSpacesRowHeader(Left(.TransactionTypeText, 12), 12) & FormatCurrency(.TxAmount)
+                            .TransactionTypeAndAmountText = Left(If(.BarTabId = 0, .TransactionTypeText, "BAR TAB"), 12) & PadSpacesRowHeader(Left(If(.BarTabId = 0, .TransactionTypeText, "BAR TAB"), 12), 12) & FormatCurrency(.TxAmount)
 
                             .Gratuity = DoubleOrDefault(reader("Gratuity"), 0)
                             .GratuityText = "TIP" & PadSpacesRowHeader("TIP", 12) & FormatCurrency(.Gratuity).ToString
@@ -142,20 +142,21 @@ Partial Public Class CreditCards
 
             newRecordNumber = originalRecordNumber
 
-            Dim cn As New SqlConnection(ConnectionString.ConnString(False))
-            cn.Open()
-            Dim cmd As New SqlCommand(sqlText, cn)
-            cmd.Parameters.AddWithValue("@TxAuthNo", txAuthNo.ToString)
-            Dim reader As SqlDataReader
+            Using cn As New SqlConnection(ConnectionString.ConnString(False))
+                cn.Open()
+                Dim cmd As New SqlCommand(sqlText, cn)
+                cmd.Parameters.AddWithValue("@TxAuthNo", txAuthNo.ToString)
+                Dim reader As SqlDataReader
 
-            reader = Await cmd.ExecuteReaderAsync
-            While Await reader.ReadAsync
-                newRecordNumber = StringOrDefault(reader("MPRecordNo"), originalRecordNumber)
-            End While
-            cmd.Dispose()
-            reader.Close()
-            cn.Close()
-            cn.Dispose()
+                reader = Await cmd.ExecuteReaderAsync
+                While Await reader.ReadAsync
+                    newRecordNumber = StringOrDefault(reader("MPRecordNo"), originalRecordNumber)
+                End While
+                cmd.Dispose()
+                reader.Close()
+                cn.Close()
+                cn.Dispose()
+            End Using
 
             Return newRecordNumber
         Catch ex As Exception
@@ -178,20 +179,21 @@ Partial Public Class CreditCards
 
             newRefNo = originalRecordNumber
 
-            Dim cn As New SqlConnection(ConnectionString.ConnString(False))
-            cn.Open()
-            Dim cmd As New SqlCommand(sqlText, cn)
-            cmd.Parameters.AddWithValue("@TxAuthNo", txAuthNo.ToString)
-            Dim reader As SqlDataReader
+            Using cn As New SqlConnection(ConnectionString.ConnString(False))
+                cn.Open()
+                Dim cmd As New SqlCommand(sqlText, cn)
+                cmd.Parameters.AddWithValue("@TxAuthNo", txAuthNo.ToString)
+                Dim reader As SqlDataReader
 
-            reader = Await cmd.ExecuteReaderAsync
-            While Await reader.ReadAsync
-                newRefNo = StringOrDefault(reader("TxReference"), originalRecordNumber)
-            End While
-            cmd.Dispose()
-            reader.Close()
-            cn.Close()
-            cn.Dispose()
+                reader = Await cmd.ExecuteReaderAsync
+                While Await reader.ReadAsync
+                    newRefNo = StringOrDefault(reader("TxReference"), originalRecordNumber)
+                End While
+                cmd.Dispose()
+                reader.Close()
+                cn.Close()
+                cn.Dispose()
+            End Using
 
             Return newRefNo
         Catch ex As Exception
