@@ -16,24 +16,25 @@ Partial Public Class CreditCards
 
             sql = "Select Top 1 MPRecordNo From CreditCardTransactions Where TicketId = @TicketId And TxAuthNo = @TxAuthNo Order By TransactionId Desc"
             sqlReturnValue = originalRecordNumber
-            Dim cnn As New SqlConnection(ConnString)
-            cnn.Open()
-            Dim cmd As New SqlCommand(sql, cnn)
-            cmd.Parameters.AddWithValue("@TicketId", orderId)
-            ' A parameter whose value is Nothing is treated as not supplied and the command fails.
-            ' A missing auth number is sent as an empty string instead, so it matches only rows
-            ' stored with an empty TxAuthNo.
-            cmd.Parameters.AddWithValue("@TxAuthNo", If(txAuthNo, String.Empty))
-            Dim reader As SqlDataReader = Await cmd.ExecuteReaderAsync()
-            Do While Await reader.ReadAsync()
-                ' Top 1 with TransactionId Desc means at most one row, the newest match, is read.
-                ' OriginalRecordNumber comes back when nothing matches or any step throws.
-                sqlReturnValue = StringOrDefault(reader("MPRecordNo"), originalRecordNumber)
-            Loop
-            cmd.Dispose()
-            reader.Close()
-            cnn.Close()
-            cnn.Dispose()
+            Using cnn As New SqlConnection(ConnString)
+                cnn.Open()
+                Dim cmd As New SqlCommand(sql, cnn)
+                cmd.Parameters.AddWithValue("@TicketId", orderId)
+                ' A parameter whose value is Nothing is treated as not supplied and the command fails.
+                ' A missing auth number is sent as an empty string instead, so it matches only rows
+                ' stored with an empty TxAuthNo.
+                cmd.Parameters.AddWithValue("@TxAuthNo", If(txAuthNo, String.Empty))
+                Dim reader As SqlDataReader = Await cmd.ExecuteReaderAsync()
+                Do While Await reader.ReadAsync()
+                    ' Top 1 with TransactionId Desc means at most one row, the newest match, is read.
+                    ' OriginalRecordNumber comes back when nothing matches or any step throws.
+                    sqlReturnValue = StringOrDefault(reader("MPRecordNo"), originalRecordNumber)
+                Loop
+                cmd.Dispose()
+                reader.Close()
+                cnn.Close()
+                cnn.Dispose()
+            End Using
             Return sqlReturnValue
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
@@ -74,22 +75,23 @@ Partial Public Class CreditCards
             Dim sql As String = String.Empty
             sql = "Select * From Transactions Where Void=0 And TicketId = @TicketId And TransactionTypeId = @TransactionTypeId" &
                   " And CashDrawerId = @CashDrawerId And Amount = @Amount And BankCheckNumber = @BankCheckNumber"
-            Dim cnn As New SqlConnection(ConnString)
-            cnn.Open()
-            Dim cmd As New SqlCommand(sql, cnn)
-            cmd.Parameters.AddWithValue("@TicketId", orderId)
-            cmd.Parameters.AddWithValue("@TransactionTypeId", transactionTypeId)
-            cmd.Parameters.AddWithValue("@CashDrawerId", cashDrawerId)
-            cmd.Parameters.AddWithValue("@Amount", amount)
-            ' The last four digits travel as an Integer, so leading zeros are lost: "0123" is
-            ' compared as 123.
-            cmd.Parameters.AddWithValue("@BankCheckNumber", card4)
-            dtr = Await cmd.ExecuteReaderAsync()
-            retVal = dtr.HasRows
-            cmd.Dispose()
-            dtr.Close()
-            cnn.Close()
-            cnn.Dispose()
+            Using cnn As New SqlConnection(ConnString)
+                cnn.Open()
+                Dim cmd As New SqlCommand(sql, cnn)
+                cmd.Parameters.AddWithValue("@TicketId", orderId)
+                cmd.Parameters.AddWithValue("@TransactionTypeId", transactionTypeId)
+                cmd.Parameters.AddWithValue("@CashDrawerId", cashDrawerId)
+                cmd.Parameters.AddWithValue("@Amount", amount)
+                ' The last four digits travel as an Integer, so leading zeros are lost: "0123" is
+                ' compared as 123.
+                cmd.Parameters.AddWithValue("@BankCheckNumber", card4)
+                dtr = Await cmd.ExecuteReaderAsync()
+                retVal = dtr.HasRows
+                cmd.Dispose()
+                dtr.Close()
+                cnn.Close()
+                cnn.Dispose()
+            End Using
             Return retVal
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
@@ -105,20 +107,21 @@ Partial Public Class CreditCards
             Dim sql As String
 
             sql = "Select PreAuthTransactionId From BarTabs Where TicketId = @TicketId"
-            Dim cnn As New SqlConnection(ConnString)
-            cnn.Open()
-            Dim cmd As New SqlCommand(sql, cnn)
-            cmd.Parameters.AddWithValue("@TicketId", orderId)
-            dtr = Await cmd.ExecuteReaderAsync()
-            Do While Await dtr.ReadAsync
-                ' If several bar tab rows share the ticket, the last one read wins. A null id
-                ' throws and becomes 0, as does no row.
-                transactionId = CInt(dtr("PreAuthTransactionId"))
-            Loop
-            cmd.Dispose()
-            dtr.Close()
-            cnn.Close()
-            cnn.Dispose()
+            Using cnn As New SqlConnection(ConnString)
+                cnn.Open()
+                Dim cmd As New SqlCommand(sql, cnn)
+                cmd.Parameters.AddWithValue("@TicketId", orderId)
+                dtr = Await cmd.ExecuteReaderAsync()
+                Do While Await dtr.ReadAsync
+                    ' If several bar tab rows share the ticket, the last one read wins. A null id
+                    ' throws and becomes 0, as does no row.
+                    transactionId = CInt(dtr("PreAuthTransactionId"))
+                Loop
+                cmd.Dispose()
+                dtr.Close()
+                cnn.Close()
+                cnn.Dispose()
+            End Using
             Return transactionId
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
@@ -134,19 +137,20 @@ Partial Public Class CreditCards
 
             ' Asc picks the oldest transaction for this auth number.
             sql = "Select Top 1 CardMember From CreditCardTransactions Where TxAuthNo = @TxAuthNo Order By TransactionId Asc"
-            Dim cnn As New SqlConnection(ConnString)
-            cnn.Open()
-            Dim cmd As New SqlCommand(sql, cnn)
-            cmd.Parameters.AddWithValue("@TxAuthNo", If(authNumber, String.Empty))
-            dtr = Await cmd.ExecuteReaderAsync()
-            Do While Await dtr.ReadAsync
-                ' A null CardMember throws, so an empty string is returned.
-                cardmember = CStr(dtr("CardMember"))
-            Loop
-            cmd.Dispose()
-            dtr.Close()
-            cnn.Close()
-            cnn.Dispose()
+            Using cnn As New SqlConnection(ConnString)
+                cnn.Open()
+                Dim cmd As New SqlCommand(sql, cnn)
+                cmd.Parameters.AddWithValue("@TxAuthNo", If(authNumber, String.Empty))
+                dtr = Await cmd.ExecuteReaderAsync()
+                Do While Await dtr.ReadAsync
+                    ' A null CardMember throws, so an empty string is returned.
+                    cardmember = CStr(dtr("CardMember"))
+                Loop
+                cmd.Dispose()
+                dtr.Close()
+                cnn.Close()
+                cnn.Dispose()
+            End Using
             Return cardmember
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
