@@ -70,64 +70,65 @@ Partial Public Class CreditCards
 		Try
 			Dim CC As New CreditCardTransaction
 			Dim CmdString As String = "Select * From CreditCardTransactions Where TransactionId = @TransactionId"
-			Dim hCon As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
-			hCon.Open()
-               Dim cmd As New System.Data.SqlClient.SqlCommand(CmdString, hCon)
-			cmd.Parameters.AddWithValue("@TransactionId", transactionId)
-			Dim mDa = Await cmd.ExecuteReaderAsync
-			' If several rows share the TransactionId, each one overwrites the same object and
-			' the last row read wins.
-			Do While Await mDa.ReadAsync
-				With CC
-					.TransactionId = IntOrDefault(mDa("TransactionId"), 0)
-					' The OrderId property is filled from the TicketId column.
-					.OrderId = IntOrDefault(mDa("TicketId"), 0)
-					.TroutD = IntOrDefault(mDa("TroutD"), 0)
-					.CTroutD = IntOrDefault(mDa("CTroutD"), 0)
-					.TimeDateStamp = DateOrDefault(mDa("TimeDateStamp"), Now())
-					.TransactionTypeId = IntOrDefault(mDa("TransactionTypeId"), 0)
-					.TransactionTypeText = TransactionTypeNameFromID(.TransactionTypeId)
-					.TxResult = StringOrDefault(mDa("TxResult"), String.Empty)
-					.TxAuthNo = StringOrDefault(mDa("TxAuthNo"), String.Empty)
-					.TxReference = StringOrDefault(mDa("TxReference"), String.Empty)
-					.TxSeqNo = IntOrDefault(mDa("TxSeqNo"), 0)
-					' A null Swiped column counts as swiped, so SwipedText shows YES.
-					.Swiped = BoolOrDefault(mDa("Swiped"), True)
-					.SwipedText = If(.Swiped, "YES", "NO")
-					.CardIssuer = StringOrDefault(mDa("CardIssuer"), "UnK")
-					.CardMember = StringOrDefault(mDa("CardMember"), String.Empty)
-					.TxAmount = DoubleOrDefault(mDa("TxAmount"), 0.00)
-					.Gratuity = DoubleOrDefault(mDa("Gratuity"), 0.00)
-					.Card4 = IntOrDefault(mDa("Card4"), "0000")
-					' Masks the card number as twelve X characters followed by the value in
-					' Card4.
-					.AccountNumberText = "XXXXXXXXXXXX" & .Card4
-					.FollowOn = IntOrDefault(mDa("FollowOn"), 0)
-					.BarTabId = IntOrDefault(mDa("BarTabId"), 0)
-					.Void = BoolOrDefault(mDa("Void"), False)
-					.Archived = BoolOrDefault(mDa("Archived"), False)
-					.MPAcqRefData = StringOrDefault(mDa("MPAcqRefData"), String.Empty)
-					.MPRecordNo = StringOrDefault(mDa("MPRecordNo"), String.Empty)
-					.UserId = IntOrDefault(mDa("UserId"), 0)
-					' The cashier lookup is awaited once per row while the reader is still
-					' open.
-					.UserName = Await MiscUtilities.UserFirstLastInitial(.UserId)
-					.Captured = BoolOrDefault(mDa("Captured"), False)
-					.EncStr1 = StringOrDefault(mDa("EncStr1"), String.Empty)
-					.EncStr2 = StringOrDefault(mDa("EncStr2"), String.Empty)
-					.TxLogId = BoolOrDefault(mDa("TxLogId"), False)
-					.CommercialCard = BoolOrDefault(mDa("CommercialCard"), False)
-					.CommercialCardType = StringOrDefault(mDa("CommercialCardType"), String.Empty)
-					.CustomerCode = StringOrDefault(mDa("CustomerCode"), String.Empty)
-					.XMLRequest = StringOrDefault(mDa("XMLRequest"), String.Empty)
-					.XMLResponse = StringOrDefault(mDa("XMLResponse"), String.Empty)
-				End With
-			Loop
-			cmd.Dispose()
-			mDa.Close()
-			hCon.Close()
-			hCon.Dispose()
-			Return CC
+			Using hCon As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
+				hCon.Open()
+	               Dim cmd As New System.Data.SqlClient.SqlCommand(CmdString, hCon)
+				cmd.Parameters.AddWithValue("@TransactionId", transactionId)
+				Dim mDa = Await cmd.ExecuteReaderAsync
+				' If several rows share the TransactionId, each one overwrites the same object and
+				' the last row read wins.
+				Do While Await mDa.ReadAsync
+					With CC
+						.TransactionId = IntOrDefault(mDa("TransactionId"), 0)
+						' The OrderId property is filled from the TicketId column.
+						.OrderId = IntOrDefault(mDa("TicketId"), 0)
+						.TroutD = IntOrDefault(mDa("TroutD"), 0)
+						.CTroutD = IntOrDefault(mDa("CTroutD"), 0)
+						.TimeDateStamp = DateOrDefault(mDa("TimeDateStamp"), Now())
+						.TransactionTypeId = IntOrDefault(mDa("TransactionTypeId"), 0)
+						.TransactionTypeText = TransactionTypeNameFromID(.TransactionTypeId)
+						.TxResult = StringOrDefault(mDa("TxResult"), String.Empty)
+						.TxAuthNo = StringOrDefault(mDa("TxAuthNo"), String.Empty)
+						.TxReference = StringOrDefault(mDa("TxReference"), String.Empty)
+						.TxSeqNo = IntOrDefault(mDa("TxSeqNo"), 0)
+						' A null Swiped column counts as swiped, so SwipedText shows YES.
+						.Swiped = BoolOrDefault(mDa("Swiped"), True)
+						.SwipedText = If(.Swiped, "YES", "NO")
+						.CardIssuer = StringOrDefault(mDa("CardIssuer"), "UnK")
+						.CardMember = StringOrDefault(mDa("CardMember"), String.Empty)
+						.TxAmount = DoubleOrDefault(mDa("TxAmount"), 0.00)
+						.Gratuity = DoubleOrDefault(mDa("Gratuity"), 0.00)
+						.Card4 = IntOrDefault(mDa("Card4"), "0000")
+						' Masks the card number as twelve X characters followed by the value in
+						' Card4, padded with leading zeros to four digits.
+						.AccountNumberText = "XXXXXXXXXXXX" & CStr(.Card4).PadLeft(4, "0"c)
+						.FollowOn = IntOrDefault(mDa("FollowOn"), 0)
+						.BarTabId = IntOrDefault(mDa("BarTabId"), 0)
+						.Void = BoolOrDefault(mDa("Void"), False)
+						.Archived = BoolOrDefault(mDa("Archived"), False)
+						.MPAcqRefData = StringOrDefault(mDa("MPAcqRefData"), String.Empty)
+						.MPRecordNo = StringOrDefault(mDa("MPRecordNo"), String.Empty)
+						.UserId = IntOrDefault(mDa("UserId"), 0)
+						' The cashier lookup is awaited once per row while the reader is still
+						' open.
+						.UserName = Await MiscUtilities.UserFirstLastInitial(.UserId)
+						.Captured = BoolOrDefault(mDa("Captured"), False)
+						.EncStr1 = StringOrDefault(mDa("EncStr1"), String.Empty)
+						.EncStr2 = StringOrDefault(mDa("EncStr2"), String.Empty)
+						.TxLogId = BoolOrDefault(mDa("TxLogId"), False)
+						.CommercialCard = BoolOrDefault(mDa("CommercialCard"), False)
+						.CommercialCardType = StringOrDefault(mDa("CommercialCardType"), String.Empty)
+						.CustomerCode = StringOrDefault(mDa("CustomerCode"), String.Empty)
+						.XMLRequest = StringOrDefault(mDa("XMLRequest"), String.Empty)
+						.XMLResponse = StringOrDefault(mDa("XMLResponse"), String.Empty)
+					End With
+				Loop
+				cmd.Dispose()
+				mDa.Close()
+				hCon.Close()
+				hCon.Dispose()
+				Return CC
+			End Using
 		Catch ex As Exception
 			ErrorLog.WriteErrorLog(ex, "GetCreditCardTransaction", "C:\Users\PosUser\Desktop\Amigo9\.Net Projects\PosExtensionsShared\CreditCards\CreditCards.vb", 344)
 			Return Nothing
