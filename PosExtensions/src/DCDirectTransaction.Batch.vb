@@ -40,7 +40,7 @@ Partial Public Class DCDirectTransaction
                 BatchTotalCount += If(IsNumeric(DebitReturnCount), CInt(DebitReturnCount), 0)
             End If
 
-            Return ReturnMessage
+            Return BatchTotalCount.ToString()
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
             Return "Error"
