@@ -9,7 +9,7 @@ Namespace Database.Concurrency
 Partial Public Class DatabaseVersionCheck
 
     ''' <summary>
-    ''' Adds DrawerResetId to seven tables where it is missing, then sets it to 0 in every row. Any
+    ''' Adds DrawerResetId to seven tables where it is missing, then sets it to 0 where null. Any
     ''' error is logged and not rethrown, so the caller carries on, and the tables handled before
     ''' the failing step keep their changes.
     ''' </summary>
@@ -54,14 +54,14 @@ Partial Public Class DatabaseVersionCheck
             End If
 
             ' These updates run on every call, not just when a column was added. Each call sets
-            ' DrawerResetId back to 0 in all rows.
-            Await mAdo.SqlExecuteAsync("Update Tickets Set DrawerResetId = 0")
-            Await mAdo.SqlExecuteAsync("Update CashDrops Set DrawerResetId = 0")
-            Await mAdo.SqlExecuteAsync("Update DriverDeposits Set DrawerResetId = 0")
-            Await mAdo.SqlExecuteAsync("Update ServerDeposits Set DrawerResetId = 0")
-            Await mAdo.SqlExecuteAsync("Update PaidOutTransactions Set DrawerResetId = 0")
-            Await mAdo.SqlExecuteAsync("Update Refunds Set DrawerResetId = 0")
-            Await mAdo.SqlExecuteAsync("Update Transactions Set DrawerResetId = 0")
+            ' DrawerResetId to 0 only in rows where it is still null.
+            Await mAdo.SqlExecuteAsync("Update Tickets Set DrawerResetId = 0 Where DrawerResetId Is Null")
+            Await mAdo.SqlExecuteAsync("Update CashDrops Set DrawerResetId = 0 Where DrawerResetId Is Null")
+            Await mAdo.SqlExecuteAsync("Update DriverDeposits Set DrawerResetId = 0 Where DrawerResetId Is Null")
+            Await mAdo.SqlExecuteAsync("Update ServerDeposits Set DrawerResetId = 0 Where DrawerResetId Is Null")
+            Await mAdo.SqlExecuteAsync("Update PaidOutTransactions Set DrawerResetId = 0 Where DrawerResetId Is Null")
+            Await mAdo.SqlExecuteAsync("Update Refunds Set DrawerResetId = 0 Where DrawerResetId Is Null")
+            Await mAdo.SqlExecuteAsync("Update Transactions Set DrawerResetId = 0 Where DrawerResetId Is Null")
 
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
