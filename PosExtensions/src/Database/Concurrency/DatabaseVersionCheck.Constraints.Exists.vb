@@ -23,18 +23,21 @@ Partial Public Class DatabaseVersionCheck
             ' The LIKE pattern matches every type_desc ending in CONSTRAINT, such as primary key,
             ' foreign key, default, check and unique. Schema is not filtered.
             sql += "FROM sys.objects WHERE type_desc LIKE '%CONSTRAINT' AND OBJECT_NAME(OBJECT_ID)=@constraintName And OBJECT_NAME(parent_object_id)=@tableName"
-            Dim conn = New SqlConnection(ConnString)
-            conn.Open()
-            Dim cmd = New SqlCommand(sql, conn)
-            ' Null names are sent as empty strings, which match no object.
-            cmd.Parameters.AddWithValue("@constraintName", If(constraintName, ""))
-            cmd.Parameters.AddWithValue("@tableName", If(tableName, ""))
-            Dim rd = Await cmd.ExecuteReaderAsync
-            result = rd.HasRows
-            cmd.Dispose()
-            rd.Close()
-            conn.Close()
-            conn.Dispose()
+            Using conn = New SqlConnection(ConnString)
+                conn.Open()
+                Using cmd = New SqlCommand(sql, conn)
+                    ' Null names are sent as empty strings, which match no object.
+                    cmd.Parameters.AddWithValue("@constraintName", If(constraintName, ""))
+                    cmd.Parameters.AddWithValue("@tableName", If(tableName, ""))
+                    Using rd = Await cmd.ExecuteReaderAsync
+                        result = rd.HasRows
+                        cmd.Dispose()
+                        rd.Close()
+                        conn.Close()
+                        conn.Dispose()
+                    End Using
+                End Using
+            End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
             result = False
