@@ -12,8 +12,8 @@ Partial Public Class DatabaseVersionCheck
         Try
             Dim sqlString As String
             Dim strQuery As String
-            Dim Rdr As SqlClient.SqlDataReader
-            Dim Cmd As SqlClient.SqlCommand
+            Dim Rdr As SqlClient.SqlDataReader = Nothing
+            Dim Cmd As SqlClient.SqlCommand = Nothing
             Dim sqlConnection As SqlClient.SqlConnection
             Dim foreignKeyName As String = String.Empty
             sqlString = "SELECT KCU.CONSTRAINT_NAME FROM INFORMATION_SCHEMA.REFERENTIAL_CONSTRAINTS AS RC "
@@ -22,22 +22,25 @@ Partial Public Class DatabaseVersionCheck
             sqlString &= "WHERE KCU.TABLE_NAME = @tableName AND KCU.COLUMN_NAME = @columnName"
 
             sqlConnection = New SqlClient.SqlConnection(ConnectionString.ConnString(False))
-            sqlConnection.Open()
-            Cmd = New SqlClient.SqlCommand(sqlString, sqlConnection)
-            ' A null name becomes an empty string, which matches no column, so nothing is dropped.
-            Cmd.Parameters.AddWithValue("@tableName", If(tableName, String.Empty))
-            Cmd.Parameters.AddWithValue("@columnName", If(columnName, String.Empty))
-            Rdr = Await Cmd.ExecuteReaderAsync()
+            Try
+                sqlConnection.Open()
+                Cmd = New SqlClient.SqlCommand(sqlString, sqlConnection)
+                ' A null name becomes an empty string, which matches no column, so nothing is dropped.
+                Cmd.Parameters.AddWithValue("@tableName", If(tableName, String.Empty))
+                Cmd.Parameters.AddWithValue("@columnName", If(columnName, String.Empty))
+                Rdr = Await Cmd.ExecuteReaderAsync()
 
-            ' Each row overwrites the last, so if several constraints match, only the last one
-            ' read is dropped.
-            While Await Rdr.ReadAsync()
-                foreignKeyName = Rdr(0).ToString
-            End While
-            Cmd.Dispose()
-            Rdr.Close()
-            sqlConnection.Close()
-            sqlConnection.Dispose()
+                ' Each row overwrites the last, so if several constraints match, only the last one
+                ' read is dropped.
+                While Await Rdr.ReadAsync()
+                    foreignKeyName = Rdr(0).ToString
+                End While
+            Finally
+                If Cmd IsNot Nothing Then Cmd.Dispose()
+                If Rdr IsNot Nothing Then Rdr.Close()
+                sqlConnection.Close()
+                sqlConnection.Dispose()
+            End Try
 
             ' An empty name means no key was found, and the table is left as it is.
             If Len(foreignKeyName) > 0 Then
