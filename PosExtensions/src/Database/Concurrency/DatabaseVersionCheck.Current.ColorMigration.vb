@@ -80,12 +80,14 @@ Namespace Database.Concurrency
 				Dim androidLoginImage = ExtractResource("PosExtensions.welsanexLogoAndroid.png")
 				sql = "Insert Into Images(ImageCategoryId,Image,ImageName,IsSynced) "
 				sql &= "Values(0, @Image,'Android App Login Screen Image', 0)"
-				Dim cn As New SqlClient.SqlConnection(ConnString(False))
-				cn.Open()
-				Dim cm As New SqlClient.SqlCommand(sql, cn)
-				cm.Parameters.AddWithValue("@Image", androidLoginImage)
-				Await cm.ExecuteNonQueryAsync
-				cn.Close()
+				Using cn As New SqlClient.SqlConnection(ConnString(False))
+					cn.Open()
+					Using cm As New SqlClient.SqlCommand(sql, cn)
+						cm.Parameters.AddWithValue("@Image", androidLoginImage)
+						Await cm.ExecuteNonQueryAsync
+					End Using
+					cn.Close()
+				End Using
 				' Read only after the image insert finishes, because the numeric setting below
 				' stores this id as its value.
 				Dim imageId = Await NewImageId()
