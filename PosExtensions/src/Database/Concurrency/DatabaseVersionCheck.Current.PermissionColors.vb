@@ -58,6 +58,7 @@ Partial Public Class DatabaseVersionCheck
 
                         sql = "Update Permissions Set ColorCode = '" & randomItem & "' Where PermissionId = " & IntOrDefault(dr("PermissionId"), 0)
                         Await mAdo.SqlExecuteAsync(sql)
+                        cnt += 1
                     End While
                     dr.Close()
                 End Using
