@@ -893,10 +893,10 @@ Namespace Database.Concurrency
 
             Catch ex As Exception
 
-                ' The exception is logged and not rethrown, so the returned task completes
-                ' normally whether or not every step ran. The only trace of a stopped upgrade is
-                ' this log entry and a recorded version below 364.
+                ' The exception is logged and rethrown, so the returned task faults when a step
+                ' does not finish. The recorded version stays below 364.
                 ErrorLog.WriteErrorLog(ex)
+                Throw
 
             End Try
 
