@@ -41,9 +41,11 @@ Partial Public Class DatabaseVersionCheck
             ' a constraint depends on.
             Await DropConstraintByName("QBUpdateLog", "SSMA_CC$QBUpdateLog$StatusDescription$disallow_zero_length")
             Await mAdo.SqlExecuteAsync("Alter Table QBUpdateLog Alter Column StatusDescription nvarchar(max)")
+            success = True
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
         End Try
+        Return success
     End Function
 
 End Class
