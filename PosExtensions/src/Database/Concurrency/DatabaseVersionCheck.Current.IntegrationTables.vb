@@ -25,6 +25,7 @@ Partial Public Class DatabaseVersionCheck
             ' Create Table raises an error if the table already exists. That error is caught and
             ' logged, and the step continues.
             Await mAdo.SqlExecuteAsync("Create Table CloudbedsTransactions (Id Int Identity Primary Key, TransactionType NVarChar(50), Request NVarChar(Max), Response NVarChar(Max), StatusCode NVarChar(50), RecordId NVarChar(50), TimeStamp DateTime2)")
+            Return True
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
         End Try
