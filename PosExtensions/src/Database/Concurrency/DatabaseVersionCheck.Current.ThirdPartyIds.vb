@@ -94,7 +94,7 @@ Partial Public Class DatabaseVersionCheck
             If StartupParameters.IsCallCenter() Then
                 Return
             End If
-            Await AddDateField("InventoryUsage", "Archived")
+            Await AddBooleanField("InventoryUsage", "Archived")
             ' Every usage row present at upgrade time is marked archived.
             Await mAdo.SqlExecuteAsync("Update InventoryUsage Set Archived = 1")
         Catch ex As Exception
