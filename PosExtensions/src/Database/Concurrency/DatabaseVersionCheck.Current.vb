@@ -97,7 +97,9 @@ Partial Public Class DatabaseVersionCheck
         Try
             ' Opened writable so DeleteValue can run. Passing False means a missing DataService
             ' value raises no error. A missing Run key ends in the Catch and is only logged.
-            Registry.CurrentUser.OpenSubKey("SOFTWARE\\Microsoft\\Windows\\CurrentVersion\\Run", True).DeleteValue("DataService", False)
+            Using runKey As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\\Microsoft\\Windows\\CurrentVersion\\Run", True)
+                runKey.DeleteValue("DataService", False)
+            End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
         End Try
@@ -341,7 +343,7 @@ Partial Public Class DatabaseVersionCheck
             RegistryHelpers.RegWrite("Peripherals\CallerIdBox", "Local", RegistryHelpers.RegRead("Peripherals\CallerId", "Local"))
             RegistryHelpers.RegWrite("Peripherals\CallerIdBox", "UDPPort", RegistryHelpers.RegRead("Peripherals\CallerId", "UDPPort"))
             RegistryHelpers.RegWrite("Peripherals\CallerIdBox", "Broadcast", RegistryHelpers.RegRead("Peripherals\CallerId", "Broadcast"))
-            RegistryHelpers.RegWrite("Peripherals\CallerIdBox", "ShowCallerIDPopup", RegistryHelpers.RegRead("Peripherals\CallerIdBox", "ShowCallerIDPopup"))
+            RegistryHelpers.RegWrite("Peripherals\CallerIdBox", "ShowCallerIDPopup", RegistryHelpers.RegRead("Peripherals\CallerId", "ShowCallerIDPopup"))
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
         End Try
