@@ -14,7 +14,7 @@ Partial Public Class DatabaseVersionCheck
         Try
             Await AddIntegerField("MenuCategories", "VisibleColumns")
             Await AddIntegerFieldDefaultValue("MenuCategories", "VisibleColumns", 3)
-            Dim vis = Await MiscUtilities.GetNumeric("MenuItemsVisibleColumns", 0)
+            Dim vis = Await MiscUtilities.GetNumeric("MenuItemsVisibleColumns", 3)
             Await mAdo.SqlExecuteAsync("Update MenuCategories Set VisibleColumns = " & vis)
             Await AddIntegerField("MenuCategories", "VisibleRows")
             Await AddIntegerFieldDefaultValue("MenuCategories", "VisibleRows", 4)
