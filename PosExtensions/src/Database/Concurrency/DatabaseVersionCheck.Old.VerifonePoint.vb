@@ -32,9 +32,10 @@ Partial Public Class DatabaseVersionCheck
             Await AddBooleanField("Permissions", "AllowCreditCardAdjust")
             Await AddIntegerFieldDefaultValue("Permissions", "AllowCreditCardAdjust", 1)
 
-            ' Adjust, Tip, TipAdjust, Void, Refund and Batch all take their value from the single
-            ' old gratuity permission. A role keeps exactly the card rights it had before.
-            Await mAdo.SqlExecuteAsync("Update Permissions Set [AllowCreditCardAdjust] = [AllowCreditCardGratuity]")
+            ' Adjust takes its value from the old gratuity-adjust permission; Tip, TipAdjust, Void,
+            ' Refund and Batch all take their value from the single old gratuity permission.
+            ' A role keeps exactly the card rights it had before.
+            Await mAdo.SqlExecuteAsync("Update Permissions Set [AllowCreditCardAdjust] = [AllowCreditCardGratuityAdjust]")
 
             Await AddBooleanField("Permissions", "AllowCreditCardOtherUsers")
             Await AddIntegerFieldDefaultValue("Permissions", "AllowCreditCardOtherUsers", 1)
