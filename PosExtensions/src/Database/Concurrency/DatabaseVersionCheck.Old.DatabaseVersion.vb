@@ -22,20 +22,24 @@ Partial Public Class DatabaseVersionCheck
             Dim DataReader As SqlData.SqlClient.SqlDataReader
 
             Dim Sql As String = "Select SettingValue From LocationSettingsNumeric Where SettingKey = 'DatabaseVersion'"
-            Dim NewConnection As New SqlData.SqlClient.SqlConnection(ConnectionString.ConnString(False))
-            NewConnection.Open()
+            Using NewConnection As New SqlData.SqlClient.SqlConnection(ConnectionString.ConnString(False))
+                NewConnection.Open()
 
-            Dim Cmd As SqlData.SqlClient.SqlCommand = New SqlData.SqlClient.SqlCommand(Sql, NewConnection)
-            DataReader = Await Cmd.ExecuteReaderAsync()
-            Do While Await DataReader.ReadAsync
-                ' If several rows match, the last one read wins.
-                DbVersion = DataReader.Item("SettingValue")
-            Loop
+                Using Cmd As SqlData.SqlClient.SqlCommand = New SqlData.SqlClient.SqlCommand(Sql, NewConnection)
+                    DataReader = Await Cmd.ExecuteReaderAsync()
+                    Using DataReader
+                        Do While Await DataReader.ReadAsync
+                            ' If several rows match, the last one read wins.
+                            DbVersion = DataReader.Item("SettingValue")
+                        Loop
 
-            Cmd.Dispose()
-            DataReader.Close()
-            NewConnection.Close()
-            NewConnection.Dispose()
+                        Cmd.Dispose()
+                        DataReader.Close()
+                        NewConnection.Close()
+                        NewConnection.Dispose()
+                    End Using
+                End Using
+            End Using
         Catch ex As Exception
             WriteErrorLog(ex)
             DbVersion = 0
@@ -115,41 +119,45 @@ Partial Public Class DatabaseVersionCheck
     Private Async Function ReplaceEmptyReportDefinitions() As Task
         Try
             Dim Sql As String = "Select * From ReportDefinitions"
-            Dim NewConnection As New SqlData.SqlClient.SqlConnection(ConnectionString.ConnString(False))
-            NewConnection.Open()
-            Dim DataReader As SqlData.SqlClient.SqlDataReader
+            Using NewConnection As New SqlData.SqlClient.SqlConnection(ConnectionString.ConnString(False))
+                NewConnection.Open()
+                Dim DataReader As SqlData.SqlClient.SqlDataReader
 
-            Dim Cmd As SqlData.SqlClient.SqlCommand = New SqlData.SqlClient.SqlCommand(Sql, NewConnection)
-            DataReader = Await Cmd.ExecuteReaderAsync()
+                Using Cmd As SqlData.SqlClient.SqlCommand = New SqlData.SqlClient.SqlCommand(Sql, NewConnection)
+                    DataReader = Await Cmd.ExecuteReaderAsync()
+                    Using DataReader
 
-            Do While Await DataReader.ReadAsync
-                ' A NULL definition counts as empty, so it is replaced too.
-                Dim ReportDef As String = If(Not IsDBNullStd(DataReader.Item("ReportDefinition")),
-                             DataReader.Item("ReportDefinition"),
-                             String.Empty)
-                ' A row is replaced when its text contains "Empty Report" (case-sensitive) or is
-                ' blank after trimming spaces.
-                If Strings.InStr(ReportDef, "Empty Report") > 0 Or Strings.Len(Strings.Trim(ReportDef)) = 0 Then
-                    Sql = "Update ReportDefinitions Set ReportDefinition = @ReportDefinition " &
-                          "Where ReportDefinitionID = @ReportDefinitionID"
+                        Do While Await DataReader.ReadAsync
+                            ' A NULL definition counts as empty, so it is replaced too.
+                            Dim ReportDef As String = If(Not IsDBNullStd(DataReader.Item("ReportDefinition")),
+                                         DataReader.Item("ReportDefinition"),
+                                         String.Empty)
+                            ' A row is replaced when its text contains "Empty Report" (case-sensitive) or is
+                            ' blank after trimming spaces.
+                            If Strings.InStr(ReportDef, "Empty Report") > 0 Or Strings.Len(Strings.Trim(ReportDef)) = 0 Then
+                                Sql = "Update ReportDefinitions Set ReportDefinition = @ReportDefinition " &
+                                      "Where ReportDefinitionID = @ReportDefinitionID"
 
-                    ' The update needs its own connection because the open reader keeps
-                    ' NewConnection busy until it is closed.
-                    Using UpdateConnection As New SqlData.SqlClient.SqlConnection(ConnectionString.ConnString(False))
-                        UpdateConnection.Open()
-                        Using UpdateCmd As New SqlData.SqlClient.SqlCommand(Sql, UpdateConnection)
-                            UpdateCmd.Parameters.AddWithValue("@ReportDefinition", TestReport.ToString)
-                            UpdateCmd.Parameters.AddWithValue("@ReportDefinitionID", DataReader.Item("ReportDefinitionID"))
-                            Await UpdateCmd.ExecuteNonQueryAsync()
-                        End Using
+                                ' The update needs its own connection because the open reader keeps
+                                ' NewConnection busy until it is closed.
+                                Using UpdateConnection As New SqlData.SqlClient.SqlConnection(ConnectionString.ConnString(False))
+                                    UpdateConnection.Open()
+                                    Using UpdateCmd As New SqlData.SqlClient.SqlCommand(Sql, UpdateConnection)
+                                        UpdateCmd.Parameters.AddWithValue("@ReportDefinition", TestReport.ToString)
+                                        UpdateCmd.Parameters.AddWithValue("@ReportDefinitionID", DataReader.Item("ReportDefinitionID"))
+                                        Await UpdateCmd.ExecuteNonQueryAsync()
+                                    End Using
+                                End Using
+                            End If
+                        Loop
+
+                        Cmd.Dispose()
+                        DataReader.Close()
+                        NewConnection.Close()
+                        NewConnection.Dispose()
                     End Using
-                End If
-            Loop
-
-            Cmd.Dispose()
-            DataReader.Close()
-            NewConnection.Close()
-            NewConnection.Dispose()
+                End Using
+            End Using
         Catch ex As Exception
             WriteErrorLog(ex)
         End Try
