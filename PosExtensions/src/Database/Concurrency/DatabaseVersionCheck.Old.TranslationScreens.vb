@@ -45,35 +45,39 @@ Partial Public Class DatabaseVersionCheck
             Await mAdo.SqlExecuteAsync(sql3)
             Const sql4 = "Select ForeignLanguageId, EnglishText From ForeignLanguages Order By EnglishText"
             Dim reader As SqlDataReader
-            Dim dbCon = New SqlConnection(ConnectionString.ConnString(False))
-            dbCon.Open()
-            Dim dbCom = New SqlCommand(sql4, dbCon)
-            reader = Await dbCom.ExecuteReaderAsync
-            Do While Await reader.ReadAsync
-                Dim sql5 = "Select EnglishText From ForeignLanguages Where EnglishText=@EnglishText And ForeignLanguageId <> @ForeignLanguageId Order By ForeignLanguageId"
-                Dim reader2 As SqlDataReader
-                ' A second connection is used because the first one still has an open reader.
-                Dim dbCon2 = New SqlConnection(ConnectionString.ConnString(False))
-                dbCon2.Open()
-                Dim dbCom2 = New SqlCommand(sql5, dbCon2)
-                dbCom2.Parameters.AddWithValue("@EnglishText", reader("EnglishText"))
-                dbCom2.Parameters.AddWithValue("@ForeignLanguageId", reader("ForeignLanguageId"))
-                reader2 = dbCom2.ExecuteReader
-                Do While reader2.Read
-                    ' Deletes the outer row, not the matched one. This runs once per match, so a
-                    ' repeat delete of the same id affects no rows.
-                    Dim sql6="Delete From ForeignLanguages Where ForeignLanguageId = " & reader("ForeignLanguageId")
-                    Await mAdo.SqlExecuteAsync(sql6)
-                Loop
-                reader2.Close()
-                dbCom2.Dispose()
-                dbCon2.Close
-                dbCon2.Dispose()
-            Loop
-            dbCom.Dispose()
-            reader.Close()
-            dbCon.Close()
-            dbCon.Dispose()
+            Using dbCon = New SqlConnection(ConnectionString.ConnString(False))
+                dbCon.Open()
+                Using dbCom = New SqlCommand(sql4, dbCon)
+                    reader = Await dbCom.ExecuteReaderAsync
+                    Do While Await reader.ReadAsync
+                        Dim sql5 = "Select EnglishText From ForeignLanguages Where EnglishText=@EnglishText And ForeignLanguageId <> @ForeignLanguageId Order By ForeignLanguageId"
+                        Dim reader2 As SqlDataReader
+                        ' A second connection is used because the first one still has an open reader.
+                        Using dbCon2 = New SqlConnection(ConnectionString.ConnString(False))
+                            dbCon2.Open()
+                            Using dbCom2 = New SqlCommand(sql5, dbCon2)
+                                dbCom2.Parameters.AddWithValue("@EnglishText", reader("EnglishText"))
+                                dbCom2.Parameters.AddWithValue("@ForeignLanguageId", reader("ForeignLanguageId"))
+                                reader2 = dbCom2.ExecuteReader
+                                Do While reader2.Read
+                                    ' Deletes the outer row, not the matched one. This runs once per match, so a
+                                    ' repeat delete of the same id affects no rows.
+                                    Dim sql6="Delete From ForeignLanguages Where ForeignLanguageId = " & reader("ForeignLanguageId")
+                                    Await mAdo.SqlExecuteAsync(sql6)
+                                Loop
+                                reader2.Close()
+                                dbCom2.Dispose()
+                                dbCon2.Close
+                                dbCon2.Dispose()
+                            End Using
+                        End Using
+                    Loop
+                    dbCom.Dispose()
+                    reader.Close()
+                    dbCon.Close()
+                    dbCon.Dispose()
+                End Using
+            End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
         End Try
