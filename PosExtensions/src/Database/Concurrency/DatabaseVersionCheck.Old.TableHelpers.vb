@@ -16,20 +16,23 @@ Namespace Database.Concurrency
             Try
                 Dim tableFound As Boolean = False
                 Dim sql As String = "Select * From Information_Schema.Tables Where table_name = @TableName"
-                Dim cn As New SqlConnection(ConnString())
-                cn.Open()
-                Dim cmd As New SqlCommand(sql, cn)
-                ' Nothing becomes an empty string because a null parameter value is rejected.
-                cmd.Parameters.AddWithValue("@TableName", If(tableName, String.Empty))
-                ' Any matching row sets the result to True. Rows are only counted, not read.
-                Dim dr As SqlDataReader = Await cmd.ExecuteReaderAsync
-                Do While Await dr.ReadAsync
-                    tableFound = True
-                Loop
-                cmd.Dispose()
-                dr.Close()
-                cn.Close()
-                cn.Dispose()
+                Using cn As New SqlConnection(ConnString())
+                    cn.Open()
+                    Using cmd As New SqlCommand(sql, cn)
+                        ' Nothing becomes an empty string because a null parameter value is rejected.
+                        cmd.Parameters.AddWithValue("@TableName", If(tableName, String.Empty))
+                        ' Any matching row sets the result to True. Rows are only counted, not read.
+                        Using dr As SqlDataReader = Await cmd.ExecuteReaderAsync
+                            Do While Await dr.ReadAsync
+                                tableFound = True
+                            Loop
+                            cmd.Dispose()
+                            dr.Close()
+                            cn.Close()
+                            cn.Dispose()
+                        End Using
+                    End Using
+                End Using
 
                 Return tableFound
             Catch ex As Exception
