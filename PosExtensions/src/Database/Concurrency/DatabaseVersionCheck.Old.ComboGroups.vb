@@ -27,6 +27,8 @@ Partial Public Class DatabaseVersionCheck
                 Await AddIntegerFieldDefaultValue("Combos", "Category4", 0)
                 Await AddIntegerFieldDefaultValue("Combos", "Category5", 0)
 
+                Await mAdo.SqlExecuteAsync("Insert Into Combos (Description, Disable, Price, Upsize, Expires, TimeOn, TimeOff, Category1, Category2, Category3, Category4, Category5) Values (N'COMBO 1 DISCOUNT',0,5,2,'1/1/2019','1/1/2019 12:00','1/1/2019 12:00',7,16,22,0,0)")
+
             End If
 
             If Not Await DatabaseHelpers.ColumnExists("RegularMenu", "ExcludeFromCombos") Then
@@ -43,8 +45,6 @@ Partial Public Class DatabaseVersionCheck
             ' This runs on every call and overwrites item type 10 with the combo discount
             ' settings.
             Await mAdo.SqlExecuteAsync("Update ItemTypes Set ItemTypeDescription = N'Combo Discount', ItemTypeParentCategoryId=0, IsOptional=0, ReportCaption=N'Combo Discount' Where ItemTypeId=10")
-
-            Await mAdo.SqlExecuteAsync("Insert Into Combos (Description, Disable, Price, Upsize, Expires, TimeOn, TimeOff, Category1, Category2, Category3, Category4, Category5) Values (N'COMBO 1 DISCOUNT',0,5,2,'1/1/2019','1/1/2019 12:00','1/1/2019 12:00',7,16,22,0,0)")
 
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
