@@ -24,11 +24,13 @@ Partial Public Class DatabaseVersionCheck
     Private Async Function AddAgeVerificationTables() As Task
         Try
 
-            Await AddIntegerField("MenuCategories", "MinimumAgeVerification")
-            Await AddIntegerFieldDefaultValue("MenuCategories", "MinimumAgeVerification", 0)
+            If Not Await DatabaseHelpers.ColumnExists("MenuCategories", "MinimumAgeVerification") Then
+                Await AddIntegerField("MenuCategories", "MinimumAgeVerification")
+                Await AddIntegerFieldDefaultValue("MenuCategories", "MinimumAgeVerification", 0)
 
-            ' Existing categories get an explicit 0 alongside the new default.
-            Await SqlExecuteAsync("Update MenuCategories Set MinimumAgeVerification = 0")
+                ' Existing categories get an explicit 0 alongside the new default.
+                Await SqlExecuteAsync("Update MenuCategories Set MinimumAgeVerification = 0")
+            End If
 
             ' With no existence check, a rerun fails here, and the catch then skips the seed rows
             ' and the log table.
@@ -68,11 +70,13 @@ Partial Public Class DatabaseVersionCheck
     Private Async Function AddAllowWeightChangePermission() As Task
         Try
 
-            Await AddBooleanField("Permissions", "AllowWeightChange")
-            Await AddIntegerFieldDefaultValue("Permissions", "AllowWeightChange", 0)
-            ' Weight change is granted only where price change already is, so existing permissions
-            ' carry over.
-            Await SqlExecuteAsync("Update Permissions Set AllowWeightChange = 1 Where AllowPriceChange = 1")
+            If Not Await DatabaseHelpers.ColumnExists("Permissions", "AllowWeightChange") Then
+                Await AddBooleanField("Permissions", "AllowWeightChange")
+                Await AddIntegerFieldDefaultValue("Permissions", "AllowWeightChange", 0)
+                ' Weight change is granted only where price change already is, so existing permissions
+                ' carry over.
+                Await SqlExecuteAsync("Update Permissions Set AllowWeightChange = 1 Where AllowPriceChange = 1")
+            End If
 
         Catch ex As Exception
             SettingsHelpers.ErrorLog.WriteErrorLog(ex)
