@@ -1,4 +1,5 @@
 Imports System.Data.SqlClient
+Imports System.Globalization
 Imports Newtonsoft.Json
 Imports SettingsHelpers
 Imports PosExtensions.Common.DbHelpers
@@ -57,30 +58,34 @@ Partial Public Class DatabaseVersionCheck
             'Put all existing inventory in Inventory Received
             cmdText = "Select InventoryId, CurrentQuantityEstimate, CaseCost, ItemsPerPack, PacksPerCase, SupplierId, TimeDateStamp From Inventory Where CurrentQuantityEstimate > 0"
             conn = New SqlConnection(ConnectionString.ConnString(False))
-            conn.Open()
-            cmd = New SqlCommand(cmdText, conn)
-            rd = Await cmd.ExecuteReaderAsync
-            Dim unitCost As Double
-            Do While Await rd.ReadAsync()
-                ' Reset for each row so one item's cost never carries over to the next.
-                unitCost = 0
-                ' Unit cost stays 0 unless pack, case and cost values are all positive. For
-                ' example, a case cost of 24 with 6 items per pack and 4 packs per case gives 24 /
-                ' (6 * 4) = 1.
-                If Not IsDBNullStd(rd("ItemsPerPack")) AndAlso rd("ItemsPerPack") > 0 AndAlso rd("PacksPerCase") > 0 AndAlso rd("CaseCost") > 0 Then
-                    unitCost = CDbl(rd("CaseCost") / (rd("ItemsPerPack") * rd("PacksPerCase")))
-                End If
-                ' Existing stock counts as a single unused batch, so the quantity received and the
-                ' quantity remaining are equal.
-                cmdText = "Insert Into InventoryReceived (InventoryItemId, QtyReceived, QtyRemaining, UnitCost, UserId, SupplierId, TimeDateStamp) Values ("
-                cmdText = CStr(cmdText & rd("InventoryId") & ", " & rd("CurrentQuantityEstimate") & ", " & rd("CurrentQuantityEstimate") & ", " & unitCost & ", " & defaultUser & ", " & rd("SupplierId") & ", " & DatabaseRoutines.DateChar() & StandardDate(rd("TimeDateStamp")) & DatabaseRoutines.DateChar() & ")")
-                Await mAdo.SqlExecuteAsync(cmdText)
-            Loop
-
-            cmd.Dispose()
-            rd.Close()
-            conn.Close()
-            conn.Dispose()
+            cmd = Nothing
+            rd = Nothing
+            Try
+                conn.Open()
+                cmd = New SqlCommand(cmdText, conn)
+                rd = Await cmd.ExecuteReaderAsync
+                Dim unitCost As Double
+                Do While Await rd.ReadAsync()
+                    ' Reset for each row so one item's cost never carries over to the next.
+                    unitCost = 0
+                    ' Unit cost stays 0 unless pack, case and cost values are all positive. For
+                    ' example, a case cost of 24 with 6 items per pack and 4 packs per case gives 24 /
+                    ' (6 * 4) = 1.
+                    If Not IsDBNullStd(rd("ItemsPerPack")) AndAlso Not IsDBNullStd(rd("PacksPerCase")) AndAlso Not IsDBNullStd(rd("CaseCost")) AndAlso rd("ItemsPerPack") > 0 AndAlso rd("PacksPerCase") > 0 AndAlso rd("CaseCost") > 0 Then
+                        unitCost = CDbl(rd("CaseCost") / (rd("ItemsPerPack") * rd("PacksPerCase")))
+                    End If
+                    ' Existing stock counts as a single unused batch, so the quantity received and the
+                    ' quantity remaining are equal.
+                    cmdText = "Insert Into InventoryReceived (InventoryItemId, QtyReceived, QtyRemaining, UnitCost, UserId, SupplierId, TimeDateStamp) Values ("
+                    cmdText = CStr(cmdText & rd("InventoryId") & ", " & Convert.ToDouble(rd("CurrentQuantityEstimate")).ToString(CultureInfo.InvariantCulture) & ", " & Convert.ToDouble(rd("CurrentQuantityEstimate")).ToString(CultureInfo.InvariantCulture) & ", " & unitCost.ToString(CultureInfo.InvariantCulture) & ", " & defaultUser & ", " & If(IsDBNullStd(rd("SupplierId")), "NULL", CStr(rd("SupplierId"))) & ", " & DatabaseRoutines.DateChar() & StandardDate(rd("TimeDateStamp")) & DatabaseRoutines.DateChar() & ")")
+                    Await mAdo.SqlExecuteAsync(cmdText)
+                Loop
+            Finally
+                If cmd IsNot Nothing Then cmd.Dispose()
+                If rd IsNot Nothing Then rd.Close()
+                conn.Close()
+                conn.Dispose()
+            End Try
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
         End Try
