@@ -31,13 +31,13 @@ Partial Public Class DatabaseVersionCheck
             If Await DatabaseHelpers.ColumnExists("RemoteDisplayLog", "CustomerName") = False Then
                 Await DatabaseHelpers.AddVarCharField("RemoteDisplayLog", "CustomerName", 20)
 
-                Await mAdo.SqlExecuteAsync(sSql)
+                If sSql.Length > 0 Then Await mAdo.SqlExecuteAsync(sSql)
             End If
             ' Checked on its own so either column can be added when the other already exists.
             If Await DatabaseHelpers.ColumnExists("RemoteDisplayLog", "PhoneNumber") = False Then
                 Await DatabaseHelpers.AddVarCharField("RemoteDisplayLog", "PhoneNumber", 15)
 
-                Await mAdo.SqlExecuteAsync(sSql)
+                If sSql.Length > 0 Then Await mAdo.SqlExecuteAsync(sSql)
             End If
         Catch ex As Exception
             ' Logged and swallowed so the upgrade continues.
