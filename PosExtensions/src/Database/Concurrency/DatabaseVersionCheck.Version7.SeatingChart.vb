@@ -120,9 +120,10 @@ Partial Public Class DatabaseVersionCheck
             ' those values back.
             Await mAdo.SqlExecuteAsync("Update SeatingChartDetails Set ShowCaption = 0")
         Catch ex As Exception
-            ' The exception is logged and not rethrown, so the caller carries on as if the upgrade
-            ' finished, even if the layout is empty or partial.
+            ' The exception is logged and rethrown, so the caller does not treat the upgrade as
+            ' finished when the layout is empty or partial.
             ErrorLog.WriteErrorLog(ex)
+            Throw
         End Try
     End Function
 
