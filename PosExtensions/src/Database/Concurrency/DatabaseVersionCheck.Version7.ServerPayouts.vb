@@ -24,20 +24,24 @@ Namespace Database.Concurrency
                 ' not read back from the insert itself.
                 Const sqlSelect As String = "Select Top 1 PaidOutReasonId From PaidOutReasons Order By PaidOutReasonId Desc"
 
-                Dim connection = New SqlConnection(ConnectionString.ConnString(False))
-                connection.Open()
+                Using connection As New SqlConnection(ConnectionString.ConnString(False))
+                    connection.Open()
 
-                Dim command = New SqlCommand(sqlSelect, connection)
-                reader = Await command.ExecuteReaderAsync()
+                    Using command As New SqlCommand(sqlSelect, connection)
+                        reader = Await command.ExecuteReaderAsync()
+                        Using reader
 
-                Do While Await reader.ReadAsync()
-                    id = CInt(reader("PaidOutReasonId"))
-                Loop
+                            Do While Await reader.ReadAsync()
+                                id = CInt(reader("PaidOutReasonId"))
+                            Loop
 
-                command.Dispose()
-                reader.Close()
-                connection.Close()
-                connection.Dispose()
+                            command.Dispose()
+                            reader.Close()
+                            connection.Close()
+                            connection.Dispose()
+                        End Using
+                    End Using
+                End Using
 
                 ' This only updates an existing ServerGratuityPayoutReasonId row; if none exists,
                 ' the id is not recorded anywhere.
