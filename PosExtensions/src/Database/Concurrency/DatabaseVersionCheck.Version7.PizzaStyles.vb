@@ -28,18 +28,22 @@ Partial Public Class DatabaseVersionCheck
             sql = "Select Top 1 OptionalGroupId From OptionalGroups Order By OptionalGroupId Desc"
 
             sqlConnection = New SqlConnection(ConnString(False))
-            sqlConnection.Open()
-            sqlCommand = New SqlCommand(sql, sqlConnection)
-            sqlReader = Await sqlCommand.ExecuteReaderAsync
+            sqlCommand = Nothing
+            sqlReader = Nothing
+            Try
+                sqlConnection.Open()
+                sqlCommand = New SqlCommand(sql, sqlConnection)
+                sqlReader = Await sqlCommand.ExecuteReaderAsync
 
-            While Await sqlReader.ReadAsync()
-                optionalGroupId = CInt(sqlReader("OptionalGroupId"))
-            End While
-
-            sqlCommand.Dispose()
-            sqlReader.Close()
-            sqlConnection.Close()
-            sqlConnection.Dispose()
+                While Await sqlReader.ReadAsync()
+                    optionalGroupId = CInt(sqlReader("OptionalGroupId"))
+                End While
+            Finally
+                If sqlCommand IsNot Nothing Then sqlCommand.Dispose()
+                If sqlReader IsNot Nothing Then sqlReader.Close()
+                sqlConnection.Close()
+                sqlConnection.Dispose()
+            End Try
 
             ' If no group row was read, the id stays 0 and no options are copied.
             If optionalGroupId > 0 Then
@@ -62,18 +66,22 @@ Partial Public Class DatabaseVersionCheck
             sql = "Select Top 1 OptionalGroupId From OptionalGroups Order By OptionalGroupId Desc"
 
             sqlConnection = New SqlConnection(ConnString(False))
-            sqlConnection.Open()
-            sqlCommand = New SqlCommand(sql, sqlConnection)
-            sqlReader = Await sqlCommand.ExecuteReaderAsync
+            sqlCommand = Nothing
+            sqlReader = Nothing
+            Try
+                sqlConnection.Open()
+                sqlCommand = New SqlCommand(sql, sqlConnection)
+                sqlReader = Await sqlCommand.ExecuteReaderAsync
 
-            While Await sqlReader.ReadAsync()
-                optionalGroupId = CInt(sqlReader("OptionalGroupId"))
-            End While
-
-            sqlCommand.Dispose()
-            sqlReader.Close()
-            sqlConnection.Close()
-            sqlConnection.Dispose()
+                While Await sqlReader.ReadAsync()
+                    optionalGroupId = CInt(sqlReader("OptionalGroupId"))
+                End While
+            Finally
+                If sqlCommand IsNot Nothing Then sqlCommand.Dispose()
+                If sqlReader IsNot Nothing Then sqlReader.Close()
+                sqlConnection.Close()
+                sqlConnection.Dispose()
+            End Try
 
             If optionalGroupId > 0 Then
 
