@@ -44,7 +44,7 @@ Partial Public Class DatabaseVersionCheck
             'Get First Order Date
             Dim lst As New List(Of String)
             Dim lstCustomer As New List(Of Integer)
-            qry = "Select CustomerId, TimeDateStamp From Tickets"
+            qry = "Select CustomerId, TimeDateStamp From Tickets Order By Case When TimeDateStamp Is Null Then 1 Else 0 End, TimeDateStamp"
             Using cn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
                 cn.Open()
                 Using cmd As New SqlCommand(qry, cn)
@@ -88,24 +88,27 @@ Partial Public Class DatabaseVersionCheck
             qry &= "d.parent_object_id = t.object_id join sys.columns c on c.object_id = t.object_id "
             qry &= "and c.column_id = d.parent_column_id where t.name = @tableName and c.name = @columnName"
 
-            Dim cn = New SqlConnection(ConnectionString.ConnString(False))
-            cn.Open()
+            Using cn As New SqlConnection(ConnectionString.ConnString(False))
+                cn.Open()
 
-            Dim cmd = New SqlCommand(qry, cn)
-            ' A null name becomes empty, matches no row, and nothing is dropped.
-            cmd.Parameters.AddWithValue("@tableName", If(tableName, String.Empty))
-            cmd.Parameters.AddWithValue("@columnName", If(columnName, String.Empty))
-            Dim rs = Await cmd.ExecuteReaderAsync
-            ' SQL Server allows at most one default constraint per column, so at most one name is
-            ' expected.
-            While Await rs.ReadAsync
-                constraintName = rs(2).ToString()
-            End While
+                Using cmd As New SqlCommand(qry, cn)
+                    ' A null name becomes empty, matches no row, and nothing is dropped.
+                    cmd.Parameters.AddWithValue("@tableName", If(tableName, String.Empty))
+                    cmd.Parameters.AddWithValue("@columnName", If(columnName, String.Empty))
+                    Using rs = Await cmd.ExecuteReaderAsync
+                        ' SQL Server allows at most one default constraint per column, so at most one name is
+                        ' expected.
+                        While Await rs.ReadAsync
+                            constraintName = rs(2).ToString()
+                        End While
 
-            cmd.Dispose()
-            rs.Close()
-            cn.Close()
-            cn.Dispose()
+                        cmd.Dispose()
+                        rs.Close()
+                        cn.Close()
+                        cn.Dispose()
+                    End Using
+                End Using
+            End Using
             If Microsoft.VisualBasic.Strings.Len(constraintName) > 0 Then
                 ' Doubling "]" keeps each name inside its brackets.
                 qry = $"Alter Table [{tableName.Replace("]", "]]")}] Drop Constraint [{constraintName.Replace("]", "]]")}]"
