@@ -14,18 +14,21 @@ Partial Public Class DatabaseVersionCheck
         Try
             Dim locationSettingTypeId As Integer = 0
             Dim sql As String = "Select LocationSettingsTypeId From LocationSettingsTypes Where SettingTypeDesc = 'Hotel Interface'"
-            Dim conn As New SqlClient.SqlConnection(ConnString(False))
-            conn.Open()
-            Dim cmd As New SqlClient.SqlCommand(sql, conn)
-            Dim dr As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync()
-            ' If several rows match, the last one read wins; with no match the result stays 0.
-            While Await dr.ReadAsync()
-                locationSettingTypeId = CInt(dr("LocationSettingsTypeId"))
-            End While
-            cmd.Dispose()
-            dr.Close()
-            conn.Close()
-            conn.Dispose()
+            Using conn As New SqlClient.SqlConnection(ConnString(False))
+                conn.Open()
+                Using cmd As New SqlClient.SqlCommand(sql, conn)
+                    Using dr As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync()
+                        ' If several rows match, the last one read wins; with no match the result stays 0.
+                        While Await dr.ReadAsync()
+                            locationSettingTypeId = CInt(dr("LocationSettingsTypeId"))
+                        End While
+                        cmd.Dispose()
+                        dr.Close()
+                        conn.Close()
+                        conn.Dispose()
+                    End Using
+                End Using
+            End Using
             Return locationSettingTypeId
         Catch ex As Exception
             WriteErrorLog(ex)
@@ -39,17 +42,20 @@ Partial Public Class DatabaseVersionCheck
             Dim ticketId As Integer = 0
             ' Yields the highest ticket id, e.g. ids 3, 9, 12 give 12.
             Dim sql As String = "Select Top 1 TicketId From Tickets Order By TicketId Desc"
-            Dim conn As New SqlClient.SqlConnection(ConnString(False))
-            conn.Open()
-            Dim cmd As New SqlClient.SqlCommand(sql, conn)
-            Dim dr As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync()
-            While Await dr.ReadAsync()
-                ticketId = CInt(dr("TicketId"))
-            End While
-            cmd.Dispose()
-            dr.Close()
-            conn.Close()
-            conn.Dispose()
+            Using conn As New SqlClient.SqlConnection(ConnString(False))
+                conn.Open()
+                Using cmd As New SqlClient.SqlCommand(sql, conn)
+                    Using dr As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync()
+                        While Await dr.ReadAsync()
+                            ticketId = CInt(dr("TicketId"))
+                        End While
+                        cmd.Dispose()
+                        dr.Close()
+                        conn.Close()
+                        conn.Dispose()
+                    End Using
+                End Using
+            End Using
 
             ' If Tickets is empty, ticketId stays 0, so every bar tab with a positive TicketId is
             ' deleted.
