@@ -12,7 +12,7 @@ Partial Public Class DatabaseVersionCheck
     ''' version is below its threshold, so a database at version 60 runs every block from the top,
     ''' and one at 151 runs none. A version with no block of its own, such as 72, 85 or 118, adds no
     ''' step here. The single Try covers every block, so the first failure skips all later steps.
-    ''' The error is only logged and not rethrown, so the returned task still completes normally.
+    ''' The error is logged and then rethrown, so the returned task faults with it.
     ''' </summary>
     Private Async Function PreviousDbCheck(currentDatabaseVersion As Integer) As Task
         Try
@@ -295,6 +295,7 @@ Partial Public Class DatabaseVersionCheck
 
         Catch ex As Exception
             ex.WriteErrorLog
+            Throw
         End Try
     End Function
 
