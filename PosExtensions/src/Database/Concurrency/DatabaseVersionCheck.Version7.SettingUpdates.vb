@@ -15,19 +15,22 @@ Partial Public Class DatabaseVersionCheck
             ' b starts False, so if ticket button 5 has no row, the new delivery button is left
             ' enabled.
             Dim b As Boolean = False, sql As String = "Select [Disable] From uiTicketButtons Where ButtonId = 5"
-            Dim con As New SqlConnection(ConnectionString.ConnString(False))
-            con.Open()
-            Dim cmd As New SqlCommand(sql, con)
-            Dim dr As SqlDataReader = Await cmd.ExecuteReaderAsync
-            ' If several rows match, the last one read decides the flag.
-            While Await dr.ReadAsync
-                b = CBool(dr("Disable"))
-            End While
+            Using con As New SqlConnection(ConnectionString.ConnString(False))
+                con.Open()
+                Using cmd As New SqlCommand(sql, con)
+                    Using dr As SqlDataReader = Await cmd.ExecuteReaderAsync
+                        ' If several rows match, the last one read decides the flag.
+                        While Await dr.ReadAsync
+                            b = CBool(dr("Disable"))
+                        End While
 
-            cmd.Dispose()
-            dr.Close()
-            con.Close()
-            con.Dispose()
+                        cmd.Dispose()
+                        dr.Close()
+                        con.Close()
+                        con.Dispose()
+                    End Using
+                End Using
+            End Using
 
             ' In VB, CInt(True) is -1, so Math.Abs turns True into 1 and False into 0. This copies
             ' ticket button 5's Disable flag onto transaction button 1.
