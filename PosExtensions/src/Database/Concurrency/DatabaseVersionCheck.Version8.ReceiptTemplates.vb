@@ -39,12 +39,14 @@ Partial Public Class DatabaseVersionCheck
                 Dim imageBlob = ExtractResource("PosExtensions.receipt-logo.png")
                 sql = "Insert Into Images(ImageCategoryId,Image,ImageName,IsSynced) "
                 sql &= "Values(0, @Image,'Sample Receipt Logo', 0)"
-                Dim conn = New SqlClient.SqlConnection(ConnectionString.ConnString(False))
-                conn.Open()
-                Dim cmd = New SqlClient.SqlCommand(sql, conn)
-                cmd.Parameters.AddWithValue("@Image", imageBlob)
-                cmd.ExecuteNonQuery()
-                conn.Close()
+                Using conn = New SqlClient.SqlConnection(ConnectionString.ConnString(False))
+                    conn.Open()
+                    Using cmd = New SqlClient.SqlCommand(sql, conn)
+                        cmd.Parameters.AddWithValue("@Image", imageBlob)
+                        cmd.ExecuteNonQuery()
+                    End Using
+                    conn.Close()
+                End Using
 
             Catch ex As Exception
                 ErrorLog.WriteErrorLog(ex)
