@@ -86,11 +86,12 @@ Partial Public Class DatabaseVersionCheck
             Await DropConstraint("CustomerDetails", "PhoneNumberType")
 
             ' Every stored value must convert to Int. If one does not, the statement fails, the
-            ' column keeps its old type and the error is only logged.
+            ' column keeps its old type and the error is logged and passed on to the caller.
             Await mAdo.SqlExecuteAsync("Alter Table CustomerDetails Alter Column PhoneNumberType Int")
 
         Catch ex As Exception
             WriteErrorLog(ex)
+            Throw
         End Try
     End Function
 
