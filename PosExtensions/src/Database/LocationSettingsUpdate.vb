@@ -283,20 +283,23 @@ Public Class LocationSettingsUpdate
             ' identifiers cannot be parameters, and here it only ever comes from
             ' LocationSettingTableNameFromSettingType.
             Dim sql As String = "Select SettingId From " & tableName & " Where SettingKey = @SettingKey"
-            Dim conn As New SqlClient.SqlConnection(ConnString(False))
-            conn.Open()
-            Dim command As New SqlClient.SqlCommand(sql, conn)
-            command.Parameters.AddWithValue("@SettingKey", settingKey)
+            Using conn As New SqlClient.SqlConnection(ConnString(False))
+                conn.Open()
+                Using command As New SqlClient.SqlCommand(sql, conn)
+                    command.Parameters.AddWithValue("@SettingKey", settingKey)
 
-            Dim reader As SqlClient.SqlDataReader = Await command.ExecuteReaderAsync
+                    Using reader As SqlClient.SqlDataReader = Await command.ExecuteReaderAsync
 
-            ' HasRows has to be read before the reader is closed below.
-            Dim rowsExist = reader.HasRows
-            command.Dispose()
-            reader.Close()
-            conn.Close()
-            conn.Dispose()
-            Return rowsExist
+                        ' HasRows has to be read before the reader is closed below.
+                        Dim rowsExist = reader.HasRows
+                        command.Dispose()
+                        reader.Close()
+                        conn.Close()
+                        conn.Dispose()
+                        Return rowsExist
+                    End Using
+                End Using
+            End Using
 
         Catch ex As Exception
             WriteErrorLog(ex, "LocationSettingExists")
