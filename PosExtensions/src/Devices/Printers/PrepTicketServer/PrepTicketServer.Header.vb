@@ -77,7 +77,7 @@ Namespace Devices.Printers.PrepTicketServer
                 If prepPrinterSettings.RemotePrintHeaderTime Then ticketStr &= PrintRemoteHeaderFooter(Now.ToString("h:mm tt ddd d MMM", Globalization.CultureInfo.CurrentUICulture), lineFontstr, _prepPrinterDeviceSetting)
 
                 'print order notes
-                If oi.Notes IsNot Nothing AndAlso oi.Notes.Length > 0 Then
+                If oi.Notes IsNot Nothing AndAlso oi.Notes.Length > 0 AndAlso Len(Trim(oi.Notes)) = 0 Then
                     ticketStr &= PrintRemoteHeaderFooter(oi.Notes, lineFontstr, _prepPrinterDeviceSetting)
                 End If
 
