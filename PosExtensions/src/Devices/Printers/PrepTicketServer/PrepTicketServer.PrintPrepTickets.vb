@@ -231,17 +231,18 @@ Namespace Devices.Printers.PrepTicketServer
                 Next
 
                 'Save Prep Tickets
+                Dim _allSaved As Boolean = True
                 For cprinter = 1 To 12
                     ' One database row per printer that has a ticket, saved in printer order.
                     If prepTickets(cprinter) IsNot Nothing Then
-                        Await SavePrepTicket(prepTicketsDTO.OrderInfo.OrderId.GetValueOrDefault, prepTickets(cprinter), cprinter)
+                        If Not (Await SavePrepTicket(prepTicketsDTO.OrderInfo.OrderId.GetValueOrDefault, prepTickets(cprinter), cprinter)) Then _allSaved = False
                     End If
                 Next
 
                 'Save labels
                 If prepTicketsDTO.OrderInfo.OrderType.PrintLabels Then Await _labelPrint.SaveLabels(prepTicketsDTO.OrderInfo, prepTicketsDTO.LabelPrinterSettings, prepTicketsDTO.LabelPrinterDeviceSettings, _prepPrinterOrderItemsForLabels)
 
-                Return True
+                Return _allSaved
 
             Catch ex As Exception
                 ErrorLog.WriteErrorLog(ex)
