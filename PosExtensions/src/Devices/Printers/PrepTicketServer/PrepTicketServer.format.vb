@@ -64,6 +64,7 @@ Namespace Devices.Printers.PrepTicketServer
                     ' The line is twelve dashes and the feed line is 22 spaces; both end in LF.
                     If prepPrinterSettings.RemotePrinterMenuItemLine Then returnString &= "------------" & ChrW(10)
                     If prepPrinterSettings.RemotePrinterMenuItemLineFeed Then returnString &= "                      " & ChrW(10)
+                    returnString &= ChrW(27) & "!" & ChrW(0)
                     returnString &= ChrW(29) & "b" & ChrW(0)
                     returnString &= ChrW(27) & "E" & ChrW(0)
                     returnString &= ChrW(27) & "G" & ChrW(0)
