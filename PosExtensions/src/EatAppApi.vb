@@ -35,7 +35,7 @@ Public Class EatAppApi
 
     Public Function GetCurrentPacificTimeAsEpoch() As Long
         Dim dt As DateTime = GetCurrentPacificTime()
-        Dim epoch As Long = ConvertToEpochTime(dt)
+        Dim epoch As Long = ConvertToEpochTime(DateTime.Now)
         Return epoch
     End Function
 
@@ -67,12 +67,13 @@ Public Class EatAppApi
                 client.DefaultRequestHeaders.Authorization = New AuthenticationHeaderValue("Bearer", apiKey)
                 Dim jsonContent As New StringContent(ticketPostPayload, Encoding.UTF8, "application/json")
                 Dim response As HttpResponseMessage = Await client.PostAsync(getUrl, jsonContent)
-                ' A non-success status does not throw, so rejected replies are only printed and
-                ' never reach the error log.
+                ' A non-success status does not throw by itself, so rejected replies are printed
+                ' and then raised here so they reach the error log.
                 If response.IsSuccessStatusCode Then
                     Console.WriteLine(Await response.Content.ReadAsStringAsync())
                 Else
                     Console.WriteLine(Await response.Content.ReadAsStringAsync())
+                    response.EnsureSuccessStatusCode()
                 End If
             End Using
         Catch ex As Exception
