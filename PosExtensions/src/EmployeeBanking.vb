@@ -144,71 +144,72 @@ Public Class EmployeeBanking
             ' Open means not voided, not end-shifted and not archived. DrawerReset is not filtered
             ' here, unlike the total.
             sql = "Select * From ServerDeposits Where (Void = 0) And (EndShift = 0) And (Archived = 0)"
-            Dim _connection As New SqlConnection(ConnectionString.ConnString(False))
-            _connection.Open()
-            Dim _cmd As New SqlCommand(sql, _connection)
-            dr = Await _cmd.ExecuteReaderAsync()
-            Do While Await dr.ReadAsync()
-                DepositInfo = New EmployeeBankDepositInfo
-                With DepositInfo
-                    .IsDriverDeposit = False
-                    .DepositTypeText = "SERVER DEPOSIT"
-                    .ServerDepositId = DbHelpers.IntOrDefault(dr("ServerDepositId"), 0)
-                    .UserId = DbHelpers.IntOrDefault(dr("UserId"), 0)
-                    .UserInfo = Await _userAndPermissionsClasses.UserById(.UserId)
-                    ' A missing terminal or drawer defaults to 1, not 0.
-                    .PosStationId = DbHelpers.IntOrDefault(dr("TerminalId"), 1)
-                    .CashDrawerId = DbHelpers.IntOrDefault(dr("CashDrawerId"), 1)
-                    .Archived = DbHelpers.BoolOrDefault(dr("Archived"), False)
-                    .DrawerReset = DbHelpers.BoolOrDefault(dr("DrawerReset"), False)
-                    .Amount = DbHelpers.DoubleOrDefault(dr("Amount"), 0)
-                    .Void = DbHelpers.BoolOrDefault(dr("Void"), False)
-                    ' A missing timestamp shows as the time of listing.
-                    .TimeDateStamp = DbHelpers.DateOrDefault(dr("TimeDateStamp"), Now)
-                    .TimeDateStampText = .TimeDateStamp.ToShortDateString() & " " & Format(.TimeDateStamp, "h:mm tt")
-                    .EndShift = DbHelpers.BoolOrDefault(dr("EndShift"), False)
-                    .IconPathData = XamlPathDineInIcon
-                    ' A new Guid on every call, so it identifies an item only within one returned
-                    ' list.
-                    .DepositGuid = Guid.NewGuid.ToString
-                End With
-                depositsListResult.Add(DepositInfo)
-            Loop
-            ' The reader must be closed before a second command runs on the same connection. By
-            ' default a connection allows only one open reader.
-            dr.Close()
-            sql = "Select * From DriverDeposits Where (Void = 0) And (EndShift = 0) And (Archived = 0)"
-            _cmd = New SqlCommand(sql, _connection)
-            dr = Await _cmd.ExecuteReaderAsync
-            Do While Await dr.ReadAsync()
-                DepositInfo = New EmployeeBankDepositInfo
-                With DepositInfo
-                    .IsDriverDeposit = True
-                    .DepositTypeText = "DRIVER DEPOSIT"
-                    ' The driver key goes into ServerDepositId. IsDriverDeposit tells VoidDeposit
-                    ' which table the id belongs to.
-                    .ServerDepositId = DbHelpers.IntOrDefault(dr("DriverDepositID"), 0)
-                    .UserId = DbHelpers.IntOrDefault(dr("UserId"), 0)
-                    .UserInfo = Await _userAndPermissionsClasses.UserById(.UserId)
-                    .PosStationId = DbHelpers.IntOrDefault(dr("TerminalId"), 1)
-                    .CashDrawerId = DbHelpers.IntOrDefault(dr("CashDrawerId"), 1)
-                    .Archived = DbHelpers.BoolOrDefault(dr("Archived"), False)
-                    .DrawerReset = DbHelpers.BoolOrDefault(dr("DrawerReset"), False)
-                    .Amount = DbHelpers.DoubleOrDefault(dr("Amount"), 0)
-                    .Void = DbHelpers.BoolOrDefault(dr("Void"), False)
-                    .TimeDateStamp = DbHelpers.DateOrDefault(dr("TimeDateStamp"), Now)
-                    .TimeDateStampText = .TimeDateStamp.ToShortDateString() & " " & Format(.TimeDateStamp, "h:mm tt")
-                    .EndShift = DbHelpers.BoolOrDefault(dr("EndShift"), False)
-                    .IconPathData = XamlPathDeliveryIcon
-                    .DepositGuid = Guid.NewGuid.ToString
-                End With
-                depositsListResult.Add(DepositInfo)
-            Loop
-            _cmd.Dispose()
-            dr.Close()
-            _connection.Close()
-            _connection.Dispose()
-            Return depositsListResult
+            Using _connection As New SqlConnection(ConnectionString.ConnString(False))
+                _connection.Open()
+                Dim _cmd As New SqlCommand(sql, _connection)
+                dr = Await _cmd.ExecuteReaderAsync()
+                Do While Await dr.ReadAsync()
+                    DepositInfo = New EmployeeBankDepositInfo
+                    With DepositInfo
+                        .IsDriverDeposit = False
+                        .DepositTypeText = "SERVER DEPOSIT"
+                        .ServerDepositId = DbHelpers.IntOrDefault(dr("ServerDepositId"), 0)
+                        .UserId = DbHelpers.IntOrDefault(dr("UserId"), 0)
+                        .UserInfo = Await _userAndPermissionsClasses.UserById(.UserId)
+                        ' A missing terminal or drawer defaults to 1, not 0.
+                        .PosStationId = DbHelpers.IntOrDefault(dr("TerminalId"), 1)
+                        .CashDrawerId = DbHelpers.IntOrDefault(dr("CashDrawerId"), 1)
+                        .Archived = DbHelpers.BoolOrDefault(dr("Archived"), False)
+                        .DrawerReset = DbHelpers.BoolOrDefault(dr("DrawerReset"), False)
+                        .Amount = DbHelpers.DoubleOrDefault(dr("Amount"), 0)
+                        .Void = DbHelpers.BoolOrDefault(dr("Void"), False)
+                        ' A missing timestamp shows as the time of listing.
+                        .TimeDateStamp = DbHelpers.DateOrDefault(dr("TimeDateStamp"), Now)
+                        .TimeDateStampText = .TimeDateStamp.ToShortDateString() & " " & Format(.TimeDateStamp, "h:mm tt")
+                        .EndShift = DbHelpers.BoolOrDefault(dr("EndShift"), False)
+                        .IconPathData = XamlPathDineInIcon
+                        ' A new Guid on every call, so it identifies an item only within one returned
+                        ' list.
+                        .DepositGuid = Guid.NewGuid.ToString
+                    End With
+                    depositsListResult.Add(DepositInfo)
+                Loop
+                ' The reader must be closed before a second command runs on the same connection. By
+                ' default a connection allows only one open reader.
+                dr.Close()
+                sql = "Select * From DriverDeposits Where (Void = 0) And (EndShift = 0) And (Archived = 0)"
+                _cmd = New SqlCommand(sql, _connection)
+                dr = Await _cmd.ExecuteReaderAsync
+                Do While Await dr.ReadAsync()
+                    DepositInfo = New EmployeeBankDepositInfo
+                    With DepositInfo
+                        .IsDriverDeposit = True
+                        .DepositTypeText = "DRIVER DEPOSIT"
+                        ' The driver key goes into ServerDepositId. IsDriverDeposit tells VoidDeposit
+                        ' which table the id belongs to.
+                        .ServerDepositId = DbHelpers.IntOrDefault(dr("DriverDepositID"), 0)
+                        .UserId = DbHelpers.IntOrDefault(dr("UserId"), 0)
+                        .UserInfo = Await _userAndPermissionsClasses.UserById(.UserId)
+                        .PosStationId = DbHelpers.IntOrDefault(dr("TerminalId"), 1)
+                        .CashDrawerId = DbHelpers.IntOrDefault(dr("CashDrawerId"), 1)
+                        .Archived = DbHelpers.BoolOrDefault(dr("Archived"), False)
+                        .DrawerReset = DbHelpers.BoolOrDefault(dr("DrawerReset"), False)
+                        .Amount = DbHelpers.DoubleOrDefault(dr("Amount"), 0)
+                        .Void = DbHelpers.BoolOrDefault(dr("Void"), False)
+                        .TimeDateStamp = DbHelpers.DateOrDefault(dr("TimeDateStamp"), Now)
+                        .TimeDateStampText = .TimeDateStamp.ToShortDateString() & " " & Format(.TimeDateStamp, "h:mm tt")
+                        .EndShift = DbHelpers.BoolOrDefault(dr("EndShift"), False)
+                        .IconPathData = XamlPathDeliveryIcon
+                        .DepositGuid = Guid.NewGuid.ToString
+                    End With
+                    depositsListResult.Add(DepositInfo)
+                Loop
+                _cmd.Dispose()
+                dr.Close()
+                _connection.Close()
+                _connection.Dispose()
+                Return depositsListResult
+            End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
             Return Nothing
@@ -233,21 +234,22 @@ Public Class EmployeeBanking
             If IsDriver = True Then
                 sql = sql.Replace("Server", "Driver")
             End If
-            Dim _connection As New SqlConnection(ConnectionString.ConnString(False))
-            _connection.Open()
-            Dim _cmd As New SqlCommand(sql, _connection)
-            dr = Await _cmd.ExecuteReaderAsync()
-            Do While Await dr.ReadAsync()
-                ' The aggregate returns one row. Sum yields NULL when nothing matches, which maps
-                ' to 0 here. A 0 result therefore means either "no deposits" or an error.
-                DepositsTotal = DbHelpers.DoubleOrDefault(dr("SumOfDeposits"), 0)
-            Loop
-            dr.Close()
-            _cmd.Dispose()
-            dr.Close()
-            _connection.Close()
-            _connection.Dispose()
-            Return DepositsTotal
+            Using _connection As New SqlConnection(ConnectionString.ConnString(False))
+                _connection.Open()
+                Dim _cmd As New SqlCommand(sql, _connection)
+                dr = Await _cmd.ExecuteReaderAsync()
+                Do While Await dr.ReadAsync()
+                    ' The aggregate returns one row. Sum yields NULL when nothing matches, which maps
+                    ' to 0 here. A 0 result therefore means either "no deposits" or an error.
+                    DepositsTotal = DbHelpers.DoubleOrDefault(dr("SumOfDeposits"), 0)
+                Loop
+                dr.Close()
+                _cmd.Dispose()
+                dr.Close()
+                _connection.Close()
+                _connection.Dispose()
+                Return DepositsTotal
+            End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
             Return 0
@@ -287,70 +289,71 @@ Public Class EmployeeBanking
             If vatTax = True Then
                 sql = sql.Replace("+Tickets.Tax1+Tickets.Tax2+Tickets.Tax3", String.Empty)
             End If
-            Dim _connection As New SqlConnection(ConnectionString.ConnString(False))
-            _connection.Open()
-            Dim _cmd As New SqlCommand(sql, _connection)
-            dr = Await _cmd.ExecuteReaderAsync()
-            Do While Await dr.ReadAsync()
-                EmployeeBankingInfo = New EmployeeBankingInfo
-                With EmployeeBankingInfo
-                    .User = Await _userAndPermissionsClasses.UserById(dr("UserId"))
-                    Dim serverLiabilityReport As New ServerLiabilityReport(miniReportHeaderText)
-                    .LiabilityReport = Await serverLiabilityReport.ServerLiabilityReportInfo(dr("UserId"))
-                    .IconPathData = XamlPathDineInIcon
-                    .EmployeeTypeText = Await _translations.TranStr(Enums.eScreenID.GlobalTran, "SERVER")
-                    .IsDriver = False
-                    .UserGuid = Guid.NewGuid.ToString
-                    .DeliveryFieldsVisible = False
-                    ' For example, a prefix of "Max" and a liability of 12.5 give "Max $12.50",
-                    ' using the current culture's currency format.
-                    .MaximumDepositAmountText = maximumDepositAmountText & " " & FormatCurrency(.LiabilityReport.Liability).ToString()
-                End With
-                EmployeeBank.Add(EmployeeBankingInfo)
-            Loop
-            ' This closes the first reader so the driver query can use the same connection.
-            dr.Close()
-            sql = "Select Deliveries.UserId "
-            sql = sql & "From  ((Deliveries INNER JOIN Users ON Deliveries.UserId = Users.UserId) INNER JOIN Tickets ON Deliveries.TicketId = Tickets.TicketId) INNER JOIN PermissionMapping ON Users.UserId = PermissionMapping.UserId "
-            sql = sql & "Where Tickets.Void=0 AND Tickets.Archived=0 AND Deliveries.Void=0 "
-            sql = sql & "And Deliveries.Archived=0"
-            If driverPermissionId > 0 Then
-                sql = sql & " And PermissionMapping.PermissionId = " & driverPermissionId.ToString
-            End If
-            ' A user who has both tickets and deliveries appears twice, once as a server and once
-            ' as a driver.
-            sql = sql & " GROUP BY Deliveries.UserId"
-            If vatTax = True Then
-                sql = sql.Replace("+Tickets.Tax1+Tickets.Tax2+Tickets.Tax3", String.Empty)
-            End If
-            _cmd = New SqlCommand(sql, _connection)
-            dr = Await _cmd.ExecuteReaderAsync()
-            Do While Await dr.ReadAsync()
-                EmployeeBankingInfo = New EmployeeBankingInfo
-                With EmployeeBankingInfo
-                    .User = Await _userAndPermissionsClasses.UserById(dr("UserId"))
-                    Dim driverLiabilityReport As New DriverLiabilityReport
-                    .LiabilityReport = Await driverLiabilityReport.DriverLiabilityReportInfo(dr("UserId"), vatTax, miniReportHeaderText)
-                    .IconPathData = XamlPathDeliveryIcon
-                    .EmployeeTypeText = Await _translations.TranStr(Enums.eScreenID.GlobalTran, "DRIVER")
-                    .IsDriver = True
-                    .UserGuid = Guid.NewGuid.ToString
-                    .DeliveryFieldsVisible = False
-                    .MaximumDepositAmountText = maximumDepositAmountText & " " & FormatCurrency(.LiabilityReport.Liability).ToString()
-                End With
-                EmployeeBank.Add(EmployeeBankingInfo)
-            Loop
-            ' The sort runs after both loops, so servers and drivers are mixed together by last
-            ' name. List.Sort is not stable, so the order of equal last names is not fixed.
-            EmployeeBank.Sort(Function(x, y) x.User.LastName.CompareTo(y.User.LastName))
-            For Each EmployeeBankingInfo In EmployeeBank
-                EmployeeBankingFinalList.Add(EmployeeBankingInfo)
-            Next
-            _cmd.Dispose()
-            dr.Close()
-            _connection.Close()
-            _connection.Dispose()
-            Return EmployeeBankingFinalList
+            Using _connection As New SqlConnection(ConnectionString.ConnString(False))
+                _connection.Open()
+                Dim _cmd As New SqlCommand(sql, _connection)
+                dr = Await _cmd.ExecuteReaderAsync()
+                Do While Await dr.ReadAsync()
+                    EmployeeBankingInfo = New EmployeeBankingInfo
+                    With EmployeeBankingInfo
+                        .User = Await _userAndPermissionsClasses.UserById(dr("UserId"))
+                        Dim serverLiabilityReport As New ServerLiabilityReport(miniReportHeaderText)
+                        .LiabilityReport = Await serverLiabilityReport.ServerLiabilityReportInfo(dr("UserId"))
+                        .IconPathData = XamlPathDineInIcon
+                        .EmployeeTypeText = Await _translations.TranStr(Enums.eScreenID.GlobalTran, "SERVER")
+                        .IsDriver = False
+                        .UserGuid = Guid.NewGuid.ToString
+                        .DeliveryFieldsVisible = False
+                        ' For example, a prefix of "Max" and a liability of 12.5 give "Max $12.50",
+                        ' using the current culture's currency format.
+                        .MaximumDepositAmountText = maximumDepositAmountText & " " & FormatCurrency(.LiabilityReport.Liability).ToString()
+                    End With
+                    EmployeeBank.Add(EmployeeBankingInfo)
+                Loop
+                ' This closes the first reader so the driver query can use the same connection.
+                dr.Close()
+                sql = "Select Deliveries.UserId "
+                sql = sql & "From  ((Deliveries INNER JOIN Users ON Deliveries.UserId = Users.UserId) INNER JOIN Tickets ON Deliveries.TicketId = Tickets.TicketId) INNER JOIN PermissionMapping ON Users.UserId = PermissionMapping.UserId "
+                sql = sql & "Where Tickets.Void=0 AND Tickets.Archived=0 AND Deliveries.Void=0 "
+                sql = sql & "And Deliveries.Archived=0"
+                If driverPermissionId > 0 Then
+                    sql = sql & " And PermissionMapping.PermissionId = " & driverPermissionId.ToString
+                End If
+                ' A user who has both tickets and deliveries appears twice, once as a server and once
+                ' as a driver.
+                sql = sql & " GROUP BY Deliveries.UserId"
+                If vatTax = True Then
+                    sql = sql.Replace("+Tickets.Tax1+Tickets.Tax2+Tickets.Tax3", String.Empty)
+                End If
+                _cmd = New SqlCommand(sql, _connection)
+                dr = Await _cmd.ExecuteReaderAsync()
+                Do While Await dr.ReadAsync()
+                    EmployeeBankingInfo = New EmployeeBankingInfo
+                    With EmployeeBankingInfo
+                        .User = Await _userAndPermissionsClasses.UserById(dr("UserId"))
+                        Dim driverLiabilityReport As New DriverLiabilityReport
+                        .LiabilityReport = Await driverLiabilityReport.DriverLiabilityReportInfo(dr("UserId"), vatTax, miniReportHeaderText)
+                        .IconPathData = XamlPathDeliveryIcon
+                        .EmployeeTypeText = Await _translations.TranStr(Enums.eScreenID.GlobalTran, "DRIVER")
+                        .IsDriver = True
+                        .UserGuid = Guid.NewGuid.ToString
+                        .DeliveryFieldsVisible = False
+                        .MaximumDepositAmountText = maximumDepositAmountText & " " & FormatCurrency(.LiabilityReport.Liability).ToString()
+                    End With
+                    EmployeeBank.Add(EmployeeBankingInfo)
+                Loop
+                ' The sort runs after both loops, so servers and drivers are mixed together by last
+                ' name. List.Sort is not stable, so the order of equal last names is not fixed.
+                EmployeeBank.Sort(Function(x, y) x.User.LastName.CompareTo(y.User.LastName))
+                For Each EmployeeBankingInfo In EmployeeBank
+                    EmployeeBankingFinalList.Add(EmployeeBankingInfo)
+                Next
+                _cmd.Dispose()
+                dr.Close()
+                _connection.Close()
+                _connection.Dispose()
+                Return EmployeeBankingFinalList
+            End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
             Return Nothing
@@ -368,41 +371,42 @@ Public Class EmployeeBanking
             Dim EndShiftInfo As EndShiftLogInfo
             Dim endShiftLogsListResult As New List(Of EndShiftLogInfo)
             sql = "Select * From EndShiftLog Where (Archived = 0)"
-            Dim _connection As New SqlConnection(ConnectionString.ConnString(False))
-            _connection.Open()
-            Dim _cmd As New SqlCommand(sql, _connection)
-            dr = Await _cmd.ExecuteReaderAsync()
-            Do While Await dr.ReadAsync()
-                EndShiftInfo = New EndShiftLogInfo
-                With EndShiftInfo
-                    ' These are direct casts from the reader. A NULL in any column throws, and the
-                    ' method then returns Nothing.
-                    .EndShiftLogID = dr("EndShiftLogID")
-                    .Archived = dr("Archived")
-                    .IsDriver = dr("IsDriver")
-                    .IconPathData = If(.IsDriver = True, XamlPathDeliveryIcon, XamlPathDineInIcon)
+            Using _connection As New SqlConnection(ConnectionString.ConnString(False))
+                _connection.Open()
+                Dim _cmd As New SqlCommand(sql, _connection)
+                dr = Await _cmd.ExecuteReaderAsync()
+                Do While Await dr.ReadAsync()
+                    EndShiftInfo = New EndShiftLogInfo
                     With EndShiftInfo
-                        Dim employeeTypeScreen As String = If(.IsDriver, Await _translations.TranStr(Enums.eScreenID.GlobalTran, "DRIVER"), Await _translations.TranStr(Enums.eScreenID.GlobalTran, "SERVER"))
-                        .EmployeeTypeText = employeeTypeScreen
+                        ' These are direct casts from the reader. A NULL in any column throws, and the
+                        ' method then returns Nothing.
+                        .EndShiftLogID = dr("EndShiftLogID")
+                        .Archived = dr("Archived")
+                        .IsDriver = dr("IsDriver")
+                        .IconPathData = If(.IsDriver = True, XamlPathDeliveryIcon, XamlPathDineInIcon)
+                        With EndShiftInfo
+                            Dim employeeTypeScreen As String = If(.IsDriver, Await _translations.TranStr(Enums.eScreenID.GlobalTran, "DRIVER"), Await _translations.TranStr(Enums.eScreenID.GlobalTran, "SERVER"))
+                            .EmployeeTypeText = employeeTypeScreen
+                        End With
+                        .ManagerID = dr("ManagerID")
+                        .TextReport = dr("TextReport")
+                        .TimeDateStamp = dr("TimeDateStamp")
+                        .UserId = dr("UserId")
+                        .UserNameText = Await MiscUtilities.UserFullNameFirstLast(dr("UserId"))
+                        .ManagerNameText = Await MiscUtilities.UserFullNameFirstLast(dr("ManagerID"))
+                        ' Uses a two-digit hour ("hh"), while deposit lists use "h".
+                        EndShiftInfo.TimeDateStampText = CDate(dr("TimeDateStamp")).ToShortDateString() & " " & Format(dr("TimeDateStamp"), "hh:mm tt")
+                        .PosStationId = dr("TerminalId")
+                        .CashDrawerId = dr("CashDrawerId")
                     End With
-                    .ManagerID = dr("ManagerID")
-                    .TextReport = dr("TextReport")
-                    .TimeDateStamp = dr("TimeDateStamp")
-                    .UserId = dr("UserId")
-                    .UserNameText = Await MiscUtilities.UserFullNameFirstLast(dr("UserId"))
-                    .ManagerNameText = Await MiscUtilities.UserFullNameFirstLast(dr("ManagerID"))
-                    ' Uses a two-digit hour ("hh"), while deposit lists use "h".
-                    EndShiftInfo.TimeDateStampText = CDate(dr("TimeDateStamp")).ToShortDateString() & " " & Format(dr("TimeDateStamp"), "hh:mm tt")
-                    .PosStationId = dr("TerminalId")
-                    .CashDrawerId = dr("CashDrawerId")
-                End With
-                endShiftLogsListResult.Add(EndShiftInfo)
-            Loop
-            _cmd.Dispose()
-            dr.Close()
-            _connection.Close()
-            _connection.Dispose()
-            Return endShiftLogsListResult
+                    endShiftLogsListResult.Add(EndShiftInfo)
+                Loop
+                _cmd.Dispose()
+                dr.Close()
+                _connection.Close()
+                _connection.Dispose()
+                Return endShiftLogsListResult
+            End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
             Return Nothing
