@@ -52,36 +52,39 @@ Public Class EmployeeSchedule
             ' Rows come out in ScheduleId order, which may differ from start-time order.
             sql = sql & " Order By ScheduleId"
 
-            Dim connection As New SqlConnection(ConnectionString.ConnString(False))
-            connection.Open()
+            Using connection As New SqlConnection(ConnectionString.ConnString(False))
+                connection.Open()
 
 
 
-            Dim command As New SqlCommand(sql, connection)
-            Dim schedReader As SqlDataReader = Await command.ExecuteReaderAsync
+                Using command As New SqlCommand(sql, connection)
+                    Using schedReader As SqlDataReader = Await command.ExecuteReaderAsync
 
 
-            If schedReader.HasRows Then
-                Do While Await schedReader.ReadAsync
-                    textLine = "  " & Strings.FormatDateTime(schedReader("StartTime"), DateFormat.ShortDate) & "  " &
-                               Convert.ToString(schedReader("Permission")) & vbCrLf &
-                               "  " & Strings.Format(schedReader("StartTime"), "h:mm tt") & " - " &
-                               Strings.Format(schedReader("EndTime"), "h:mm tt") & "   " &
-                               Strings.FormatNumber(CDbl(schedReader("duration")) / 60, 2) & " Hrs" &
-                               vbCrLf & vbCrLf
+                        If schedReader.HasRows Then
+                            Do While Await schedReader.ReadAsync
+                                textLine = "  " & Strings.FormatDateTime(schedReader("StartTime"), DateFormat.ShortDate) & "  " &
+                                           Convert.ToString(schedReader("Permission")) & vbCrLf &
+                                           "  " & Strings.Format(schedReader("StartTime"), "h:mm tt") & " - " &
+                                           Strings.Format(schedReader("EndTime"), "h:mm tt") & "   " &
+                                           Strings.FormatNumber(CDbl(schedReader("duration")) / 60, 2) & " " & hoursLabel &
+                                           vbCrLf & vbCrLf
 
-                    printString = printString & textLine
-                    ' The total is kept in minutes and converted only in the footer. For example,
-                    ' 480 + 510 = 990 minutes prints as 16.50.
-                    totalHours = totalHours + Convert.ToDouble(schedReader("duration"))
-                Loop
-            End If
+                                printString = printString & textLine
+                                ' The total is kept in minutes and converted only in the footer. For example,
+                                ' 480 + 510 = 990 minutes prints as 16.50.
+                                totalHours = totalHours + Convert.ToDouble(schedReader("duration"))
+                            Loop
+                        End If
 
 
-            command.Dispose()
-            schedReader.Close()
-            connection.Close()
-            connection.Dispose()
+                        command.Dispose()
+                        schedReader.Close()
+                        connection.Close()
+                        connection.Dispose()
+                    End Using
+                End Using
+            End Using
 
 
             ' This footer is added even when no rows matched, and then shows 0.00.
@@ -145,45 +148,48 @@ Public Class EmployeeSchedule
                                       Chr(13)
             totalHoursWorkedString += MiniReportFormat.DashedLineRpt() & Chr(13) & Chr(13)
 
-            Dim connection As New SqlConnection(ConnectionString.ConnString(False))
-            connection.Open()
-            Dim command As New SqlCommand(strSql, connection)
-            Dim scheduleReader As SqlDataReader = Await command.ExecuteReaderAsync()
-            Dim nextLine = String.Empty
-            ' HasRows is captured here because the reader is closed before the footer decision is
-            ' made.
-            Dim hasRows = scheduleReader.HasRows
-            If hasRows Then
-                Do While Await scheduleReader.ReadAsync
-                    Dim startDateWithDayString = FormatDateTime(scheduleReader("StartTime"), DateFormat.ShortDate)
-                    Dim date1 = (DbHelpers.DateOrDefault(scheduleReader("StartTime"), Now))
-                    ' The weekday abbreviation follows the current culture.
-                    Dim shortDateTimeString = New DateTime(date1.Year, date1.Month, date1.Day).ToString("ddd")
-                    nextLine = "  " & shortDateTimeString & " " & startDateWithDayString & "  " &
-                               Convert.ToString(scheduleReader("Permission")) & vbCrLf &
-                               "  " & Strings.Format(scheduleReader("StartTime"), "h:mm tt") & " - " &
-                               Strings.Format(scheduleReader("EndTime"), "h:mm tt") & "   " &
-                               Strings.FormatNumber(CDbl(scheduleReader("duration")) / 60, 2) & " Hrs" &
-                               vbCrLf & vbCrLf
-                    totalHoursWorkedString += nextLine
-                    totalHoursWorked += Convert.ToDouble(scheduleReader("duration"))
-                Loop
-            Else
-                totalHoursWorkedString += Chr(13) & "               " & Await _translations.TranStr(eScreenID.General, "NOT SCHEDULED") & Chr(13) & Chr(10)
-            End If
+            Using connection As New SqlConnection(ConnectionString.ConnString(False))
+                connection.Open()
+                Using command As New SqlCommand(strSql, connection)
+                    Using scheduleReader As SqlDataReader = Await command.ExecuteReaderAsync()
+                        Dim nextLine = String.Empty
+                        ' HasRows is captured here because the reader is closed before the footer decision is
+                        ' made.
+                        Dim hasRows = scheduleReader.HasRows
+                        If hasRows Then
+                            Do While Await scheduleReader.ReadAsync
+                                Dim startDateWithDayString = FormatDateTime(scheduleReader("StartTime"), DateFormat.ShortDate)
+                                Dim date1 = (DbHelpers.DateOrDefault(scheduleReader("StartTime"), Now))
+                                ' The weekday abbreviation follows the current culture.
+                                Dim shortDateTimeString = New DateTime(date1.Year, date1.Month, date1.Day).ToString("ddd")
+                                nextLine = "  " & shortDateTimeString & " " & startDateWithDayString & "  " &
+                                           Convert.ToString(scheduleReader("Permission")) & vbCrLf &
+                                           "  " & Strings.Format(scheduleReader("StartTime"), "h:mm tt") & " - " &
+                                           Strings.Format(scheduleReader("EndTime"), "h:mm tt") & "   " &
+                                           Strings.FormatNumber(CDbl(scheduleReader("duration")) / 60, 2) & " Hrs" &
+                                           vbCrLf & vbCrLf
+                                totalHoursWorkedString += nextLine
+                                totalHoursWorked += Convert.ToDouble(scheduleReader("duration"))
+                            Loop
+                        Else
+                            totalHoursWorkedString += Chr(13) & "               " & Await _translations.TranStr(eScreenID.General, "NOT SCHEDULED") & Chr(13) & Chr(10)
+                        End If
 
-            command.Dispose()
-            scheduleReader.Close()
-            connection.Close()
-            connection.Dispose()
+                        command.Dispose()
+                        scheduleReader.Close()
+                        connection.Close()
+                        connection.Dispose()
 
-            ' The total footer appears only when rows existed, so "NOT SCHEDULED" is never
-            ' followed by a zero total.
-            If hasRows Then
-                totalHoursWorkedString += MiniReportFormat.DashedLineRpt() & Chr(13) & Chr(10)
-                totalHoursWorkedString += MiniReportFormat.CenterLineRpt("TOTAL HOURS " & Strings.FormatNumber(totalHoursWorked / 60, 2),
-                                                                          40)
-            End If
+                        ' The total footer appears only when rows existed, so "NOT SCHEDULED" is never
+                        ' followed by a zero total.
+                        If hasRows Then
+                            totalHoursWorkedString += MiniReportFormat.DashedLineRpt() & Chr(13) & Chr(10)
+                            totalHoursWorkedString += MiniReportFormat.CenterLineRpt("TOTAL HOURS " & Strings.FormatNumber(totalHoursWorked / 60, 2),
+                                                                                      40)
+                        End If
+                    End Using
+                End Using
+            End Using
 
             totalHoursWorkedString += Chr(13) & Chr(13) & Chr(10)
 
@@ -206,17 +212,20 @@ Public Class EmployeeSchedule
             ' TOP 1 is enough because only the existence of a row matters.
             Dim strSql = "Select Top 1 ScheduleId From Schedule Where ShiftId = " & shiftId
 
-            Dim connection As New SqlConnection(ConnectionString.ConnString(False))
-            connection.Open()
-            Dim command As New SqlCommand(strSql, connection)
-            Dim reader As SqlDataReader = Await command.ExecuteReaderAsync()
+            Using connection As New SqlConnection(ConnectionString.ConnString(False))
+                connection.Open()
+                Using command As New SqlCommand(strSql, connection)
+                    Using reader As SqlDataReader = Await command.ExecuteReaderAsync()
 
-            blnHasRows = reader.HasRows
+                        blnHasRows = reader.HasRows
 
-            command.Dispose()
-            reader.Close()
-            connection.Close()
-            connection.Dispose()
+                        command.Dispose()
+                        reader.Close()
+                        connection.Close()
+                        connection.Dispose()
+                    End Using
+                End Using
+            End Using
 
 
             Return blnHasRows
