@@ -33,27 +33,30 @@ Public Class EmployeesEditor
                 User.FaxNumber = "-"
 
                 Dim newUser As User = User
-                db.Users.Add(newUser)
-                ' The user is saved first so that UserId exists before the permission mapping
-                ' refers to it.
-                Await db.SaveChangesAsync()
+                Using tx As DbContextTransaction = db.Database.BeginTransaction()
+                    db.Users.Add(newUser)
+                    ' The user is saved first so that UserId exists before the permission mapping
+                    ' refers to it.
+                    Await db.SaveChangesAsync()
 
-                Dim newUserid As Integer = newUser.UserId
+                    Dim newUserid As Integer = newUser.UserId
 
-                ' A permission id of zero or less means no permission is mapped.
-                If selectedPermissionId > 0 Then
-                    Dim pm As New PermissionMapping With {
-                        .UserId = newUser.UserId,
-                        .PermissionId = selectedPermissionId
-                    }
-                    db.PermissionMapping.Add(pm)
-                End If
+                    ' A permission id of zero or less means no permission is mapped.
+                    If selectedPermissionId > 0 Then
+                        Dim pm As New PermissionMapping With {
+                            .UserId = newUser.UserId,
+                            .PermissionId = selectedPermissionId
+                        }
+                        db.PermissionMapping.Add(pm)
+                    End If
 
-                ' If this second save fails, the user from the first save stays stored while the
-                ' function returns 0.
-                Await db.SaveChangesAsync()
+                    ' If this second save fails, the transaction is rolled back, so the user from the
+                    ' first save is not kept, and the function returns 0.
+                    Await db.SaveChangesAsync()
+                    tx.Commit()
 
-                Return newUserid
+                    Return newUserid
+                End Using
             End Using
 
         Catch ex As Exception
