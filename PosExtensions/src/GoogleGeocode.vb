@@ -1,3 +1,4 @@
+Imports System.Globalization
 Imports System.Net
 Imports System.Web
 Imports LormeTia
@@ -29,7 +30,7 @@ Public Class _googleGeocode
                     ' Each result overwrites the previous one, so when several match, the last
                     ' result is returned.
                     For i As Integer = 0 To data.Results.Length - 1
-                        latitude = data.Results(i).Geometry.Location.Lat.ToString() & "," & data.Results(i).Geometry.Location.Lng.ToString()
+                        latitude = data.Results(i).Geometry.Location.Lat.ToString(CultureInfo.InvariantCulture) & "," & data.Results(i).Geometry.Location.Lng.ToString(CultureInfo.InvariantCulture)
                     Next
                 End If
             End Using
