@@ -83,22 +83,25 @@ Namespace InventoryModule
                 ' step throws, items already zeroed stay at 0 and the method returns False.
                 Await mAdo.SqlExecuteAsync("Update Inventory Set CurrentQuantityActual = 0")
                 Dim mQuery = "SELECT InventoryItemId, SUM(QtyRemaining) AS SumQty FROM InventoryReceived Group By InventoryItemId"
-                Dim conn As New SqlConnection(ConnectionString.ConnString(False))
-                conn.Open()
-                Dim mCommand As New SqlCommand(mQuery, conn)
-                Dim reader As SqlDataReader = Await mCommand.ExecuteReaderAsync()
-                Dim mSumRemaining As Double
-                With reader
-                    Do While Await .ReadAsync = True
-                        mSumRemaining = DoubleOrDefault(.Item("SumQty"), 0)
-                        mQuery = "Update Inventory Set CurrentQuantityActual = " & Str(mSumRemaining) & " Where InventoryId = " & IntOrDefault(.Item("InventoryItemId"), 0)
-                        Await mAdo.SqlExecuteAsync(mQuery)
-                    Loop
-                    Call mCommand.Dispose()
-                    Call reader.Close()
-                End With
-                Call conn.Close()
-                Call conn.Dispose()
+                Using conn As New SqlConnection(ConnectionString.ConnString(False))
+                    conn.Open()
+                    Using mCommand As New SqlCommand(mQuery, conn)
+                        Using reader As SqlDataReader = Await mCommand.ExecuteReaderAsync()
+                            Dim mSumRemaining As Double
+                            With reader
+                                Do While Await .ReadAsync = True
+                                    mSumRemaining = DoubleOrDefault(.Item("SumQty"), 0)
+                                    mQuery = "Update Inventory Set CurrentQuantityActual = " & Str(mSumRemaining) & " Where InventoryId = " & IntOrDefault(.Item("InventoryItemId"), 0)
+                                    Await mAdo.SqlExecuteAsync(mQuery)
+                                Loop
+                                Call mCommand.Dispose()
+                                Call reader.Close()
+                            End With
+                        End Using
+                    End Using
+                    Call conn.Close()
+                    Call conn.Dispose()
+                End Using
                 Return True
             Catch ex As Exception
                 Call ErrorLog.WriteErrorLog(ex, "UpdateInventoryReceived")
