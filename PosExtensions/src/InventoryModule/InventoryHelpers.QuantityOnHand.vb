@@ -100,37 +100,40 @@ Partial Public Class InventoryHelpers
                     sb &= " And InvoiceNumber = 'OVERAGE'"
             End Select
             If inventoryId > 0 Then sb &= " And InventoryItemId = @inventoryId"
-            Dim cn = New SqlConnection(ConnectionString.ConnString(False))
-            cn.Open()
-            Dim cmd = New SqlCommand(sb, cn)
-            cmd.Parameters.AddWithValue("@startDate", MakeUSDateNoDateChar(startDate).ToString)
-            cmd.Parameters.AddWithValue("@endDate", MakeUSDateNoDateChar(endDateString).ToString)
-            If inventoryId > 0 Then cmd.Parameters.AddWithValue("@inventoryId", inventoryId)
-            Dim dr = Await cmd.ExecuteReaderAsync
-            While Await dr.ReadAsync
-                Dim invRec As New InventoryReceivedLogInfo()
+            Using cn = New SqlConnection(ConnectionString.ConnString(False))
+                cn.Open()
+                Using cmd = New SqlCommand(sb, cn)
+                    cmd.Parameters.AddWithValue("@startDate", MakeUSDateNoDateChar(startDate).ToString)
+                    cmd.Parameters.AddWithValue("@endDate", MakeUSDateNoDateChar(endDateString).ToString)
+                    If inventoryId > 0 Then cmd.Parameters.AddWithValue("@inventoryId", inventoryId)
+                    Using dr = Await cmd.ExecuteReaderAsync
+                        While Await dr.ReadAsync
+                            Dim invRec As New InventoryReceivedLogInfo()
 
-                With invRec.InventoryReceived
-                    .InventoryItemId = DbHelpers.IntOrDefault(dr.Item("InventoryItemId"), 0)
-                    .InventoryReceivedId = DbHelpers.IntOrDefault(dr.Item("InventoryReceivedId"), 0)
-                    .InvoiceNumber = DbHelpers.StringOrDefault(dr.Item("InvoiceNumber"), String.Empty)
-                    .QtyReceived = DbHelpers.DoubleOrDefault(dr.Item("QtyReceived"), 0.00R)
-                    .QtyRemaining = DbHelpers.DoubleOrDefault(dr.Item("QtyRemaining"), 0.00R)
-                    .SupplierId = DbHelpers.IntOrDefault(dr.Item("SupplierId"), 0)
-                    .TimeDateStamp = DbHelpers.DateOrDefault(dr.Item("TimeDateStamp"), Now)
-                    .UnitCost = DbHelpers.DoubleOrDefault(dr.Item("UnitCost"), 0.00R)
-                    .UserId = DbHelpers.IntOrDefault(dr.Item("UserId"), 0)
-                    .UnitCost = DbHelpers.DoubleOrDefault(dr.Item("UnitCost"), 0.00R)
-                    ' Cost is taken from the quantity received, not the quantity remaining. Ten
-                    ' received at 1.25 gives 12.50, and a missing value counts as 0.
-                    .TotalCost = .QtyReceived.GetValueOrDefault * .UnitCost.GetValueOrDefault
-                End With
-                inventoryLog.Add(invRec)
-            End While
-            cmd.Dispose()
-            dr.Close()
-            cn.Close()
-            cn.Dispose()
+                            With invRec.InventoryReceived
+                                .InventoryItemId = DbHelpers.IntOrDefault(dr.Item("InventoryItemId"), 0)
+                                .InventoryReceivedId = DbHelpers.IntOrDefault(dr.Item("InventoryReceivedId"), 0)
+                                .InvoiceNumber = DbHelpers.StringOrDefault(dr.Item("InvoiceNumber"), String.Empty)
+                                .QtyReceived = DbHelpers.DoubleOrDefault(dr.Item("QtyReceived"), 0.00R)
+                                .QtyRemaining = DbHelpers.DoubleOrDefault(dr.Item("QtyRemaining"), 0.00R)
+                                .SupplierId = DbHelpers.IntOrDefault(dr.Item("SupplierId"), 0)
+                                .TimeDateStamp = DbHelpers.DateOrDefault(dr.Item("TimeDateStamp"), Now)
+                                .UnitCost = DbHelpers.DoubleOrDefault(dr.Item("UnitCost"), 0.00R)
+                                .UserId = DbHelpers.IntOrDefault(dr.Item("UserId"), 0)
+                                .UnitCost = DbHelpers.DoubleOrDefault(dr.Item("UnitCost"), 0.00R)
+                                ' Cost is taken from the quantity received, not the quantity remaining. Ten
+                                ' received at 1.25 gives 12.50, and a missing value counts as 0.
+                                .TotalCost = .QtyReceived.GetValueOrDefault * .UnitCost.GetValueOrDefault
+                            End With
+                            inventoryLog.Add(invRec)
+                        End While
+                        cmd.Dispose()
+                        dr.Close()
+                        cn.Close()
+                        cn.Dispose()
+                    End Using
+                End Using
+            End Using
             Return inventoryLog
         Catch ex As Exception
             WriteErrorLog(ex, NameOf(GetInventoryReceivedLog))
