@@ -25,33 +25,34 @@ Partial Public Class InventoryHelpers
             ' Columns are read by name below, so a missing column throws, is logged, and the
             ' method returns Nothing.
             Dim sql As String = "Select * From Suppliers Order By Supplier"
-            Dim cn As New SqlConnection(ConnectionString.ConnString(False))
-            cn.Open()
-            Dim cmd As New SqlCommand(sql, cn)
-            rdr = Await cmd.ExecuteReaderAsync
+            Using cn As New SqlConnection(ConnectionString.ConnString(False))
+                cn.Open()
+                Dim cmd As New SqlCommand(sql, cn)
+                rdr = Await cmd.ExecuteReaderAsync
 
-            While Await rdr.ReadAsync
-                tmpSupplier = New Supplier
+                While Await rdr.ReadAsync
+                    tmpSupplier = New Supplier
 
-                ' A null id becomes 0, which can't be told apart from a real id of 0.
-                tmpSupplier.SupplierId = IntOrDefault(rdr("SupplierId"), 0)
-                tmpSupplier.Supplier1 = StringOrDefault(rdr("Supplier"), String.Empty)
-                tmpSupplier.Disable = BoolOrDefault(rdr("Disable"), False)
-                tmpSupplier.Address = StringOrDefault(rdr("Address"), String.Empty)
-                tmpSupplier.Phone = StringOrDefault(rdr("Phone"), String.Empty)
-                tmpSupplier.Hours = StringOrDefault(rdr("Hours"), String.Empty)
-                tmpSupplier.AdditionalNotes = StringOrDefault(rdr("AdditionalNotes"), String.Empty)
-                ' A supplier with no IsPreferred value counts as preferred, but one with no
-                ' Disable value counts as enabled.
-                tmpSupplier.IsPreferred = BoolOrDefault(rdr("IsPreferred"), True)
+                    ' A null id becomes 0, which can't be told apart from a real id of 0.
+                    tmpSupplier.SupplierId = IntOrDefault(rdr("SupplierId"), 0)
+                    tmpSupplier.Supplier1 = StringOrDefault(rdr("Supplier"), String.Empty)
+                    tmpSupplier.Disable = BoolOrDefault(rdr("Disable"), False)
+                    tmpSupplier.Address = StringOrDefault(rdr("Address"), String.Empty)
+                    tmpSupplier.Phone = StringOrDefault(rdr("Phone"), String.Empty)
+                    tmpSupplier.Hours = StringOrDefault(rdr("Hours"), String.Empty)
+                    tmpSupplier.AdditionalNotes = StringOrDefault(rdr("AdditionalNotes"), String.Empty)
+                    ' A supplier with no IsPreferred value counts as preferred, but one with no
+                    ' Disable value counts as enabled.
+                    tmpSupplier.IsPreferred = BoolOrDefault(rdr("IsPreferred"), True)
 
-                lstSupplier.Add(tmpSupplier)
-            End While
+                    lstSupplier.Add(tmpSupplier)
+                End While
 
-            cmd.Dispose()
-            rdr.Close()
-            cn.Close()
-            cn.Dispose()
+                cmd.Dispose()
+                rdr.Close()
+                cn.Close()
+                cn.Dispose()
+            End Using
 
             Return lstSupplier
         Catch ex As Exception
@@ -75,29 +76,30 @@ Partial Public Class InventoryHelpers
             Dim tmpInventoryUnit As InventoryUnit
 
             Dim sql As String = "Select * From InventoryUnits Order By InventoryUnit"
-            Dim cn As New SqlConnection(ConnectionString.ConnString(False))
-            cn.Open()
-            Dim cmd As New SqlCommand(sql, cn)
-            rdr = Await cmd.ExecuteReaderAsync
+            Using cn As New SqlConnection(ConnectionString.ConnString(False))
+                cn.Open()
+                Dim cmd As New SqlCommand(sql, cn)
+                rdr = Await cmd.ExecuteReaderAsync
 
-            While Await rdr.ReadAsync
-                tmpInventoryUnit = New InventoryUnit
+                While Await rdr.ReadAsync
+                    tmpInventoryUnit = New InventoryUnit
 
-                tmpInventoryUnit.InventoryUnitId = IntOrDefault(rdr("InventoryUnitId"), 0)
-                tmpInventoryUnit.InventoryUnit1 = StringOrDefault(rdr("InventoryUnit"), String.Empty)
-                tmpInventoryUnit.InventoryUnitAbbreviation = StringOrDefault(rdr("InventoryUnitAbbreviation"), String.Empty)
-                ' Missing pack or case descriptions fall back to "Packs" and "Cases", so callers
-                ' always get a label to show.
-                tmpInventoryUnit.PackDescription = StringOrDefault(rdr("PackDescription"), "Packs")
-                tmpInventoryUnit.CaseDescription = StringOrDefault(rdr("CaseDescription"), "Cases")
+                    tmpInventoryUnit.InventoryUnitId = IntOrDefault(rdr("InventoryUnitId"), 0)
+                    tmpInventoryUnit.InventoryUnit1 = StringOrDefault(rdr("InventoryUnit"), String.Empty)
+                    tmpInventoryUnit.InventoryUnitAbbreviation = StringOrDefault(rdr("InventoryUnitAbbreviation"), String.Empty)
+                    ' Missing pack or case descriptions fall back to "Packs" and "Cases", so callers
+                    ' always get a label to show.
+                    tmpInventoryUnit.PackDescription = StringOrDefault(rdr("PackDescription"), "Packs")
+                    tmpInventoryUnit.CaseDescription = StringOrDefault(rdr("CaseDescription"), "Cases")
 
-                lstInventoryUnit.Add(tmpInventoryUnit)
-            End While
+                    lstInventoryUnit.Add(tmpInventoryUnit)
+                End While
 
-            cmd.Dispose()
-            rdr.Close()
-            cn.Close()
-            cn.Dispose()
+                cmd.Dispose()
+                rdr.Close()
+                cn.Close()
+                cn.Dispose()
+            End Using
 
             Return lstInventoryUnit
         Catch ex As Exception
