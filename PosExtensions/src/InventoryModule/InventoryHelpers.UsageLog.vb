@@ -28,82 +28,83 @@ Partial Public Class InventoryHelpers
                 sql &= " And InventoryUsage.InventoryItemId = @InventoryId"
             End If
 
-            Dim cn As New SqlConnection(ConnString(False))
-            cn.Open()
-            Dim cm As New SqlCommand(sql, cn)
-            cm.Parameters.AddWithValue("@StartDate", start)
-            cm.Parameters.AddWithValue("@EndDate", dEnd)
-            If inventoryId > 0 Then
-                cm.Parameters.AddWithValue("@InventoryId", inventoryId)
-            End If
-            Dim dr As SqlDataReader = Await cm.ExecuteReaderAsync
-            While Await dr.ReadAsync
-                Dim item As New InventoryUsageLogInfo
-                With item.InventoryUsage
-                    .InventoryUsageID = IntOrDefault(dr("InventoryUsageID"), 0)
-                    .InventoryItemId = IntOrDefault(dr("InventoryItemId"), 0)
-                    .OrderId = IntOrDefault(dr("TicketId"), 0)
-                    .TicketDetailsID = IntOrDefault(dr("TicketDetailsID"), 0)
-                    .MenuItemNameText = StringOrDefault(dr("ItemName"))
-                    .ItemTypeId = IntOrDefault(dr("ItemTypeId"), 0)
-                    .QtyUsed = DoubleOrDefault(dr("QtyUsed"))
-                    .Cost = DoubleOrDefault(dr("Cost"))
-                    .UserId = IntOrDefault(dr("UserId"), 0)
-                    .TimeDateStamp = DateOrDefault(dr("TimeStamp"), Now)
-                    .ItemPrice = DoubleOrDefault(dr("Price"))
-                    .InventoryItemQty = DoubleOrDefault(dr("QtyUsed"))
-                    .MenuItemQty = DoubleOrDefault(dr("Quantity"))
-                End With
+            Using cn As New SqlConnection(ConnString(False))
+                cn.Open()
+                Dim cm As New SqlCommand(sql, cn)
+                cm.Parameters.AddWithValue("@StartDate", start)
+                cm.Parameters.AddWithValue("@EndDate", dEnd)
+                If inventoryId > 0 Then
+                    cm.Parameters.AddWithValue("@InventoryId", inventoryId)
+                End If
+                Dim dr As SqlDataReader = Await cm.ExecuteReaderAsync
+                While Await dr.ReadAsync
+                    Dim item As New InventoryUsageLogInfo
+                    With item.InventoryUsage
+                        .InventoryUsageID = IntOrDefault(dr("InventoryUsageID"), 0)
+                        .InventoryItemId = IntOrDefault(dr("InventoryItemId"), 0)
+                        .OrderId = IntOrDefault(dr("TicketId"), 0)
+                        .TicketDetailsID = IntOrDefault(dr("TicketDetailsID"), 0)
+                        .MenuItemNameText = StringOrDefault(dr("ItemName"))
+                        .ItemTypeId = IntOrDefault(dr("ItemTypeId"), 0)
+                        .QtyUsed = DoubleOrDefault(dr("QtyUsed"))
+                        .Cost = DoubleOrDefault(dr("Cost"))
+                        .UserId = IntOrDefault(dr("UserId"), 0)
+                        .TimeDateStamp = DateOrDefault(dr("TimeStamp"), Now)
+                        .ItemPrice = DoubleOrDefault(dr("Price"))
+                        .InventoryItemQty = DoubleOrDefault(dr("QtyUsed"))
+                        .MenuItemQty = DoubleOrDefault(dr("Quantity"))
+                    End With
 
-                inventoryUsageLog.Add(item)
-            End While
-            dr.Close()
+                    inventoryUsageLog.Add(item)
+                End While
+                dr.Close()
 
-            ' Shrinkage rows are usage rows with TicketDetailsId = 0. The inner join on
-            ' TicketDetails above already keeps them out of the first result, so no row appears
-            ' twice.
-            sql = "Select InventoryUsage.InventoryUsageId, InventoryUsage.QtyUsed, InventoryUsage.Cost, InventoryUsage.TimeStamp, InventoryUnits.InventoryUnitAbbreviation, InventoryUsage.InventoryItemId, InventoryUsage.UserID, InventoryUsage.TicketDetailsId "
-            sql &= "From InventoryUsage INNER JOIN InventoryUnits INNER JOIN Inventory ON InventoryUnits.InventoryUnitId = Inventory.InventoryUnitId ON InventoryUsage.InventoryItemId = Inventory.InventoryId "
-            sql &= "Where (InventoryUsage.TicketDetailsId = 0) And "
-            sql &= "InventoryUsage.TimeStamp Between @StartDate And @EndDate"
-            If inventoryId > 0 Then
-                sql &= " And InventoryUsage.InventoryItemId = @InventoryId"
-            End If
-            ' Reuses the open connection, so the first reader must be closed before the next
-            ' ExecuteReaderAsync.
-            cm = New SqlCommand(sql, cn)
-            cm.Parameters.AddWithValue("@StartDate", start)
-            cm.Parameters.AddWithValue("@EndDate", dEnd)
-            If inventoryId > 0 Then
-                cm.Parameters.AddWithValue("@InventoryId", inventoryId)
-            End If
-            dr = Await cm.ExecuteReaderAsync
-            While Await dr.ReadAsync
-                Dim item As New InventoryUsageLogInfo
-                With item.InventoryUsage
-                    .InventoryUsageID = IntOrDefault(dr("InventoryUsageID"), 0)
-                    .InventoryItemId = IntOrDefault(dr("InventoryItemId"), 0)
-                    .OrderId = 0
-                    .TicketDetailsID = 0
-                    .MenuItemNameText = "ADJUST - SHRINKAGE"
-                    .ItemTypeId = 0
-                    .QtyUsed = DoubleOrDefault(dr("QtyUsed"))
-                    .Cost = DoubleOrDefault(dr("Cost"))
-                    .UserId = IntOrDefault(dr("UserId"), 0)
-                    .TimeDateStamp = DateOrDefault(dr("TimeStamp"), Now)
-                    .ItemPrice = 0
-                    .InventoryItemQty = DoubleOrDefault(dr("QtyUsed"))
-                    .MenuItemQty = 0
-                End With
-                ' Inserting at index 0 puts shrinkage rows ahead of the sale rows, in reverse read
-                ' order. Neither query has an ORDER BY.
-                inventoryUsageLog.Insert(0, item)
-            End While
-            cm.Dispose()
-            dr.Close()
-            cn.Close()
-            cn.Dispose()
-            Return inventoryUsageLog
+                ' Shrinkage rows are usage rows with TicketDetailsId = 0. The inner join on
+                ' TicketDetails above already keeps them out of the first result, so no row appears
+                ' twice.
+                sql = "Select InventoryUsage.InventoryUsageId, InventoryUsage.QtyUsed, InventoryUsage.Cost, InventoryUsage.TimeStamp, InventoryUnits.InventoryUnitAbbreviation, InventoryUsage.InventoryItemId, InventoryUsage.UserID, InventoryUsage.TicketDetailsId "
+                sql &= "From InventoryUsage INNER JOIN InventoryUnits INNER JOIN Inventory ON InventoryUnits.InventoryUnitId = Inventory.InventoryUnitId ON InventoryUsage.InventoryItemId = Inventory.InventoryId "
+                sql &= "Where (InventoryUsage.TicketDetailsId = 0) And "
+                sql &= "InventoryUsage.TimeStamp Between @StartDate And @EndDate"
+                If inventoryId > 0 Then
+                    sql &= " And InventoryUsage.InventoryItemId = @InventoryId"
+                End If
+                ' Reuses the open connection, so the first reader must be closed before the next
+                ' ExecuteReaderAsync.
+                cm = New SqlCommand(sql, cn)
+                cm.Parameters.AddWithValue("@StartDate", start)
+                cm.Parameters.AddWithValue("@EndDate", dEnd)
+                If inventoryId > 0 Then
+                    cm.Parameters.AddWithValue("@InventoryId", inventoryId)
+                End If
+                dr = Await cm.ExecuteReaderAsync
+                While Await dr.ReadAsync
+                    Dim item As New InventoryUsageLogInfo
+                    With item.InventoryUsage
+                        .InventoryUsageID = IntOrDefault(dr("InventoryUsageID"), 0)
+                        .InventoryItemId = IntOrDefault(dr("InventoryItemId"), 0)
+                        .OrderId = 0
+                        .TicketDetailsID = 0
+                        .MenuItemNameText = "ADJUST - SHRINKAGE"
+                        .ItemTypeId = 0
+                        .QtyUsed = DoubleOrDefault(dr("QtyUsed"))
+                        .Cost = DoubleOrDefault(dr("Cost"))
+                        .UserId = IntOrDefault(dr("UserId"), 0)
+                        .TimeDateStamp = DateOrDefault(dr("TimeStamp"), Now)
+                        .ItemPrice = 0
+                        .InventoryItemQty = DoubleOrDefault(dr("QtyUsed"))
+                        .MenuItemQty = 0
+                    End With
+                    ' Inserting at index 0 puts shrinkage rows ahead of the sale rows, in reverse read
+                    ' order. Neither query has an ORDER BY.
+                    inventoryUsageLog.Insert(0, item)
+                End While
+                cm.Dispose()
+                dr.Close()
+                cn.Close()
+                cn.Dispose()
+                Return inventoryUsageLog
+            End Using
         Catch ex As Exception
             ' Callers get Nothing rather than an empty list when anything fails.
             ErrorLog.WriteErrorLog(ex)
