@@ -31,29 +31,31 @@ Partial Public Class InventoryHelpers
             sql &= "InventoryUnits.InventoryUnitId = Inventory.InventoryUnitId "
             sql &= "WHERE (((InventoryItemAssignments.ItemTypeId)= " & itemTypeId.ToString & ") AND ((InventoryItemAssignments.ItemId)=" & itemId.ToString & "))"
 
-            Dim conn As SqlConnection = New SqlConnection(ConnectionString.ConnString)
-            conn.Open()
+            Using conn As SqlConnection = New SqlConnection(ConnectionString.ConnString)
+                conn.Open()
 
-            Dim comm As SqlCommand = New SqlCommand(sql, conn)
-            Dim reader As SqlDataReader = Await comm.ExecuteReaderAsync
+                Dim comm As SqlCommand = New SqlCommand(sql, conn)
+                Using reader As SqlDataReader = Await comm.ExecuteReaderAsync
 
 
-            Do While Await reader.ReadAsync
-                Dim rec As New InventoryItemAssignment
-                ' Only the ids and quantity are copied into each record; the other selected
-                ' columns are read but not stored.
-                rec.MenuRecipeId = DbHelpers.IntOrDefault(reader("MenuRecipeId"))
-                rec.ItemTypeId = DbHelpers.IntOrDefault(reader("ItemTypeId"))
-                rec.ItemId = DbHelpers.IntOrDefault(reader("ItemId"))
-                rec.InventoryId = DbHelpers.IntOrDefault(reader("InventoryId"))
-                rec.Quantity = DbHelpers.DoubleOrDefault(reader("Quantity"))
-                recs.Add(rec)
-            Loop
+                    Do While Await reader.ReadAsync
+                        Dim rec As New InventoryItemAssignment
+                        ' Only the ids and quantity are copied into each record; the other selected
+                        ' columns are read but not stored.
+                        rec.MenuRecipeId = DbHelpers.IntOrDefault(reader("MenuRecipeId"))
+                        rec.ItemTypeId = DbHelpers.IntOrDefault(reader("ItemTypeId"))
+                        rec.ItemId = DbHelpers.IntOrDefault(reader("ItemId"))
+                        rec.InventoryId = DbHelpers.IntOrDefault(reader("InventoryId"))
+                        rec.Quantity = DbHelpers.DoubleOrDefault(reader("Quantity"))
+                        recs.Add(rec)
+                    Loop
 
-            comm.Dispose()
-            reader.Close()
-            conn.Close()
-            conn.Dispose()
+                    comm.Dispose()
+                    reader.Close()
+                    conn.Close()
+                    conn.Dispose()
+                End Using
+            End Using
 
             Return recs
         Catch ex As Exception
@@ -69,11 +71,10 @@ Partial Public Class InventoryHelpers
             ' The N prefix keeps Unicode aisle names intact. New aisles start enabled, in the
             ' front of store, with sort order 1.
             Dim query As String = "Insert Into InventoryAisles (AisleName, Disable, BackRoom, SortOrder) Values (N'" & DatabaseRoutines.CleanSql(aisleName) & "', 0, 0, 1)"
-            Await mAdo.SqlExecuteAsync(query)
+            query &= "; Select CAST(SCOPE_IDENTITY() AS int) AS AisleId"
             Dim newAisleId As Integer
-            ' Takes the highest AisleId as the new row's id. If no row comes back, the result
+            ' Reads the identity value created by this insert. If no row comes back, the result
             ' stays 0, the same as the failure value.
-            query = "Select Top 1 AisleId From InventoryAisles Order By AisleId Desc"
             Dim conn As SqlConnection = New SqlConnection(ConnectionString.ConnString)
             conn.Open()
 
@@ -116,18 +117,19 @@ Partial Public Class InventoryHelpers
             ' Takes the highest category id as the new one. An empty result leaves 0, which
             ' callers cannot tell apart from failure.
             query = "Select Top 1 InventoryCategoryId From InventoryCategories Order By InventoryCategoryId Desc"
-            Dim conn As SqlConnection = New SqlConnection(ConnectionString.ConnString)
-            conn.Open()
+            Using conn As SqlConnection = New SqlConnection(ConnectionString.ConnString)
+                conn.Open()
 
-            Dim comm As SqlCommand = New SqlCommand(query, conn)
-            Dim reader As SqlDataReader = Await comm.ExecuteReaderAsync
-            Do While Await reader.ReadAsync
-                newCategoryId = reader("InventoryCategoryId")
-            Loop
-            comm.Dispose()
-            reader.Close()
-            conn.Close()
-            conn.Dispose()
+                Dim comm As SqlCommand = New SqlCommand(query, conn)
+                Dim reader As SqlDataReader = Await comm.ExecuteReaderAsync
+                Do While Await reader.ReadAsync
+                    newCategoryId = reader("InventoryCategoryId")
+                Loop
+                comm.Dispose()
+                reader.Close()
+                conn.Close()
+                conn.Dispose()
+            End Using
 
             Return newCategoryId
         Catch ex As Exception
