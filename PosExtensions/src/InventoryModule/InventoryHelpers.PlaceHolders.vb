@@ -34,20 +34,23 @@ Partial Public Class InventoryHelpers
     Public Shared Async Function InventoryUsageTicketDetailsMatch(ticketDetailsId As Integer) As Task(Of Boolean)
         Try
             Dim Query = "Select InventoryUsageId From InventoryUsage Where TicketDetailsId = " & ticketDetailsId
-            Dim cnT = New SqlConnection(ConnectionString.ConnString(False))
-            cnT.Open()
-            Dim cmdT = New SqlCommand(Query, cnT)
-            Dim daT = Await cmdT.ExecuteReaderAsync()
+            Using cnT = New SqlConnection(ConnectionString.ConnString(False))
+                cnT.Open()
+                Using cmdT = New SqlCommand(Query, cnT)
+                    Using daT = Await cmdT.ExecuteReaderAsync()
 
-            ' Read HasRows before closing the reader, because a closed reader can no longer report
-            ' it.
-            Dim HasRows = daT.HasRows
-            cmdT.Dispose()
-            daT.Close()
-            cnT.Close()
-            cnT.Dispose()
+                        ' Read HasRows before closing the reader, because a closed reader can no longer report
+                        ' it.
+                        Dim HasRows = daT.HasRows
+                        cmdT.Dispose()
+                        daT.Close()
+                        cnT.Close()
+                        cnT.Dispose()
 
-            Return HasRows
+                        Return HasRows
+                    End Using
+                End Using
+            End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
             ' A failed query also returns False, so callers cannot tell an error from a ticket
