@@ -1,5 +1,6 @@
 Imports LormeTia
 Imports System.Data.SqlClient
+Imports System.Globalization
 Imports System.Data.Entity
 Imports PosExtensions.Common
 Imports SettingsHelpers
@@ -10,7 +11,7 @@ Namespace InventoryModule
 Partial Public Class InventoryHelpers
     ''' <summary>
     ''' Spreads a returned quantity back over this item's received batches. Errors are logged and
-    ''' not rethrown, so the caller cannot tell whether the batches changed.
+    ''' rethrown, so the caller can tell that the batches may not have changed.
     ''' </summary>
     Private Shared Async Function UpdateInventoryReceivedQtyRemaining(inventoryItemId As Integer, qtyReturned As Double) As Task
         Try
@@ -47,7 +48,7 @@ Partial Public Class InventoryHelpers
                                         ' takes the rest and the walk ends. Example: received 10,
                                         ' remaining 7, returning 2 with nothing spent yet leaves
                                         ' remaining at 9.
-                                        sSql = "Update InventoryReceived Set QtyRemaining = QtyRemaining + " & (qtyReturned - qtySpent) &
+                                        sSql = "Update InventoryReceived Set QtyRemaining = QtyRemaining + " & (qtyReturned - qtySpent).ToString(CultureInfo.InvariantCulture) &
                                             " Where InventoryReceivedId = " & inventoryReceivedId
                                         Await mAdo.SqlExecuteAsync(sSql)
                                         Exit While
@@ -57,7 +58,7 @@ Partial Public Class InventoryHelpers
                                         ' batch. Example: received 10, remaining 8, returning 5
                                         ' puts 2 here, so qtySpent becomes 2 and 3 is still owed.
                                         qtyToApply = qtyReceived - qtyRemaining
-                                        sSql = "Update InventoryReceived Set QtyRemaining = QtyRemaining + " & qtyToApply &
+                                        sSql = "Update InventoryReceived Set QtyRemaining = QtyRemaining + " & qtyToApply.ToString(CultureInfo.InvariantCulture) &
                                             " Where InventoryReceivedId = " & inventoryReceivedId
                                         Await mAdo.SqlExecuteAsync(sSql)
                                         qtySpent += qtyToApply
@@ -72,6 +73,7 @@ Partial Public Class InventoryHelpers
             End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
+            Throw
         End Try
     End Function
 
@@ -174,7 +176,7 @@ Partial Public Class InventoryHelpers
             ' Execute the sql to update or delete the usage records
             Await mAdo.SqlExecuteAsync(sSql)
             ' True means nothing threw here. A restock that failed inside
-            ' UpdateInventoryReceivedQtyRemaining is logged there and still ends in True.
+            ' UpdateInventoryReceivedQtyRemaining is logged there and ends in False.
             Return True
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
