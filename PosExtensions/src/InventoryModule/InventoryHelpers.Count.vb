@@ -24,10 +24,10 @@ Namespace InventoryModule
                         "}" &
                         "td, th {" &
                         "border: 1px solid #dddddd;" &
-                        "Text-align: Left();" &
+                        "text-align: left;" &
                         "padding: 8px;" &
                         "}" &
-                        "tr: nth-child(even) {" &
+                        "tr:nth-child(even) {" &
                         "background-color:    #dddddd;" &
                         "}" &
                         "</style>"
@@ -68,32 +68,36 @@ Namespace InventoryModule
                 ' orderId is compared with Tickets.TicketId.
                 sql += "WHERE Tickets.TicketId = " & orderId
                 Dim dt As SqlDataReader
-                Dim cn As New SqlConnection(ConnString(False))
-                cn.Open()
-                Dim cmd As New SqlCommand(sql, cn)
-                dt = Await cmd.ExecuteReaderAsync
-                Do While Await dt.ReadAsync
-                    Dim ticketDetailsId As Integer = IntOrDefault(dt("TicketDetailsId"), 0)
-                    Dim inventoryId As Integer = IntOrDefault(dt("InventoryId"), 0)
-                    Dim qtyUsed As Double = DoubleOrDefault(dt("QtyUsed"), 0)
-                    Dim inventoryAdjust As Double = DoubleOrDefault(dt("InventoryAdjust"), 1)
-                    Dim chargeTakeoutContainers As Boolean = BoolOrDefault(dt("ChargeTakeoutContainers"), True)
-                    Dim carryOutOnly As Boolean = BoolOrDefault(dt("CarryOutOnly"), False)
-                    Dim inventoryAddedQty As Double = DoubleOrDefault(dt("TicketDetailsInventoryAddedQty"), 0)
-                    ' What the data service's inventory run took for the line (its InventoryAddedQty
-                    ' at the assigned quantity and adjust factor, a carry-out-only item only where
-                    ' the order type charges takeout containers) goes back to the item's received
-                    ' lots. For example, 2 added at 0.5 and adjust 1 gives back 1.
-                    Dim qtyReturned As Double = inventoryAddedQty * qtyUsed * inventoryAdjust
-                    If qtyReturned <> 0 AndAlso (chargeTakeoutContainers OrElse Not carryOutOnly) Then
-                        Await UpdateInventoryReceivedQtyRemaining(inventoryId, qtyReturned)
-                        Await SaveInventoryAuditLogInfo(FormatAuditLogInfo(inventoryId, qtyReturned, "InventoryReceived", "Pos", "ReturnToInventory", 0, "Return to inventory for order " & orderId & " (TicketDetailsId=" & ticketDetailsId & ")"))
-                    End If
-                Loop
-                cmd.Dispose()
-                dt.Close()
-                cn.Close()
-                cn.Dispose()
+                Using cn As New SqlConnection(ConnString(False))
+                    cn.Open()
+                    Using cmd As New SqlCommand(sql, cn)
+                        dt = Await cmd.ExecuteReaderAsync
+                        Using dt
+                            Do While Await dt.ReadAsync
+                                Dim ticketDetailsId As Integer = IntOrDefault(dt("TicketDetailsId"), 0)
+                                Dim inventoryId As Integer = IntOrDefault(dt("InventoryId"), 0)
+                                Dim qtyUsed As Double = DoubleOrDefault(dt("QtyUsed"), 0)
+                                Dim inventoryAdjust As Double = DoubleOrDefault(dt("InventoryAdjust"), 1)
+                                Dim chargeTakeoutContainers As Boolean = BoolOrDefault(dt("ChargeTakeoutContainers"), True)
+                                Dim carryOutOnly As Boolean = BoolOrDefault(dt("CarryOutOnly"), False)
+                                Dim inventoryAddedQty As Double = DoubleOrDefault(dt("TicketDetailsInventoryAddedQty"), 0)
+                                ' What the data service's inventory run took for the line (its InventoryAddedQty
+                                ' at the assigned quantity and adjust factor, a carry-out-only item only where
+                                ' the order type charges takeout containers) goes back to the item's received
+                                ' lots. For example, 2 added at 0.5 and adjust 1 gives back 1.
+                                Dim qtyReturned As Double = inventoryAddedQty * qtyUsed * inventoryAdjust
+                                If qtyReturned <> 0 AndAlso (chargeTakeoutContainers OrElse Not carryOutOnly) Then
+                                    Await UpdateInventoryReceivedQtyRemaining(inventoryId, qtyReturned)
+                                    Await SaveInventoryAuditLogInfo(FormatAuditLogInfo(inventoryId, qtyReturned, "InventoryReceived", "Pos", "ReturnToInventory", 0, "Return to inventory for order " & orderId & " (TicketDetailsId=" & ticketDetailsId & ")"))
+                                End If
+                            Loop
+                            cmd.Dispose()
+                            dt.Close()
+                            cn.Close()
+                            cn.Dispose()
+                        End Using
+                    End Using
+                End Using
                 ' True means only that the query ran without throwing.
                 Return True
             Catch ex As Exception
@@ -135,29 +139,33 @@ Namespace InventoryModule
                 Dim itemsPerPack As Double = 0
                 Dim packsPerCase As Double = 0
                 Dim sql As String = "Select CaseCost, ItemsPerPack, PacksPerCase From Inventory Where InventoryId = " & inventoryItemId
-                Dim cn As New SqlConnection(ConnString(False))
-                cn.Open()
-                Dim cmd As New SqlCommand(sql, cn)
-                ds = Await cmd.ExecuteReaderAsync
-                ' If no row matches, every value keeps its default and the result is 0. If several
-                ' rows match, the last one read wins.
-                Do While Await ds.ReadAsync
-                    caseCost = DoubleOrDefault(ds("CaseCost"), 0)
-                    ' Missing pack counts default to 1. With both missing, the whole case cost
-                    ' becomes the unit cost.
-                    itemsPerPack = DoubleOrDefault(ds("ItemsPerPack"), 1)
-                    packsPerCase = DoubleOrDefault(ds("PacksPerCase"), 1)
-                Loop
-                Dim itemUnitCost As Double
-                ' Cost per single item is CaseCost / (ItemsPerPack * PacksPerCase). For example, a
-                ' case costing 24 with 6 items per pack and 4 packs per case gives 24 / 24 = 1.0.
-                ' A zero or missing case cost, or a zero divisor, yields 0 instead of dividing.
-                If caseCost > 0 And (itemsPerPack * packsPerCase) > 0 Then itemUnitCost = caseCost / (itemsPerPack * packsPerCase) Else itemUnitCost = 0
-                cmd.Dispose()
-                ds.Close()
-                cn.Close()
-                cn.Dispose()
-                Return itemUnitCost
+                Using cn As New SqlConnection(ConnString(False))
+                    cn.Open()
+                    Using cmd As New SqlCommand(sql, cn)
+                        ds = Await cmd.ExecuteReaderAsync
+                        Using ds
+                            ' If no row matches, every value keeps its default and the result is 0. If several
+                            ' rows match, the last one read wins.
+                            Do While Await ds.ReadAsync
+                                caseCost = DoubleOrDefault(ds("CaseCost"), 0)
+                                ' Missing pack counts default to 1. With both missing, the whole case cost
+                                ' becomes the unit cost.
+                                itemsPerPack = DoubleOrDefault(ds("ItemsPerPack"), 1)
+                                packsPerCase = DoubleOrDefault(ds("PacksPerCase"), 1)
+                            Loop
+                            Dim itemUnitCost As Double
+                            ' Cost per single item is CaseCost / (ItemsPerPack * PacksPerCase). For example, a
+                            ' case costing 24 with 6 items per pack and 4 packs per case gives 24 / 24 = 1.0.
+                            ' A zero or missing case cost, or a zero divisor, yields 0 instead of dividing.
+                            If caseCost > 0 And (itemsPerPack * packsPerCase) > 0 Then itemUnitCost = caseCost / (itemsPerPack * packsPerCase) Else itemUnitCost = 0
+                            cmd.Dispose()
+                            ds.Close()
+                            cn.Close()
+                            cn.Dispose()
+                            Return itemUnitCost
+                        End Using
+                    End Using
+                End Using
             Catch ex As Exception
                 WriteErrorLog(ex, "DefaultInventoryItemUnitCost")
                 Return 0
