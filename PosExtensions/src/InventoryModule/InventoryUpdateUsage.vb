@@ -37,9 +37,9 @@ Public Class InventoryUpdateUsage
             Dim ventilate As Boolean = False
             Dim sql As String
             InProgress = True
-            ' Each call handles at most 20 joined rows. Lines it processes get InventoryAddedQty
+            ' Each call handles at most 20 ticket lines, with all their joined rows. Lines it processes get InventoryAddedQty
             ' set to Quantity, so later calls pick up the rest.
-            sql = "SELECT Top 20 TicketDetails.TicketId, TicketDetails.TicketDetailsId, TicketDetails.TimeDateStamp, TicketDetails.Quantity AS TicketDetailsQty, "
+            sql = "SELECT TicketDetails.TicketId, TicketDetails.TicketDetailsId, TicketDetails.TimeDateStamp, TicketDetails.Quantity AS TicketDetailsQty, "
             sql += "TicketDetails.ItemTypeId, TicketDetails.ItemId, TicketDetails.PrepText2, TicketDetails.InventoryAdjust, "
             sql += "TicketDetails.InventoryAddedQty As TicketDetailsInventoryAddedQty, "
             sql += "InventoryItemAssignments.Quantity AS QtyUsed, Inventory.InventoryId, Tickets.TicketId, Tickets.UserId, "
@@ -52,6 +52,12 @@ Public Class InventoryUpdateUsage
             ' A NULL InventoryAddedQty means the line has never been processed.
             sql += "WHERE ((TicketDetails.InventoryAddedQty < TicketDetails.Quantity) Or (TicketDetails.InventoryAddedQty IS NULL)) "
             sql += "AND ((Tickets.Archived = 0) And (Tickets.DrawerReset = 0) And (Tickets.Void = 0))"
+            sql += " AND TicketDetails.TicketDetailsId IN (SELECT TOP 20 td.TicketDetailsId FROM (TicketDetails td INNER JOIN Tickets t ON t.TicketId = td.TicketId) "
+            sql += "INNER JOIN OrderTypes o ON t.OrderTypeId = o.OrderTypeId "
+            sql += "WHERE ((td.InventoryAddedQty < td.Quantity) Or (td.InventoryAddedQty IS NULL)) "
+            sql += "AND ((t.Archived = 0) And (t.DrawerReset = 0) And (t.Void = 0)) "
+            sql += "AND EXISTS (SELECT 1 FROM InventoryItemAssignments a INNER JOIN Inventory i ON a.InventoryId = i.InventoryId "
+            sql += "WHERE a.ItemTypeId = td.ItemTypeId AND a.ItemId = td.ItemId))"
             Using conn As New SqlConnection(ConnString(False))
                 conn.Open()
                 Using cmd = New SqlCommand(sql, conn)
@@ -127,12 +133,12 @@ Public Class InventoryUpdateUsage
     ''' Consumes received lots with stock left, in the order the query returns them, and adds up
     ''' their cost. For example, needing 5 from lot A (3 left at 2.00) and lot B (10 left at 3.00)
     ''' costs 3 * 2 + 2 * 3 = 12, sets A to 0 and B to 8. If the lots run out first, only the
-    ''' available quantity is costed. Errors return 0.
+    ''' available quantity is costed. Errors return the cost of the lots consumed so far.
     ''' </summary>
     Private Async Function GetInventoryItemCostAbdUpdateQuantityRemaining(inventoryItemId As Integer, qtyRequired As Double) As Task(Of Double)
+        Dim inventoryItemCost As Double = 0
         Try
             Dim sql As String = "Select InventoryReceivedId, QtyReceived, QtyRemaining, UnitCost From InventoryReceived Where QtyRemaining > 0 And InventoryItemId = " & inventoryItemId
-            Dim inventoryItemCost As Double = 0
             Using conn As New SqlConnection(ConnString(False))
                 conn.Open()
                 Using cmd = New SqlCommand(sql, conn)
@@ -169,7 +175,7 @@ Public Class InventoryUpdateUsage
             Return inventoryItemCost
         Catch ex As Exception
             WriteErrorLog(ex, "GetInventoryItemCostAbdUpdateQuantityRemaining")
-            Return 0
+            Return inventoryItemCost
         End Try
     End Function
 
