@@ -51,7 +51,7 @@ Public Class KDSData
                 ' sorting, so only the 500 lowest TicketIds for this screen are kept.
                 Dim oRDOrders = Await db.RemoteDisplayLog.
                     Where(Function(x) x.RemoteDisplayId = remoteDisplayId).
-                    OrderBy(Function(x) x.RemoteDisplayLogId).OrderBy(Function(x) x.TicketId).
+                    OrderBy(Function(x) x.TicketId).ThenBy(Function(x) x.RemoteDisplayLogId).
                     Take(500).ToListAsync
                 ' ToListAsync runs the query before the context is disposed, so the returned
                 ' list does not depend on the open connection.
