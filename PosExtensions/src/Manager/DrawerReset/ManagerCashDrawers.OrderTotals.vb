@@ -20,23 +20,24 @@ Namespace Manager.DrawerReset
                 Dim strSql As String = "SELECT Top 1 TimeDateStamp From DrawerResetLog Where TerminalId = " & posStationId
                 strSql &= " And CashDrawerId = " & cashDrawerId & " Order By DrawerResetId Desc"
                 Dim dataReader As SqlDataReader
-                Dim connection As New SqlConnection(ConnectionString.ConnString(False))
+                Using connection As New SqlConnection(ConnectionString.ConnString(False))
 
-                connection.Open()
-                Dim cmdS As New SqlCommand(strSql, connection)
-                dataReader = Await cmdS.ExecuteReaderAsync()
-                If dataReader.HasRows Then
-					Do While Await dataReader.ReadAsync()
-                        lastReset = CDate(dataReader.Item("TimeDateStamp")).ToShortDateString & " " & Strings.Format(dataReader.Item("TimeDateStamp"), "h:mm tt").ToString
-					Loop
-				Else
-                    ' No log row means this drawer has never been reset at this station.
-                    lastReset = Await _translations.TranStr(eScreenID.Generic, "NEVER")
-                End If
-                cmdS.Dispose()
-				dataReader.Close()
-				connection.Close()
-                connection.Dispose()
+                    connection.Open()
+                    Dim cmdS As New SqlCommand(strSql, connection)
+                    dataReader = Await cmdS.ExecuteReaderAsync()
+                    If dataReader.HasRows Then
+						Do While Await dataReader.ReadAsync()
+                            lastReset = CDate(dataReader.Item("TimeDateStamp")).ToShortDateString & " " & Strings.Format(dataReader.Item("TimeDateStamp"), "h:mm tt").ToString
+						Loop
+					Else
+                        ' No log row means this drawer has never been reset at this station.
+                        lastReset = Await _translations.TranStr(eScreenID.Generic, "NEVER")
+                    End If
+                    cmdS.Dispose()
+					dataReader.Close()
+					connection.Close()
+                    connection.Dispose()
+                End Using
 
 				Return lastReset
 			Catch ex As Exception
@@ -128,19 +129,20 @@ Namespace Manager.DrawerReset
                 strSql &= "And ((CashDrawerId) = " & cashDrawerId & ") "
                 strSql &= "And ((TerminalId) = " & posStationId.ToString & ")) "
                 Dim dataReader As SqlDataReader
-                Dim connection As New SqlConnection(ConnectionString.ConnString(False))
-                connection.Open()
-                Dim cmdS As New SqlCommand(strSql, connection)
-                dataReader = Await cmdS.ExecuteReaderAsync()
-				Do While Await dataReader.ReadAsync()
-					' Payouts are stored as negative amounts, so one sum gives the net. For
-					' example, drops of 100 and 50 and a payout of -30 give 120.
-					totalAmount += DbHelpers.DoubleOrDefault(dataReader.Item("Amount"), 0.0R)
-				Loop
-                cmdS.Dispose()
-                dataReader.Close()
-                connection.Close()
-				connection.Dispose()
+                Using connection As New SqlConnection(ConnectionString.ConnString(False))
+                    connection.Open()
+                    Dim cmdS As New SqlCommand(strSql, connection)
+                    dataReader = Await cmdS.ExecuteReaderAsync()
+					Do While Await dataReader.ReadAsync()
+						' Payouts are stored as negative amounts, so one sum gives the net. For
+						' example, drops of 100 and 50 and a payout of -30 give 120.
+						totalAmount += DbHelpers.DoubleOrDefault(dataReader.Item("Amount"), 0.0R)
+					Loop
+                    cmdS.Dispose()
+                    dataReader.Close()
+                    connection.Close()
+					connection.Dispose()
+                End Using
                 Return totalAmount
 
             Catch ex As Exception
