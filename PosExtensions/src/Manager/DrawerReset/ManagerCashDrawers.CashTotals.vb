@@ -36,27 +36,28 @@ Partial Public Class ManagerCashDrawers
             sql &= "Where (((Transactions.Archived) = 0) And ((DrawerReset) = 0) And ((Transactions.TransactionTypeId) = 1) And ((Transactions.Void) = 0) And ((Transactions.CashDrawerId) = @CashDrawerId) "
             sql &= "And ((Transactions.TerminalId) = @TerminalId)) "
             sql &= "GROUP BY Transactions.TransactionTypeId, TransactionTypes.TransactionType;"
-            Dim objConnection As New SqlConnection(ConnString(False))
-            objConnection.Open()
+            Using objConnection As New SqlConnection(ConnString(False))
+                objConnection.Open()
 
-            'command
-            Dim command As New SqlCommand(sql, objConnection)
-            command.Parameters.AddWithValue("@CashDrawerId", cashDrawerId)
-            command.Parameters.AddWithValue("@TerminalId", posStationId)
+                'command
+                Dim command As New SqlCommand(sql, objConnection)
+                command.Parameters.AddWithValue("@CashDrawerId", cashDrawerId)
+                command.Parameters.AddWithValue("@TerminalId", posStationId)
 
-            'read the data
-            Dim rdr As SqlDataReader = Await command.ExecuteReaderAsync()
-            Do While Await rdr.ReadAsync
-                ' The query allows only type 1 and groups by type, so it gives one row per type
-                ' name and this loop normally runs once. With no matching rows the total stays
-                ' 0.0.
-                cashTransactions += rdr("SumOfTxAmount")
-            Loop
+                'read the data
+                Dim rdr As SqlDataReader = Await command.ExecuteReaderAsync()
+                Do While Await rdr.ReadAsync
+                    ' The query allows only type 1 and groups by type, so it gives one row per type
+                    ' name and this loop normally runs once. With no matching rows the total stays
+                    ' 0.0.
+                    cashTransactions += rdr("SumOfTxAmount")
+                Loop
 
-            command.Dispose()
-            rdr.Close()
-            objConnection.Close()
-            objConnection.Dispose()
+                command.Dispose()
+                rdr.Close()
+                objConnection.Close()
+                objConnection.Dispose()
+            End Using
 
             Return cashTransactions
 
