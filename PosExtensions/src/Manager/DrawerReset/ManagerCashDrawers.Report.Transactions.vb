@@ -23,48 +23,50 @@ Partial Public Class ManagerCashDrawers
                       "And ((Transactions.TerminalId) = " & posStationId & ")) " &
                       "GROUP BY Transactions.TransactionTypeId, TransactionTypes.TransactionType;"
 
-            Dim Connection As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-            Connection.Open()
+            Using Connection As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+                Connection.Open()
 
-            Dim Cmd As New SqlCommand(qrytxt, Connection)
-            Dim SqlRd As SqlDataReader = Await Cmd.ExecuteReaderAsync
+                Dim Cmd As New SqlCommand(qrytxt, Connection)
+                Using SqlRd As SqlDataReader = Await Cmd.ExecuteReaderAsync
 
-            ' With no matching rows, no heading is written and an empty string is returned, so the
-            ' printout simply leaves out this section.
-            If SqlRd.HasRows Then
-                Dim text As String
-                If cashOnly Then
-                    text = Await _translations.TranStr(LormeTia.Enums.eScreenID.Main, "TRANSACTIONS SUMMARY")
-                    reportText &= vbCr & MiniReportFormat.CenterLineRpt(text & " (+)", 40) & vbCr
-                Else
-                    text = Await _translations.TranStr(LormeTia.Enums.eScreenID.Main, "OTHER TRANSACTIONS SUMMARY")
-                    reportText &= vbCr & MiniReportFormat.CenterLineRpt(text, 40)
+                    ' With no matching rows, no heading is written and an empty string is returned, so the
+                    ' printout simply leaves out this section.
+                    If SqlRd.HasRows Then
+                        Dim text As String
+                        If cashOnly Then
+                            text = Await _translations.TranStr(LormeTia.Enums.eScreenID.Main, "TRANSACTIONS SUMMARY")
+                            reportText &= vbCr & MiniReportFormat.CenterLineRpt(text & " (+)", 40) & vbCr
+                        Else
+                            text = Await _translations.TranStr(LormeTia.Enums.eScreenID.Main, "OTHER TRANSACTIONS SUMMARY")
+                            reportText &= vbCr & MiniReportFormat.CenterLineRpt(text, 40)
 
-                    text = Await _translations.TranStr(LormeTia.Enums.eScreenID.Main, "DOES NOT AFFECT DRAWER COUNT")
-                    reportText &= vbCr & MiniReportFormat.CenterLineRpt("(" & text & ")", 40) & vbCr
-                End If
+                            text = Await _translations.TranStr(LormeTia.Enums.eScreenID.Main, "DOES NOT AFFECT DRAWER COUNT")
+                            reportText &= vbCr & MiniReportFormat.CenterLineRpt("(" & text & ")", 40) & vbCr
+                        End If
 
-                ' Each line is printed as "type(count)" on the left and the sum on the right, e.g.
-                ' "   Cash(3)" and the formatted total of those three amounts.
-                While Await SqlRd.ReadAsync
+                        ' Each line is printed as "type(count)" on the left and the sum on the right, e.g.
+                        ' "   Cash(3)" and the formatted total of those three amounts.
+                        While Await SqlRd.ReadAsync
 
-                    reportText &= MiniReportFormat.ExpandLineRpt(
-                                    "   " & SqlRd("TransactionType") & "(" & SqlRd("CountOfTxID") & ")", Microsoft.VisualBasic.Strings.FormatCurrency(SqlRd("SumOfTxAmount"))) & vbCr
+                            reportText &= MiniReportFormat.ExpandLineRpt(
+                                            "   " & SqlRd("TransactionType") & "(" & SqlRd("CountOfTxID") & ")", Microsoft.VisualBasic.Strings.FormatCurrency(SqlRd("SumOfTxAmount"))) & vbCr
 
-                    ' Type 2 lines are followed by a note, whatever cashOnly is set to.
-                    If SqlRd("TransactionTypeId") = 2 Then
-                        Dim text2 As String = Await _translations.TranStr(LormeTia.Enums.eScreenID.Main, "CC TIPS NOT INCLUDED")
-                        reportText &= MiniReportFormat.CenterLineRpt("(" & text2 & ")", 40) & vbCr
+                            ' Type 2 lines are followed by a note, whatever cashOnly is set to.
+                            If SqlRd("TransactionTypeId") = 2 Then
+                                Dim text2 As String = Await _translations.TranStr(LormeTia.Enums.eScreenID.Main, "CC TIPS NOT INCLUDED")
+                                reportText &= MiniReportFormat.CenterLineRpt("(" & text2 & ")", 40) & vbCr
+                            End If
+                        End While
+
+                        reportText &= MiniReportFormat.DashedLineRpt() & vbCr
                     End If
-                End While
 
-                reportText &= MiniReportFormat.DashedLineRpt() & vbCr
-            End If
-
-            Cmd.Dispose()
-            SqlRd.Close()
-            Connection.Close()
-            Connection.Dispose()
+                    Cmd.Dispose()
+                    SqlRd.Close()
+                End Using
+                Connection.Close()
+                Connection.Dispose()
+            End Using
 
             Return reportText
 
@@ -91,40 +93,41 @@ Partial Public Class ManagerCashDrawers
             qrytxt &= "TransactionTypes.TransactionTypeId INNER JOIN "
             qrytxt &= "Tickets ON Transactions.TicketID = Tickets.TicketId INNER JOIN "
             qrytxt &= "OrderTypes ON Tickets.OrderTypeId = OrderTypes.OrderTypeId INNER JOIN "
-            ' A transaction is listed only when its user is also the ticket's user. Any other
-            ' transaction drops out of the join.
-            qrytxt &= "Users ON Transactions.UserId = Users.UserId AND Tickets.UserId = Users.UserId "
+            ' The cashier shown is the user who took the transaction.
+            qrytxt &= "Users ON Transactions.UserId = Users.UserId "
             qrytxt &= "WHERE Transactions.Void = 0 AND Transactions.Archived = 0 "
             qrytxt &= "AND Transactions.DrawerReset = 0 "
             qrytxt &= "And Transactions.CashDrawerId = " & cashDrawerId
             qrytxt &= "And Transactions.TerminalId = " & posStationId
 
-            Dim Connection As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-            Connection.Open()
+            Using Connection As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+                Connection.Open()
 
-            Dim Cmd As New SqlCommand(qrytxt, Connection)
-            Dim SqlRd As SqlDataReader = Await Cmd.ExecuteReaderAsync
+                Dim Cmd As New SqlCommand(qrytxt, Connection)
+                Using SqlRd As SqlDataReader = Await Cmd.ExecuteReaderAsync
 
-            If SqlRd.HasRows Then
-                Dim text As String = Await _translations.TranStr(LormeTia.Enums.eScreenID.Main, "TRANSACTION DETAILS")
-                reportText &= vbCr & MiniReportFormat.CenterLineRpt(text, 40) & vbCr
+                    If SqlRd.HasRows Then
+                        Dim text As String = Await _translations.TranStr(LormeTia.Enums.eScreenID.Main, "TRANSACTION DETAILS")
+                        reportText &= vbCr & MiniReportFormat.CenterLineRpt(text, 40) & vbCr
 
-                While Await SqlRd.ReadAsync
-                    reportText &= MiniReportFormat.ExpandLineRpt("   " + SqlRd("TimeDateStamp"), SqlRd("Cashier")) & vbCr
-                    text = Await _translations.TranStr(LormeTia.Enums.eScreenID.Main, "ORDER")
-                    reportText &= MiniReportFormat.ExpandLineRpt("   " & text & " #" & SqlRd("TicketId"), SqlRd("OrderType")) & vbCr
+                        While Await SqlRd.ReadAsync
+                            reportText &= MiniReportFormat.ExpandLineRpt("   " + SqlRd("TimeDateStamp"), SqlRd("Cashier")) & vbCr
+                            text = Await _translations.TranStr(LormeTia.Enums.eScreenID.Main, "ORDER")
+                            reportText &= MiniReportFormat.ExpandLineRpt("   " & text & " #" & SqlRd("TicketId"), SqlRd("OrderType")) & vbCr
 
-                    reportText &= MiniReportFormat.ExpandLineRpt("   " + SqlRd("TransactionType"), Microsoft.VisualBasic.Strings.FormatCurrency(SqlRd("Amount"))) & vbCr
-                    reportText &= MiniReportFormat.CenterLineRpt("-", 40) & vbCr
-                End While
+                            reportText &= MiniReportFormat.ExpandLineRpt("   " + SqlRd("TransactionType"), Microsoft.VisualBasic.Strings.FormatCurrency(SqlRd("Amount"))) & vbCr
+                            reportText &= MiniReportFormat.CenterLineRpt("-", 40) & vbCr
+                        End While
 
-                reportText &= MiniReportFormat.DashedLineRpt() & vbCr
-            End If
+                        reportText &= MiniReportFormat.DashedLineRpt() & vbCr
+                    End If
 
-            Cmd.Dispose()
-            SqlRd.Close()
-            Connection.Close()
-            Connection.Dispose()
+                    Cmd.Dispose()
+                    SqlRd.Close()
+                End Using
+                Connection.Close()
+                Connection.Dispose()
+            End Using
 
             Return reportText
 
