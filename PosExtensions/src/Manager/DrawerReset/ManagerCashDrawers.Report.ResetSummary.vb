@@ -192,28 +192,29 @@ Partial Public Class ManagerCashDrawers
             sql += "And ((Transactions.TerminalId) = @TerminalId))"
 
             ' Open Connection To The Database
-            Dim conn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
-            conn.Open()
+            Using conn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
+                conn.Open()
 
-            ' Initialize Command
-            cmd = New SqlClient.SqlCommand(sql, conn)
-            cmd.Parameters.AddWithValue("@CashDrawerId", cashDrawerId)
-            cmd.Parameters.AddWithValue("@TerminalId", posStationId)
+                ' Initialize Command
+                cmd = New SqlClient.SqlCommand(sql, conn)
+                cmd.Parameters.AddWithValue("@CashDrawerId", cashDrawerId)
+                cmd.Parameters.AddWithValue("@TerminalId", posStationId)
 
-            ' Get Transaction Count
-            ReadCashDrawer = Await cmd.ExecuteReaderAsync()
-            ' COUNT with no GROUP BY returns exactly one row, including 0 when nothing matches, so
-            ' this loop reads a single value.
-            While Await ReadCashDrawer.ReadAsync
-                cdTotalTransactions = ReadCashDrawer.Item("CountOfTxID")
-            End While
+                ' Get Transaction Count
+                ReadCashDrawer = Await cmd.ExecuteReaderAsync()
+                ' COUNT with no GROUP BY returns exactly one row, including 0 when nothing matches, so
+                ' this loop reads a single value.
+                While Await ReadCashDrawer.ReadAsync
+                    cdTotalTransactions = ReadCashDrawer.Item("CountOfTxID")
+                End While
 
-            cmd.Dispose()
-            ReadCashDrawer.Close()
+                cmd.Dispose()
+                ReadCashDrawer.Close()
 
-            ' Close Connection To The Database
-            conn.Close()
-            conn.Dispose()
+                ' Close Connection To The Database
+                conn.Close()
+                conn.Dispose()
+            End Using
 
             ' The count is held as a Double after reading and converted back to Integer here.
             Return CInt(cdTotalTransactions)
