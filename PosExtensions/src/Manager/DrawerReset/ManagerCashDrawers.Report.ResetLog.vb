@@ -36,17 +36,20 @@ Partial Public Class ManagerCashDrawers
 
             sql &= " And CashDrawerId = " & cashDrawerResetInfo.CashDrawerId.ToString() & " Order By DrawerResetId Desc"
 
-            Dim Cn As New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-            Cn.Open()
-            Dim Cmd As New SqlClient.SqlCommand(sql, Cn)
-            Dim Dr As SqlClient.SqlDataReader = Await Cmd.ExecuteReaderAsync()
-            While Await Dr.ReadAsync()
-                resetId = PosExtensions.Common.DbHelpers.IntOrDefault(Dr("DrawerResetId"), 0)
-            End While
-            Cmd.Dispose()
-            Dr.Close()
-            Cn.Close()
-            Cn.Dispose()
+            Using Cn As New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+                Cn.Open()
+                Using Cmd As New SqlClient.SqlCommand(sql, Cn)
+                    Using Dr As SqlClient.SqlDataReader = Await Cmd.ExecuteReaderAsync()
+                        While Await Dr.ReadAsync()
+                            resetId = PosExtensions.Common.DbHelpers.IntOrDefault(Dr("DrawerResetId"), 0)
+                        End While
+                        Cmd.Dispose()
+                        Dr.Close()
+                        Cn.Close()
+                        Cn.Dispose()
+                    End Using
+                End Using
+            End Using
 
             ' The reset id exists only after the insert, so the stored report is rewritten with
             ' the id stamped as a 40-column centred line after a blank line.
@@ -78,27 +81,30 @@ Partial Public Class ManagerCashDrawers
             Dim ticketsTotal As Double = 0
 
             Dim sqlString As String =
-                "Select Sum(Subtotal-Discount+DeliveryCharge+SurchargeAmount+GratuityAmount+Tax1+Tax2+Tax2) As TicketsTotal "
+                "Select Sum(Subtotal-Discount+DeliveryCharge+SurchargeAmount+GratuityAmount+Tax1+Tax2+Tax3) As TicketsTotal "
 
             sqlString &= "From Tickets Where Settled = 0 And Void = 0"
 
             ' With vatTax the tax terms are dropped by text replacement. This string must match
             ' the Select text exactly, or the taxes stay in the sum.
             If vatTax Then
-                sqlString = sqlString.Replace("+Tax1+Tax2+Tax2", String.Empty)
+                sqlString = sqlString.Replace("+Tax1+Tax2+Tax3", String.Empty)
             End If
 
-            Dim cn As New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-            cn.Open()
-            Dim cmd As New SqlClient.SqlCommand(sqlString, cn)
-            Dim dr As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync()
-            While Await dr.ReadAsync()
-                ticketsTotal = PosExtensions.Common.DbHelpers.DoubleOrDefault(dr("TicketsTotal"), 0)
-            End While
-            cmd.Dispose()
-            dr.Close()
-            cn.Close()
-            cn.Dispose()
+            Using cn As New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+                cn.Open()
+                Using cmd As New SqlClient.SqlCommand(sqlString, cn)
+                    Using dr As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync()
+                        While Await dr.ReadAsync()
+                            ticketsTotal = PosExtensions.Common.DbHelpers.DoubleOrDefault(dr("TicketsTotal"), 0)
+                        End While
+                        cmd.Dispose()
+                        dr.Close()
+                        cn.Close()
+                        cn.Dispose()
+                    End Using
+                End Using
+            End Using
 
             Return ticketsTotal
         Catch ex As Exception
@@ -117,26 +123,29 @@ Partial Public Class ManagerCashDrawers
             Dim ticketsTotal As Double = 0
 
             Dim sqlString As String =
-                "Select Sum(Subtotal-Discount+DeliveryCharge+SurchargeAmount+GratuityAmount+Tax1+Tax2+Tax2) As TicketsTotal "
+                "Select Sum(Subtotal-Discount+DeliveryCharge+SurchargeAmount+GratuityAmount+Tax1+Tax2+Tax3) As TicketsTotal "
 
             ' The Double id is formatted into the SQL text, so 3 becomes "3".
             sqlString &= "From Tickets Where Settled <> 0 And Void = 0 And DrawerId = " & cashDrawerId.ToString()
 
             If vatTax Then
-                sqlString = sqlString.Replace("+Tax1+Tax2+Tax2", String.Empty)
+                sqlString = sqlString.Replace("+Tax1+Tax2+Tax3", String.Empty)
             End If
 
-            Dim cn As New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-            cn.Open()
-            Dim cmd As New SqlClient.SqlCommand(sqlString, cn)
-            Dim dr As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync()
-            While Await dr.ReadAsync()
-                ticketsTotal = PosExtensions.Common.DbHelpers.DoubleOrDefault(dr("TicketsTotal"), 0)
-            End While
-            cmd.Dispose()
-            dr.Close()
-            cn.Close()
-            cn.Dispose()
+            Using cn As New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+                cn.Open()
+                Using cmd As New SqlClient.SqlCommand(sqlString, cn)
+                    Using dr As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync()
+                        While Await dr.ReadAsync()
+                            ticketsTotal = PosExtensions.Common.DbHelpers.DoubleOrDefault(dr("TicketsTotal"), 0)
+                        End While
+                        cmd.Dispose()
+                        dr.Close()
+                        cn.Close()
+                        cn.Dispose()
+                    End Using
+                End Using
+            End Using
 
             Return ticketsTotal
         Catch ex As Exception
@@ -163,26 +172,29 @@ Partial Public Class ManagerCashDrawers
 
             sql &= "((CashDrawerId) = " & cashDrawerId & ") And ((TerminalId) = " & posStationId & ")) "
 
-            Dim Cn As New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-            Cn.Open()
-            Dim Cmd As New SqlClient.SqlCommand(sql, Cn)
-            Dim Dr As SqlClient.SqlDataReader = Await Cmd.ExecuteReaderAsync()
-            ' The header and dashed footer are written only when rows exist, so an empty result
-            ' adds nothing to the report.
-            If Dr.HasRows Then
-                outMessage &= vbCr & MiniReportFormat.CenterLineRpt("CASH DROPS (-)", 40) & vbCr
-                While Await Dr.ReadAsync()
-                    outMessage &= MiniReportFormat.ExpandLineRpt(
-                        "   " & Await PosExtensions.Utilities.MiscUtilities.UserFirstLastInitial(CInt(Dr("UserId"))),
-                        Microsoft.VisualBasic.Strings.FormatCurrency(Dr("Amount"))) & vbCr
-                End While
-                outMessage &= MiniReportFormat.DashedLineRpt()
-                outMessage &= vbCr
-            End If
-            Cmd.Dispose()
-            Dr.Close()
-            Cn.Close()
-            Cn.Dispose()
+            Using Cn As New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+                Cn.Open()
+                Using Cmd As New SqlClient.SqlCommand(sql, Cn)
+                    Using Dr As SqlClient.SqlDataReader = Await Cmd.ExecuteReaderAsync()
+                        ' The header and dashed footer are written only when rows exist, so an empty result
+                        ' adds nothing to the report.
+                        If Dr.HasRows Then
+                            outMessage &= vbCr & MiniReportFormat.CenterLineRpt("CASH DROPS (-)", 40) & vbCr
+                            While Await Dr.ReadAsync()
+                                outMessage &= MiniReportFormat.ExpandLineRpt(
+                                    "   " & Await PosExtensions.Utilities.MiscUtilities.UserFirstLastInitial(CInt(Dr("UserId"))),
+                                    Microsoft.VisualBasic.Strings.FormatCurrency(Dr("Amount"))) & vbCr
+                            End While
+                            outMessage &= MiniReportFormat.DashedLineRpt()
+                            outMessage &= vbCr
+                        End If
+                        Cmd.Dispose()
+                        Dr.Close()
+                        Cn.Close()
+                        Cn.Dispose()
+                    End Using
+                End Using
+            End Using
             Return outMessage
         Catch ex As Exception
             SettingsHelpers.ErrorLog.WriteErrorLog(ex)
