@@ -37,28 +37,30 @@ Namespace Manager.DrawerReset
                 Dim q As String = "SELECT Amount, UserId FROM DriverDeposits Where ((Archived=0) And (EndShift = 0) And (DrawerReset=0) And "
                 q &= "((CashDrawerId) = @CashDrawerId) And ((TerminalId) = @TerminalId)) "
 
-                Dim cn As New SqlConnection(ConnectionString.ConnString)
-                cn.Open()
-                Dim cmd As New SqlCommand(q, cn)
-                cmd.Parameters.AddWithValue("@CashDrawerId", cashDrawerId)
-                cmd.Parameters.AddWithValue("@TerminalId", posStationId)
+                Using cn As New SqlConnection(ConnectionString.ConnString)
+                    cn.Open()
+                    Using cmd As New SqlCommand(q, cn)
+                        cmd.Parameters.AddWithValue("@CashDrawerId", cashDrawerId)
+                        cmd.Parameters.AddWithValue("@TerminalId", posStationId)
 
-                Dim dr As SqlDataReader
-                dr = Await cmd.ExecuteReaderAsync
+                        Using dr As SqlDataReader = Await cmd.ExecuteReaderAsync
 
-                If dr.HasRows Then
-                    Do While Await dr.ReadAsync
-                        rpt &= vbCr & MiniReportFormat.CenterLineRpt("DRIVER DEPOSITS (+)", 40) & vbCr
-                        rpt &= MiniReportFormat.ExpandLineRpt("   " & Await MiscUtilities.UserFirstLastInitial(dr("UserId")), FormatCurrency(dr("Amount"))) & vbCr
-                    Loop
+                            If dr.HasRows Then
+                                rpt &= vbCr & MiniReportFormat.CenterLineRpt("DRIVER DEPOSITS (+)", 40) & vbCr
+                                Do While Await dr.ReadAsync
+                                    rpt &= MiniReportFormat.ExpandLineRpt("   " & Await MiscUtilities.UserFirstLastInitial(dr("UserId")), FormatCurrency(dr("Amount"))) & vbCr
+                                Loop
 
-                    ' The closing dashed line is added only when at least one deposit row exists.
-                    rpt &= MiniReportFormat.DashedLineRpt() & vbCr
-                End If
-                cmd.Dispose()
-                dr.Close()
-                cn.Close()
-                cn.Dispose()
+                                ' The closing dashed line is added only when at least one deposit row exists.
+                                rpt &= MiniReportFormat.DashedLineRpt() & vbCr
+                            End If
+                            cmd.Dispose()
+                            dr.Close()
+                            cn.Close()
+                            cn.Dispose()
+                        End Using
+                    End Using
+                End Using
 
                 Return rpt
 
