@@ -77,29 +77,31 @@ Namespace Manager.DrawerReset
                 ' count, limited to this terminal and drawer.
                 sQuery &= "WHERE (((PaidOutTransactions.Archived)=0) AND ((PaidOutTransactions.Void)=0) AND ((PaidOutTransactions.DrawerReset)=0) AND "
                 sQuery &= "((PaidOutTransactions.TerminalId)= @TerminalId) AND ((PaidOutTransactions.CashDrawerId)=@CashDrawerId));"
-                Dim dbConnection As New SqlConnection(ConnectionString.ConnString(False))
-                dbConnection.Open()
-                Dim dbCommand As SqlCommand = New SqlCommand(sQuery, dbConnection)
-                dbCommand.Parameters.AddWithValue("@TerminalId", posStationId)
-                dbCommand.Parameters.AddWithValue("@CashDrawerId", cashDrawerId)
-                Dim sqlReader As SqlDataReader = Await dbCommand.ExecuteReaderAsync()
-                ' With no matching payouts the section is empty, with no header or rule.
-                If sqlReader.HasRows Then
-                    drawerPayoutsReportStr &= vbCr & MiniReportFormat.CenterLineRpt(Await _translations.TranStr(
-                       Enums.eScreenID.GenericWords, "CASH PAYOUTS") & " (-)", 40) & vbCr
-                    While Await sqlReader.ReadAsync()
-                        ' Reason and vendor are cut to 12 and 10 characters to keep the label
-                        ' short beside the amount.
-                        drawerPayoutsReportStr &= MiniReportFormat.ExpandLineRpt("   " & Left(CStr(sqlReader("PaidOutReason")), 12) & "(" & Left(CStr(sqlReader("PaidOutVendor")), 10) & ")",
-                            FormatCurrency(sqlReader("PaidOutAmount"))) & vbCr
-                    End While
-                    drawerPayoutsReportStr &= MiniReportFormat.DashedLineRpt()
-                End If
-                dbCommand.Dispose()
-                sqlReader.Close()
-                dbConnection.Close()
-                dbConnection.Dispose()
-                Return drawerPayoutsReportStr
+                Using dbConnection As New SqlConnection(ConnectionString.ConnString(False))
+                    dbConnection.Open()
+                    Dim dbCommand As SqlCommand = New SqlCommand(sQuery, dbConnection)
+                    dbCommand.Parameters.AddWithValue("@TerminalId", posStationId)
+                    dbCommand.Parameters.AddWithValue("@CashDrawerId", cashDrawerId)
+                    Using sqlReader As SqlDataReader = Await dbCommand.ExecuteReaderAsync()
+                        ' With no matching payouts the section is empty, with no header or rule.
+                        If sqlReader.HasRows Then
+                            drawerPayoutsReportStr &= vbCr & MiniReportFormat.CenterLineRpt(Await _translations.TranStr(
+                               Enums.eScreenID.GenericWords, "CASH PAYOUTS") & " (-)", 40) & vbCr
+                            While Await sqlReader.ReadAsync()
+                                ' Reason and vendor are cut to 12 and 10 characters to keep the label
+                                ' short beside the amount.
+                                drawerPayoutsReportStr &= MiniReportFormat.ExpandLineRpt("   " & Left(CStr(sqlReader("PaidOutReason")), 12) & "(" & Left(CStr(sqlReader("PaidOutVendor")), 10) & ")",
+                                    FormatCurrency(sqlReader("PaidOutAmount"))) & vbCr
+                            End While
+                            drawerPayoutsReportStr &= MiniReportFormat.DashedLineRpt()
+                        End If
+                        dbCommand.Dispose()
+                        sqlReader.Close()
+                        dbConnection.Close()
+                        dbConnection.Dispose()
+                        Return drawerPayoutsReportStr
+                    End Using
+                End Using
             Catch ex As Exception
                 ' Errors are logged and yield an empty section, so the rest of the report still
                 ' builds.
@@ -115,26 +117,28 @@ Namespace Manager.DrawerReset
                 ' Only deposits not archived and not yet reset, for this drawer and terminal.
                 Dim sQuery As String = "SELECT Amount, UserId FROM ServerDeposits Where (((Archived) = 0) And ((DrawerReset) = 0) And  "
                 sQuery &= "((CashDrawerId) = @CashDrawerId) And ((TerminalId) = @TerminalId)) "
-                Dim dbConnection As New SqlConnection(ConnectionString.ConnString(False))
-                dbConnection.Open()
-                Dim dbCommand As SqlCommand = New SqlCommand(sQuery, dbConnection)
-                dbCommand.Parameters.AddWithValue("@CashDrawerId", cashDrawerId)
-                dbCommand.Parameters.AddWithValue("@TerminalId", posStationId)
-                Dim sqlReader As SqlDataReader = Await dbCommand.ExecuteReaderAsync()
-                If sqlReader.HasRows Then
-                    drawerServerDepositReportStr &= vbCr & MiniReportFormat.CenterLineRpt("SERVER DEPOSITS (+)", 40) & vbCr
-                    While Await sqlReader.ReadAsync
-                        drawerServerDepositReportStr &= MiniReportFormat.ExpandLineRpt("   " & Await MiscUtilities.UserFirstLastInitial(CInt(sqlReader("UserId"))), FormatCurrency(sqlReader("Amount"))) & vbCr
-                    End While
-                    ' Unlike the payouts section, this one ends with a line break after the dashed
-                    ' rule.
-                    drawerServerDepositReportStr &= MiniReportFormat.DashedLineRpt() & vbCr
-                End If
-                dbCommand.Dispose()
-                sqlReader.Close()
-                dbConnection.Close()
-                dbConnection.Dispose()
-                Return drawerServerDepositReportStr
+                Using dbConnection As New SqlConnection(ConnectionString.ConnString(False))
+                    dbConnection.Open()
+                    Dim dbCommand As SqlCommand = New SqlCommand(sQuery, dbConnection)
+                    dbCommand.Parameters.AddWithValue("@CashDrawerId", cashDrawerId)
+                    dbCommand.Parameters.AddWithValue("@TerminalId", posStationId)
+                    Using sqlReader As SqlDataReader = Await dbCommand.ExecuteReaderAsync()
+                        If sqlReader.HasRows Then
+                            drawerServerDepositReportStr &= vbCr & MiniReportFormat.CenterLineRpt("SERVER DEPOSITS (+)", 40) & vbCr
+                            While Await sqlReader.ReadAsync
+                                drawerServerDepositReportStr &= MiniReportFormat.ExpandLineRpt("   " & Await MiscUtilities.UserFirstLastInitial(CInt(sqlReader("UserId"))), FormatCurrency(sqlReader("Amount"))) & vbCr
+                            End While
+                            ' Unlike the payouts section, this one ends with a line break after the dashed
+                            ' rule.
+                            drawerServerDepositReportStr &= MiniReportFormat.DashedLineRpt() & vbCr
+                        End If
+                        dbCommand.Dispose()
+                        sqlReader.Close()
+                        dbConnection.Close()
+                        dbConnection.Dispose()
+                        Return drawerServerDepositReportStr
+                    End Using
+                End Using
             Catch ex As Exception
                 ErrorLog.WriteErrorLog(ex)
                 Return String.Empty
