@@ -96,8 +96,8 @@ Namespace Manager.DrawerReset
 
             Catch ex As Exception
                 ErrorLog.WriteErrorLog(ex)
-                ' A failure returns 0, the same value as a drawer that balanced exactly.
-                Return 0
+                ' A failure is logged and passed on to the caller, so it is not mistaken for a balanced drawer.
+                Throw
             End Try
         End Function
 
