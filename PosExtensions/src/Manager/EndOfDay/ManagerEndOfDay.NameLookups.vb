@@ -12,11 +12,11 @@ Partial Public Class ManagerEndOfDay
     Private Shared Async Function EndOfDayRefundsTotal(vatTax As Boolean, includeGratuities As Boolean) As Task(Of Double)
         Dim SqlText As String
         Dim SumOfRefunds As Double = 0
+        Dim Cn As SqlConnection = Nothing
+        Dim Cmd As SqlCommand = Nothing
+        Dim rdr As SqlDataReader = Nothing
         Try
             SqlText = String.Empty
-            Dim Cn As SqlConnection
-            Dim Cmd As SqlCommand
-            Dim rdr As SqlDataReader
             ' Both Replace calls below must match this column text exactly; if the SELECT list is
             ' reordered or respaced, they remove nothing and the total quietly keeps tips or tax.
             SqlText = "SELECT Sum([Subtotal]+[Tax1]+[Tax2]+[Tax3]-[Discount]+[DeliveryCharge]+[SurchargeAmount]+[GratuityAmount]) AS SumOfRefunds "
@@ -50,16 +50,20 @@ Partial Public Class ManagerEndOfDay
             ' A failure also returns 0, so it looks the same as a day with no refunds; only the
             ' error log tells them apart.
             Return 0
+        Finally
+            If rdr IsNot Nothing Then rdr.Close()
+            If Cmd IsNot Nothing Then Cmd.Dispose()
+            If Cn IsNot Nothing Then Cn.Dispose()
         End Try
     End Function
 
     Private Shared Async Function DiscountNameFromId(discountId As Integer) As Task(Of String)
         Dim sqltext As String
         Dim Discount As String = String.Empty
+        Dim Cn As SqlConnection = Nothing
+        Dim Cmd As SqlCommand = Nothing
+        Dim rdr As SqlDataReader = Nothing
         Try
-            Dim Cn As SqlConnection
-            Dim Cmd As SqlCommand
-            Dim rdr As SqlDataReader
             If (discountId = 88888 Or discountId = 99999) Then
                 Return "ONE-TIME"
             End If
@@ -83,13 +87,17 @@ Partial Public Class ManagerEndOfDay
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex, "DiscountNameFromId")
             Return String.Empty
+        Finally
+            If rdr IsNot Nothing Then rdr.Close()
+            If Cmd IsNot Nothing Then Cmd.Dispose()
+            If Cn IsNot Nothing Then Cn.Dispose()
         End Try
     End Function
     Private Shared Async Function FormatItemTypeDescription(itemType As Integer) As Task(Of String)
         Dim sqltext As String
-        Dim Cn As SqlConnection
-        Dim Cmd As SqlCommand
-        Dim rdr As SqlDataReader
+        Dim Cn As SqlConnection = Nothing
+        Dim Cmd As SqlCommand = Nothing
+        Dim rdr As SqlDataReader = Nothing
         Dim ReportLine As String = String.Empty
         Dim ParentCategoryTypeName As String
         Try
@@ -121,11 +129,18 @@ Partial Public Class ManagerEndOfDay
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex, "FormatItemTypeDescription")
             Return String.Empty
+        Finally
+            If rdr IsNot Nothing Then rdr.Close()
+            If Cmd IsNot Nothing Then Cmd.Dispose()
+            If Cn IsNot Nothing Then Cn.Dispose()
         End Try
     End Function
 
     Public Shared Async Function GetLastEndOfDay() As Task(Of LastEndOfDayInfo)
         Dim dtEndOfDay As LastEndOfDayInfo = Nothing
+        Dim Cn As SqlConnection = Nothing
+        Dim Cmd As SqlCommand = Nothing
+        Dim rdr As SqlDataReader = Nothing
         Try
             Dim sqltext As String = String.Empty
             dtEndOfDay = New LastEndOfDayInfo
@@ -136,10 +151,10 @@ Partial Public Class ManagerEndOfDay
 
             ' The last close is the row with the highest LogId, not the latest TimeDateStamp.
             sqltext = "Select Top 1 TimeDateStamp From BusinessDayLog Order By LogId Desc "
-            Dim Cn As SqlConnection = New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+            Cn = New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
             Cn.Open()
-            Dim Cmd As New SqlCommand(sqltext, Cn)
-            Dim rdr = Await Cmd.ExecuteReaderAsync
+            Cmd = New SqlCommand(sqltext, Cn)
+            rdr = Await Cmd.ExecuteReaderAsync
             If rdr.HasRows Then
                 While Await rdr.ReadAsync
                     dtEndOfDay.LastEndOfDayDate = rdr("TimeDateStamp")
@@ -158,6 +173,10 @@ Partial Public Class ManagerEndOfDay
             dtEndOfDay.LastEndOfDayDate = Now.AddYears(-10)
             dtEndOfDay.LastEndOfDayExists = False
             Return dtEndOfDay
+        Finally
+            If rdr IsNot Nothing Then rdr.Close()
+            If Cmd IsNot Nothing Then Cmd.Dispose()
+            If Cn IsNot Nothing Then Cn.Dispose()
         End Try
         Return dtEndOfDay
     End Function
