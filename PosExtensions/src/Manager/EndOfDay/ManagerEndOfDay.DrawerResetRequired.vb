@@ -19,49 +19,52 @@ Partial Public Class ManagerEndOfDay
             "From Transactions " &
             "Where (TransactionTypeId = 1) And (DrawerReset = 0) And (Archived = 0) And " &
             "(Void = 0) And (CashDrawerId <> 0) Order By CashDrawerId"
-            Dim tCon As SqlConnection = New SqlConnection(ConnString(False))
-            tCon.Open()
-            Dim tCmd As SqlCommand = New SqlCommand(loadData, tCon)
-            Dim reader As SqlDataReader = Await tCmd.ExecuteReaderAsync
-            With reader
-                If .HasRows = True Then
-                    drawerResetRequiredInfo.DrawerResetRequired = True
-                    Do While Await reader.ReadAsync
-                        Dim idAlreadyExist As Boolean = False
-                        Dim stationCashDrawer_id As PosStationCashDrawerIdPair = New PosStationCashDrawerIdPair
-                        stationCashDrawer_id.PosStationId = CType(.Item("TerminalId"), Integer)
-                        stationCashDrawer_id.CashDrawerId = CType(.Item("CashDrawerId"), Integer)
-                        ' Each station and drawer pair is kept once in the list, even if the query
-                        ' ever returns repeats.
-                        For Each cashDrawerId As PosStationCashDrawerIdPair In drawerResetRequiredInfo.PosStationCashDrawerId
-                            If cashDrawerId.CashDrawerId = stationCashDrawer_id.CashDrawerId And cashDrawerId.PosStationId =
-                            stationCashDrawer_id.PosStationId Then
-                                idAlreadyExist = True
-                                Exit For
+            Using tCon As SqlConnection = New SqlConnection(ConnString(False))
+                tCon.Open()
+                Using tCmd As SqlCommand = New SqlCommand(loadData, tCon)
+                    Using reader As SqlDataReader = Await tCmd.ExecuteReaderAsync
+                        With reader
+                            If .HasRows = True Then
+                                drawerResetRequiredInfo.DrawerResetRequired = True
+                                Do While Await reader.ReadAsync
+                                    Dim idAlreadyExist As Boolean = False
+                                    Dim stationCashDrawer_id As PosStationCashDrawerIdPair = New PosStationCashDrawerIdPair
+                                    stationCashDrawer_id.PosStationId = CType(.Item("TerminalId"), Integer)
+                                    stationCashDrawer_id.CashDrawerId = CType(.Item("CashDrawerId"), Integer)
+                                    ' Each station and drawer pair is kept once in the list, even if the query
+                                    ' ever returns repeats.
+                                    For Each cashDrawerId As PosStationCashDrawerIdPair In drawerResetRequiredInfo.PosStationCashDrawerId
+                                        If cashDrawerId.CashDrawerId = stationCashDrawer_id.CashDrawerId And cashDrawerId.PosStationId =
+                                        stationCashDrawer_id.PosStationId Then
+                                            idAlreadyExist = True
+                                            Exit For
+                                        End If
+                                    Next
+                                    If idAlreadyExist = False Then drawerResetRequiredInfo.PosStationCashDrawerId.Add(stationCashDrawer_id)
+                                Loop
+                            Else
+                                drawerResetRequiredInfo.DrawerResetRequired = False
                             End If
-                        Next
-                        If idAlreadyExist = False Then drawerResetRequiredInfo.PosStationCashDrawerId.Add(stationCashDrawer_id)
-                    Loop
-                Else
-                    drawerResetRequiredInfo.DrawerResetRequired = False
-                End If
-            End With
-            With tCmd
-                .Dispose()
-            End With
-            With reader
-                .Close()
-            End With
-            With tCon
-                .Close()
-                .Dispose()
-            End With
+                        End With
+                        With tCmd
+                            .Dispose()
+                        End With
+                        With reader
+                            .Close()
+                        End With
+                        With tCon
+                            .Close()
+                            .Dispose()
+                        End With
+                    End Using
+                End Using
+            End Using
             Return drawerResetRequiredInfo
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
-            ' On any failure the result says no reset is needed, so callers cannot tell an error
-            ' from a day with nothing to reset.
-            Return New EndOfDayDrawerResetRequiredInfo With {.DrawerResetRequired = False}
+            ' On any failure the result says a reset is needed, so end of day does not go ahead
+            ' without the drawers having been checked.
+            Return New EndOfDayDrawerResetRequiredInfo With {.DrawerResetRequired = True}
         End Try
     End Function
 #End Region
