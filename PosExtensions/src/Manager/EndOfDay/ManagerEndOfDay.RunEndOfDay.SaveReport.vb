@@ -66,23 +66,26 @@ Namespace Manager.EndOfDay
             Dim sql = "Select Inventory.InventoryId As InventoryItemId, SUM(InventoryReceived.QtyRemaining) AS SumOfQtyRemaining From Inventory "
             sql &= "INNER JOIN InventoryReceived ON Inventory.InventoryId = InventoryReceived.InventoryItemId GROUP BY Inventory.InventoryId"
 
-            Dim cn As New SqlConnection(ConnectionString.ConnString())
-            cn.Open()
-            Dim cmd As New SqlCommand(sql, cn)
-            Dim reader As SqlDataReader = Await cmd.ExecuteReaderAsync
-            While Await reader.ReadAsync
-               Dim inventoryItemId = IntOrDefault(reader("InventoryItemId"))
-               Dim sumOfQtyRemaining = DoubleOrDefault(reader("SumOfQtyRemaining"))
-               sql = "Insert Into InventoryDailyTotals (InventoryItemId, Total, EndOfDayId, TimeDateStamp, IsSynced, RowGuid) Values ("
-               sql &= inventoryItemId & ", " & Str(sumOfQtyRemaining) & ", " & endOfDayId & ", GetDate(), 0, NewId())"
-               ' Each insert is separate and nothing wraps them in a transaction, so an error
-               ' partway through keeps the rows already inserted.
-               Await mAdo.SqlExecuteAsync(sql)
-            End While
-            cmd.Dispose()
-            reader.Close()
-            cn.Close()
-            cn.Dispose()
+            Using cn As New SqlConnection(ConnectionString.ConnString())
+               cn.Open()
+               Using cmd As New SqlCommand(sql, cn)
+                  Using reader As SqlDataReader = Await cmd.ExecuteReaderAsync
+                     While Await reader.ReadAsync
+                        Dim inventoryItemId = IntOrDefault(reader("InventoryItemId"))
+                        Dim sumOfQtyRemaining = DoubleOrDefault(reader("SumOfQtyRemaining"))
+                        sql = "Insert Into InventoryDailyTotals (InventoryItemId, Total, EndOfDayId, TimeDateStamp, IsSynced, RowGuid) Values ("
+                        sql &= inventoryItemId & ", " & Str(sumOfQtyRemaining) & ", " & endOfDayId & ", GetDate(), 0, NewId())"
+                        ' Each insert is separate and nothing wraps them in a transaction, so an error
+                        ' partway through keeps the rows already inserted.
+                        Await mAdo.SqlExecuteAsync(sql)
+                     End While
+                     cmd.Dispose()
+                     reader.Close()
+                     cn.Close()
+                     cn.Dispose()
+                  End Using
+               End Using
+            End Using
          Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
          End Try
