@@ -15,13 +15,12 @@ Namespace Manager.EndOfDay
         ''' then a grand total. vatTax is passed through to GetTicketTotal.
         ''' </summary>
         Private Shared Async Function VoidedOrdersSummaryReport(vatTax As Boolean) As Task(Of String)
+            Dim sqlCmd As SqlClient.SqlCommand = Nothing
+            Dim sqlrd As SqlClient.SqlDataReader = Nothing
+            Dim sqlCon As SqlClient.SqlConnection = Nothing
             Try
                 Dim report As String = String.Empty
                 Dim total As Double = 0
-
-                Dim sqlCmd As SqlClient.SqlCommand
-                Dim sqlrd As SqlClient.SqlDataReader
-                Dim sqlCon As SqlClient.SqlConnection
 
                 ' Merged, split and archived tickets are excluded. The details report uses the
                 ' same filter, so both sections list the same tickets.
@@ -59,6 +58,9 @@ Namespace Manager.EndOfDay
                 Return report
             Catch ex As Exception
                 WriteErrorLog(ex)
+                sqlrd?.Close()
+                sqlCmd?.Dispose()
+                sqlCon?.Dispose()
                 Return String.Empty
             End Try
         End Function
@@ -69,14 +71,13 @@ Namespace Manager.EndOfDay
         ''' priced line items, then a grand total.
         ''' </summary>
         Private Shared Async Function VoidedOrdersDetailsReport(vatTax As Boolean) As Task(Of String)
+            Dim sqlCmd As SqlClient.SqlCommand = Nothing
+            Dim sqlrd As SqlClient.SqlDataReader = Nothing
+            Dim sqlCon As SqlClient.SqlConnection = Nothing
             Try
                 Dim report As String = String.Empty
                 Dim total As Double = 0
                 Dim userName As String = String.Empty
-
-                Dim sqlCmd As SqlClient.SqlCommand
-                Dim sqlrd As SqlClient.SqlDataReader
-                Dim sqlCon As SqlClient.SqlConnection
 
                 Dim cSql = "Select TicketId, VoidUserId From Tickets Where Void=1 And Combined=0 And Split=0 And Archived=0"
                 sqlCon = New SqlClient.SqlConnection(ConnString(False))
@@ -135,6 +136,9 @@ Namespace Manager.EndOfDay
                 Return report
             Catch ex As Exception
                 WriteErrorLog(ex)
+                sqlrd?.Close()
+                sqlCmd?.Dispose()
+                sqlCon?.Dispose()
                 Return String.Empty
             End Try
 
