@@ -36,7 +36,7 @@ Namespace Manager.EndOfDay
                 End If
                 sqlStm += "GROUP BY Tickets.StoreId "
 
-                If includeGratuities Then
+                If Not includeGratuities Then
                     sqlStm = sqlStm.Replace("+[GratuityAmount]", "")
                 End If
 
@@ -45,33 +45,34 @@ Namespace Manager.EndOfDay
                     sqlStm = sqlStm.Replace("+[Tax1]+[Tax2]+[Tax3]", "")
                 End If
 
-                Dim cn As New SqlConnection(ConnectionString.ConnString(False))
-                cn.Open()
-                Dim cm As New SqlCommand(sqlStm, cn)
-                Dim dR As SqlDataReader = Await cm.ExecuteReaderAsync
-                ' GROUP BY returns no rows when no ticket matches, and then no header is written
-                ' either.
-                If dR.HasRows Then
-                    totalSaleString += vbCr
-                    totalSaleString += MiniReportFormat.SubreportHeader(Await _translations.TranStr(eScreenID.EndOfDay, "SALES BY STORE")) + vbCr
-                    Do While Await dR.ReadAsync
-                        ' A NULL sum for a store throws here, and the catch then drops the whole
-                        ' section.
-                        TotalSales += Convert.ToDouble(dR("TotalSales"))
-                        ' A StoreId missing from CallCenterStores leaves the name Nothing, which
-                        ' prints as an empty label.
-                        Dim storeName As String = storeSales.Where(Function(p) p.Value = dR("StoreId")).Select(Function(x) x.Description).FirstOrDefault
-                        totalSaleString += MiniReportFormat.ExpandLineRpt("    " & storeName & " (" & Convert.ToInt32(dR("CountOfTicketId")) & ")", FormatCurrency(dR("TotalSales"))) + vbCr
-                    Loop
+                Using cn As New SqlConnection(ConnectionString.ConnString(False)), cm As New SqlCommand(sqlStm, cn)
+                    cn.Open()
+                    Using dR As SqlDataReader = Await cm.ExecuteReaderAsync
+                        ' GROUP BY returns no rows when no ticket matches, and then no header is written
+                        ' either.
+                        If dR.HasRows Then
+                            totalSaleString += vbCr
+                            totalSaleString += MiniReportFormat.SubreportHeader(Await _translations.TranStr(eScreenID.EndOfDay, "SALES BY STORE")) + vbCr
+                            Do While Await dR.ReadAsync
+                                ' A NULL sum for a store throws here, and the catch then drops the whole
+                                ' section.
+                                TotalSales += Convert.ToDouble(dR("TotalSales"))
+                                ' A StoreId missing from CallCenterStores leaves the name Nothing, which
+                                ' prints as an empty label.
+                                Dim storeName As String = storeSales.Where(Function(p) p.Value = dR("StoreId")).Select(Function(x) x.Description).FirstOrDefault
+                                totalSaleString += MiniReportFormat.ExpandLineRpt("    " & storeName & " (" & Convert.ToInt32(dR("CountOfTicketId")) & ")", FormatCurrency(dR("TotalSales"))) + vbCr
+                            Loop
 
-                    totalSaleString += MiniReportFormat.ExpandLineRpt("", "==========") + vbCr
-                    totalSaleString += MiniReportFormat.ExpandLineRpt("", FormatCurrency(TotalSales))
-                    totalSaleString += vbCr
-                End If
-                cm.Dispose()
-                dR.Close()
-                cn.Close()
-                cn.Dispose()
+                            totalSaleString += MiniReportFormat.ExpandLineRpt("", "==========") + vbCr
+                            totalSaleString += MiniReportFormat.ExpandLineRpt("", FormatCurrency(TotalSales))
+                            totalSaleString += vbCr
+                        End If
+                        cm.Dispose()
+                        dR.Close()
+                        cn.Close()
+                        cn.Dispose()
+                    End Using
+                End Using
                 Return totalSaleString
             Catch ex As Exception
                 ' Any error is logged and yields an empty section instead of propagating.
