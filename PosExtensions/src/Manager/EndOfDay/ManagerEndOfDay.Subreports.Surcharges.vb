@@ -22,25 +22,27 @@ Partial Public Class ManagerEndOfDay
             ' A scheduled order (DelayOrder nonzero) counts only once it is settled. Orders that
             ' are not scheduled always count.
             If Not includeScheduledOrders Then Cmd &= " And (Tickets.DelayOrder=0 Or (Tickets.DelayOrder<>0 And Tickets.Settled<>0)) "
-            Dim CnRead As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-            CnRead.Open()
-            Dim PayCmd As New SqlCommand(Cmd, CnRead)
-            Dim PayReader As SqlDataReader = Await PayCmd.ExecuteReaderAsync
-            If PayReader.HasRows Then
-                While Await PayReader.ReadAsync
-                    ' SUM returns a single row, and that row is NULL when no ticket matches. The
-                    ' NULL maps to 0, so the block is left out.
-                    SumOfSurchargeAmount = DbHelpers.DoubleOrDefault(PayReader("SumOfSurchargeAmount"), 0)
-                End While
-                If (SumOfSurchargeAmount > 0) Then
-                    Rpt &= vbCr & MiniReportFormat.SubreportHeader(Await _translations.TranStr(eScreenID.RptHeaders, "SURCHARGES")) & vbCr
-                    Rpt &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.RptHeaders, "TOTAL"), Microsoft.VisualBasic.Strings.FormatCurrency(SumOfSurchargeAmount)) & vbCr
-                End If
-            End If
-            PayCmd.Dispose()
-            PayReader.Close()
-            CnRead.Close()
-            CnRead.Dispose()
+            Using CnRead As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+                CnRead.Open()
+                Dim PayCmd As New SqlCommand(Cmd, CnRead)
+                Using PayReader As SqlDataReader = Await PayCmd.ExecuteReaderAsync
+                    If PayReader.HasRows Then
+                        While Await PayReader.ReadAsync
+                            ' SUM returns a single row, and that row is NULL when no ticket matches. The
+                            ' NULL maps to 0, so the block is left out.
+                            SumOfSurchargeAmount = DbHelpers.DoubleOrDefault(PayReader("SumOfSurchargeAmount"), 0)
+                        End While
+                        If (SumOfSurchargeAmount > 0) Then
+                            Rpt &= vbCr & MiniReportFormat.SubreportHeader(Await _translations.TranStr(eScreenID.RptHeaders, "SURCHARGES")) & vbCr
+                            Rpt &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.RptHeaders, "TOTAL"), Microsoft.VisualBasic.Strings.FormatCurrency(SumOfSurchargeAmount)) & vbCr
+                        End If
+                    End If
+                    PayCmd.Dispose()
+                    PayReader.Close()
+                    CnRead.Close()
+                    CnRead.Dispose()
+                End Using
+            End Using
             Return Rpt
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
