@@ -33,63 +33,65 @@ Partial Public Class ManagerEndOfDay
             Dim lineId As Object
             Dim lineItemDiscountType As Object
 
-            Dim sqlConnection1 As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+            Using sqlConnection1 As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
 
-            sqlConnection1.Open()
+                sqlConnection1.Open()
 
-            Dim sqlCmd As New SqlCommand(strSQL, sqlConnection1)
+                Dim sqlCmd As New SqlCommand(strSQL, sqlConnection1)
 
-            Dim reader As SqlDataReader = Await sqlCmd.ExecuteReaderAsync()
+                Using reader As SqlDataReader = Await sqlCmd.ExecuteReaderAsync()
 
-            If reader.HasRows Then
-                'run the report
+                    If reader.HasRows Then
+                        'run the report
 
-                rptBuf &= vbCr & MiniReportFormat.SubreportHeader(Await _translations.TranStr(eScreenID.MiscText, "LINE ITEM DISCOUNTS SUMMARY")) & vbCr
+                        rptBuf &= vbCr & MiniReportFormat.SubreportHeader(Await _translations.TranStr(eScreenID.MiscText, "LINE ITEM DISCOUNTS SUMMARY")) & vbCr
 
-                Do While Await reader.ReadAsync
-                    'this position line item discounts
-                    dblLineItemDiscountAmount = Convert.ToDouble(reader("LineItemDiscountAmount"))
+                        Do While Await reader.ReadAsync
+                            'this position line item discounts
+                            dblLineItemDiscountAmount = Convert.ToDouble(reader("LineItemDiscountAmount"))
 
-                    'fix type returned
-                    'v8.01.4618 
-                    lineItemDiscountType = reader("LineItemDiscountType")
-                    ' The trailing space separates the number from the type text, giving a label
-                    ' such as "#123 FIXED".
-                    lineId = "#" & reader("TicketId") & " "
+                            'fix type returned
+                            'v8.01.4618 
+                            lineItemDiscountType = reader("LineItemDiscountType")
+                            ' The trailing space separates the number from the type text, giving a label
+                            ' such as "#123 FIXED".
+                            lineId = "#" & reader("TicketId") & " "
 
-                    Dim lineItemInfo As Object
+                            Dim lineItemInfo As Object
 
-                    ' Type 0 is shown as fixed. Any other value is shown as percent.
-                    If lineItemDiscountType = 0 Then
-                        'fixed - gets the text value for Amount
-                        lineItemInfo = lineId & Await _translations.TranStr(eScreenID.MiscText, "FIXED")
-                    Else
-                        'per repAmount - gets the text value for Percent
-                        lineItemInfo = lineId & Await _translations.TranStr(eScreenID.MiscText, "PERCENT")
+                            ' Type 0 is shown as fixed. Any other value is shown as percent.
+                            If lineItemDiscountType = 0 Then
+                                'fixed - gets the text value for Amount
+                                lineItemInfo = lineId & Await _translations.TranStr(eScreenID.MiscText, "FIXED")
+                            Else
+                                'per repAmount - gets the text value for Percent
+                                lineItemInfo = lineId & Await _translations.TranStr(eScreenID.MiscText, "PERCENT")
+                            End If
+
+                            lineId = Nothing
+
+                            ' Both types add their Amount column, so the total is a sum of amounts. For
+                            ' example, 1.50 and 2.25 give 3.75.
+                            dblLineTotal += dblLineItemDiscountAmount
+
+                            rptBuf &= MiniReportFormat.ExpandLineRpt("   " & lineItemInfo, FormatCurrency(dblLineItemDiscountAmount)) & vbCr
+
+                        Loop
+
+                        'total line below
+                        rptBuf &= MiniReportFormat.ExpandLineRpt(String.Empty, "==========") & vbCr
+                        'display total dollar of discounts 
+                        rptBuf &= MiniReportFormat.ExpandLineRpt(String.Empty, FormatCurrency(dblLineTotal))
+
+                        rptBuf &= vbCr
                     End If
 
-                    lineId = Nothing
-
-                    ' Both types add their Amount column, so the total is a sum of amounts. For
-                    ' example, 1.50 and 2.25 give 3.75.
-                    dblLineTotal += dblLineItemDiscountAmount
-
-                    rptBuf &= MiniReportFormat.ExpandLineRpt("   " & lineItemInfo, FormatCurrency(dblLineItemDiscountAmount)) & vbCr
-
-                Loop
-
-                'total line below
-                rptBuf &= MiniReportFormat.ExpandLineRpt(String.Empty, "==========") & vbCr
-                'display total dollar of discounts 
-                rptBuf &= MiniReportFormat.ExpandLineRpt(String.Empty, FormatCurrency(dblLineTotal))
-
-                rptBuf &= vbCr
-            End If
-
-            sqlCmd.Dispose()
-            reader.Close()
-            sqlConnection1.Close()
-            sqlConnection1.Dispose()
+                    sqlCmd.Dispose()
+                    reader.Close()
+                    sqlConnection1.Close()
+                    sqlConnection1.Dispose()
+                End Using
+            End Using
 
             Return rptBuf
         Catch ex As Exception
@@ -116,38 +118,40 @@ Partial Public Class ManagerEndOfDay
                 strSQL += " And (Tickets.DelayOrder=0 Or (Tickets.DelayOrder<>0 And Tickets.Settled<>0)) "
             End If
 
-            Dim sqlConnection1 As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-            sqlConnection1.Open()
-            Dim sqlCmd As New SqlCommand(strSQL, sqlConnection1)
-            Dim reader As SqlDataReader = Await sqlCmd.ExecuteReaderAsync()
+            Using sqlConnection1 As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+                sqlConnection1.Open()
+                Dim sqlCmd As New SqlCommand(strSQL, sqlConnection1)
+                Using reader As SqlDataReader = Await sqlCmd.ExecuteReaderAsync()
 
-            If reader.HasRows Then
-                'run the report
-                'print title centered
-                'print the detail line
-                rptBuf = rptBuf & Environment.NewLine & MiniReportFormat.SubreportHeader(Await _translations.TranStr(eScreenID.MiscText, "FIXED DISCOUNTS DETAILS")) & Environment.NewLine
+                    If reader.HasRows Then
+                        'run the report
+                        'print title centered
+                        'print the detail line
+                        rptBuf = rptBuf & Environment.NewLine & MiniReportFormat.SubreportHeader(Await _translations.TranStr(eScreenID.MiscText, "FIXED DISCOUNTS DETAILS")) & Environment.NewLine
 
-                Do While Await reader.ReadAsync
-                    dblRptTotal += Convert.ToDouble(reader("TotalAmount"))
-                    rptBuf = rptBuf & MiniReportFormat.ExpandLineRpt("   " & Await ManagerEndOfDay.DiscountNameFromId(Convert.ToInt32(reader("DiscountId"))) & " #" & Convert.ToString(reader("TicketId")),
-                                                                     FormatCurrency(reader("TotalAmount"))) & Environment.NewLine
+                        Do While Await reader.ReadAsync
+                            dblRptTotal += Convert.ToDouble(reader("TotalAmount"))
+                            rptBuf = rptBuf & MiniReportFormat.ExpandLineRpt("   " & Await ManagerEndOfDay.DiscountNameFromId(Convert.ToInt32(reader("DiscountId"))) & " #" & Convert.ToString(reader("TicketId")),
+                                                                             FormatCurrency(reader("TotalAmount"))) & Environment.NewLine
 
-                Loop
+                        Loop
 
-                rptBuf &= MiniReportFormat.ExpandLineRpt(String.Empty, "==========") & Environment.NewLine
+                        rptBuf &= MiniReportFormat.ExpandLineRpt(String.Empty, "==========") & Environment.NewLine
 
-                rptBuf &= MiniReportFormat.ExpandLineRpt(String.Empty, FormatCurrency(dblRptTotal))
-
-
-                rptBuf &= Environment.NewLine
-            End If
+                        rptBuf &= MiniReportFormat.ExpandLineRpt(String.Empty, FormatCurrency(dblRptTotal))
 
 
-            sqlCmd.Dispose()
-            reader.Close()
+                        rptBuf &= Environment.NewLine
+                    End If
 
-            sqlConnection1.Close()
-            sqlConnection1.Dispose()
+
+                    sqlCmd.Dispose()
+                    reader.Close()
+
+                    sqlConnection1.Close()
+                    sqlConnection1.Dispose()
+                End Using
+            End Using
 
             Return rptBuf
         Catch ex As Exception
