@@ -26,29 +26,32 @@ Partial Public Class ManagerEndOfDay
                 QueryString = QueryString & " And (Tickets.DelayOrder=0 Or (Tickets.DelayOrder<>0 And Tickets.Settled<>0)) "
             End If
             QueryString = QueryString & "Group By TicketDetails.ItemName"
-            Dim cn As New SqlConnection(ConnectionString.ConnString(False))
-            cn.Open()
-            Dim cmd As New SqlCommand(QueryString, cn)
-            Dim rdr As SqlDataReader = Await cmd.ExecuteReaderAsync()
-            ' The header is written only when rows exist, so an empty section adds no text to the
-            ' report.
-            If rdr.HasRows Then
-                Dim ItemText As String
-                ReportText = ReportText & ControlChars.Cr & MiniReportFormat.SubreportHeader(Await _translations.TranStr(eScreenID.SharedText, "COMPS SUMMARY")) & Environment.NewLine
-                Do While Await rdr.ReadAsync()
-                    GrandTotal += Convert.ToDouble(rdr.Item("SumOfPrice"))
-                    ' Every "- " in the name is removed, not just a leading one.
-                    ItemText = "   " & Replace(Convert.ToString(rdr.Item("ItemName")), "- ", String.Empty) & " (" & Convert.ToString(rdr.Item("SumOfQuantity")) & ")"
-                    ReportText = ReportText & MiniReportFormat.ExpandLineRpt(ItemText, (FormatCurrency(rdr.Item("SumOfPrice")))) & Environment.NewLine
-                Loop
-                ReportText = ReportText & MiniReportFormat.ExpandLineRpt(String.Empty, "==========") & Environment.NewLine
-                ReportText = ReportText & MiniReportFormat.ExpandLineRpt(String.Empty, (FormatCurrency(GrandTotal)))
-                ReportText = ReportText & Environment.NewLine
-            End If
-            cmd.Dispose()
-            rdr.Close()
-            cn.Close()
-            cn.Dispose()
+            Using cn As New SqlConnection(ConnectionString.ConnString(False))
+                cn.Open()
+                Using cmd As New SqlCommand(QueryString, cn)
+                    Using rdr As SqlDataReader = Await cmd.ExecuteReaderAsync()
+                        ' The header is written only when rows exist, so an empty section adds no text to the
+                        ' report.
+                        If rdr.HasRows Then
+                            Dim ItemText As String
+                            ReportText = ReportText & ControlChars.Cr & MiniReportFormat.SubreportHeader(Await _translations.TranStr(eScreenID.SharedText, "COMPS SUMMARY")) & Environment.NewLine
+                            Do While Await rdr.ReadAsync()
+                                GrandTotal += Convert.ToDouble(rdr.Item("SumOfPrice"))
+                                ' Every "- " in the name is removed, not just a leading one.
+                                ItemText = "   " & Replace(Convert.ToString(rdr.Item("ItemName")), "- ", String.Empty) & " (" & Convert.ToString(rdr.Item("SumOfQuantity")) & ")"
+                                ReportText = ReportText & MiniReportFormat.ExpandLineRpt(ItemText, (FormatCurrency(rdr.Item("SumOfPrice")))) & Environment.NewLine
+                            Loop
+                            ReportText = ReportText & MiniReportFormat.ExpandLineRpt(String.Empty, "==========") & Environment.NewLine
+                            ReportText = ReportText & MiniReportFormat.ExpandLineRpt(String.Empty, (FormatCurrency(GrandTotal)))
+                            ReportText = ReportText & Environment.NewLine
+                        End If
+                        cmd.Dispose()
+                        rdr.Close()
+                        cn.Close()
+                        cn.Dispose()
+                    End Using
+                End Using
+            End Using
             Return ReportText
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
@@ -80,29 +83,32 @@ Partial Public Class ManagerEndOfDay
             If vatTax Then
                 QueryString = QueryString.Replace("+[Tax1]+[Tax2]+[Tax3]", String.Empty)
             End If
-            Dim cn As New SqlConnection(ConnectionString.ConnString(False))
-            cn.Open()
-            Dim cmd As New SqlCommand(QueryString, cn)
-            Dim rdr As SqlDataReader = Await cmd.ExecuteReaderAsync()
-            ' The query has no ORDER BY, so entries print in whatever order the server returns
-            ' them.
-            If rdr.HasRows Then
-                ReportText = ReportText & ControlChars.Cr & MiniReportFormat.SubreportHeader(Await _translations.TranStr(eScreenID.SharedText, "REMOVED ITEM SUMMARY")) & ControlChars.Cr & ControlChars.Cr
-                Do While Await rdr.ReadAsync()
-                    ItemText = Convert.ToString(rdr.Item("ItemName"))
-                    ItemText = Replace(ItemText, "- ", "")
-                    ReportText = ReportText & "   " & Await _translations.TranStr(eScreenID.SharedText, "ORDER") & " #" & Convert.ToString(rdr.Item("TicketId")) & ControlChars.Cr
-                    ReportText = ReportText & "   " & Convert.ToString(rdr.Item("RemovedItemReason")) & ControlChars.Cr
-                    ' ItemPrice is the unit price. A quantity of 2 at 4.00 prints 4.00, not 8.00.
-                    ReportText = ReportText & MiniReportFormat.ExpandLineRpt("   " & ItemText & " (" & Await _translations.TranStr(eScreenID.SharedText, "QTY") & " " & Convert.ToString(rdr.Item("Quantity")) & ")", (FormatCurrency(rdr.Item("ItemPrice")))) & ControlChars.Cr & ControlChars.Cr
-                Loop
-                ReportText = ReportText & MiniReportFormat.CenterLineRpt("....................................", 40)
-                ReportText = ReportText & ControlChars.Cr
-            End If
-            cmd.Dispose()
-            rdr.Close()
-            cn.Close()
-            cn.Dispose()
+            Using cn As New SqlConnection(ConnectionString.ConnString(False))
+                cn.Open()
+                Using cmd As New SqlCommand(QueryString, cn)
+                    Using rdr As SqlDataReader = Await cmd.ExecuteReaderAsync()
+                        ' The query has no ORDER BY, so entries print in whatever order the server returns
+                        ' them.
+                        If rdr.HasRows Then
+                            ReportText = ReportText & ControlChars.Cr & MiniReportFormat.SubreportHeader(Await _translations.TranStr(eScreenID.SharedText, "REMOVED ITEM SUMMARY")) & ControlChars.Cr & ControlChars.Cr
+                            Do While Await rdr.ReadAsync()
+                                ItemText = Convert.ToString(rdr.Item("ItemName"))
+                                ItemText = Replace(ItemText, "- ", "")
+                                ReportText = ReportText & "   " & Await _translations.TranStr(eScreenID.SharedText, "ORDER") & " #" & Convert.ToString(rdr.Item("TicketId")) & ControlChars.Cr
+                                ReportText = ReportText & "   " & Convert.ToString(rdr.Item("RemovedItemReason")) & ControlChars.Cr
+                                ' ItemPrice is the unit price. A quantity of 2 at 4.00 prints 4.00, not 8.00.
+                                ReportText = ReportText & MiniReportFormat.ExpandLineRpt("   " & ItemText & " (" & Await _translations.TranStr(eScreenID.SharedText, "QTY") & " " & Convert.ToString(rdr.Item("Quantity")) & ")", (FormatCurrency(rdr.Item("ItemPrice")))) & ControlChars.Cr & ControlChars.Cr
+                            Loop
+                            ReportText = ReportText & MiniReportFormat.CenterLineRpt("....................................", 40)
+                            ReportText = ReportText & ControlChars.Cr
+                        End If
+                        cmd.Dispose()
+                        rdr.Close()
+                        cn.Close()
+                        cn.Dispose()
+                    End Using
+                End Using
+            End Using
             Return ReportText
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
@@ -128,24 +134,27 @@ Partial Public Class ManagerEndOfDay
             End If
             QueryString = QueryString & "Group By ItemTypes.ItemTypeId"
             Dim GrandTotal As Double = 0D
-            Dim cn As New SqlConnection(ConnectionString.ConnString(False))
-            cn.Open()
-            Dim cmd As New SqlCommand(QueryString, cn)
-            Dim rdr As SqlDataReader = Await cmd.ExecuteReaderAsync()
-            If rdr.HasRows Then
-                ReportText = ReportText & ControlChars.Cr & MiniReportFormat.SubreportHeader(Await _translations.TranStr(eScreenID.SharedText, "SUBTOTAL BY ITEM TYPE")) & ControlChars.Cr
-                Do While Await rdr.ReadAsync()
-                    GrandTotal += Convert.ToDouble(rdr.Item("SumOfPrice"))
-                    ReportText = ReportText & MiniReportFormat.ExpandLineRpt("   " & Await FormatItemTypeDescription(Convert.ToInt32(rdr.Item("ItemTypeId"))) & " (" & Convert.ToString(rdr.Item("CountOfItemTypeId")) & ")", (FormatCurrency(rdr.Item("SumOfPrice")))) & ControlChars.Cr
-                Loop
-                ReportText = ReportText & MiniReportFormat.ExpandLineRpt(String.Empty, "==========") & ControlChars.Cr
-                ReportText = ReportText & MiniReportFormat.ExpandLineRpt(String.Empty, (FormatCurrency(GrandTotal)))
-                ReportText = ReportText & ControlChars.Cr
-            End If
-            cmd.Dispose()
-            rdr.Close()
-            cn.Close()
-            cn.Dispose()
+            Using cn As New SqlConnection(ConnectionString.ConnString(False))
+                cn.Open()
+                Using cmd As New SqlCommand(QueryString, cn)
+                    Using rdr As SqlDataReader = Await cmd.ExecuteReaderAsync()
+                        If rdr.HasRows Then
+                            ReportText = ReportText & ControlChars.Cr & MiniReportFormat.SubreportHeader(Await _translations.TranStr(eScreenID.SharedText, "SUBTOTAL BY ITEM TYPE")) & ControlChars.Cr
+                            Do While Await rdr.ReadAsync()
+                                GrandTotal += Convert.ToDouble(rdr.Item("SumOfPrice"))
+                                ReportText = ReportText & MiniReportFormat.ExpandLineRpt("   " & Await FormatItemTypeDescription(Convert.ToInt32(rdr.Item("ItemTypeId"))) & " (" & Convert.ToString(rdr.Item("CountOfItemTypeId")) & ")", (FormatCurrency(rdr.Item("SumOfPrice")))) & ControlChars.Cr
+                            Loop
+                            ReportText = ReportText & MiniReportFormat.ExpandLineRpt(String.Empty, "==========") & ControlChars.Cr
+                            ReportText = ReportText & MiniReportFormat.ExpandLineRpt(String.Empty, (FormatCurrency(GrandTotal)))
+                            ReportText = ReportText & ControlChars.Cr
+                        End If
+                        cmd.Dispose()
+                        rdr.Close()
+                        cn.Close()
+                        cn.Dispose()
+                    End Using
+                End Using
+            End Using
             Return ReportText
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
