@@ -30,36 +30,37 @@ Partial Public Class ManagerEndOfDay
             ' These Replace calls must match the sum expression's text exactly. If that text
             ' changes, the term silently stays in every total. With vatTax True, all three tax
             ' columns are removed.
-            If includeGratuities = True Then dSql = dSql.Replace("+Tickets.GratuityAmount", String.Empty)
+            If includeGratuities = False Then dSql = dSql.Replace("+Tickets.GratuityAmount", String.Empty)
             If vatTax = True Then dSql = dSql.Replace("+[Tax1]+[Tax2]+[Tax3]", String.Empty)
-            Dim tcon As SqlConnection = New SqlConnection(ConnString(False))
-            tcon.Open()
-            Dim tcmd As SqlCommand = New SqlCommand(dSql, tcon)
-            Dim dr As SqlDataReader = Await tcmd.ExecuteReaderAsync
-            With dr
-                If .HasRows = True Then
-                    reportText &= vbCr & SubreportHeader(Await _translations.TranStr(eScreenID.EndOfDayScreen, "SALES BY ORDER TYPE SUMMARY")) & vbCr
-                    While Await dr.ReadAsync
-                        grandTotal += Convert.ToDouble(.Item("TotalSales"))
-                        reportText &= ExpandLineRpt("   " & Convert.ToString(.Item("OrderType")) & "(" &
-                                Convert.ToString(.Item("CountOfTicketId")) & ")", FormatCurrency(Convert.ToDouble(.Item("TotalSales")))) & vbCr
-                    End While
-                    ' The footer adds up the totals printed above it. For example, lines of 10.00
-                    ' and 5.50 give 15.50.
-                    reportText &= ExpandLineRpt(String.Empty, "==========") & vbCr
-                    reportText &= ExpandLineRpt(String.Empty, FormatCurrency(grandTotal)) & vbCr
-                End If
-            End With
-            With tcmd
-                .Dispose()
-            End With
-            With dr
-                .Close()
-            End With
-            With tcon
-                .Close()
-                .Dispose()
-            End With
+            Using tcon As SqlConnection = New SqlConnection(ConnString(False))
+                tcon.Open()
+                Dim tcmd As SqlCommand = New SqlCommand(dSql, tcon)
+                Dim dr As SqlDataReader = Await tcmd.ExecuteReaderAsync
+                With dr
+                    If .HasRows = True Then
+                        reportText &= vbCr & SubreportHeader(Await _translations.TranStr(eScreenID.EndOfDayScreen, "SALES BY ORDER TYPE SUMMARY")) & vbCr
+                        While Await dr.ReadAsync
+                            grandTotal += Convert.ToDouble(.Item("TotalSales"))
+                            reportText &= ExpandLineRpt("   " & Convert.ToString(.Item("OrderType")) & "(" &
+                                    Convert.ToString(.Item("CountOfTicketId")) & ")", FormatCurrency(Convert.ToDouble(.Item("TotalSales")))) & vbCr
+                        End While
+                        ' The footer adds up the totals printed above it. For example, lines of 10.00
+                        ' and 5.50 give 15.50.
+                        reportText &= ExpandLineRpt(String.Empty, "==========") & vbCr
+                        reportText &= ExpandLineRpt(String.Empty, FormatCurrency(grandTotal)) & vbCr
+                    End If
+                End With
+                With tcmd
+                    .Dispose()
+                End With
+                With dr
+                    .Close()
+                End With
+                With tcon
+                    .Close()
+                    .Dispose()
+                End With
+            End Using
             Return reportText
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
@@ -88,7 +89,7 @@ Partial Public Class ManagerEndOfDay
             dSql &= "GROUP BY Tickets.TerminalId "
             ' This query writes the gratuity column without the table prefix, unlike the order
             ' type report. Each Replace must match its own query's text.
-            If includeGratuities = True Then dSql = dSql.Replace("+[GratuityAmount]", String.Empty)
+            If includeGratuities = False Then dSql = dSql.Replace("+[GratuityAmount]", String.Empty)
             If vatTax = True Then dSql = dSql.Replace("+[Tax1]+[Tax2]+[Tax3]", String.Empty)
             Dim tcon As SqlConnection = New SqlConnection(ConnString(False))
             tcon.Open()
