@@ -116,26 +116,29 @@ Partial Public Class ManagerEndOfDay
             If includeGratuities Then query = query.Replace("+[GratuityAmount]", String.Empty)
             If vatTax Then query = query.Replace("+[Tax1]+[Tax2]+[Tax3]", String.Empty)
 
-            Dim posConn As New SqlConnection(ConnectionString.ConnString(False))
-            posConn.Open()
-            Dim sCmd As New SqlCommand(query, posConn)
-            Dim reader As SqlDataReader = Await sCmd.ExecuteReaderAsync()
-            If reader.HasRows Then
-                result += vbCr + MiniReportFormat.SubreportHeader(Await _translations.TranStr(eScreenID.SubReports, "SALES BY SERVER SUMMARY")) + vbCr
-                Do While Await reader.ReadAsync()
-                    totalTotal += Convert.ToDouble(reader("TotalSales"))
-                    result += MiniReportFormat.ExpandLineRpt("   " + Await MiscUtilities.UserFirstLastInitial(Convert.ToInt32(reader("UserId"))) +
-                                                      "(" + Convert.ToString(reader("CountOfTicketId")) + ")",
-                                                      FormatCurrency(Convert.ToDouble(reader("TotalSales")))) + vbCr
-                Loop
-                result += MiniReportFormat.ExpandLineRpt(String.Empty, "==========") + vbCr
-                result += MiniReportFormat.ExpandLineRpt(String.Empty, FormatCurrency(totalTotal))
-                result += vbCr
-            End If
-            sCmd.Dispose()
-            reader.Close()
-            posConn.Close()
-            posConn.Dispose()
+            Using posConn As New SqlConnection(ConnectionString.ConnString(False))
+                posConn.Open()
+                Using sCmd As New SqlCommand(query, posConn)
+                    Using reader As SqlDataReader = Await sCmd.ExecuteReaderAsync()
+                        If reader.HasRows Then
+                            result += vbCr + MiniReportFormat.SubreportHeader(Await _translations.TranStr(eScreenID.SubReports, "SALES BY SERVER SUMMARY")) + vbCr
+                            Do While Await reader.ReadAsync()
+                                totalTotal += Convert.ToDouble(reader("TotalSales"))
+                                result += MiniReportFormat.ExpandLineRpt("   " + Await MiscUtilities.UserFirstLastInitial(Convert.ToInt32(reader("UserId"))) +
+                                                                  "(" + Convert.ToString(reader("CountOfTicketId")) + ")",
+                                                                  FormatCurrency(Convert.ToDouble(reader("TotalSales")))) + vbCr
+                            Loop
+                            result += MiniReportFormat.ExpandLineRpt(String.Empty, "==========") + vbCr
+                            result += MiniReportFormat.ExpandLineRpt(String.Empty, FormatCurrency(totalTotal))
+                            result += vbCr
+                        End If
+                        sCmd.Dispose()
+                        reader.Close()
+                        posConn.Close()
+                        posConn.Dispose()
+                    End Using
+                End Using
+            End Using
 
             Return result
 
