@@ -21,54 +21,55 @@ Partial Public Class ManagerEndOfDay
                   "AND (Tickets.Archived=0) " & _
                   "And (Tickets.DelayOrder<>0 And Tickets.Settled=0) " 
                    
-            Dim DbConn As New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-            DbConn.Open()
-            Dim MyCommand = New SqlClient.SqlCommand(sql, DbConn)
-            Dim MyReader As SqlClient.SqlDataReader = Await MyCommand.ExecuteReaderAsync
+            Using DbConn As New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+                DbConn.Open()
+                Dim MyCommand = New SqlClient.SqlCommand(sql, DbConn)
+                Dim MyReader As SqlClient.SqlDataReader = Await MyCommand.ExecuteReaderAsync
 
-            ' With no matching rows the section is an empty string, with no header, separator or
-            ' total.
-            If MyReader.HasRows() Then
+                ' With no matching rows the section is an empty string, with no header, separator or
+                ' total.
+                If MyReader.HasRows() Then
 
-                Dim OrderSection As String = rStr
-                Dim TitleStr As String
+                    Dim OrderSection As String = rStr
+                    Dim TitleStr As String
 
-                TitleStr = Await _translations.TranStr(eScreenID.General, "SCHEDULED ORDERS SUMMARY")
-                rStr = OrderSection & vbCr & _
-                        MiniReportFormat.SubreportHeader(TitleStr & " (" & CStr(Await EndOfDayScheduledOrdersCount()) & ")") & vbCr
-                OrderSection = Nothing
-                TitleStr = Nothing
+                    TitleStr = Await _translations.TranStr(eScreenID.General, "SCHEDULED ORDERS SUMMARY")
+                    rStr = OrderSection & vbCr & _
+                            MiniReportFormat.SubreportHeader(TitleStr & " (" & CStr(Await EndOfDayScheduledOrdersCount()) & ")") & vbCr
+                    OrderSection = Nothing
+                    TitleStr = Nothing
 
-                Dim sDate As String
+                    Dim sDate As String
 
-                Dim amt As Double
+                    Dim amt As Double
 
-                Do While Await MyReader.ReadAsync()
+                    Do While Await MyReader.ReadAsync()
 
-                    ' The date is padded to 10 characters so the times line up in one column.
-                    sDate = PadChars(CDate(MyReader.Item("DelayOrderDateTime")).ToShortDateString, 10) & " " & CDate(MyReader.Item("DelayOrderDateTime")).ToShortTimeString()
-                    ' Each amount comes from the ticket's own total, with vatTax passed through,
-                    ' not from the query.
-                    amt = Await OrderFunctions.GetTicketTotal(Convert.ToInt32(MyReader.Item("TicketId")), vatTax)
-                    dOrders = dOrders + amt
+                        ' The date is padded to 10 characters so the times line up in one column.
+                        sDate = PadChars(CDate(MyReader.Item("DelayOrderDateTime")).ToShortDateString, 10) & " " & CDate(MyReader.Item("DelayOrderDateTime")).ToShortTimeString()
+                        ' Each amount comes from the ticket's own total, with vatTax passed through,
+                        ' not from the query.
+                        amt = Await OrderFunctions.GetTicketTotal(Convert.ToInt32(MyReader.Item("TicketId")), vatTax)
+                        dOrders = dOrders + amt
+                        rStr = rStr & _
+                                MiniReportFormat.ExpandLineRpt("   #" & Convert.ToString(MyReader.Item("TicketId")) & " " & sDate, Microsoft.VisualBasic.Strings.FormatCurrency(amt)) & vbCr
+
+                    Loop
+
+                    ' A separator line, then the grand total of every listed order.
                     rStr = rStr & _
-                            MiniReportFormat.ExpandLineRpt("   #" & Convert.ToString(MyReader.Item("TicketId")) & " " & sDate, Microsoft.VisualBasic.Strings.FormatCurrency(amt)) & vbCr
+                            MiniReportFormat.ExpandLineRpt(String.Empty, "==========") & vbCr
+                    rStr = rStr & _
+                            MiniReportFormat.ExpandLineRpt(String.Empty, Microsoft.VisualBasic.Strings.FormatCurrency(dOrders))
+                    rStr = rStr & vbCr
 
-                Loop
+                End If
 
-                ' A separator line, then the grand total of every listed order.
-                rStr = rStr & _
-                        MiniReportFormat.ExpandLineRpt(String.Empty, "==========") & vbCr
-                rStr = rStr & _
-                        MiniReportFormat.ExpandLineRpt(String.Empty, Microsoft.VisualBasic.Strings.FormatCurrency(dOrders))
-                rStr = rStr & vbCr
-
-            End If
-
-            MyCommand.Dispose()
-            MyReader.Close()
-            DbConn.Close()
-            DbConn.Dispose()
+                MyCommand.Dispose()
+                MyReader.Close()
+                DbConn.Close()
+                DbConn.Dispose()
+            End Using
 
             Return rStr
 
