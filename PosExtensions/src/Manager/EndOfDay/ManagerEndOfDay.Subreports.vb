@@ -68,34 +68,36 @@ Partial Public Class ManagerEndOfDay
             tmpSQL &= "WHERE (((PaidOutTransactions.Void)=0) AND ((PaidOutTransactions.Archived)=0));"
             Dim mTotal As Double = 0
 
-            Dim cnSQL As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
-            cnSQL.Open()
-            Dim cmd As New SqlClient.SqlCommand(tmpSQL, cnSQL)
-            Dim rdr As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync
+            Using cnSQL As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
+                cnSQL.Open()
+                Dim cmd As New SqlClient.SqlCommand(tmpSQL, cnSQL)
+                Using rdr As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync
 
-            ' With no matching rows, the header, divider and total are all skipped and the section
-            ' is an empty string.
-            If rdr.HasRows = True Then
-                Dim tmpRptLine As String = mReturn
-                mReturn &= vbCr & MiniReportFormat.SubreportHeader(Await _translations.TranStr(eScreenID.Manager, "CASH PAID OUT SUMMARY")) & vbCr
-                Do While Await rdr.ReadAsync = True
-                    mTotal += CDbl(rdr.Item("PaidOutAmount"))
-                    tmpRptLine = "   " & CType(rdr.Item("PaidOutVendor"), String)
-                    mReturn &= MiniReportFormat.ExpandLineRpt(tmpRptLine, FormatCurrency(rdr.Item("PaidOutAmount"))) & vbCr
-                Loop
-                mReturn &= MiniReportFormat.ExpandLineRpt(String.Empty, "==========") & vbCr
-                mReturn &= MiniReportFormat.ExpandLineRpt(String.Empty, (FormatCurrency(mTotal)))
-                mReturn &= vbCr
-            End If
+                    ' With no matching rows, the header, divider and total are all skipped and the section
+                    ' is an empty string.
+                    If rdr.HasRows = True Then
+                        Dim tmpRptLine As String = mReturn
+                        mReturn &= vbCr & MiniReportFormat.SubreportHeader(Await _translations.TranStr(eScreenID.Manager, "CASH PAID OUT SUMMARY")) & vbCr
+                        Do While Await rdr.ReadAsync = True
+                            mTotal += CDbl(rdr.Item("PaidOutAmount"))
+                            tmpRptLine = "   " & CType(rdr.Item("PaidOutVendor"), String)
+                            mReturn &= MiniReportFormat.ExpandLineRpt(tmpRptLine, FormatCurrency(rdr.Item("PaidOutAmount"))) & vbCr
+                        Loop
+                        mReturn &= MiniReportFormat.ExpandLineRpt(String.Empty, "==========") & vbCr
+                        mReturn &= MiniReportFormat.ExpandLineRpt(String.Empty, (FormatCurrency(mTotal)))
+                        mReturn &= vbCr
+                    End If
 
-            cmd.Dispose()
+                    cmd.Dispose()
 
-            ' The reader is closed before its connection is closed and disposed.
-            rdr.Close()
-            cnSQL.Close()
-            cnSQL.Dispose()
+                    ' The reader is closed before its connection is closed and disposed.
+                    rdr.Close()
+                    cnSQL.Close()
+                    cnSQL.Dispose()
 
-            Return mReturn
+                    Return mReturn
+                End Using
+            End Using
 
         Catch ex As Exception
             SettingsHelpers.ErrorLog.WriteErrorLog(ex)
@@ -124,34 +126,36 @@ Partial Public Class ManagerEndOfDay
 
             Dim mTotal As Double = 0
 
-            Dim cnSQL As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
-            cnSQL.Open()
-            Dim cmd As New SqlClient.SqlCommand(tmpOrdSQL, cnSQL)
-            Dim rdr As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync
-            If rdr.HasRows = True Then
-                Dim tmpRptLine As String = mReturn
-                mReturn &= vbCr & MiniReportFormat.SubreportHeader(Await _translations.TranStr(eScreenID.Manager, "FIXED DISCOUNTS SUMMARY")) & vbCr
-                Do While Await rdr.ReadAsync = True
-                    mTotal += CDbl(rdr.Item("TotalAmount"))
-                    tmpRptLine = mReturn
-                    ' This makes one line per DiscountsLog row, so a ticket carrying two discounts
-                    ' shows up twice, each with its own ticket number.
-                    mReturn &= MiniReportFormat.ExpandLineRpt(
-                                "   " & Await DiscountNameFromId(CType(rdr.Item("DiscountId"), Integer)) & " #" & CType(rdr.Item("TicketId"), String),
-                                FormatCurrency(rdr.Item("TotalAmount"))) & vbCr
-                Loop
-                mReturn &= MiniReportFormat.ExpandLineRpt(String.Empty, "==========") & vbCr
-                mReturn &= MiniReportFormat.ExpandLineRpt(String.Empty, (FormatCurrency(mTotal)))
-                mReturn &= vbCr
-            End If
+            Using cnSQL As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
+                cnSQL.Open()
+                Dim cmd As New SqlClient.SqlCommand(tmpOrdSQL, cnSQL)
+                Using rdr As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync
+                    If rdr.HasRows = True Then
+                        Dim tmpRptLine As String = mReturn
+                        mReturn &= vbCr & MiniReportFormat.SubreportHeader(Await _translations.TranStr(eScreenID.Manager, "FIXED DISCOUNTS SUMMARY")) & vbCr
+                        Do While Await rdr.ReadAsync = True
+                            mTotal += CDbl(rdr.Item("TotalAmount"))
+                            tmpRptLine = mReturn
+                            ' This makes one line per DiscountsLog row, so a ticket carrying two discounts
+                            ' shows up twice, each with its own ticket number.
+                            mReturn &= MiniReportFormat.ExpandLineRpt(
+                                        "   " & Await DiscountNameFromId(CType(rdr.Item("DiscountId"), Integer)) & " #" & CType(rdr.Item("TicketId"), String),
+                                        FormatCurrency(rdr.Item("TotalAmount"))) & vbCr
+                        Loop
+                        mReturn &= MiniReportFormat.ExpandLineRpt(String.Empty, "==========") & vbCr
+                        mReturn &= MiniReportFormat.ExpandLineRpt(String.Empty, (FormatCurrency(mTotal)))
+                        mReturn &= vbCr
+                    End If
 
-            cmd.Dispose()
+                    cmd.Dispose()
 
-            rdr.Close()
-            cnSQL.Close()
-            cnSQL.Dispose()
+                    rdr.Close()
+                    cnSQL.Close()
+                    cnSQL.Dispose()
 
-            Return mReturn
+                    Return mReturn
+                End Using
+            End Using
 
         Catch ex As Exception
             SettingsHelpers.ErrorLog.WriteErrorLog(ex)
@@ -182,33 +186,35 @@ Partial Public Class ManagerEndOfDay
 
             Dim mTotal As Double = 0
 
-            Dim cnSQL As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
-            cnSQL.Open()
-            Dim cmd As New SqlClient.SqlCommand(tmpOrdSQL, cnSQL)
-            Dim rdr As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync
-            If rdr.HasRows = True Then
-                Dim tmpRptLine As String = mReturn
-                mReturn &= vbCr & MiniReportFormat.SubreportHeader(Await _translations.TranStr(eScreenID.Manager, "PRETAX ITEM DISCOUNTS SUMMARY")) & vbCr
-                Do While Await rdr.ReadAsync = True
-                    ' The amount is read once so the printed line and the running total always use
-                    ' the same value.
-                    Dim mAmount As Double = CDbl(rdr.Item("TotalAmount"))
-                    mTotal += mAmount
-                    tmpRptLine = "   " & CType(rdr.Item("PreTaxDiscountName"), String)
-                    mReturn &= MiniReportFormat.ExpandLineRpt(tmpRptLine, FormatCurrency(mAmount)) & vbCr
-                Loop
-                mReturn &= MiniReportFormat.ExpandLineRpt(String.Empty, "==========") & vbCr
-                mReturn &= MiniReportFormat.ExpandLineRpt(String.Empty, (FormatCurrency(mTotal)))
-                mReturn &= vbCr
-            End If
+            Using cnSQL As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
+                cnSQL.Open()
+                Dim cmd As New SqlClient.SqlCommand(tmpOrdSQL, cnSQL)
+                Using rdr As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync
+                    If rdr.HasRows = True Then
+                        Dim tmpRptLine As String = mReturn
+                        mReturn &= vbCr & MiniReportFormat.SubreportHeader(Await _translations.TranStr(eScreenID.Manager, "PRETAX ITEM DISCOUNTS SUMMARY")) & vbCr
+                        Do While Await rdr.ReadAsync = True
+                            ' The amount is read once so the printed line and the running total always use
+                            ' the same value.
+                            Dim mAmount As Double = CDbl(rdr.Item("TotalAmount"))
+                            mTotal += mAmount
+                            tmpRptLine = "   " & CType(rdr.Item("PreTaxDiscountName"), String)
+                            mReturn &= MiniReportFormat.ExpandLineRpt(tmpRptLine, FormatCurrency(mAmount)) & vbCr
+                        Loop
+                        mReturn &= MiniReportFormat.ExpandLineRpt(String.Empty, "==========") & vbCr
+                        mReturn &= MiniReportFormat.ExpandLineRpt(String.Empty, (FormatCurrency(mTotal)))
+                        mReturn &= vbCr
+                    End If
 
-            cmd.Dispose()
+                    cmd.Dispose()
 
-            rdr.Close()
-            cnSQL.Close()
-            cnSQL.Dispose()
+                    rdr.Close()
+                    cnSQL.Close()
+                    cnSQL.Dispose()
 
-            Return mReturn
+                    Return mReturn
+                End Using
+            End Using
 
         Catch ex As Exception
             SettingsHelpers.ErrorLog.WriteErrorLog(ex)
