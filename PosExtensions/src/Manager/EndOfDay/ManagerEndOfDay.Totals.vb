@@ -20,17 +20,19 @@ Partial Public Class ManagerEndOfDay
             ' Same scheduled-order filter as SurchargesReport, so the count and the surcharge
             ' total cover the same tickets.
             If Not endOfDayIncludeScheduledOrders Then Cmd &= " And (Tickets.DelayOrder=0 Or (Tickets.DelayOrder<>0 And Tickets.Settled<>0)) "
-            Dim CnRead As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-            CnRead.Open()
-            Dim CommandCountOfReceipts As New SqlCommand(Cmd, CnRead)
-            Dim RecCountOfReceipts As SqlDataReader = Await CommandCountOfReceipts.ExecuteReaderAsync
-            While Await RecCountOfReceipts.ReadAsync
-                CountOfReceipts = DbHelpers.IntOrDefault(RecCountOfReceipts("CountOfTicketId"), 0)
-            End While
-            CommandCountOfReceipts.Dispose()
-            RecCountOfReceipts.Close()
-            CnRead.Close()
-            CnRead.Dispose()
+            Using CnRead As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+                CnRead.Open()
+                Dim CommandCountOfReceipts As New SqlCommand(Cmd, CnRead)
+                Using RecCountOfReceipts As SqlDataReader = Await CommandCountOfReceipts.ExecuteReaderAsync
+                    While Await RecCountOfReceipts.ReadAsync
+                        CountOfReceipts = DbHelpers.IntOrDefault(RecCountOfReceipts("CountOfTicketId"), 0)
+                    End While
+                    CommandCountOfReceipts.Dispose()
+                    RecCountOfReceipts.Close()
+                    CnRead.Close()
+                    CnRead.Dispose()
+                End Using
+            End Using
             Return CountOfReceipts
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
@@ -51,17 +53,19 @@ Partial Public Class ManagerEndOfDay
             ' read below maps that to 0.
             Cmd = "SELECT Sum(PaidOutTransactions.PaidOutAmount) AS SumOfPaidOutAmount FROM PaidOutTransactions "
             Cmd &= "WHERE (PaidOutTransactions.Archived=0) AND (PaidOutTransactions.Void=0)"
-            Dim CnRead As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-            CnRead.Open()
-            Dim CommandPaidOut As New SqlCommand(Cmd, CnRead)
-            Dim RecPaidOut As SqlDataReader = Await CommandPaidOut.ExecuteReaderAsync
-            While Await RecPaidOut.ReadAsync
-                TotalCashPaidOut = DbHelpers.DoubleOrDefault(RecPaidOut("SumOfPaidOutAmount"), 0)
-            End While
-            CommandPaidOut.Dispose()
-            RecPaidOut.Close()
-            CnRead.Close()
-            CnRead.Dispose()
+            Using CnRead As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+                CnRead.Open()
+                Dim CommandPaidOut As New SqlCommand(Cmd, CnRead)
+                Using RecPaidOut As SqlDataReader = Await CommandPaidOut.ExecuteReaderAsync
+                    While Await RecPaidOut.ReadAsync
+                        TotalCashPaidOut = DbHelpers.DoubleOrDefault(RecPaidOut("SumOfPaidOutAmount"), 0)
+                    End While
+                    CommandPaidOut.Dispose()
+                    RecPaidOut.Close()
+                    CnRead.Close()
+                    CnRead.Dispose()
+                End Using
+            End Using
             Return TotalCashPaidOut
         Catch ex As Exception
             ' A failure is logged and reported as 0, the same result as having no paid-outs.
