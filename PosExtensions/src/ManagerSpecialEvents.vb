@@ -16,27 +16,31 @@ Public Class ManagerSpecialEvents
 
             sql = "Select SpecialEventId, SpecialEventDescription From SpecialEvents Order By SpecialEventDescription Asc"
 
-            Dim mConn As New SqlClient.SqlConnection(ConnString(False))
-            mConn.Open()
+            Using mConn As New SqlClient.SqlConnection(ConnString(False))
+                mConn.Open()
 
-            Dim thisCmd As New SqlClient.SqlCommand(sql, mConn)
-            thisR = Await thisCmd.ExecuteReaderAsync
+                Using thisCmd As New SqlClient.SqlCommand(sql, mConn)
+                    thisR = Await thisCmd.ExecuteReaderAsync
+                    Using thisR
 
-            While Await thisR.ReadAsync
-                ' Rows whose description is null or empty are skipped, so they never appear in the
-                ' list.
-                If DbHelpers.StringOrDefault(thisR("SpecialEventDescription"), String.Empty).Length > 0 Then
-                    Dim mEvent As New SpecialEvent
-                    mEvent.SpecialEventId = thisR("SpecialEventId")
-                    mEvent.SpecialEventDescription = thisR("SpecialEventDescription")
-                    mList.Add(mEvent)
-                End If
-            End While
+                        While Await thisR.ReadAsync
+                            ' Rows whose description is null or empty are skipped, so they never appear in the
+                            ' list.
+                            If DbHelpers.StringOrDefault(thisR("SpecialEventDescription"), String.Empty).Length > 0 Then
+                                Dim mEvent As New SpecialEvent
+                                mEvent.SpecialEventId = thisR("SpecialEventId")
+                                mEvent.SpecialEventDescription = thisR("SpecialEventDescription")
+                                mList.Add(mEvent)
+                            End If
+                        End While
 
-            thisCmd.Dispose()
-            thisR.Close()
-            mConn.Close()
-            mConn.Dispose()
+                        thisCmd.Dispose()
+                        thisR.Close()
+                        mConn.Close()
+                        mConn.Dispose()
+                    End Using
+                End Using
+            End Using
 
             Return mList
         Catch ex As Exception
@@ -67,17 +71,19 @@ Public Class ManagerSpecialEvents
 
             Sql = "Update SpecialEvents Set SpecialEventDescription = @Description Where SpecialEventId = @SpecialEventId"
 
-            Dim mConn As New SqlClient.SqlConnection(ConnString(False))
-            mConn.Open()
+            Using mConn As New SqlClient.SqlConnection(ConnString(False))
+                mConn.Open()
 
-            Dim thisCmd As New SqlClient.SqlCommand(Sql, mConn)
-            thisCmd.Parameters.AddWithValue("@Description", specialEvent.SpecialEventDescription.ToString)
-            thisCmd.Parameters.AddWithValue("@SpecialEventId", specialEvent.SpecialEventId)
-            Await thisCmd.ExecuteNonQueryAsync()
+                Using thisCmd As New SqlClient.SqlCommand(Sql, mConn)
+                    thisCmd.Parameters.AddWithValue("@Description", specialEvent.SpecialEventDescription.ToString)
+                    thisCmd.Parameters.AddWithValue("@SpecialEventId", specialEvent.SpecialEventId)
+                    Await thisCmd.ExecuteNonQueryAsync()
 
-            thisCmd.Dispose()
-            mConn.Close()
-            mConn.Dispose()
+                    thisCmd.Dispose()
+                    mConn.Close()
+                    mConn.Dispose()
+                End Using
+            End Using
             ' True does not mean a row changed: a SpecialEventId that matches nothing still
             ' reaches here.
             Return True
@@ -96,39 +102,46 @@ Public Class ManagerSpecialEvents
             Dim Sql As String = String.Empty
             Dim thisR As SqlClient.SqlDataReader
             Dim thisId As Integer = 0
-            Sql = "Insert Into SpecialEvents (SpecialEventDescription) Values(@Description)"
+            Sql = "Insert Into SpecialEvents (SpecialEventDescription) Values(@Description); Select Cast(SCOPE_IDENTITY() As Int)"
 
-            Dim insConn As New SqlClient.SqlConnection(ConnString(False))
-            insConn.Open()
+            Using insConn As New SqlClient.SqlConnection(ConnString(False))
+                insConn.Open()
 
-            Dim insCmd As New SqlClient.SqlCommand(Sql, insConn)
-            insCmd.Parameters.AddWithValue("@Description", specialEvent.SpecialEventDescription.ToString)
-            Await insCmd.ExecuteNonQueryAsync()
+                Using insCmd As New SqlClient.SqlCommand(Sql, insConn)
+                    insCmd.Parameters.AddWithValue("@Description", specialEvent.SpecialEventDescription.ToString)
+                    thisId = DbHelpers.IntOrDefault(Await insCmd.ExecuteScalarAsync(), 0)
 
-            insCmd.Dispose()
-            insConn.Close()
-            insConn.Dispose()
+                    insCmd.Dispose()
+                    insConn.Close()
+                    insConn.Dispose()
+                End Using
+            End Using
 
-            ' The new row is found again by its description; if several events share it, the
-            ' highest SpecialEventId wins.
-            Sql = "Select Top 1 SpecialEventId From SpecialEvents Where SpecialEventDescription = @Description Order By SpecialEventId Desc "
+            ' The new row is found again by the id the insert returned and by its
+            ' description.
+            Sql = "Select Top 1 SpecialEventId From SpecialEvents Where SpecialEventId = @SpecialEventId And SpecialEventDescription = @Description Order By SpecialEventId Desc "
 
-            Dim mConn As New SqlClient.SqlConnection(ConnString(False))
-            mConn.Open()
+            Using mConn As New SqlClient.SqlConnection(ConnString(False))
+                mConn.Open()
 
-            Dim thisCmd As New SqlClient.SqlCommand(Sql, mConn)
-            thisCmd.Parameters.AddWithValue("@Description", specialEvent.SpecialEventDescription.ToString)
-            thisR = Await thisCmd.ExecuteReaderAsync
+                Using thisCmd As New SqlClient.SqlCommand(Sql, mConn)
+                    thisCmd.Parameters.AddWithValue("@SpecialEventId", thisId)
+                    thisCmd.Parameters.AddWithValue("@Description", specialEvent.SpecialEventDescription.ToString)
+                    thisR = Await thisCmd.ExecuteReaderAsync
+                    Using thisR
 
-            While Await thisR.ReadAsync
-                ' Top 1 gives at most one row; a null id becomes 0.
-                thisId = DbHelpers.IntOrDefault(thisR("SpecialEventId"), 0)
-            End While
+                        While Await thisR.ReadAsync
+                            ' Top 1 gives at most one row; a null id becomes 0.
+                            thisId = DbHelpers.IntOrDefault(thisR("SpecialEventId"), 0)
+                        End While
 
-            thisCmd.Dispose()
-            thisR.Close()
-            mConn.Close()
-            mConn.Dispose()
+                        thisCmd.Dispose()
+                        thisR.Close()
+                        mConn.Close()
+                        mConn.Dispose()
+                    End Using
+                End Using
+            End Using
 
             Return thisId
         Catch ex As Exception
