@@ -37,72 +37,74 @@ Partial Public Class MiniReports
             strSQL = strSQL & " GROUP BY Tickets.TerminalId; "
             strSQL = strSQL & String.Empty
 
-            Dim con As New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-            con.Open()
-            Dim cmd As New SqlClient.SqlCommand(strSQL, con)
-            cmd.Parameters.AddWithValue("@StartDate", strStartDateUS)
-            cmd.Parameters.AddWithValue("@EndDate", strEndDateUS)
-            rsRpt = Await cmd.ExecuteReaderAsync
-            ' With no matching tickets the report holds just the date range and no summary.
-            If rsRpt.HasRows = True Then   '=========================================
-                Do While Await rsRpt.ReadAsync = True
-                    'does not include tax,gratuities
-                    dblGratuityAmount = If(includeGratuities, CDbl(rsRpt("TotalGratuityAmount")), 0)
-                    dblDeliveryCharge = If(includeDeliveryCharges, CDbl(rsRpt("TotalDeliveryCharge")), 0)
-                    dblSurchargeAmount = If(includeSurcharges, CDbl(rsRpt("TotalSurchargeAmount")), 0)
+            Using con As New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+                con.Open()
+                Using cmd As New SqlClient.SqlCommand(strSQL, con)
+                    cmd.Parameters.AddWithValue("@StartDate", strStartDateUS)
+                    cmd.Parameters.AddWithValue("@EndDate", strEndDateUS)
+                    rsRpt = Await cmd.ExecuteReaderAsync
+                    ' With no matching tickets the report holds just the date range and no summary.
+                    If rsRpt.HasRows = True Then   '=========================================
+                        Do While Await rsRpt.ReadAsync = True
+                            'does not include tax,gratuities
+                            dblGratuityAmount = If(includeGratuities, CDbl(rsRpt("TotalGratuityAmount")), 0)
+                            dblDeliveryCharge = If(includeDeliveryCharges, CDbl(rsRpt("TotalDeliveryCharge")), 0)
+                            dblSurchargeAmount = If(includeSurcharges, CDbl(rsRpt("TotalSurchargeAmount")), 0)
 
-                    ' Per-terminal total is subtotal minus discount plus only the included extras,
-                    ' e.g. subtotal 100, discount 10, surcharge 5 included, gratuity 8 excluded
-                    ' gives 95.
-                    dblFinalSales = CDbl(rsRpt("TotalSubtotal")) - CDbl(rsRpt("TotalDiscount")) + dblSurchargeAmount + dblGratuityAmount + dblDeliveryCharge
-                    ' With VAT the tax counts as already inside the subtotal, so it is added only
-                    ' otherwise; in the example above, tax 7 makes the total 102 without VAT.
-                    If vatTax = False Then
-                        dblFinalSales = dblFinalSales + CDbl(rsRpt("TotalTax"))
-                    End If
-                    dblTotalSales = dblTotalSales + dblFinalSales
-                    iTotalCount = iTotalCount + CInt(rsRpt("CountOfTicketId"))
+                            ' Per-terminal total is subtotal minus discount plus only the included extras,
+                            ' e.g. subtotal 100, discount 10, surcharge 5 included, gratuity 8 excluded
+                            ' gives 95.
+                            dblFinalSales = CDbl(rsRpt("TotalSubtotal")) - CDbl(rsRpt("TotalDiscount")) + dblSurchargeAmount + dblGratuityAmount + dblDeliveryCharge
+                            ' With VAT the tax counts as already inside the subtotal, so it is added only
+                            ' otherwise; in the example above, tax 7 makes the total 102 without VAT.
+                            If vatTax = False Then
+                                dblFinalSales = dblFinalSales + CDbl(rsRpt("TotalTax"))
+                            End If
+                            dblTotalSales = dblTotalSales + dblFinalSales
+                            iTotalCount = iTotalCount + CInt(rsRpt("CountOfTicketId"))
 
-                    ' Grand component totals always take the full amounts whatever the include
-                    ' flags say; only dblTotalSales follows the flags.
-                    dblTotalSubtotal = dblTotalSubtotal + CDbl(rsRpt("TotalSubtotal"))
-                    dblTotalDeliveryCharge = dblTotalDeliveryCharge + CDbl(rsRpt("TotalDeliveryCharge"))
-                    dblTotalSurcharge = dblTotalSurcharge + CDbl(rsRpt("TotalSurchargeAmount"))
-                    dblTotalGratuity = dblTotalGratuity + CDbl(rsRpt("TotalGratuityAmount"))
-                    dblTotalDiscount = dblTotalDiscount + CDbl(rsRpt("TotalDiscount"))
-                    dblTotalTax = dblTotalTax + CDbl(rsRpt("TotalTax"))
+                            ' Grand component totals always take the full amounts whatever the include
+                            ' flags say; only dblTotalSales follows the flags.
+                            dblTotalSubtotal = dblTotalSubtotal + CDbl(rsRpt("TotalSubtotal"))
+                            dblTotalDeliveryCharge = dblTotalDeliveryCharge + CDbl(rsRpt("TotalDeliveryCharge"))
+                            dblTotalSurcharge = dblTotalSurcharge + CDbl(rsRpt("TotalSurchargeAmount"))
+                            dblTotalGratuity = dblTotalGratuity + CDbl(rsRpt("TotalGratuityAmount"))
+                            dblTotalDiscount = dblTotalDiscount + CDbl(rsRpt("TotalDiscount"))
+                            dblTotalTax = dblTotalTax + CDbl(rsRpt("TotalTax"))
 
-                    ' The station heading is centred within 40 characters.
-                    strReportText = strReportText & MiniReportFormat.CenterLineRpt("   " & Await _translations.TranStr(LormeTia.Enums.eScreenID.MiniReportsForm, "STATION") & " " & rsRpt("TerminalId").ToString(), 40) & vbCr
+                            ' The station heading is centred within 40 characters.
+                            strReportText = strReportText & MiniReportFormat.CenterLineRpt("   " & Await _translations.TranStr(LormeTia.Enums.eScreenID.MiniReportsForm, "STATION") & " " & rsRpt("TerminalId").ToString(), 40) & vbCr
 
-                    strReportText = strReportText & MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(LormeTia.Enums.eScreenID.MiniReportsForm, "ORDER COUNT"), CStr(rsRpt("CountOfTicketId"))) & vbCr
-                    strReportText = strReportText & MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(LormeTia.Enums.eScreenID.MiniReportsForm, "SUBTOTAL"), FormatCurrency(rsRpt("TotalSubtotal"))) & vbCr
-                    ' Surcharge, gratuity, delivery and discount lines appear only when positive,
-                    ' while count, subtotal, tax and total always print.
-                    If CDbl(rsRpt("TotalSurchargeAmount")) > 0 Then
-                        strReportText = strReportText & MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(LormeTia.Enums.eScreenID.MiniReportsForm, "SURCHARGE"), FormatCurrency(rsRpt("TotalSurchargeAmount"))) & vbCr
-                    End If
-                    If CDbl(rsRpt("TotalGratuityAmount")) > 0 Then
-                        strReportText = strReportText & MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(LormeTia.Enums.eScreenID.MiniReportsForm, "GRATUITY"), FormatCurrency(rsRpt("TotalGratuityAmount"))) & vbCr
-                    End If
-                    If CDbl(rsRpt("TotalDeliveryCharge")) > 0 Then
-                        strReportText = strReportText & MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(LormeTia.Enums.eScreenID.MiniReportsForm, "DELIVERY CHARGE"), FormatCurrency(rsRpt("TotalDeliveryCharge"))) & vbCr
-                    End If
-                    If CDbl(rsRpt("TotalDiscount")) > 0 Then
-                        ' Discount is summed as a positive amount and subtracted above, so the
-                        ' minus sign is added only for display.
-                        strReportText = strReportText & MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(LormeTia.Enums.eScreenID.MiniReportsForm, "DISCOUNT"), "-" & FormatCurrency(rsRpt("TotalDiscount"))) & vbCr
-                    End If
-                    strReportText = strReportText & MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(LormeTia.Enums.eScreenID.MiniReportsForm, "TAX"), FormatCurrency(rsRpt("TotalTax"))) & vbCr
-                    strReportText = strReportText & MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(LormeTia.Enums.eScreenID.MiniReportsForm, "TOTAL"), FormatCurrency(dblFinalSales)) & vbCr & vbCr
-                Loop
-                strReportText = strReportText & Await _miniReportHelpers.SalesTotalsSummary(dblTotalSales, iTotalCount, dblTotalSubtotal, dblTotalSurcharge, dblTotalGratuity,
-                                                                                        dblTotalDeliveryCharge, dblTotalDiscount, dblTotalTax)
-            End If 'rsRpt.HasRows = True  '=========================================
-            rsRpt.Close()
-            cmd.Dispose()
-            con.Close()
-            con.Dispose()
+                            strReportText = strReportText & MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(LormeTia.Enums.eScreenID.MiniReportsForm, "ORDER COUNT"), CStr(rsRpt("CountOfTicketId"))) & vbCr
+                            strReportText = strReportText & MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(LormeTia.Enums.eScreenID.MiniReportsForm, "SUBTOTAL"), FormatCurrency(rsRpt("TotalSubtotal"))) & vbCr
+                            ' Surcharge, gratuity, delivery and discount lines appear only when positive,
+                            ' while count, subtotal, tax and total always print.
+                            If CDbl(rsRpt("TotalSurchargeAmount")) > 0 Then
+                                strReportText = strReportText & MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(LormeTia.Enums.eScreenID.MiniReportsForm, "SURCHARGE"), FormatCurrency(rsRpt("TotalSurchargeAmount"))) & vbCr
+                            End If
+                            If CDbl(rsRpt("TotalGratuityAmount")) > 0 Then
+                                strReportText = strReportText & MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(LormeTia.Enums.eScreenID.MiniReportsForm, "GRATUITY"), FormatCurrency(rsRpt("TotalGratuityAmount"))) & vbCr
+                            End If
+                            If CDbl(rsRpt("TotalDeliveryCharge")) > 0 Then
+                                strReportText = strReportText & MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(LormeTia.Enums.eScreenID.MiniReportsForm, "DELIVERY CHARGE"), FormatCurrency(rsRpt("TotalDeliveryCharge"))) & vbCr
+                            End If
+                            If CDbl(rsRpt("TotalDiscount")) > 0 Then
+                                ' Discount is summed as a positive amount and subtracted above, so the
+                                ' minus sign is added only for display.
+                                strReportText = strReportText & MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(LormeTia.Enums.eScreenID.MiniReportsForm, "DISCOUNT"), "-" & FormatCurrency(rsRpt("TotalDiscount"))) & vbCr
+                            End If
+                            strReportText = strReportText & MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(LormeTia.Enums.eScreenID.MiniReportsForm, "TAX"), FormatCurrency(rsRpt("TotalTax"))) & vbCr
+                            strReportText = strReportText & MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(LormeTia.Enums.eScreenID.MiniReportsForm, "TOTAL"), FormatCurrency(dblFinalSales)) & vbCr & vbCr
+                        Loop
+                        strReportText = strReportText & Await _miniReportHelpers.SalesTotalsSummary(dblTotalSales, iTotalCount, dblTotalSubtotal, dblTotalSurcharge, dblTotalGratuity,
+                                                                                                dblTotalDeliveryCharge, dblTotalDiscount, dblTotalTax)
+                    End If 'rsRpt.HasRows = True  '=========================================
+                    rsRpt.Close()
+                    cmd.Dispose()
+                    con.Close()
+                    con.Dispose()
+                End Using
+            End Using
 
             Return New LormeTia.MiniReportInfo With {.Sql = strSQL, .ReportText = strReportText}
         Catch ex As Exception
