@@ -32,62 +32,65 @@ Partial Public Class MiniReports
             strMiniReportSQL &= "Sum([GratuityAmount]) AS TotalGratuityAmount,Sum([DeliveryCharge]) AS TotalDeliveryCharge,Count(Tickets.TicketId) AS CountOfTicketId, Tickets.UserId "
             strMiniReportSQL &= "From Tickets Where ((Tickets.Void)=0) And TimeDateStamp Between " & strStartDateUS & " And " & strEndDateUS & " Group BY Tickets.UserId"
 
-            Dim sqlConn As New SqlConnection(ConnectionString.ConnString(False))
-            sqlConn.Open()
+            Using sqlConn As New SqlConnection(ConnectionString.ConnString(False))
+                sqlConn.Open()
 
-            Dim sqlCmd As New SqlCommand(strMiniReportSQL, sqlConn)
+                Using sqlCmd As New SqlCommand(strMiniReportSQL, sqlConn)
 
-            Dim sqlRead As SqlDataReader = Await sqlCmd.ExecuteReaderAsync
-            If sqlRead.HasRows Then
-                Do While Await sqlRead.ReadAsync
-                    Dim GratuityAmount As Double = If(includeGratuities, Convert.ToDouble(sqlRead("TotalGratuityAmount")), 0)
-                    Dim DeliveryAmount As Double = If(includeDeliveryCharges, Convert.ToDouble(sqlRead("TotalDeliveryCharge")), 0)
-                    Dim SurchargeAmount As Double = If(includeSurcharges, Convert.ToDouble(sqlRead("TotalSurchargeAmount")), 0)
+                    Using sqlRead As SqlDataReader = Await sqlCmd.ExecuteReaderAsync
+                        If sqlRead.HasRows Then
+                            Do While Await sqlRead.ReadAsync
+                                Dim GratuityAmount As Double = If(includeGratuities, Convert.ToDouble(sqlRead("TotalGratuityAmount")), 0)
+                                Dim DeliveryAmount As Double = If(includeDeliveryCharges, Convert.ToDouble(sqlRead("TotalDeliveryCharge")), 0)
+                                Dim SurchargeAmount As Double = If(includeSurcharges, Convert.ToDouble(sqlRead("TotalSurchargeAmount")), 0)
 
-                    dblAmount = Convert.ToDouble(sqlRead("TotalSubtotal")) - Convert.ToDouble(sqlRead("TotalDiscount")) + SurchargeAmount + GratuityAmount + DeliveryAmount
+                                dblAmount = Convert.ToDouble(sqlRead("TotalSubtotal")) - Convert.ToDouble(sqlRead("TotalDiscount")) + SurchargeAmount + GratuityAmount + DeliveryAmount
 
-                    If vatTax = False Then
-                        'add tax back into sales numbers for non-VAT report
-                        dblAmount += Convert.ToDouble(sqlRead("TotalTax"))
-                    End If
+                                If vatTax = False Then
+                                    'add tax back into sales numbers for non-VAT report
+                                    dblAmount += Convert.ToDouble(sqlRead("TotalTax"))
+                                End If
 
-                    dblGrandY += dblAmount
+                                dblGrandY += dblAmount
 
-                    intOrderCount += Convert.ToInt32(sqlRead("CountOfTicketId"))
-                    dblSubTotal += Convert.ToDouble(sqlRead("TotalSubtotal"))
-                    dblTotalDeliveryCharges += Convert.ToDouble(sqlRead("TotalDeliveryCharge"))
-                    dblTotalSurcharge += Convert.ToDouble(sqlRead("TotalSurchargeAmount"))
-                    dblTotalGratuity += Convert.ToDouble(sqlRead("TotalGratuityAmount"))
-                    dblTotalDiscount += Convert.ToDouble(sqlRead("TotalDiscount"))
-                    dblTotalTaxAmount += Convert.ToDouble(sqlRead("TotalTax"))
+                                intOrderCount += Convert.ToInt32(sqlRead("CountOfTicketId"))
+                                dblSubTotal += Convert.ToDouble(sqlRead("TotalSubtotal"))
+                                dblTotalDeliveryCharges += Convert.ToDouble(sqlRead("TotalDeliveryCharge"))
+                                dblTotalSurcharge += Convert.ToDouble(sqlRead("TotalSurchargeAmount"))
+                                dblTotalGratuity += Convert.ToDouble(sqlRead("TotalGratuityAmount"))
+                                dblTotalDiscount += Convert.ToDouble(sqlRead("TotalDiscount"))
+                                dblTotalTaxAmount += Convert.ToDouble(sqlRead("TotalTax"))
 
-                    br &= MiniReportFormat.CenterLineRpt("   " & Await MiscUtilities.UserFullNameFirstLast(Convert.ToInt32(sqlRead("UserId"))), 40) & vbCr
+                                br &= MiniReportFormat.CenterLineRpt("   " & Await MiscUtilities.UserFullNameFirstLast(Convert.ToInt32(sqlRead("UserId"))), 40) & vbCr
 
-                    br &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.Reporting, "ORDER COUNT"), Convert.ToString(sqlRead("CountOfTicketId"))) & vbCr
+                                br &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.Reporting, "ORDER COUNT"), Convert.ToString(sqlRead("CountOfTicketId"))) & vbCr
 
-                    br &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.Reporting, "SUBTOTAL"), FormatCurrency(sqlRead("TotalSubtotal"))) & vbCr
-                    If Convert.ToDouble(sqlRead("TotalSurchargeAmount")) > 0 Then
-                        br &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.Reporting, "SURCHARGE"), FormatCurrency(sqlRead("TotalSurchargeAmount"))) & vbCr
-                    End If
-                    If Convert.ToDouble(sqlRead("TotalGratuityAmount")) > 0 Then
-                        br &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.Reporting, "MANDATORY GRATUITY"), FormatCurrency(sqlRead("TotalGratuityAmount"))) & vbCr
-                    End If
-                    If Convert.ToDouble(sqlRead("TotalDeliveryCharge")) > 0 Then
-                        br &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.Reporting, "DELIVERY CHARGE"), FormatCurrency(sqlRead("TotalDeliveryCharge"))) & vbCr
-                    End If
-                    If Convert.ToDouble(sqlRead("TotalDiscount")) > 0 Then
-                        br &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.Reporting, "DISCOUNT"), "-" & FormatCurrency(sqlRead("TotalDiscount"))) & vbCr
-                    End If
-                    br &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.Reporting, "TAX"), FormatCurrency(sqlRead("TotalTax"))) & vbCr
-                    br &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.Reporting, "TOTAL"), FormatCurrency(dblAmount)) & vbCr & vbCr
-                    dblQty += Convert.ToInt32(sqlRead("CountOfTicketId"))
-                Loop
-                br &= Await _miniReportHelpers.SalesTotalsSummary(dblGrandY, intOrderCount, dblSubTotal, dblTotalSurcharge, dblTotalGratuity, dblTotalDeliveryCharges, dblTotalDiscount, dblTotalTaxAmount)
-            End If
-            sqlRead.Close()
-            sqlCmd.Dispose()
-            sqlConn.Close()
-            sqlConn.Dispose()
+                                br &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.Reporting, "SUBTOTAL"), FormatCurrency(sqlRead("TotalSubtotal"))) & vbCr
+                                If Convert.ToDouble(sqlRead("TotalSurchargeAmount")) > 0 Then
+                                    br &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.Reporting, "SURCHARGE"), FormatCurrency(sqlRead("TotalSurchargeAmount"))) & vbCr
+                                End If
+                                If Convert.ToDouble(sqlRead("TotalGratuityAmount")) > 0 Then
+                                    br &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.Reporting, "MANDATORY GRATUITY"), FormatCurrency(sqlRead("TotalGratuityAmount"))) & vbCr
+                                End If
+                                If Convert.ToDouble(sqlRead("TotalDeliveryCharge")) > 0 Then
+                                    br &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.Reporting, "DELIVERY CHARGE"), FormatCurrency(sqlRead("TotalDeliveryCharge"))) & vbCr
+                                End If
+                                If Convert.ToDouble(sqlRead("TotalDiscount")) > 0 Then
+                                    br &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.Reporting, "DISCOUNT"), "-" & FormatCurrency(sqlRead("TotalDiscount"))) & vbCr
+                                End If
+                                br &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.Reporting, "TAX"), FormatCurrency(sqlRead("TotalTax"))) & vbCr
+                                br &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.Reporting, "TOTAL"), FormatCurrency(dblAmount)) & vbCr & vbCr
+                                dblQty += Convert.ToInt32(sqlRead("CountOfTicketId"))
+                            Loop
+                            br &= Await _miniReportHelpers.SalesTotalsSummary(dblGrandY, intOrderCount, dblSubTotal, dblTotalSurcharge, dblTotalGratuity, dblTotalDeliveryCharges, dblTotalDiscount, dblTotalTaxAmount)
+                        End If
+                        sqlRead.Close()
+                        sqlCmd.Dispose()
+                        sqlConn.Close()
+                        sqlConn.Dispose()
+                    End Using
+                End Using
+            End Using
 
             Return New MiniReportInfo With {.Sql = strMiniReportSQL, .ReportText = br}
         Catch ex As Exception
