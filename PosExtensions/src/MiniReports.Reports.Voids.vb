@@ -51,39 +51,41 @@ Partial Public Class MiniReports
                 strSql = strSql.Replace("+[Tax1]+[Tax2]+[Tax3]", String.Empty)
             End If
 
-            Dim conn As New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-            conn.Open()
-            Dim cmd As New SqlClient.SqlCommand(strSql, conn)
+            Using conn As New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+                conn.Open()
+                Dim cmd As New SqlClient.SqlCommand(strSql, conn)
 
-            Dim reader As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync
+                Using reader As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync
 
-            If reader.HasRows Then
+                    If reader.HasRows Then
 
-                Do While Await reader.ReadAsync
-                    dblTotal += Convert.ToDouble(reader("TicketAmount"))
+                        Do While Await reader.ReadAsync
+                            dblTotal += Convert.ToDouble(reader("TicketAmount"))
 
-                    strForTicket &= vbCr & ExpandLineRpt(" " & Await TranStr(eScreenID.Tickets, "ORDER") & "# " & Convert.ToInt32(reader("TicketId")), Await GetOrderTypeNameFromID(Convert.ToInt32(reader("OrderTypeId"))))
-                    strForTicket &= vbCr & ExpandLineRpt(" " & Await TranStr(eScreenID.Tickets, "SERVER") & ":", Await MiscUtilities.UserFirstLastInitial(Convert.ToInt32(reader("UserId"))))
-                    strForTicket &= vbCr & ExpandLineRpt(" " & Await TranStr(eScreenID.Tickets, "VOID BY") & ":", Await MiscUtilities.UserFirstLastInitial(Convert.ToInt32(reader("VoidUserId"))))
+                            strForTicket &= vbCr & ExpandLineRpt(" " & Await TranStr(eScreenID.Tickets, "ORDER") & "# " & Convert.ToInt32(reader("TicketId")), Await GetOrderTypeNameFromID(Convert.ToInt32(reader("OrderTypeId"))))
+                            strForTicket &= vbCr & ExpandLineRpt(" " & Await TranStr(eScreenID.Tickets, "SERVER") & ":", Await MiscUtilities.UserFirstLastInitial(Convert.ToInt32(reader("UserId"))))
+                            strForTicket &= vbCr & ExpandLineRpt(" " & Await TranStr(eScreenID.Tickets, "VOID BY") & ":", Await MiscUtilities.UserFirstLastInitial(Convert.ToInt32(reader("VoidUserId"))))
 
-                    strForTicket &= vbCr & ExpandLineRpt(" " & Await TranStr(eScreenID.Tickets, "REASON") & ":", Await TempRoutinesNeedToUpdate.VoidReasonFromId(Convert.ToInt32(reader("VoidReasonId"))))
-                    strForTicket &= vbCr & ExpandLineRpt(" " & Await TranStr(eScreenID.Tickets, "TOTAL") & ":", FormatCurrency(Convert.ToDouble(reader("TicketAmount")), -1, TriState.UseDefault, TriState.UseDefault, TriState.UseDefault)) & vbCr
+                            strForTicket &= vbCr & ExpandLineRpt(" " & Await TranStr(eScreenID.Tickets, "REASON") & ":", Await TempRoutinesNeedToUpdate.VoidReasonFromId(Convert.ToInt32(reader("VoidReasonId"))))
+                            strForTicket &= vbCr & ExpandLineRpt(" " & Await TranStr(eScreenID.Tickets, "TOTAL") & ":", FormatCurrency(Convert.ToDouble(reader("TicketAmount")), -1, TriState.UseDefault, TriState.UseDefault, TriState.UseDefault)) & vbCr
 
-                Loop
+                        Loop
 
-                If dblTotal > 0.0 Then
-                    strForTicket &= vbCr & DashedLineRpt() & vbCr
-                    strForTicket &= ExpandLineRpt("     " & Await TranStr(eScreenID.Tickets, "REPORT TOTAL"), FormatCurrency(dblTotal, -1, TriState.UseDefault, TriState.UseDefault, TriState.UseDefault)) & vbCr
-                    strForTicket &= DashedLineRpt() & vbCr
-                End If
-            Else
-                strForTicket = strForTicket & vbCr & CenterLineRpt(Await TranStr(eScreenID.Tickets, "NO VOIDS FOUND"), 40)
-            End If
+                        If dblTotal > 0.0 Then
+                            strForTicket &= vbCr & DashedLineRpt() & vbCr
+                            strForTicket &= ExpandLineRpt("     " & Await TranStr(eScreenID.Tickets, "REPORT TOTAL"), FormatCurrency(dblTotal, -1, TriState.UseDefault, TriState.UseDefault, TriState.UseDefault)) & vbCr
+                            strForTicket &= DashedLineRpt() & vbCr
+                        End If
+                    Else
+                        strForTicket = strForTicket & vbCr & CenterLineRpt(Await TranStr(eScreenID.Tickets, "NO VOIDS FOUND"), 40)
+                    End If
 
-            reader.Close()
-            cmd.Dispose()
-            conn.Close()
-            conn.Dispose()
+                    reader.Close()
+                    cmd.Dispose()
+                    conn.Close()
+                    conn.Dispose()
+                End Using
+            End Using
 
             strForTicket &= vbCr
 
