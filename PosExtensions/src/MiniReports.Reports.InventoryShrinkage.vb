@@ -39,76 +39,76 @@ Partial Public Class MiniReports
                 sSQL += "Where TicketDetailsId = 0 And Archived = 0"
             End If
 
-            Dim SwSQLConnection As SqlConnection
-            SwSQLConnection = New SqlConnection(ConnString(False))
-            SwSQLConnection.Open()
+            Using SwSQLConnection As New SqlConnection(ConnString(False))
+                SwSQLConnection.Open()
 
-            Dim SwSQLCommand As SqlCommand
-            SwSQLCommand = New SqlCommand(sSQL, SwSQLConnection)
+                Dim SwSQLCommand As SqlCommand
+                SwSQLCommand = New SqlCommand(sSQL, SwSQLConnection)
 
-            ' Only the date-range query refers to these parameters.
-            If managerReport = False Then
-                SwSQLCommand.Parameters.AddWithValue("@StartDate", DateLiteralValue(startDateUS))
-                SwSQLCommand.Parameters.AddWithValue("@EndDate", DateLiteralValue(endDateUS))
-            End If
+                ' Only the date-range query refers to these parameters.
+                If managerReport = False Then
+                    SwSQLCommand.Parameters.AddWithValue("@StartDate", DateLiteralValue(startDateUS))
+                    SwSQLCommand.Parameters.AddWithValue("@EndDate", DateLiteralValue(endDateUS))
+                End If
 
-            Dim SwSQLReader As SqlDataReader
-            SwSQLReader = Await SwSQLCommand.ExecuteReaderAsync
+                Dim SwSQLReader As SqlDataReader
+                SwSQLReader = Await SwSQLCommand.ExecuteReaderAsync
 
-            ' HasRows is true even when every row is skipped for a null name, so the header and a
-            ' zero total still print.
-            If SwSQLReader.HasRows Then
+                ' HasRows is true even when every row is skipped for a null name, so the header and a
+                ' zero total still print.
+                If SwSQLReader.HasRows Then
 
-                sReport += vbCr _
-                         & MiniReportFormat.ExpandLineRpt(String.Empty, Await _translations.TranStr(eScreenID.MiniReports, "SHRINKAGE QTY/COST")) & vbCr
+                    sReport += vbCr _
+                             & MiniReportFormat.ExpandLineRpt(String.Empty, Await _translations.TranStr(eScreenID.MiniReports, "SHRINKAGE QTY/COST")) & vbCr
 
-                Do While Await SwSQLReader.ReadAsync
+                    Do While Await SwSQLReader.ReadAsync
 
-                    ' Rows with no item name are skipped entirely, so their cost is never added to
-                    ' the total.
-                    If IsDBNullStd(SwSQLReader("ItemName")) = False Then
+                        ' Rows with no item name are skipped entirely, so their cost is never added to
+                        ' the total.
+                        If IsDBNullStd(SwSQLReader("ItemName")) = False Then
 
-                        ' Names longer than 18 characters are cut to 18 on the output line, and
-                        ' this suffix of "..." marks the cut.
-                        If Len(SwSQLReader("ItemName")) > 18 Then
-                            ItemName = "..."
-                        Else
-                            ItemName = String.Empty
+                            ' Names longer than 18 characters are cut to 18 on the output line, and
+                            ' this suffix of "..." marks the cut.
+                            If Len(SwSQLReader("ItemName")) > 18 Then
+                                ItemName = "..."
+                            Else
+                                ItemName = String.Empty
+                            End If
+
+                            InvUnit = StringOrDefault(SwSQLReader("InventoryUnit"), "-")
+                            CostText = FormatCurrency(DoubleOrDefault(SwSQLReader("Cost"), 0))
+                            TotalCost += DoubleOrDefault(SwSQLReader("Cost"), 0)
+
+                            Dim userFullName As String = Await MiscUtilities.UserFullNameFirstLast(IntOrDefault(SwSQLReader("UserId"), 0))
+                            ' A missing timestamp shows the current time.
+                            Dim timeStamp As Date = DateOrDefault(SwSQLReader("TimeStamp"), Now)
+
+                            sReport += Environment.NewLine & MiniReportFormat.ExpandLineRpt(" " & Left(Convert.ToString(SwSQLReader("ItemName")), 18) & ItemName, "-" & FormatNumber(Convert.ToDouble(SwSQLReader("QtyUsed")), 2) & " " & InvUnit & "/" & FormatCurrency(CostText))
+                            sReport += Environment.NewLine & MiniReportFormat.ExpandLineRpt(" " & userFullName, timeStamp.ToString)
+                            sReport += Environment.NewLine
+
                         End If
 
-                        InvUnit = StringOrDefault(SwSQLReader("InventoryUnit"), "-")
-                        CostText = FormatCurrency(DoubleOrDefault(SwSQLReader("Cost"), 0))
-                        TotalCost += DoubleOrDefault(SwSQLReader("Cost"), 0)
+                    Loop
 
-                        Dim userFullName As String = Await MiscUtilities.UserFullNameFirstLast(IntOrDefault(SwSQLReader("UserId"), 0))
-                        ' A missing timestamp shows the current time.
-                        Dim timeStamp As Date = DateOrDefault(SwSQLReader("TimeStamp"), Now)
+                    sReport += vbCrLf + MiniReportFormat.DashedLineRpt() & vbCr
 
-                        sReport += Environment.NewLine & MiniReportFormat.ExpandLineRpt(" " & Left(Convert.ToString(SwSQLReader("ItemName")), 18) & ItemName, "-" & FormatNumber(Convert.ToDouble(SwSQLReader("QtyUsed")), 2) & " " & InvUnit & "/" & FormatCurrency(CostText))
-                        sReport += Environment.NewLine & MiniReportFormat.ExpandLineRpt(" " & userFullName, timeStamp.ToString)
-                        sReport += Environment.NewLine
+                    sReport += MiniReportFormat.ExpandLineRpt("     " & Await _translations.TranStr(eScreenID.MiniReports, "REPORT TOTAL"), _
+                                                               FormatCurrency(TotalCost)) & vbCr
+                    sReport += MiniReportFormat.DashedLineRpt() & vbCr
 
-                    End If
+                Else
 
-                Loop
+                    sReport += MiniReportFormat.CenterLineRpt(Await _translations.TranStr(eScreenID.MiniReports, "NO INVENTORY SHRINKAGE FOUND"), 40)
 
-                sReport += vbCrLf + MiniReportFormat.DashedLineRpt() & vbCr
+                End If
 
-                sReport += MiniReportFormat.ExpandLineRpt("     " & Await _translations.TranStr(eScreenID.MiniReports, "REPORT TOTAL"), _
-                                                           FormatCurrency(TotalCost)) & vbCr
-                sReport += MiniReportFormat.DashedLineRpt() & vbCr
+                SwSQLReader.Close()
+                SwSQLCommand.Dispose()
 
-            Else
-
-                sReport += MiniReportFormat.CenterLineRpt(Await _translations.TranStr(eScreenID.MiniReports, "NO INVENTORY SHRINKAGE FOUND"), 40)
-
-            End If
-
-            SwSQLReader.Close()
-            SwSQLCommand.Dispose()
-
-            SwSQLConnection.Close()
-            SwSQLConnection.Dispose()
+                SwSQLConnection.Close()
+                SwSQLConnection.Dispose()
+            End Using
 
             sReport += vbCr & vbCr
 
