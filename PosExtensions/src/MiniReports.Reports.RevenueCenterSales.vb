@@ -19,6 +19,10 @@ Partial Public Class MiniReports
                                     vatTax As Boolean,
                                     miniReportHeaderText As MiniReportHeaderText) As Task(Of MiniReportInfo)
 
+        Dim vConn As SqlConnection = Nothing
+        Dim vCmd As SqlCommand = Nothing
+        Dim reader As SqlDataReader = Nothing
+
         Try
 
             Dim hasAnyOrders As Boolean = False
@@ -27,10 +31,6 @@ Partial Public Class MiniReports
             Dim sumOfPrice As Double = 0
             Dim grandTotal As Double = 0
             Dim reportText As String = "" & vbCr
-
-            Dim vConn As SqlConnection
-            Dim vCmd As SqlCommand
-            Dim reader As SqlDataReader
 
             If listOfRevCenters.Count > 0 Then
                 reportText &= vbCr & MiniReportFormat.CenterLineRpt(Await _translations.TranStr(eScreenID.Reports, "SUBTOTAL BY REVENUE CENTER"), 40) & vbCr
@@ -120,6 +120,10 @@ Partial Public Class MiniReports
             ErrorLog.WriteErrorLog(ex)
             Return Nothing
 
+        Finally
+            reader?.Close()
+            vCmd?.Dispose()
+            vConn?.Dispose()
         End Try
 
     End Function
