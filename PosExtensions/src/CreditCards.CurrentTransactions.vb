@@ -93,7 +93,7 @@ Partial Public Class CreditCards
                                     .CapturedText = If(.TransactionTypeId = 4, "OPEN", "NO TIP")
                                 End If
                             End If
-                            .CardIssuerAndNumberText = .CardIssuer & " XXXXX " & .Card4
+                            .CardIssuerAndNumberText = .CardIssuer & " XXXXX " & CStr(.Card4).PadLeft(4, "0"c)
                             .ServerId = IntOrDefault(reader("ServerId"), 0)
                             .ButtonVisible = True
                             .MPAcqRefData = StringOrDefault(reader("MPAcqRefData"), String.Empty)
