@@ -74,7 +74,7 @@ Partial Public Class SummaryLists
           .TxAmount = DbHelpers.DoubleOrDefault(sqlDr("TxAmount"))
           .Gratuity = DbHelpers.DoubleOrDefault(sqlDr("Gratuity"))
           .Card4 = DbHelpers.IntOrDefault(sqlDr("Card4"))
-          .AccountNumberText = "XXXXXXXXXXXX" & .Card4
+          .AccountNumberText = "XXXXXXXXXXXX" & CStr(.Card4).PadLeft(4, "0"c)
           .FollowOn = DbHelpers.IntOrDefault(sqlDr("FollowOn"))
           .BarTabId = DbHelpers.IntOrDefault(sqlDr("BarTabId"))
           .Void = DbHelpers.BoolOrDefault(sqlDr("Void"))
