@@ -154,24 +154,27 @@ Public Class ChartData
                 sql = sql.Replace("+[Tax1]+[Tax2]+[Tax3]", "")
             End If
 
-            Dim conn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
-            conn.Open()
-            Dim cmd As New SqlClient.SqlCommand(sql, conn)
+            Using conn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
+                conn.Open()
+                Using cmd As New SqlClient.SqlCommand(sql, conn)
 
-            Dim dt As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync()
-            While Await dt.ReadAsync
-                Dim LastSaleNode As New ChartSalesByServerInfo
-                With LastSaleNode
-                    .UserId = Common.DbHelpers.IntOrDefault(dt("UserId"), 0)
-                    .ServerName = Await MiscUtilities.UserFullName(.UserId)
-                    .TotalSales = Common.DbHelpers.DoubleOrDefault(dt("TotalSales"), 0)
-                End With
-                s3.Add(LastSaleNode)
-            End While
-            cmd.Dispose()
-            dt.Close()
-            conn.Close()
-            conn.Dispose()
+                    Using dt As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync()
+                        While Await dt.ReadAsync
+                            Dim LastSaleNode As New ChartSalesByServerInfo
+                            With LastSaleNode
+                                .UserId = Common.DbHelpers.IntOrDefault(dt("UserId"), 0)
+                                .ServerName = Await MiscUtilities.UserFullName(.UserId)
+                                .TotalSales = Common.DbHelpers.DoubleOrDefault(dt("TotalSales"), 0)
+                            End With
+                            s3.Add(LastSaleNode)
+                        End While
+                        cmd.Dispose()
+                        dt.Close()
+                        conn.Close()
+                        conn.Dispose()
+                    End Using
+                End Using
+            End Using
             Return s3
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
@@ -198,24 +201,27 @@ Public Class ChartData
                 sql = sql.Replace("+[GratuityAmount]", "")
             End If
 
-            Dim conn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
-            conn.Open()
-            Dim cmd As New SqlClient.SqlCommand(sql, conn)
+            Using conn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
+                conn.Open()
+                Using cmd As New SqlClient.SqlCommand(sql, conn)
 
-            Dim dt As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync()
-            While Await dt.ReadAsync
-                Dim LastSaleNode As New ChartSalesByHourInfo
-                ' The label is split over two lines, the hour text and then the order count,
-                ' e.g. " 12 Orders".
-                LastSaleNode.HourLabel = _miniReportHelpers.HourToString(CInt(dt("SalesByHour"))) &
-                vbCrLf & " " & dt("CountOfTicketId") & " " & "Orders"
-                LastSaleNode.TotalSales = Common.DbHelpers.DoubleOrDefault(dt("TotalSales"), 0)
-                s4.Add(LastSaleNode)
-            End While
-            cmd.Dispose()
-            dt.Close()
-            conn.Close()
-            conn.Dispose()
+                    Using dt As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync()
+                        While Await dt.ReadAsync
+                            Dim LastSaleNode As New ChartSalesByHourInfo
+                            ' The label is split over two lines, the hour text and then the order count,
+                            ' e.g. " 12 Orders".
+                            LastSaleNode.HourLabel = _miniReportHelpers.HourToString(CInt(dt("SalesByHour"))) &
+                            vbCrLf & " " & dt("CountOfTicketId") & " " & "Orders"
+                            LastSaleNode.TotalSales = Common.DbHelpers.DoubleOrDefault(dt("TotalSales"), 0)
+                            s4.Add(LastSaleNode)
+                        End While
+                        cmd.Dispose()
+                        dt.Close()
+                        conn.Close()
+                        conn.Dispose()
+                    End Using
+                End Using
+            End Using
             Return s4
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
@@ -241,21 +247,24 @@ Public Class ChartData
                 sql = sql.Replace("+[GratuityAmount]", "")
 
             End If
-            Dim conn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
-            conn.Open()
-            Dim cmd As New SqlClient.SqlCommand(sql, conn)
+            Using conn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
+                conn.Open()
+                Using cmd As New SqlClient.SqlCommand(sql, conn)
 
-            Dim dt As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync()
-            While Await dt.ReadAsync
-                Dim LastSaleNode As New ChartSalesByPosStationInfo
-                LastSaleNode.StationName = "STATION " & Common.DbHelpers.IntOrDefault(dt("TerminalId"), 1)
-                LastSaleNode.TotalSales = Common.DbHelpers.DoubleOrDefault(dt("TotalSales"), 0)
-                s5.Add(LastSaleNode)
-            End While
-            cmd.Dispose()
-            dt.Close()
-            conn.Close()
-            conn.Dispose()
+                    Using dt As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync()
+                        While Await dt.ReadAsync
+                            Dim LastSaleNode As New ChartSalesByPosStationInfo
+                            LastSaleNode.StationName = "STATION " & Common.DbHelpers.IntOrDefault(dt("TerminalId"), 1)
+                            LastSaleNode.TotalSales = Common.DbHelpers.DoubleOrDefault(dt("TotalSales"), 0)
+                            s5.Add(LastSaleNode)
+                        End While
+                        cmd.Dispose()
+                        dt.Close()
+                        conn.Close()
+                        conn.Dispose()
+                    End Using
+                End Using
+            End Using
             Return s5
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
@@ -293,30 +302,33 @@ Public Class ChartData
                 sql = sql.Replace("Select", "Select Top " & recordCount.ToString())
             End If
 
-            Dim conn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
-            conn.Open()
-            Dim cmd As New SqlClient.SqlCommand(sql, conn)
+            Using conn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
+                conn.Open()
+                Using cmd As New SqlClient.SqlCommand(sql, conn)
 
-            Dim dt As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync()
-            While Await dt.ReadAsync
-                Dim LastSaleNode As New ChartOpenBarTabsInfo
-                With LastSaleNode
-                    .OrderId = Common.DbHelpers.IntOrDefault(dt("TicketId"), 0)
-                    .TotalSales = Common.DbHelpers.DoubleOrDefault(dt("TotalSales"), 0)
-                    .BarTabName = Common.DbHelpers.StringOrDefault(dt("CustomerName"), "-") & vbCrLf &
-                FormatCurrency(.TotalSales)
-                    grandTotal += .TotalSales
-                    If .TotalSales > topvalue Then
-                        topvalue = .TotalSales
-                    End If
-                End With
+                    Using dt As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync()
+                        While Await dt.ReadAsync
+                            Dim LastSaleNode As New ChartOpenBarTabsInfo
+                            With LastSaleNode
+                                .OrderId = Common.DbHelpers.IntOrDefault(dt("TicketId"), 0)
+                                .TotalSales = Common.DbHelpers.DoubleOrDefault(dt("TotalSales"), 0)
+                                .BarTabName = Common.DbHelpers.StringOrDefault(dt("CustomerName"), "-") & vbCrLf &
+                            FormatCurrency(.TotalSales)
+                                grandTotal += .TotalSales
+                                If .TotalSales > topvalue Then
+                                    topvalue = .TotalSales
+                                End If
+                            End With
 
-                s6.Add(LastSaleNode)
-            End While
-            cmd.Dispose()
-            dt.Close()
-            conn.Close()
-            conn.Dispose()
+                            s6.Add(LastSaleNode)
+                        End While
+                        cmd.Dispose()
+                        dt.Close()
+                        conn.Close()
+                        conn.Dispose()
+                    End Using
+                End Using
+            End Using
             ' The totals are applied after the loop because both need every returned row.
             ' GrandTotal sums only the rows kept by TOP. PercentOfMaximum is a fraction from 0
             ' to 1 of the largest tab, e.g. 50 / 200 = 0.25. When every total is 0, the
