@@ -66,8 +66,8 @@ Partial Public Class _userAndPermissionsClasses
 
         Catch ex As Exception
             SettingsHelpers.ErrorLog.WriteErrorLog(ex, "LoginIdInUse", "C:\Users\Developer\Desktop\Welsanex9\.Net Projects\PosExtensionsShared\Users\_userAndPermissionsClasses.vb", 259)
-            ' An error reports the login as free.
-            Return False
+            ' An error reports the login as in use, so a login number is never handed out twice.
+            Return True
         End Try
 
     End Function
