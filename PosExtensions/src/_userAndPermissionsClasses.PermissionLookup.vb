@@ -91,13 +91,13 @@ Partial Public Class _userAndPermissionsClasses
     Public Shared Async Function UserTimeClockMandatory(userId As Integer) As Task(Of Boolean)
         Try
             Using Db = New AppDBContext
-                ' An unknown user yields False, as does a failure.
+                ' An unknown user yields False; a failure yields True, so a required clock-in is not skipped.
                 Dim Qr = Await Db.Users.Where(Function(x) x.UserId = userId).Select(Function(x) x.TimeClockMandatory).DefaultIfEmpty(False).FirstOrDefaultAsync()
                 Return Qr
             End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
-            Return False
+            Return True
         End Try
     End Function
 End Class
