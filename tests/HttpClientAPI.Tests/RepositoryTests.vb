@@ -102,6 +102,21 @@ Public Class RepositoryTests
     End Function
 
     <Fact>
+    Public Async Function AnUberEatsCancelReasonWithAnAmpersandReachesTheServiceWhole() As Task
+        _service.Reply(200, """ok""")
+
+        Dim reply = Await _client.UberEatsCancelOrder("ord-1", "Out of stock & closing #2", "ITEM_ISSUE", "")
+
+        Dim request = _service.Requests.Single()
+        Assert.StartsWith("/api/ubereats/UberEatsCancelOrder?", request.PathAndQuery)
+        Dim query = Web.HttpUtility.ParseQueryString(New Uri("http://127.0.0.1" & request.PathAndQuery).Query)
+        Assert.Equal("Out of stock & closing #2", query("reasonInfo"))
+        Assert.Equal("ITEM_ISSUE", query("denyOrderType"))
+        Assert.Equal(4, query.Count)
+        Assert.Equal("ok", reply)
+    End Function
+
+    <Fact>
     Public Async Function AFailedCallReturnsTheMethodsFallback() As Task
         _service.Reply(500, "")
 
