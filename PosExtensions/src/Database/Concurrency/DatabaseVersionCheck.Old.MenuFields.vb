@@ -18,7 +18,7 @@ Partial Public Class DatabaseVersionCheck
             Await mAdo.SqlExecuteAsync("Update MenuCategories Set VisibleColumns = " & vis)
             Await AddIntegerField("MenuCategories", "VisibleRows")
             Await AddIntegerFieldDefaultValue("MenuCategories", "VisibleRows", 4)
-            Dim vit = Await MiscUtilities.GetNumeric("MenuItemsVisibleRows", 0)
+            Dim vit = Await MiscUtilities.GetNumeric("MenuItemsVisibleRows", 4)
             Await mAdo.SqlExecuteAsync("Update MenuCategories Set VisibleRows = " & vit)
             ' Runs only after both settings are copied above; deleting first would lose the global
             ' values.
