@@ -17,16 +17,16 @@ Partial Public Class DatabaseVersionCheck
             Await AddIntegerField("CreditCardTransactions", "PosStationId")
             Await AddIntegerFieldDefaultValue("CreditCardTransactions", "PosStationId", 1)
             ' The default only fills rows inserted later, so existing rows are set explicitly.
-            ' This update overwrites every row, not just empty ones.
-            Await mAdo.SqlExecuteAsync("Update CreditCardTransactions Set PosStationId = 1")
+            ' Only rows still empty are set, so a rerun keeps the values already stored.
+            Await mAdo.SqlExecuteAsync("Update CreditCardTransactions Set PosStationId = 1 Where PosStationId Is Null")
 
             Await AddIntegerField("CreditCardTransactions", "CTroutD")
             Await AddIntegerFieldDefaultValue("CreditCardTransactions", "CTroutD", 0)
-            Await mAdo.SqlExecuteAsync("Update CreditCardTransactions Set CTroutD = 0")
+            Await mAdo.SqlExecuteAsync("Update CreditCardTransactions Set CTroutD = 0 Where CTroutD Is Null")
 
             Await AddDoubleColumn("CreditCardTransactions", "CashBack")
             Await AddIntegerFieldDefaultValue("CreditCardTransactions", "CashBack", 0)
-            Await mAdo.SqlExecuteAsync("Update CreditCardTransactions Set CashBack = 0")
+            Await mAdo.SqlExecuteAsync("Update CreditCardTransactions Set CashBack = 0 Where CashBack Is Null")
 
             ' Permissions
             Await AddBooleanField("Permissions", "AllowCreditCardAdjust")
