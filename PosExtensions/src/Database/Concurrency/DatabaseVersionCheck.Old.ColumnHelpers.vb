@@ -52,7 +52,7 @@ Partial Public Class DatabaseVersionCheck
       Await AddIntegerFieldDefaultValue("ForeignLanguages", "ScreenID", 0)
       ' The column is added nullable and the default only covers later inserts, so existing rows
       ' hold NULL until this update sets them to 0.
-      Await mAdo.SqlExecuteAsync("Update ForeignLanguages Set ScreenID = 0")
+      Await mAdo.SqlExecuteAsync("Update ForeignLanguages Set ScreenID = 0 Where ScreenID Is Null")
     Catch ex As Exception
       ErrorLog.WriteErrorLog(ex)
     End Try
