@@ -253,9 +253,10 @@ Partial Public Class DatabaseVersionCheck
             End If
 
         Catch ex As Exception
-            ' The exception is logged and not rethrown. The returned Task still completes
-            ' normally, so the caller cannot tell that the upgrade stopped early.
+            ' The exception is logged and rethrown, so the returned Task faults when a step
+            ' does not finish and the caller runs no later step.
             SettingsHelpers.ErrorLog.WriteErrorLog(ex)
+            Throw
         End Try
     End Function
 #End Region
