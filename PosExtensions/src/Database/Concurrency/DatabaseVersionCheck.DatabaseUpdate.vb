@@ -80,7 +80,7 @@ Partial Public Class DatabaseVersionCheck
             End If
             ' These steps take the same stored version and run in this order, oldest step range
             ' first.
-            Await CheckDatabaseConcurrencyUpTo251(versionCheck)
+            If Not Await CheckDatabaseConcurrencyUpTo251(versionCheck) Then Return False
             Await CheckDatabaseConcurrencyVersion8(versionCheck)
             Await CheckDatabaseConcurrency(versionCheck)
             Await LocationSettingsUpdate.DoLocationSettingsCheck()
