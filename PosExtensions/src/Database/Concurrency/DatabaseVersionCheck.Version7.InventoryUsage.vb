@@ -42,18 +42,24 @@ Partial Public Class DatabaseVersionCheck
 
             cmdText = "Select Top 1 UserId From Users"
             conn = New SqlConnection(ConnectionString.ConnString(False))
-            conn.Open()
-            cmd = New SqlCommand(cmdText, conn)
-            rd = Await cmd.ExecuteReaderAsync
-            ' Only one row is returned, so defaultUser stays 0 when the Users table is empty.
-            Do While Await rd.ReadAsync()
-                defaultUser = CInt(rd("UserId"))
-            Loop
+            Using conn
+                conn.Open()
+                cmd = New SqlCommand(cmdText, conn)
+                Using cmd
+                    rd = Await cmd.ExecuteReaderAsync
+                    Using rd
+                        ' Only one row is returned, so defaultUser stays 0 when the Users table is empty.
+                        Do While Await rd.ReadAsync()
+                            defaultUser = CInt(rd("UserId"))
+                        Loop
 
-            cmd.Dispose()
-            rd.Close()
-            conn.Close()
-            conn.Dispose()
+                        cmd.Dispose()
+                        rd.Close()
+                        conn.Close()
+                        conn.Dispose()
+                    End Using
+                End Using
+            End Using
 
             'Put all existing inventory in Inventory Received
             cmdText = "Select InventoryId, CurrentQuantityEstimate, CaseCost, ItemsPerPack, PacksPerCase, SupplierId, TimeDateStamp From Inventory Where CurrentQuantityEstimate > 0"
