@@ -22,6 +22,7 @@ Partial Public Class DatabaseVersionCheck
                 ' Rewards category. The default settings below copy that key, so they must be
                 ' added only after this save.
                 Await dbc.SaveChangesAsync
+                Setting.LocationSettingsTypeId = Setting.Id
                 dbc.BooleanSettings.Add(New LocationSettingsBoolean With {.RowGuid = Guid.NewGuid, .Description = "Set to yes to enable the rewards cloud service and display the rewards button on the order entry screen", .HelpID = 0, .IsSynced = False, .LocationSettingsTypeId = Setting.LocationSettingsTypeId, .SettingKey = "RewardsEnabled", .SettingValue = False})
                 dbc.StringSettings.Add(New LocationSettingsString With {.RowGuid = Guid.NewGuid, .Description = "Enter the rewards cloud service url", .HelpID = 0, .IsSynced = False, .LocationSettingsTypeId = Setting.LocationSettingsTypeId, .SettingKey = "RewardsServiceUrl", .SettingValue = "https://rewards.example"})
                 dbc.NumericSettings.Add(New LocationSettingsNumeric With {.RowGuid = Guid.NewGuid, .Description = "Set to zero to issue points based on amount spent or 1 to issue points based on menu item point value", .HelpID = 0, .IsSynced = False, .LocationSettingsTypeId = Setting.LocationSettingsTypeId, .SettingKey = "RewardsMethod", .SettingValue = 0})
