@@ -112,11 +112,10 @@ Partial Public Class InventoryHelpers
         Try
             ' New categories start enabled, with a markup of 4.
             Dim query As String = "Insert Into InventoryCategories (InventoryCategory, Markup, Disable) Values (N'" & DatabaseRoutines.CleanSql(categoryName) & "', 4, 0)"
-            Await mAdo.SqlExecuteAsync(query)
+            query &= "; Select CAST(SCOPE_IDENTITY() AS int) AS InventoryCategoryId"
             Dim newCategoryId As Integer
-            ' Takes the highest category id as the new one. An empty result leaves 0, which
+            ' Reads the identity value created by this insert. An empty result leaves 0, which
             ' callers cannot tell apart from failure.
-            query = "Select Top 1 InventoryCategoryId From InventoryCategories Order By InventoryCategoryId Desc"
             Using conn As SqlConnection = New SqlConnection(ConnectionString.ConnString)
                 conn.Open()
 
