@@ -75,18 +75,19 @@ Partial Public Class InventoryHelpers
             Dim newAisleId As Integer
             ' Reads the identity value created by this insert. If no row comes back, the result
             ' stays 0, the same as the failure value.
-            Dim conn As SqlConnection = New SqlConnection(ConnectionString.ConnString)
-            conn.Open()
+            Using conn As SqlConnection = New SqlConnection(ConnectionString.ConnString)
+                conn.Open()
 
-            Dim comm As SqlCommand = New SqlCommand(query, conn)
-            Dim reader As SqlDataReader = Await comm.ExecuteReaderAsync
-            Do While Await reader.ReadAsync
-                newAisleId = reader("AisleId")
-            Loop
-            comm.Dispose()
-            reader.Close()
-            conn.Close()
-            conn.Dispose()
+                Dim comm As SqlCommand = New SqlCommand(query, conn)
+                Dim reader As SqlDataReader = Await comm.ExecuteReaderAsync
+                Do While Await reader.ReadAsync
+                    newAisleId = reader("AisleId")
+                Loop
+                comm.Dispose()
+                reader.Close()
+                conn.Close()
+                conn.Dispose()
+            End Using
 
             Return newAisleId
         Catch ex As Exception
