@@ -1,12 +1,14 @@
 Imports System.Data.SqlClient
 Imports System.Globalization
+Imports System.Net
+Imports System.Net.Sockets
 Imports LormeTia
 Imports PosExtensions
 Imports PosExtensions.InventoryModule
 
 ''' <summary>
 ''' The inventory rules on the store database: what a sale takes from the received lots and what a
-''' removed item gives back.
+''' removed item gives back; and the coordinates a delivery address is stored with.
 ''' </summary>
 Partial Public Class StoreDatabaseTests
 
@@ -72,6 +74,36 @@ Partial Public Class StoreDatabaseTests
         End Try
 
         Assert.Equal(10, Await QtyRemaining(itemId), 6)
+    End Function
+
+    <Fact>
+    Public Async Function CoordinatesKeepAPointDecimal_WhereTheDecimalSeparatorIsAComma() As Task
+        Dim probe As New TcpListener(IPAddress.Loopback, 0)
+        probe.Start()
+        Dim port = CType(probe.LocalEndpoint, IPEndPoint).Port
+        probe.Stop()
+        Using google As New HttpListener()
+            google.Prefixes.Add("http://127.0.0.1:" & port & "/")
+            google.Start()
+            Dim answer = Task.Run(Sub()
+                                      Dim context = google.GetContext()
+                                      Dim body = Text.Encoding.UTF8.GetBytes("{""status"":""OK"",""results"":[{""geometry"":{""location"":{""lat"":43.65,""lng"":-79.37}}}]}")
+                                      context.Response.ContentType = "application/json"
+                                      context.Response.OutputStream.Write(body, 0, body.Length)
+                                      context.Response.Close()
+                                  End Sub)
+            Dim urlBefore = Environment.GetEnvironmentVariable("WELSANEX_GOOGLE_URL")
+            Dim culture = CultureInfo.CurrentCulture
+            Environment.SetEnvironmentVariable("WELSANEX_GOOGLE_URL", "http://127.0.0.1:" & port)
+            CultureInfo.CurrentCulture = New CultureInfo("de-DE")
+            Try
+                Assert.Equal("43.65,-79.37", _googleGeocode.GetCoordinates("1 Main St", New DeliveryMapSettings With {.GoogleMapsGeocodingApiKey = "key"}))
+            Finally
+                CultureInfo.CurrentCulture = culture
+                Environment.SetEnvironmentVariable("WELSANEX_GOOGLE_URL", urlBefore)
+            End Try
+            Await answer
+        End Using
     End Function
 
 End Class
