@@ -63,22 +63,23 @@ Namespace Manager.DrawerReset
                     strSql = strSql.Replace("+[Tax1]+[Tax2]+[Tax3]", String.Empty)
                 End If
                 Dim dataReader As SqlDataReader
-                Dim connection As New SqlConnection(ConnectionString.ConnString(False))
+                Using connection As New SqlConnection(ConnectionString.ConnString(False))
 
-                connection.Open()
-                Dim cmdS As New SqlCommand(strSql, connection)
-                dataReader = Await cmdS.ExecuteReaderAsync()
+                    connection.Open()
+                    Dim cmdS As New SqlCommand(strSql, connection)
+                    dataReader = Await cmdS.ExecuteReaderAsync()
 
-				Do While Await dataReader.ReadAsync()
-					' SUM returns a single row, which is NULL when no tickets match, so it maps to
-					' 0.
-					totalAmount = DbHelpers.DoubleOrDefault(dataReader.Item("TotalSales"), 0.0R)
-				Loop
+					Do While Await dataReader.ReadAsync()
+						' SUM returns a single row, which is NULL when no tickets match, so it maps to
+						' 0.
+						totalAmount = DbHelpers.DoubleOrDefault(dataReader.Item("TotalSales"), 0.0R)
+					Loop
 
-                cmdS.Dispose()
-                dataReader.Close()
-                connection.Close()
-				connection.Dispose()
+                    cmdS.Dispose()
+                    dataReader.Close()
+                    connection.Close()
+					connection.Dispose()
+                End Using
 				Return totalAmount
 			Catch ex As Exception
 				WriteErrorLog(ex)
@@ -100,17 +101,18 @@ Namespace Manager.DrawerReset
                     strSql = strSql.Replace("+[Tax1]+[Tax2]+[Tax3]", String.Empty)
                 End If
                 Dim dataReader As SqlDataReader
-                Dim connection As New SqlConnection(ConnectionString.ConnString(False))
-                connection.Open()
-                Dim cmdS As New SqlCommand(strSql, connection)
-                dataReader = Await cmdS.ExecuteReaderAsync()
-				Do While Await dataReader.ReadAsync()
-					totalAmount = DbHelpers.DoubleOrDefault(dataReader.Item("TotalSales"), 0.0R)
-				Loop
-                cmdS.Dispose()
-                dataReader.Close()
-                connection.Close()
-                connection.Dispose()
+                Using connection As New SqlConnection(ConnectionString.ConnString(False))
+                    connection.Open()
+                    Dim cmdS As New SqlCommand(strSql, connection)
+                    dataReader = Await cmdS.ExecuteReaderAsync()
+					Do While Await dataReader.ReadAsync()
+						totalAmount = DbHelpers.DoubleOrDefault(dataReader.Item("TotalSales"), 0.0R)
+					Loop
+                    cmdS.Dispose()
+                    dataReader.Close()
+                    connection.Close()
+                    connection.Dispose()
+                End Using
 				Return totalAmount
 			Catch ex As Exception
 				WriteErrorLog(ex)
