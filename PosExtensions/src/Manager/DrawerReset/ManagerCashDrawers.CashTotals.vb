@@ -82,27 +82,28 @@ Partial Public Class ManagerCashDrawers
             ' filter is applied here.
             Dim sql As String = "SELECT Sum(DepositsOffset) As SumOfDepositsOffset FROM EndShiftLog Where (((Archived) = 0) And ((DrawerReset) = 0) And "
             sql &= "((CashDrawerId) = @CashDrawerId) And ((TerminalId) = @TerminalId)) "
-            Dim objConnection As New SqlConnection(ConnString(False))
-            objConnection.Open()
+            Using objConnection As New SqlConnection(ConnString(False))
+                objConnection.Open()
 
-            'command
-            Dim command As New SqlCommand(sql, objConnection)
-            command.Parameters.AddWithValue("@CashDrawerId", cashDrawerId)
-            command.Parameters.AddWithValue("@TerminalId", posStationId)
+                'command
+                Dim command As New SqlCommand(sql, objConnection)
+                command.Parameters.AddWithValue("@CashDrawerId", cashDrawerId)
+                command.Parameters.AddWithValue("@TerminalId", posStationId)
 
-            'read the data
-            Dim rdr As SqlDataReader = Await command.ExecuteReaderAsync()
-            Do While Await rdr.ReadAsync
-                ' An aggregate with no GROUP BY always returns exactly one row. Its sum is NULL
-                ' when no log rows match, so the value passes through DoubleOrDefault with a
-                ' 0.0 fallback.
-                depositsOffsetTotal = DoubleOrDefault(rdr("SumOfDepositsOffset"), 0.0)
-            Loop
+                'read the data
+                Dim rdr As SqlDataReader = Await command.ExecuteReaderAsync()
+                Do While Await rdr.ReadAsync
+                    ' An aggregate with no GROUP BY always returns exactly one row. Its sum is NULL
+                    ' when no log rows match, so the value passes through DoubleOrDefault with a
+                    ' 0.0 fallback.
+                    depositsOffsetTotal = DoubleOrDefault(rdr("SumOfDepositsOffset"), 0.0)
+                Loop
 
-            command.Dispose()
-            rdr.Close()
-            objConnection.Close()
-            objConnection.Dispose()
+                command.Dispose()
+                rdr.Close()
+                objConnection.Close()
+                objConnection.Dispose()
+            End Using
 
             Return depositsOffsetTotal
 
@@ -125,25 +126,26 @@ Partial Public Class ManagerCashDrawers
             ' filter.
             Dim sql As String = "SELECT Amount, UserId FROM DriverDeposits Where ((Archived = 0) And (EndShift = 0) And ((DrawerReset) = 0) And "
             sql &= "((CashDrawerId) = @CashDrawerId) And ((TerminalId) = @TerminalId)) "
-            Dim objConnection As New SqlConnection(ConnString(False))
-            objConnection.Open()
+            Using objConnection As New SqlConnection(ConnString(False))
+                objConnection.Open()
 
-            'command
-            Dim command As New SqlCommand(sql, objConnection)
-            command.Parameters.AddWithValue("@CashDrawerId", cashDrawerId)
-            command.Parameters.AddWithValue("@TerminalId", posStationId)
+                'command
+                Dim command As New SqlCommand(sql, objConnection)
+                command.Parameters.AddWithValue("@CashDrawerId", cashDrawerId)
+                command.Parameters.AddWithValue("@TerminalId", posStationId)
 
-            'read the data
-            Dim rdr As SqlDataReader = Await command.ExecuteReaderAsync()
-            Do While Await rdr.ReadAsync
-                ' Amounts are summed row by row on the client. No rows leaves the total at 0.0.
-                driverDeposits += rdr("Amount")
-            Loop
+                'read the data
+                Dim rdr As SqlDataReader = Await command.ExecuteReaderAsync()
+                Do While Await rdr.ReadAsync
+                    ' Amounts are summed row by row on the client. No rows leaves the total at 0.0.
+                    driverDeposits += rdr("Amount")
+                Loop
 
-            command.Dispose()
-            rdr.Close()
-            objConnection.Close()
-            objConnection.Dispose()
+                command.Dispose()
+                rdr.Close()
+                objConnection.Close()
+                objConnection.Dispose()
+            End Using
 
             Return driverDeposits
 
@@ -169,26 +171,27 @@ Partial Public Class ManagerCashDrawers
             sql &= "PaidOutTransactions.PaidOutReasonId) INNER JOIN PaidOutVendors ON PaidOutTransactions.PaidOutVendorId = PaidOutVendors.PaidOutVendorId "
             sql &= "WHERE (((PaidOutTransactions.Archived)=0) And ((PaidOutTransactions.DrawerReset) = 0) And ((PaidOutTransactions.Void)=0) AND ((PaidOutTransactions.DrawerReset)=0) AND "
             sql &= "((PaidOutTransactions.TerminalId)= @TerminalId) AND ((PaidOutTransactions.CashDrawerId)=@CashDrawerId))"
-            Dim objConnection As New SqlConnection(ConnString(False))
-            objConnection.Open()
+            Using objConnection As New SqlConnection(ConnString(False))
+                objConnection.Open()
 
-            'command
-            Dim command As New SqlCommand(sql, objConnection)
-            ' SqlClient binds parameters by name, so this order differs from the other functions
-            ' without effect.
-            command.Parameters.AddWithValue("@TerminalId", posStationId)
-            command.Parameters.AddWithValue("@CashDrawerId", cashDrawerId)
+                'command
+                Dim command As New SqlCommand(sql, objConnection)
+                ' SqlClient binds parameters by name, so this order differs from the other functions
+                ' without effect.
+                command.Parameters.AddWithValue("@TerminalId", posStationId)
+                command.Parameters.AddWithValue("@CashDrawerId", cashDrawerId)
 
-            'read the data
-            Dim rdr As SqlDataReader = Await command.ExecuteReaderAsync()
-            Do While Await rdr.ReadAsync
-                payoutsTotal += rdr("PaidOutAmount")
-            Loop
+                'read the data
+                Dim rdr As SqlDataReader = Await command.ExecuteReaderAsync()
+                Do While Await rdr.ReadAsync
+                    payoutsTotal += rdr("PaidOutAmount")
+                Loop
 
-            command.Dispose()
-            rdr.Close()
-            objConnection.Close()
-            objConnection.Dispose()
+                command.Dispose()
+                rdr.Close()
+                objConnection.Close()
+                objConnection.Dispose()
+            End Using
 
             Return payoutsTotal
 
