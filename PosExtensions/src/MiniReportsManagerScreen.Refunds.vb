@@ -20,7 +20,7 @@ Partial Public Class MiniReportsManagerScreen
             ' 22.50, or 19.50 once gratuity is removed. A NULL in any summed column makes that
             ' row's TicketAmount NULL.
             mySql = "SELECT OrderTypeId, UserId, TicketId, ([Subtotal]-[Discount]+[Tax1]+[Tax2]+[Tax3]+[SurchargeAmount]+[DeliveryCharge]+[GratuityAmount]) As TicketAmount, "
-            mySql &= "VoidReasonId, VoidUserId, RefundId From Tickets Where Archived = 0 And Void <> 0"
+            mySql &= "VoidReasonId, VoidUserId, RefundId From Tickets Where Archived = 0 And Void <> 0 And RefundId <> 0"
 
             Dim reportIncludeGratuities As Boolean = Await PosExtensions.Utilities.MiscUtilities.GetBool("ReportsIncludeGratuities", False)
             ' The Replace calls below must match the SELECT text exactly; if the expression is
