@@ -34,9 +34,8 @@ Partial Public Class ManagerCashDrawers
             sqlstring += "TransactionTypes.TransactionTypeId INNER JOIN "
             sqlstring += "Tickets ON Transactions.TicketID = Tickets.TicketId INNER JOIN "
             sqlstring += "OrderTypes ON Tickets.OrderTypeId = OrderTypes.OrderTypeId INNER JOIN "
-            ' The Users join must match both the transaction's user and the ticket's user, so a
-            ' void rung up on another user's ticket is left out.
-            sqlstring += "Users ON Transactions.UserId = Users.UserId AND Tickets.UserId = Users.UserId "
+            ' The cashier shown is the user who took the transaction.
+            sqlstring += "Users ON Transactions.UserId = Users.UserId "
             sqlstring += "WHERE Transactions.Void = 1 AND Transactions.Archived = 0 "
             sqlstring += "AND Transactions.DrawerReset = 0 "
             sqlstring += "And Transactions.CashDrawerId = @CashDrawerId "
