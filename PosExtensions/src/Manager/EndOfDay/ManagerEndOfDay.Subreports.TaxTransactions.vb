@@ -27,7 +27,7 @@ Partial Public Class ManagerEndOfDay
 			If includeScheduledOrders = False Then sql += " And (Tickets.DelayOrder=0 Or (Tickets.DelayOrder<>0 And Tickets.Settled<>0)) "
 			Dim totalTax As Double = 0
 			' include or not the Gratuity
-			If includeGratuities = True Then sql = sql.Replace("+GratuityAmount", String.Empty)
+			If includeGratuities = False Then sql = sql.Replace("+GratuityAmount", String.Empty)
 			' adjust tax field for vatTax
 			If vatTax = True Then sql = sql.Replace("+[Tax1]+[Tax2]+[Tax3]", String.Empty)
 			Using connection As New SqlConnection(ConnectionString.ConnString(False))
