@@ -113,7 +113,7 @@ Partial Public Class ManagerEndOfDay
 
             ' These Replace calls only match while the SELECT text above keeps these exact terms
             ' in this order.
-            If includeGratuities Then query = query.Replace("+[GratuityAmount]", String.Empty)
+            If Not includeGratuities Then query = query.Replace("+[GratuityAmount]", String.Empty)
             If vatTax Then query = query.Replace("+[Tax1]+[Tax2]+[Tax3]", String.Empty)
 
             Using posConn As New SqlConnection(ConnectionString.ConnString(False))
