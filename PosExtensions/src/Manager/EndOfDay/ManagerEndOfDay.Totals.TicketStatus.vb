@@ -65,7 +65,7 @@ Partial Public Class ManagerEndOfDay
   ''' </summary>
   Private Shared Async Function EndOfDayPreAuth() As Task
     Try
-      Dim strSql As String = "Select TroutD From CreditCardTransactions Where (Archived = 0) And (TransactionTypeId = 4)"
+      Dim strSql As String = "Select TroutD, TransactionId From CreditCardTransactions Where (Archived = 0) And (TransactionTypeId = 4)"
 
       Dim sqlConnection As New SqlConnection(ConnectionString.ConnString(False))
       sqlConnection.Open()
@@ -74,7 +74,7 @@ Partial Public Class ManagerEndOfDay
       Dim auths As SqlDataReader = Await cmd.ExecuteReaderAsync
 
       While Await auths.ReadAsync
-        If Await mPreAuths.PreAuthClosed(auths!TroutD) Then
+        If Await mPreAuths.PreAuthClosed(auths!TransactionId) Then
           ' Setting Archived to -1 takes the row out of the Archived = 0 filter, so later runs
           ' skip it.
           strSql = "Update CreditCardTransactions Set Archived = -1 Where TroutD = " & CInt(auths!TroutD)
