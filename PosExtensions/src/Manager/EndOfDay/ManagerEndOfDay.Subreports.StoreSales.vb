@@ -94,27 +94,28 @@ Namespace Manager.EndOfDay
                 If (includeScheduledOrders = False) Then
                     strSql += " And (Tickets.DelayOrder=0 Or (Tickets.DelayOrder<>0 And Tickets.Settled<>0)) "
                 End If
-                Dim _conn As New SqlConnection(ConnectionString.ConnString(False))
-                _conn.Open()
-                Dim cmd As New SqlCommand(strSql, _conn)
-                Dim dr As SqlDataReader = Await cmd.ExecuteReaderAsync
-                If dr.HasRows Then
-                    Do While Await dr.ReadAsync
-                        ' The ungrouped SUM returns one row, which is NULL when no ticket matches,
-                        ' so 0 is passed as the fallback.
-                        mySum = DbHelpers.DoubleOrDefault(dr("SumOfDeliveryCharges"), 0)
-                    Loop
-                End If
-                ' A zero total leaves out the whole section instead of printing a zero line.
-                If mySum > 0 Then
-                    delChargesString += vbCr
-                    delChargesString += MiniReportFormat.SubreportHeader(Await _translations.TranStr(eScreenID.EndOfDay, "DELIVERY CHARGES")) + vbCr
-                    delChargesString += MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.EndOfDay, "TOTAL"), FormatCurrency(mySum)) + vbCr
-                End If
-                cmd.Dispose()
-                dr.Close()
-                _conn.Close()
-                _conn.Dispose()
+                Using _conn As New SqlConnection(ConnectionString.ConnString(False))
+                    _conn.Open()
+                    Dim cmd As New SqlCommand(strSql, _conn)
+                    Dim dr As SqlDataReader = Await cmd.ExecuteReaderAsync
+                    If dr.HasRows Then
+                        Do While Await dr.ReadAsync
+                            ' The ungrouped SUM returns one row, which is NULL when no ticket matches,
+                            ' so 0 is passed as the fallback.
+                            mySum = DbHelpers.DoubleOrDefault(dr("SumOfDeliveryCharges"), 0)
+                        Loop
+                    End If
+                    ' A zero total leaves out the whole section instead of printing a zero line.
+                    If mySum > 0 Then
+                        delChargesString += vbCr
+                        delChargesString += MiniReportFormat.SubreportHeader(Await _translations.TranStr(eScreenID.EndOfDay, "DELIVERY CHARGES")) + vbCr
+                        delChargesString += MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.EndOfDay, "TOTAL"), FormatCurrency(mySum)) + vbCr
+                    End If
+                    cmd.Dispose()
+                    dr.Close()
+                    _conn.Close()
+                    _conn.Dispose()
+                End Using
                 Return delChargesString
             Catch ex As Exception
                 ErrorLog.WriteErrorLog(ex)
@@ -135,24 +136,25 @@ Namespace Manager.EndOfDay
                 If (includeScheduledOrders = False) Then
                     strSql += " And (Tickets.DelayOrder=0 Or (Tickets.DelayOrder<>0 And Tickets.Settled<>0)) "
                 End If
-                Dim _conn As New SqlConnection(ConnectionString.ConnString(False))
-                _conn.Open()
-                Dim cmd As New SqlCommand(strSql, _conn)
-                Dim dr As SqlDataReader = Await cmd.ExecuteReaderAsync
-                If dr.HasRows Then
-                    Do While Await dr.ReadAsync
-                        mySum = DbHelpers.DoubleOrDefault(dr("SumOfGratuityAmount"), 0)
-                    Loop
-                End If
-                If mySum > 0 Then
-                    gratuitiesString += vbCr
-                    gratuitiesString += MiniReportFormat.SubreportHeader(Await _translations.TranStr(eScreenID.EndOfDay, "GRATUITIES")) + vbCr
-                    gratuitiesString += MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.EndOfDay, "TOTAL"), FormatCurrency(mySum)) + vbCr
-                End If
-                cmd.Dispose()
-                dr.Close()
-                _conn.Close()
-                _conn.Dispose()
+                Using _conn As New SqlConnection(ConnectionString.ConnString(False))
+                    _conn.Open()
+                    Dim cmd As New SqlCommand(strSql, _conn)
+                    Dim dr As SqlDataReader = Await cmd.ExecuteReaderAsync
+                    If dr.HasRows Then
+                        Do While Await dr.ReadAsync
+                            mySum = DbHelpers.DoubleOrDefault(dr("SumOfGratuityAmount"), 0)
+                        Loop
+                    End If
+                    If mySum > 0 Then
+                        gratuitiesString += vbCr
+                        gratuitiesString += MiniReportFormat.SubreportHeader(Await _translations.TranStr(eScreenID.EndOfDay, "GRATUITIES")) + vbCr
+                        gratuitiesString += MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.EndOfDay, "TOTAL"), FormatCurrency(mySum)) + vbCr
+                    End If
+                    cmd.Dispose()
+                    dr.Close()
+                    _conn.Close()
+                    _conn.Dispose()
+                End Using
                 Return gratuitiesString
             Catch ex As Exception
                 ErrorLog.WriteErrorLog(ex)
