@@ -91,34 +91,35 @@ Partial Public Class ManagerEndOfDay
             ' type report. Each Replace must match its own query's text.
             If includeGratuities = False Then dSql = dSql.Replace("+[GratuityAmount]", String.Empty)
             If vatTax = True Then dSql = dSql.Replace("+[Tax1]+[Tax2]+[Tax3]", String.Empty)
-            Dim tcon As SqlConnection = New SqlConnection(ConnString(False))
-            tcon.Open()
-            Dim tcmd As SqlCommand = New SqlCommand(dSql, tcon)
-            Dim dr As SqlDataReader = Await tcmd.ExecuteReaderAsync
-            With dr
-                If .HasRows = True Then
-                    reportText &= vbCr & SubreportHeader(Await _translations.TranStr(eScreenID.EndOfDayScreen, "SALES BY STATION SUMMARY")) & vbCr
-                    While Await dr.ReadAsync
-                        ' A NULL total throws here too, so the whole report comes back empty.
-                        grandTotal += Convert.ToDouble(.Item("TotalSales"))
-                        reportText &= ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.EndOfDayScreen, "POS STATION" _
-                                                    ) & " " & Convert.ToString(.Item("TerminalId")) & " (" &
-                                Convert.ToString(.Item("CountOfTicketId")) & ")", FormatCurrency(Convert.ToDouble(.Item("TotalSales")))) & vbCr
-                    End While
-                    reportText &= ExpandLineRpt(String.Empty, "==========") & vbCr
-                    reportText &= ExpandLineRpt(String.Empty, FormatCurrency(grandTotal)) & vbCr
-                End If
-            End With
-            With tcmd
-                .Dispose()
-            End With
-            With dr
-                .Close()
-            End With
-            With tcon
-                .Close()
-                .Dispose()
-            End With
+            Using tcon As SqlConnection = New SqlConnection(ConnString(False))
+                tcon.Open()
+                Dim tcmd As SqlCommand = New SqlCommand(dSql, tcon)
+                Dim dr As SqlDataReader = Await tcmd.ExecuteReaderAsync
+                With dr
+                    If .HasRows = True Then
+                        reportText &= vbCr & SubreportHeader(Await _translations.TranStr(eScreenID.EndOfDayScreen, "SALES BY STATION SUMMARY")) & vbCr
+                        While Await dr.ReadAsync
+                            ' A NULL total throws here too, so the whole report comes back empty.
+                            grandTotal += Convert.ToDouble(.Item("TotalSales"))
+                            reportText &= ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.EndOfDayScreen, "POS STATION" _
+                                                        ) & " " & Convert.ToString(.Item("TerminalId")) & " (" &
+                                    Convert.ToString(.Item("CountOfTicketId")) & ")", FormatCurrency(Convert.ToDouble(.Item("TotalSales")))) & vbCr
+                        End While
+                        reportText &= ExpandLineRpt(String.Empty, "==========") & vbCr
+                        reportText &= ExpandLineRpt(String.Empty, FormatCurrency(grandTotal)) & vbCr
+                    End If
+                End With
+                With tcmd
+                    .Dispose()
+                End With
+                With dr
+                    .Close()
+                End With
+                With tcon
+                    .Close()
+                    .Dispose()
+                End With
+            End Using
             Return reportText
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
