@@ -35,22 +35,23 @@ Partial Public Class ManagerEndOfDay
         strSql = strSql.Replace("+[Tax1]+[Tax2]+[Tax3]", String.Empty)
       End If
 
-      Dim sqlConnection As New SqlConnection(ConnectionString.ConnString(False))
-      sqlConnection.Open()
+      Using sqlConnection As New SqlConnection(ConnectionString.ConnString(False))
+        sqlConnection.Open()
 
-      Dim cmd As New SqlCommand(strSql, sqlConnection)
-      Dim count As SqlDataReader = Await cmd.ExecuteReaderAsync
+        Dim cmd As New SqlCommand(strSql, sqlConnection)
+        Dim count As SqlDataReader = Await cmd.ExecuteReaderAsync
 
-      While Await count.ReadAsync
-        ' SUM returns a single row, which holds NULL when no ticket matches; that case comes back
-        ' as 0.0.
-        returnVal = DbHelpers.DoubleOrDefault(count!SumOfOpenTickets, 0.0)
-      End While
+        While Await count.ReadAsync
+          ' SUM returns a single row, which holds NULL when no ticket matches; that case comes back
+          ' as 0.0.
+          returnVal = DbHelpers.DoubleOrDefault(count!SumOfOpenTickets, 0.0)
+        End While
 
-      cmd.Dispose()
-      count.Close()
-      sqlConnection.Close()
-      sqlConnection.Dispose()
+        cmd.Dispose()
+        count.Close()
+        sqlConnection.Close()
+        sqlConnection.Dispose()
+      End Using
 
       Return returnVal
     Catch ex As Exception
@@ -67,26 +68,27 @@ Partial Public Class ManagerEndOfDay
     Try
       Dim strSql As String = "Select TroutD, TransactionId From CreditCardTransactions Where (Archived = 0) And (TransactionTypeId = 4)"
 
-      Dim sqlConnection As New SqlConnection(ConnectionString.ConnString(False))
-      sqlConnection.Open()
+      Using sqlConnection As New SqlConnection(ConnectionString.ConnString(False))
+        sqlConnection.Open()
 
-      Dim cmd As New SqlCommand(strSql, sqlConnection)
-      Dim auths As SqlDataReader = Await cmd.ExecuteReaderAsync
+        Dim cmd As New SqlCommand(strSql, sqlConnection)
+        Dim auths As SqlDataReader = Await cmd.ExecuteReaderAsync
 
-      While Await auths.ReadAsync
-        If Await mPreAuths.PreAuthClosed(auths!TransactionId) Then
-          ' Setting Archived to -1 takes the row out of the Archived = 0 filter, so later runs
-          ' skip it.
-          strSql = "Update CreditCardTransactions Set Archived = -1 Where TroutD = " & CInt(auths!TroutD)
+        While Await auths.ReadAsync
+          If Await mPreAuths.PreAuthClosed(auths!TransactionId) Then
+            ' Setting Archived to -1 takes the row out of the Archived = 0 filter, so later runs
+            ' skip it.
+            strSql = "Update CreditCardTransactions Set Archived = -1 Where TroutD = " & CInt(auths!TroutD)
 
-          Dim z As Boolean = Await mAdo.SqlExecuteAsync(strSql)
-        End If
-      End While
+            Dim z As Boolean = Await mAdo.SqlExecuteAsync(strSql)
+          End If
+        End While
 
-      cmd.Dispose()
-      auths.Close()
-      sqlConnection.Close()
-      sqlConnection.Dispose()
+        cmd.Dispose()
+        auths.Close()
+        sqlConnection.Close()
+        sqlConnection.Dispose()
+      End Using
     Catch ex As Exception
       ErrorLog.WriteErrorLog(ex)
     End Try
@@ -131,21 +133,22 @@ Partial Public Class ManagerEndOfDay
       strSql =
         "Select Count(Tickets.TicketId) AS CountOfTicketId FROM Tickets Where (Tickets.Archived=0) AND (Tickets.Settled<>0) AND (Tickets.Void=0)"
 
-      Dim sqlConnection As New SqlConnection(ConnectionString.ConnString(False))
-      sqlConnection.Open()
+      Using sqlConnection As New SqlConnection(ConnectionString.ConnString(False))
+        sqlConnection.Open()
 
-      Dim cmd As New SqlCommand(strSql, sqlConnection)
-      Dim count As SqlDataReader = Await cmd.ExecuteReaderAsync
+        Dim cmd As New SqlCommand(strSql, sqlConnection)
+        Dim count As SqlDataReader = Await cmd.ExecuteReaderAsync
 
-      While Await count.ReadAsync
-        ' COUNT always yields exactly one row, so this loop runs once.
-        returnValue = DbHelpers.IntOrDefault(count!CountOfTicketid, 0)
-      End While
+        While Await count.ReadAsync
+          ' COUNT always yields exactly one row, so this loop runs once.
+          returnValue = DbHelpers.IntOrDefault(count!CountOfTicketid, 0)
+        End While
 
-      cmd.Dispose()
-      count.Close()
-      sqlConnection.Close()
-      sqlConnection.Dispose()
+        cmd.Dispose()
+        count.Close()
+        sqlConnection.Close()
+        sqlConnection.Dispose()
+      End Using
 
       Return returnValue
     Catch ex As Exception
