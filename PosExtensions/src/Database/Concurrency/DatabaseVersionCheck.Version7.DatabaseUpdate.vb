@@ -96,8 +96,9 @@ Partial Public Class DatabaseVersionCheck
             RegistryHelpers.RegWrite("GeneralSettings\Version9", "UpgradeVersion7", "0")
 
         Catch ex As Exception
-            ' The error is logged and not rethrown, so the caller sees this stage as completed.
+            ' The error is logged and rethrown, so the caller does not see this stage as completed.
             ErrorLog.WriteErrorLog(ex)
+            Throw
         End Try
 
     End Function
