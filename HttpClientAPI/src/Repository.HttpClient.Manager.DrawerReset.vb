@@ -114,8 +114,8 @@ Partial Public Class Repository
 
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
-            ' Nothing becomes 0 for Double, so callers see a zero count when the save fails.
-            Return Nothing
+            ' A failed save is passed on, so the caller does not go on as if the count were saved.
+            Throw
         End Try
 
     End Function
