@@ -48,7 +48,7 @@ Public Class GiftCardsViewModelTests
         ' Settle opens the order that sells the value on the settle screen.
         Press(cards, "giftcardsettle")
         Dim settle = ServiceReferences.SettleScreenRef()
-        Await Until(Function() settle.CurrentOrder IsNot Nothing AndAlso settle.CurrentOrder.OrderId = cards.ActiveGiftCardInfo.SettleOrderId)
+        Await Until(Function() settle.CurrentOrder IsNot Nothing AndAlso settle.CurrentOrder.OrderId = cards.ActiveGiftCardInfo.SettleOrderId AndAlso ServiceReferences.MainWindowRef().SettleVisible)
         Assert.Equal(10, settle.CurrentOrder.BalanceDue.Value, 2)
         Assert.True(ServiceReferences.MainWindowRef().SettleVisible)
     End Function
