@@ -26,11 +26,9 @@ Partial Public Class MiniReports
                 Dim orderTypes = Await db.OrderTypes.ToListAsync()
                 ' Both date bounds are inclusive, and the strings are converted with CDate, which
                 ' follows the current culture's date format.
-                Dim startDt As Date = CDate(startDate)
-                Dim endDt As Date = CDate(endDate)
                 Dim transactions = Await db.Transactions.Where(Function(x) x.Void = False AndAlso
-                                                                           x.TimeDateStamp >= startDt AndAlso
-                                                                           x.TimeDateStamp <= endDt).ToListAsync()
+                                                                           x.TimeDateStamp >= CDate(startDate) AndAlso
+                                                                           x.TimeDateStamp <= CDate(endDate)).ToListAsync()
 
                 If transactions.Count > 0 Then
                     For Each r As Transaction In transactions
