@@ -34,7 +34,6 @@ Public Class EatAppApi
     End Function
 
     Public Function GetCurrentPacificTimeAsEpoch() As Long
-        Dim dt As DateTime = GetCurrentPacificTime()
         Dim epoch As Long = ConvertToEpochTime(DateTime.Now)
         Return epoch
     End Function
