@@ -17,13 +17,13 @@ Partial Public Class MiniReports
                                                    ByVal VatTax As Boolean,
                                                    ByVal MiniReportHeaderText As MiniReportHeaderText) As Task(Of MiniReportInfo)
 
+        Dim sdr As SqlClient.SqlDataReader = Nothing
+        Dim cmd As SqlClient.SqlCommand = Nothing
+        Dim cn As SqlClient.SqlConnection = Nothing
         Try
             Dim sql As String = String.Empty
             Dim strRpt As String = vbCr
             Dim LineItemDiscountTotal As Double = 0
-            Dim sdr As SqlClient.SqlDataReader
-            Dim cmd As SqlClient.SqlCommand
-            Dim cn As SqlClient.SqlConnection
 
             sql = "Select Tickets.TicketId, Tickets.UserId, Tickets.OrderTypeId, TicketDetails.ItemName, TicketDetails.LineItemDiscountAmount, TicketDetails.LineItemDiscountValue, TicketDetails.LineItemDiscountType "
             sql &= "From Tickets Inner Join TicketDetails ON Tickets.TicketId = TicketDetails.TicketId "
@@ -95,6 +95,10 @@ Partial Public Class MiniReports
 
             ErrorLog.WriteErrorLog(ex)
             Return Nothing
+        Finally
+            If sdr IsNot Nothing Then sdr.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
     End Function
 End Class
