@@ -70,44 +70,46 @@ Partial Public Class MiniReports
 			' always use the cast form.
 			strSql = strSql.Replace("CDbl(TicketDetails.Quantity)", "cast(TicketDetails.Quantity as money)")
 
-			Dim Cn As New SqlConnection(ConnectionString.ConnString())
+			Using Cn As New SqlConnection(ConnectionString.ConnString())
 
-			Cn.Open()
+				Cn.Open()
 
-			Dim Cm As SqlCommand = New SqlCommand(strSql, Cn)
+				Dim Cm As SqlCommand = New SqlCommand(strSql, Cn)
 
-			If ManagerReport = False Then
-				' Surrounding single quotes are stripped because the value is sent as a parameter,
-				' not spliced into the SQL.
-				Cm.Parameters.AddWithValue("@StartDate", UnquoteBarSalesDate(strStartDateUS))
-				Cm.Parameters.AddWithValue("@EndDate", UnquoteBarSalesDate(strEndDateUS))
-			End If
+				If ManagerReport = False Then
+					' Surrounding single quotes are stripped because the value is sent as a parameter,
+					' not spliced into the SQL.
+					Cm.Parameters.AddWithValue("@StartDate", UnquoteBarSalesDate(strStartDateUS))
+					Cm.Parameters.AddWithValue("@EndDate", UnquoteBarSalesDate(strEndDateUS))
+				End If
 
-			Dim Dr As SqlDataReader = Await Cm.ExecuteReaderAsync
+				Using Dr As SqlDataReader = Await Cm.ExecuteReaderAsync
 
-			If Dr.HasRows Then
+					If Dr.HasRows Then
 
-                Do While (Await Dr.ReadAsync)
+                        Do While (Await Dr.ReadAsync)
 
 
-                    Dim ThisUserId As Integer = CInt(Dr("UserId"))
-                    Dim ThisUserPrice As Double = CDbl(Dr("SumOfPrice"))
+                            Dim ThisUserId As Integer = CInt(Dr("UserId"))
+                            Dim ThisUserPrice As Double = CDbl(Dr("SumOfPrice"))
 
-                    ' Rows are grouped per user and tax rate, so one user can add several rows
-                    ' here. Tax is added only when the setting is on and VatTax is off.
-                    If Not IncludeTaxInTs Or VatTax Then
-                        Total(ThisUserId) += ThisUserPrice
-                    Else
-                        Total(ThisUserId) += (ThisUserPrice + (ThisUserPrice * TaxIncludedInSales(CInt(Dr("TaxRateId")))))
+                            ' Rows are grouped per user and tax rate, so one user can add several rows
+                            ' here. Tax is added only when the setting is on and VatTax is off.
+                            If Not IncludeTaxInTs Or VatTax Then
+                                Total(ThisUserId) += ThisUserPrice
+                            Else
+                                Total(ThisUserId) += (ThisUserPrice + (ThisUserPrice * TaxIncludedInSales(CInt(Dr("TaxRateId")))))
+                            End If
+
+                        Loop
                     End If
+                    Dr.Close()
+                End Using
+                Cm.Dispose()
 
-                Loop
-            End If
-            Dr.Close()
-            Cm.Dispose()
-
-            Cn.Close()
-            Cn.Dispose()
+                Cn.Close()
+                Cn.Dispose()
+            End Using
 
 			' Only user ids 1 to 10000 are listed. Users whose total is zero or negative are left
 			' out.
