@@ -81,49 +81,50 @@ Partial Public Class MiniReports
 				End If
 			End If
 
-			Dim ObjCnnPayment = New SqlClient.SqlConnection(ConnString(False))
-			ObjCnnPayment.Open()
-			Dim CmdReportPayment = New SqlClient.SqlCommand(strCCPayment, ObjCnnPayment)
+			Using ObjCnnPayment = New SqlClient.SqlConnection(ConnString(False))
+				ObjCnnPayment.Open()
+				Dim CmdReportPayment = New SqlClient.SqlCommand(strCCPayment, ObjCnnPayment)
 
-			Dim RecPayment = Await CmdReportPayment.ExecuteReaderAsync
+				Dim RecPayment = Await CmdReportPayment.ExecuteReaderAsync
 
-			' With no rows, the section holds only the totals text and the closing blank lines.
-			If RecPayment.HasRows = True Then
-				Do While Await RecPayment.ReadAsync
-					Try
-						If CreditCardHelpers.ccMethod() <> 0 Then
-							' POSTAUTH and GRATUITY rows print only the tip with a leading plus.
-							' Other rows print the charge plus the tip. For example, TxAmount
-							' 20.00 and Gratuity 3.00 print as 23.00 in the current currency
-							' format.
-							If Convert.ToString(RecPayment.Item("CCTransactionTypeAbb")) = "POSTAUTH" Or Convert.ToString(RecPayment.Item("CCTransactionTypeAbb")) = "GRATUITY" Then
+				' With no rows, the section holds only the totals text and the closing blank lines.
+				If RecPayment.HasRows = True Then
+					Do While Await RecPayment.ReadAsync
+						Try
+							If CreditCardHelpers.ccMethod() <> 0 Then
+								' POSTAUTH and GRATUITY rows print only the tip with a leading plus.
+								' Other rows print the charge plus the tip. For example, TxAmount
+								' 20.00 and Gratuity 3.00 print as 23.00 in the current currency
+								' format.
+								If Convert.ToString(RecPayment.Item("CCTransactionTypeAbb")) = "POSTAUTH" Or Convert.ToString(RecPayment.Item("CCTransactionTypeAbb")) = "GRATUITY" Then
 
-								strRpt = strRpt & vbCr & MiniReportFormat.ExpandLineRpt("  " & Await _translations.TranStr(LormeTia.Enums.eScreenID.Order, "Order") & "# " & Convert.ToString(RecPayment.Item("TicketId")), Strings.UCase(Convert.ToString(RecPayment.Item("CardIssuer"))) & " " & Convert.ToString(RecPayment.Item("CCTransactionTypeAbb"))) & vbCr
-								strRpt = strRpt & MiniReportFormat.ExpandLineRpt("  CC Trans# " & Convert.ToString(RecPayment.Item("TransactionId")), "+" & FormatCurrency(RecPayment.Item("Gratuity"))) & vbCr
+									strRpt = strRpt & vbCr & MiniReportFormat.ExpandLineRpt("  " & Await _translations.TranStr(LormeTia.Enums.eScreenID.Order, "Order") & "# " & Convert.ToString(RecPayment.Item("TicketId")), Strings.UCase(Convert.ToString(RecPayment.Item("CardIssuer"))) & " " & Convert.ToString(RecPayment.Item("CCTransactionTypeAbb"))) & vbCr
+									strRpt = strRpt & MiniReportFormat.ExpandLineRpt("  CC Trans# " & Convert.ToString(RecPayment.Item("TransactionId")), "+" & FormatCurrency(RecPayment.Item("Gratuity"))) & vbCr
+								Else
+									strRpt = strRpt & vbCr & MiniReportFormat.ExpandLineRpt("  " & Await _translations.TranStr(LormeTia.Enums.eScreenID.Order, "Order") & "# " & Convert.ToString(RecPayment.Item("TicketId")), Strings.Trim(Strings.UCase(Convert.ToString(RecPayment.Item("CardIssuer")))) & " " & Convert.ToString(RecPayment.Item("CCTransactionTypeAbb"))) & vbCr
+									strRpt = strRpt & MiniReportFormat.ExpandLineRpt("  CC Trans# " & Convert.ToString(RecPayment.Item("TransactionId")), FormatCurrency(Convert.ToDouble(RecPayment.Item("TxAmount")) + Convert.ToDouble(RecPayment.Item("Gratuity")))) & vbCr
+								End If
 							Else
-								strRpt = strRpt & vbCr & MiniReportFormat.ExpandLineRpt("  " & Await _translations.TranStr(LormeTia.Enums.eScreenID.Order, "Order") & "# " & Convert.ToString(RecPayment.Item("TicketId")), Strings.Trim(Strings.UCase(Convert.ToString(RecPayment.Item("CardIssuer")))) & " " & Convert.ToString(RecPayment.Item("CCTransactionTypeAbb"))) & vbCr
-								strRpt = strRpt & MiniReportFormat.ExpandLineRpt("  CC Trans# " & Convert.ToString(RecPayment.Item("TransactionId")), FormatCurrency(Convert.ToDouble(RecPayment.Item("TxAmount")) + Convert.ToDouble(RecPayment.Item("Gratuity")))) & vbCr
+								' Each Transactions row prints four lines: type and card type, auth
+								' code, subtotal with gratuity, and total. For example, Amount 40.00
+								' and GratuityAmount 6.00 give a TOTAL of 46.00.
+								strRpt = strRpt & vbCr & MiniReportFormat.ExpandLineRpt("  " & Await _translations.TranStr(LormeTia.Enums.eScreenID.Order, "ORDER") & "# " & Convert.ToString(RecPayment.Item("TicketId")), Await _miniReportHelpers.TransactionTypeNameFromTransactionTypeId(Convert.ToInt32(RecPayment.Item("TransactionTypeId"))) & "-" & Await _miniReportHelpers.sCardType(Convert.ToInt32(RecPayment.Item("BankCheckNumber")))) & vbCr
+								strRpt = strRpt & MiniReportFormat.ExpandLineRpt("  CC Trans# " & Convert.ToString(RecPayment.Item("TransactionId")), Await _translations.TranStr(LormeTia.Enums.eScreenID.Order, "AUTH CODE") & "-" & Convert.ToString(RecPayment.Item("ExtAuthCode"))) & vbCr
+								strRpt = strRpt & MiniReportFormat.ExpandLineRpt("  " & Await _translations.TranStr(LormeTia.Enums.eScreenID.Order, "SUBTOTAL") & " " & FormatCurrency(RecPayment.Item("Amount")) & " ", Await _translations.TranStr(LormeTia.Enums.eScreenID.Order, "GRATUITY") & " " & FormatCurrency(RecPayment.Item("GratuityAmount"))) & vbCr
+								strRpt = strRpt & MiniReportFormat.ExpandLineRpt("  " & Await _translations.TranStr(LormeTia.Enums.eScreenID.Order, "TOTAL"), FormatCurrency(Convert.ToDouble(RecPayment.Item("Amount")) + Convert.ToDouble(RecPayment.Item("GratuityAmount")))) & vbCr
+
 							End If
-						Else
-							' Each Transactions row prints four lines: type and card type, auth
-							' code, subtotal with gratuity, and total. For example, Amount 40.00
-							' and GratuityAmount 6.00 give a TOTAL of 46.00.
-							strRpt = strRpt & vbCr & MiniReportFormat.ExpandLineRpt("  " & Await _translations.TranStr(LormeTia.Enums.eScreenID.Order, "ORDER") & "# " & Convert.ToString(RecPayment.Item("TicketId")), Await _miniReportHelpers.TransactionTypeNameFromTransactionTypeId(Convert.ToInt32(RecPayment.Item("TransactionTypeId"))) & "-" & Await _miniReportHelpers.sCardType(Convert.ToInt32(RecPayment.Item("BankCheckNumber")))) & vbCr
-							strRpt = strRpt & MiniReportFormat.ExpandLineRpt("  CC Trans# " & Convert.ToString(RecPayment.Item("TransactionId")), Await _translations.TranStr(LormeTia.Enums.eScreenID.Order, "AUTH CODE") & "-" & Convert.ToString(RecPayment.Item("ExtAuthCode"))) & vbCr
-							strRpt = strRpt & MiniReportFormat.ExpandLineRpt("  " & Await _translations.TranStr(LormeTia.Enums.eScreenID.Order, "SUBTOTAL") & " " & FormatCurrency(RecPayment.Item("Amount")) & " ", Await _translations.TranStr(LormeTia.Enums.eScreenID.Order, "GRATUITY") & " " & FormatCurrency(RecPayment.Item("GratuityAmount"))) & vbCr
-							strRpt = strRpt & MiniReportFormat.ExpandLineRpt("  " & Await _translations.TranStr(LormeTia.Enums.eScreenID.Order, "TOTAL"), FormatCurrency(Convert.ToDouble(RecPayment.Item("Amount")) + Convert.ToDouble(RecPayment.Item("GratuityAmount")))) & vbCr
 
-						End If
+						Catch ex As Exception
+						End Try
+					Loop
+				End If
 
-					Catch ex As Exception
-					End Try
-				Loop
-			End If
-
-			RecPayment.Close()
-			CmdReportPayment.Dispose()
-			ObjCnnPayment.Close()
-			ObjCnnPayment.Dispose()
+				RecPayment.Close()
+				CmdReportPayment.Dispose()
+				ObjCnnPayment.Close()
+				ObjCnnPayment.Dispose()
+			End Using
 
 			' The two trailing carriage returns leave a blank line before whatever section
 			' follows.
