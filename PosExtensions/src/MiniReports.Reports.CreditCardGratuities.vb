@@ -18,6 +18,11 @@ Partial Public Class MiniReports
          VatTax As Boolean, _
          MiniReportHeaderText As MiniReportHeaderText) As Task(Of MiniReportInfo)
 
+        Dim dataReader As SqlClient.SqlDataReader = Nothing
+        Dim dataReader2 As SqlClient.SqlDataReader = Nothing
+        Dim cnn As SqlClient.SqlConnection = Nothing
+        Dim cnn2 As SqlClient.SqlConnection = Nothing
+
         Try
 
             Dim strTxt As String = vbCr
@@ -25,10 +30,6 @@ Partial Public Class MiniReports
             '.................................................
             'do sql get UserId
             Dim strSQL As String
-            Dim dataReader As SqlClient.SqlDataReader
-            Dim dataReader2 As SqlClient.SqlDataReader
-            Dim cnn As SqlClient.SqlConnection
-            Dim cnn2 As SqlClient.SqlConnection
 
             If ManagerReport = False Then
 
@@ -188,6 +189,11 @@ Partial Public Class MiniReports
             '------------------------------------------
             ErrorLog.WriteErrorLog(ex)
             Return Nothing
+        Finally
+            If dataReader2 IsNot Nothing Then dataReader2.Dispose()
+            If dataReader IsNot Nothing Then dataReader.Dispose()
+            If cnn IsNot Nothing Then cnn.Dispose()
+            If cnn2 IsNot Nothing Then cnn2.Dispose()
         End Try
 
     End Function
