@@ -89,44 +89,47 @@ Partial Public Class MiniReports
                     End If
                 End If
             End If
-            Dim conn As New SqlConnection(ConnectionString.ConnString(False))
-            conn.Open()
+            Using conn As New SqlConnection(ConnectionString.ConnString(False))
+                conn.Open()
 
-            Dim cmd As New SqlCommand(sqlcmd, conn)
-            Dim dr As SqlDataReader = Await cmd.ExecuteReaderAsync()
-            ' With no rows, nothing is listed and Total stays 0, so the total block is skipped as
-            ' well.
-            If dr.HasRows Then
-                Dim index As Integer
-                While Await dr.ReadAsync()
-                    ' This must take the same branch as the query builder, because CardIssuer and
-                    ' TxCount exist only in the card queries and BankCheckNumber only in the
-                    ' Transactions query.
-                    If CreditCardHelpers.ccMethod() <> CreditCardHelpers.tCCProcessingMethod.ccNone Then
-                        If index = 1 Then
-                            If CreditCardHelpers.CCProcessingMethod() = CreditCardHelpers.tCCProcessingMethod.ccInternalAll Then
-                                'Preauth was removed from report we no longer need to state that
-                                rptStr &= vbCr & CenterLineRpt(Await _translations.TranStr(eScreenID.ReportsScreen, "OPEN PREAUTHS Not INCLUDED"), 40) & vbCr
-                            End If
+                Using cmd As New SqlCommand(sqlcmd, conn)
+                    Using dr As SqlDataReader = Await cmd.ExecuteReaderAsync()
+                        ' With no rows, nothing is listed and Total stays 0, so the total block is skipped as
+                        ' well.
+                        If dr.HasRows Then
+                            Dim index As Integer
+                            While Await dr.ReadAsync()
+                                ' This must take the same branch as the query builder, because CardIssuer and
+                                ' TxCount exist only in the card queries and BankCheckNumber only in the
+                                ' Transactions query.
+                                If CreditCardHelpers.ccMethod() <> CreditCardHelpers.tCCProcessingMethod.ccNone Then
+                                    If index = 1 Then
+                                        If CreditCardHelpers.CCProcessingMethod() = CreditCardHelpers.tCCProcessingMethod.ccInternalAll Then
+                                            'Preauth was removed from report we no longer need to state that
+                                            rptStr &= vbCr & CenterLineRpt(Await _translations.TranStr(eScreenID.ReportsScreen, "OPEN PREAUTHS Not INCLUDED"), 40) & vbCr
+                                        End If
+                                    End If
+                                    rptStr &= vbCr & ExpandLineRpt("  " & Convert.ToString(dr("CardIssuer")) & " (" & dr("TxCount").ToString() & ")", FormatCurrency(dr("TotalAmount")))
+                                Else
+                                    rptStr &= vbCr & ExpandLineRpt("  " & Await _miniReportHelpers.sCardType(Convert.ToInt32(dr("BankCheckNumber"))), FormatCurrency(CType(Convert.ToDouble(dr("TotalAmount")), Double)))
+                                End If
+                                Total += Convert.ToDouble(dr("TotalAmount"))
+                            End While
                         End If
-                        rptStr &= vbCr & ExpandLineRpt("  " & Convert.ToString(dr("CardIssuer")) & " (" & dr("TxCount").ToString() & ")", FormatCurrency(dr("TotalAmount")))
-                    Else
-                        rptStr &= vbCr & ExpandLineRpt("  " & Await _miniReportHelpers.sCardType(Convert.ToInt32(dr("BankCheckNumber"))), FormatCurrency(CType(Convert.ToDouble(dr("TotalAmount")), Double)))
-                    End If
-                    Total += Convert.ToDouble(dr("TotalAmount"))
-                End While
-            End If
-            ' The total block prints only for a positive sum, so a net of zero or less shows no
-            ' total line.
-            If Total > 0 Then
-                rptStr &= vbCr & ExpandLineRpt(String.Empty, "________") & vbCr
-                rptStr &= ExpandLineRpt(String.Empty, "¯¯¯¯¯¯¯¯") & vbCr
-                rptStr &= ExpandLineRpt(" ", "TOTAL: " & FormatCurrency(Total)) & vbCr
-            End If
-            dr.Close()
-            cmd.Dispose()
-            conn.Close()
-            conn.Dispose()
+                        ' The total block prints only for a positive sum, so a net of zero or less shows no
+                        ' total line.
+                        If Total > 0 Then
+                            rptStr &= vbCr & ExpandLineRpt(String.Empty, "________") & vbCr
+                            rptStr &= ExpandLineRpt(String.Empty, "¯¯¯¯¯¯¯¯") & vbCr
+                            rptStr &= ExpandLineRpt(" ", "TOTAL: " & FormatCurrency(Total)) & vbCr
+                        End If
+                        dr.Close()
+                        cmd.Dispose()
+                        conn.Close()
+                        conn.Dispose()
+                    End Using
+                End Using
+            End Using
             ' The SQL text is returned along with the report text.
             Return New MiniReportInfo With {.Sql = sqlcmd, .ReportText = rptStr}
         Catch ex As Exception
@@ -148,39 +151,42 @@ Partial Public Class MiniReports
             sql &= "From Inventory INNER JOIN InventoryReceived ON Inventory.InventoryId = InventoryReceived.InventoryItemId "
             sql &= "GROUP BY Inventory.ItemName, Inventory.ReorderLevel, Inventory.MaximumQuantity, Inventory.InventoryId ORDER BY Inventory.ItemName "
             Dim sDots As String
-            Dim conn As New SqlConnection(ConnectionString.ConnString(False))
-            conn.Open()
+            Using conn As New SqlConnection(ConnectionString.ConnString(False))
+                conn.Open()
 
-            Dim cmd As New SqlCommand(sql, conn)
-            Dim dr As SqlDataReader = Await cmd.ExecuteReaderAsync()
-            If dr.HasRows Then
-                ' The heading prints whenever any item rows exist, even if no item ends up below
-                ' its reorder level.
-                rptStr &= vbCr & ExpandLineRpt(String.Empty, Await _translations.TranStr(eScreenID.ReportsScreen, "IN STOCK/REORDER LEVEL")) & vbCr
-                While Await dr.ReadAsync()
-                    If DbHelpers.IsDBNullStd(dr("ItemName")) = False Then
-                        ' Names longer than 18 characters are cut to 18 and followed by "...", so
-                        ' a 25-character name prints as 21 characters.
-                        If Len(dr("ItemName")) > 18 Then
-                            sDots = "..."
-                        Else
-                            sDots = String.Empty
+                Using cmd As New SqlCommand(sql, conn)
+                    Using dr As SqlDataReader = Await cmd.ExecuteReaderAsync()
+                        If dr.HasRows Then
+                            ' The heading prints whenever any item rows exist, even if no item ends up below
+                            ' its reorder level.
+                            rptStr &= vbCr & ExpandLineRpt(String.Empty, Await _translations.TranStr(eScreenID.ReportsScreen, "IN STOCK/REORDER LEVEL")) & vbCr
+                            While Await dr.ReadAsync()
+                                If DbHelpers.IsDBNullStd(dr("ItemName")) = False Then
+                                    ' Names longer than 18 characters are cut to 18 and followed by "...", so
+                                    ' a 25-character name prints as 21 characters.
+                                    If Len(dr("ItemName")) > 18 Then
+                                        sDots = "..."
+                                    Else
+                                        sDots = String.Empty
+                                    End If
+                                    ' Only stock strictly below the reorder level is listed; an item exactly
+                                    ' at its level is not.
+                                    If Convert.ToDouble(dr("SumOfQtyRemaining")) < Convert.ToDouble(dr("ReorderLevel")) Then
+                                        ' Both quantities use two decimals, for example 3.00/10.00, followed
+                                        ' by the item's unit abbreviation.
+                                        rptStr &= vbCr & ExpandLineRpt(" " & Left(Convert.ToString(dr("ItemName")), 18) & sDots, FormatNumber(Convert.ToDouble(dr("SumOfQtyRemaining")), 2) & "/" & FormatNumber(Convert.ToDouble(dr("ReorderLevel")), 2) & " " & Await _miniReportHelpers.GetInvUnitAbb(Convert.ToInt32(dr("InventoryId"))))
+                                    End If
+                                End If
+                            End While
+                            rptStr &= vbCr & DashedLineRpt() & vbCr
                         End If
-                        ' Only stock strictly below the reorder level is listed; an item exactly
-                        ' at its level is not.
-                        If Convert.ToDouble(dr("SumOfQtyRemaining")) < Convert.ToDouble(dr("ReorderLevel")) Then
-                            ' Both quantities use two decimals, for example 3.00/10.00, followed
-                            ' by the item's unit abbreviation.
-                            rptStr &= vbCr & ExpandLineRpt(" " & Left(Convert.ToString(dr("ItemName")), 18) & sDots, FormatNumber(Convert.ToDouble(dr("SumOfQtyRemaining")), 2) & "/" & FormatNumber(Convert.ToDouble(dr("ReorderLevel")), 2) & " " & Await _miniReportHelpers.GetInvUnitAbb(Convert.ToInt32(dr("InventoryId"))))
-                        End If
-                    End If
-                End While
-                rptStr &= vbCr & DashedLineRpt() & vbCr
-            End If
-            dr.Close()
-            cmd.Dispose()
-            conn.Close()
-            conn.Dispose()
+                        dr.Close()
+                        cmd.Dispose()
+                        conn.Close()
+                        conn.Dispose()
+                    End Using
+                End Using
+            End Using
             ' The report always ends with two extra line breaks, even when it has no rows.
             rptStr &= vbCr & vbCr
             Return New MiniReportInfo With {.Sql = sql, .ReportText = rptStr}
