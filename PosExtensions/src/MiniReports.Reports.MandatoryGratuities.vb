@@ -20,6 +20,8 @@ Partial Public Class MiniReports
 	Public Shared Async Function MandatoryGratuities(ManagerReport As Boolean, strStartDateUS As String, strEndDateUS As String, strStartDateLocal As String, strEndDateLocal As String, VatTax As Boolean, MiniReportHeaderText As MiniReportHeaderText) As Task(Of MiniReportInfo)
 
 		Dim MRpt As MiniReportInfo
+		Dim SqlConn As SqlConnection = Nothing
+		Dim SqlConn2 As SqlConnection = Nothing
 
 		Try
 
@@ -30,10 +32,8 @@ Partial Public Class MiniReports
 			Dim GrandTotalGrats As Double
 
 			Dim SqlCmd As SqlClient.SqlCommand
-			Dim SqlConn As SqlConnection
 
 			Dim SqlCmd2 As New SqlCommand
-			Dim SqlConn2 As SqlConnection
 
 			Dim TicketRdr2 As SqlDataReader
 
@@ -154,6 +154,10 @@ Partial Public Class MiniReports
 		Catch ex As Exception
 			SettingsHelpers.ErrorLog.WriteErrorLog(ex)
 			MRpt = Nothing
+
+		Finally
+			If SqlConn IsNot Nothing Then SqlConn.Dispose()
+			If SqlConn2 IsNot Nothing Then SqlConn2.Dispose()
 
 		End Try
 
