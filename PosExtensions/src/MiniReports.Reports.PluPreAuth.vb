@@ -87,27 +87,31 @@ Partial Public Class MiniReports
             End If
 
             myConnection = New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-            myConnection.Open()
-            myCommand = New SqlClient.SqlCommand(strSql, myConnection)
-            oReader = Await myCommand.ExecuteReaderAsync
-            If oReader.HasRows Then
-                Do While Await oReader.ReadAsync
-                    If Await mPreAuths.PreAuthClosed((CInt(oReader("TransactionId")))) = False Then
-                        AnyOpenPreauths = True
-                        strLine &= vbCr & MiniReportFormat.ExpandLineRpt(" " & Await _translations.TranStr(eScreenID.CollectMoney, "Order") & " " & CStr(oReader("TicketId")),
-                                                 UCase(CStr(oReader("CardIssuer"))) & "-" & CStr(oReader("CCTransactionTypeAbb"))) & vbCr
-                        strLine &= MiniReportFormat.ExpandLineRpt("  >Transaction #" & CStr(oReader("TransactionId")), FormatCurrency(oReader("TxAmount"))) & vbCr & vbCr
+            Using myConnection
+                myConnection.Open()
+                myCommand = New SqlClient.SqlCommand(strSql, myConnection)
+                oReader = Await myCommand.ExecuteReaderAsync
+                Using oReader
+                    If oReader.HasRows Then
+                        Do While Await oReader.ReadAsync
+                            If Await mPreAuths.PreAuthClosed((CInt(oReader("TransactionId")))) = False Then
+                                AnyOpenPreauths = True
+                                strLine &= vbCr & MiniReportFormat.ExpandLineRpt(" " & Await _translations.TranStr(eScreenID.CollectMoney, "Order") & " " & CStr(oReader("TicketId")),
+                                                         UCase(CStr(oReader("CardIssuer"))) & "-" & CStr(oReader("CCTransactionTypeAbb"))) & vbCr
+                                strLine &= MiniReportFormat.ExpandLineRpt("  >Transaction #" & CStr(oReader("TransactionId")), FormatCurrency(oReader("TxAmount"))) & vbCr & vbCr
+                            End If
+                        Loop
+                        If AnyOpenPreauths = False Then strLine &= vbCr & MiniReportFormat.CenterLineRpt(Await _translations.TranStr(eScreenID.CollectMoney, "NO OPEN PREAUTHS"), 40)
+                    Else
+                        strLine &= vbCr & MiniReportFormat.CenterLineRpt(Await _translations.TranStr(eScreenID.CollectMoney, "NO OPEN PREAUTHS"), 40)
                     End If
-                Loop
-                If AnyOpenPreauths = False Then strLine &= vbCr & MiniReportFormat.CenterLineRpt(Await _translations.TranStr(eScreenID.CollectMoney, "NO OPEN PREAUTHS"), 40)
-            Else
-                strLine &= vbCr & MiniReportFormat.CenterLineRpt(Await _translations.TranStr(eScreenID.CollectMoney, "NO OPEN PREAUTHS"), 40)
-            End If
 
-            oReader.Close()
-            myCommand.Dispose()
-            myConnection.Close()
-            myConnection.Dispose()
+                    oReader.Close()
+                    myCommand.Dispose()
+                    myConnection.Close()
+                    myConnection.Dispose()
+                End Using
+            End Using
 
             strLine &= vbCr & vbCr
             reportInfo = New MiniReportInfo With {.Sql = strSql, .ReportText = strLine}
