@@ -41,50 +41,51 @@ Partial Public Class MiniReports
             End If
 
 
-            Dim NewCon As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-            NewCon.Open()
+            Using NewCon As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+                NewCon.Open()
 
-            Dim GetReport As New SqlCommand(strSql, NewCon)
-            rdr = Await GetReport.ExecuteReaderAsync
-            If rdr.HasRows = True Then
-                Do While Await rdr.ReadAsync()
-                    sLine = sLine & vbCr & ExpandLineRpt(" " & Await _translations.TranStr(eScreenID.Printing, "ORDER") & "# " & Convert.ToString(rdr("TicketId")), Await _miniReportHelpers.GetOrderTypeNameFromID(Convert.ToInt32(rdr("OrderTypeId"))))
-                    sLine = sLine & vbCr & ExpandLineRpt(" " & Await _translations.TranStr(eScreenID.Printing, "SERVER") & ":", Await PosExtensions.Utilities.MiscUtilities.UserFirstLastInitial(Convert.ToInt32(rdr("UserId"))))
-                    If PosExtensions.Common.DbHelpers.IsDBNullStd(rdr("ItemName")) = False Then
-                        sLine = sLine & vbCr & ExpandLineRpt(" " & Await _translations.TranStr(eScreenID.Printing, "ITEM") & ":", Microsoft.VisualBasic.Strings.Left(Convert.ToString(rdr("ItemName")), 20))
-                    End If
+                Dim GetReport As New SqlCommand(strSql, NewCon)
+                rdr = Await GetReport.ExecuteReaderAsync
+                If rdr.HasRows = True Then
+                    Do While Await rdr.ReadAsync()
+                        sLine = sLine & vbCr & ExpandLineRpt(" " & Await _translations.TranStr(eScreenID.Printing, "ORDER") & "# " & Convert.ToString(rdr("TicketId")), Await _miniReportHelpers.GetOrderTypeNameFromID(Convert.ToInt32(rdr("OrderTypeId"))))
+                        sLine = sLine & vbCr & ExpandLineRpt(" " & Await _translations.TranStr(eScreenID.Printing, "SERVER") & ":", Await PosExtensions.Utilities.MiscUtilities.UserFirstLastInitial(Convert.ToInt32(rdr("UserId"))))
+                        If PosExtensions.Common.DbHelpers.IsDBNullStd(rdr("ItemName")) = False Then
+                            sLine = sLine & vbCr & ExpandLineRpt(" " & Await _translations.TranStr(eScreenID.Printing, "ITEM") & ":", Microsoft.VisualBasic.Strings.Left(Convert.ToString(rdr("ItemName")), 20))
+                        End If
 
-                    sLine = sLine & vbCr & ExpandLineRpt(" " & Await _translations.TranStr(eScreenID.Printing, "ORIGINAL PRICE") & ":", Microsoft.VisualBasic.Strings.FormatCurrency(rdr("OriginalPrice")))
-                    sLine = sLine & vbCr & ExpandLineRpt(" " & Await _translations.TranStr(eScreenID.Printing, "New PRICE") & ":", Microsoft.VisualBasic.Strings.FormatCurrency(rdr("Price")))
-                    sLine = sLine & vbCr & ExpandLineRpt(" " & Await _translations.TranStr(eScreenID.Printing, "QUANTITY") & ":", Convert.ToString(rdr("Quantity")))
+                        sLine = sLine & vbCr & ExpandLineRpt(" " & Await _translations.TranStr(eScreenID.Printing, "ORIGINAL PRICE") & ":", Microsoft.VisualBasic.Strings.FormatCurrency(rdr("OriginalPrice")))
+                        sLine = sLine & vbCr & ExpandLineRpt(" " & Await _translations.TranStr(eScreenID.Printing, "New PRICE") & ":", Microsoft.VisualBasic.Strings.FormatCurrency(rdr("Price")))
+                        sLine = sLine & vbCr & ExpandLineRpt(" " & Await _translations.TranStr(eScreenID.Printing, "QUANTITY") & ":", Convert.ToString(rdr("Quantity")))
 
-                    dDifference = (Convert.ToDouble(rdr("OriginalPrice")) - Convert.ToDouble(rdr("Price"))) * Convert.ToDouble(rdr("Quantity"))
-                    dTotalDifference += dDifference
+                        dDifference = (Convert.ToDouble(rdr("OriginalPrice")) - Convert.ToDouble(rdr("Price"))) * Convert.ToDouble(rdr("Quantity"))
+                        dTotalDifference += dDifference
 
-                    If dDifference > 0 Then
-                        sLine = sLine & vbCr & ExpandLineRpt(" " & Await _translations.TranStr(eScreenID.Printing, "DIFFERENCE") & ":", "- " & Microsoft.VisualBasic.Strings.FormatCurrency(Math.Abs(dDifference)).ToString) & vbCr
+                        If dDifference > 0 Then
+                            sLine = sLine & vbCr & ExpandLineRpt(" " & Await _translations.TranStr(eScreenID.Printing, "DIFFERENCE") & ":", "- " & Microsoft.VisualBasic.Strings.FormatCurrency(Math.Abs(dDifference)).ToString) & vbCr
+                        Else
+                            sLine = sLine & vbCr & ExpandLineRpt(" " & Await _translations.TranStr(eScreenID.Printing, "DIFFERENCE") & ":", "+ " & Microsoft.VisualBasic.Strings.FormatCurrency(Math.Abs(dDifference)).ToString) & vbCr
+                        End If
+
+
+                    Loop
+                    sLine = sLine & vbCr & DashedLineRpt() & vbCr
+                    If dTotalDifference > 0 Then
+                        sLine = sLine & ExpandLineRpt("     " & Await _translations.TranStr(eScreenID.Printing, "TOTAL DIFFERENCE"), "- " & Microsoft.VisualBasic.Strings.FormatCurrency(Math.Abs(dTotalDifference)).ToString) & vbCr
                     Else
-                        sLine = sLine & vbCr & ExpandLineRpt(" " & Await _translations.TranStr(eScreenID.Printing, "DIFFERENCE") & ":", "+ " & Microsoft.VisualBasic.Strings.FormatCurrency(Math.Abs(dDifference)).ToString) & vbCr
+                        sLine = sLine & ExpandLineRpt("     " & Await _translations.TranStr(eScreenID.Printing, "TOTAL DIFFERENCE"), "+ " & Microsoft.VisualBasic.Strings.FormatCurrency(Math.Abs(dTotalDifference)).ToString) & vbCr
                     End If
 
-
-                Loop
-                sLine = sLine & vbCr & DashedLineRpt() & vbCr
-                If dTotalDifference > 0 Then
-                    sLine = sLine & ExpandLineRpt("     " & Await _translations.TranStr(eScreenID.Printing, "TOTAL DIFFERENCE"), "- " & Microsoft.VisualBasic.Strings.FormatCurrency(Math.Abs(dTotalDifference)).ToString) & vbCr
+                    sLine = sLine & DashedLineRpt() & vbCr
                 Else
-                    sLine = sLine & ExpandLineRpt("     " & Await _translations.TranStr(eScreenID.Printing, "TOTAL DIFFERENCE"), "+ " & Microsoft.VisualBasic.Strings.FormatCurrency(Math.Abs(dTotalDifference)).ToString) & vbCr
+                    sLine &= vbCr & CenterLineRpt(Await _translations.TranStr(eScreenID.Printing, "NO PRICE CHANGES FOUND"), 40)
                 End If
 
-                sLine = sLine & DashedLineRpt() & vbCr
-            Else
-                sLine &= vbCr & CenterLineRpt(Await _translations.TranStr(eScreenID.Printing, "NO PRICE CHANGES FOUND"), 40)
-            End If
-
-            rdr.Close()
-            GetReport.Dispose()
-            NewCon.Close()
-            NewCon.Dispose()
+                rdr.Close()
+                GetReport.Dispose()
+                NewCon.Close()
+                NewCon.Dispose()
+            End Using
             sLine &= vbCr
 
             Return New MiniReportInfo With {.Sql = strSql, .ReportText = sLine}
