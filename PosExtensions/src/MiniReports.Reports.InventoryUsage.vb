@@ -33,39 +33,42 @@ Partial Public Class MiniReports
 
             sSql = sSql & "GROUP BY Inventory.ItemName, Inventory.InventoryId ORDER BY Inventory.ItemName"
 
-            Dim dbConnection As New SqlConnection(ConnectionString.ConnString(False))
+            Using dbConnection As New SqlConnection(ConnectionString.ConnString(False))
 
-            dbConnection.Open()
+                dbConnection.Open()
 
-            Dim dbComm As New SqlClient.SqlCommand(sSql, dbConnection)
+                Using dbComm As New SqlClient.SqlCommand(sSql, dbConnection)
 
-            Dim dbRead As SqlClient.SqlDataReader = Await dbComm.ExecuteReaderAsync
+                    Using dbRead As SqlClient.SqlDataReader = Await dbComm.ExecuteReaderAsync
 
-            If dbRead.HasRows Then
-                Do While Await dbRead.ReadAsync()
-                    LineItem = " " & Left(Convert.ToString(dbRead("ItemName")), 20)
-                    Dim LineTotal As String = FormatNumber(dbRead("SumOfQtyUsed"), 2)
-                    Dim LineUnit As String = Await _miniReportHelpers.GetInvUnitAbb(Convert.ToInt32(dbRead("InventoryId")))
-                    PrintText = PrintText & vbCr & MiniReportFormat.ExpandLineRpt(LineItem, LineTotal & " " & LineUnit)
-
-
+                        If dbRead.HasRows Then
+                            Do While Await dbRead.ReadAsync()
+                                LineItem = " " & Left(Convert.ToString(dbRead("ItemName")), 20)
+                                Dim LineTotal As String = FormatNumber(dbRead("SumOfQtyUsed"), 2)
+                                Dim LineUnit As String = Await _miniReportHelpers.GetInvUnitAbb(Convert.ToInt32(dbRead("InventoryId")))
+                                PrintText = PrintText & vbCr & MiniReportFormat.ExpandLineRpt(LineItem, LineTotal & " " & LineUnit)
 
 
-                    LineItem = " " & Await _translations.TranStr(eScreenID.Reports, "Cost") & ": " & FormatCurrency(CDbl(dbRead("SumOfCost")))
-                    PrintText = PrintText & vbCr & MiniReportFormat.ExpandLineRpt(LineItem, " " & Await _translations.TranStr(eScreenID.Reports, "In Stock") & ": " & FormatNumber(Await InventoryModule.InventoryHelpers.GetInventoryItemQuantityRemaining(Convert.ToInt32(dbRead("InventoryId"))), 2) & " " & Await _miniReportHelpers.GetInvUnitAbb(Convert.ToInt32(dbRead("InventoryId")))) & vbCr
 
-                    TotalCost += CDbl(dbRead("SumOfCost"))
-                Loop
 
-                PrintText = PrintText & vbCr & MiniReportFormat.DashedLineRpt() & vbCr
-                PrintText = PrintText & MiniReportFormat.CenterLineRpt(Await _translations.TranStr(eScreenID.Reports, "TOTAL COST") & ": " & FormatCurrency(TotalCost), 40) & vbCr
+                                LineItem = " " & Await _translations.TranStr(eScreenID.Reports, "Cost") & ": " & FormatCurrency(CDbl(dbRead("SumOfCost")))
+                                PrintText = PrintText & vbCr & MiniReportFormat.ExpandLineRpt(LineItem, " " & Await _translations.TranStr(eScreenID.Reports, "In Stock") & ": " & FormatNumber(Await InventoryModule.InventoryHelpers.GetInventoryItemQuantityRemaining(Convert.ToInt32(dbRead("InventoryId"))), 2) & " " & Await _miniReportHelpers.GetInvUnitAbb(Convert.ToInt32(dbRead("InventoryId")))) & vbCr
 
-            End If
+                                TotalCost += CDbl(dbRead("SumOfCost"))
+                            Loop
 
-            dbRead.Close()
-            dbComm.Dispose()
-            dbConnection.Close()
-            dbConnection.Dispose()
+                            PrintText = PrintText & vbCr & MiniReportFormat.DashedLineRpt() & vbCr
+                            PrintText = PrintText & MiniReportFormat.CenterLineRpt(Await _translations.TranStr(eScreenID.Reports, "TOTAL COST") & ": " & FormatCurrency(TotalCost), 40) & vbCr
+
+                        End If
+
+                        dbRead.Close()
+                        dbComm.Dispose()
+                        dbConnection.Close()
+                        dbConnection.Dispose()
+                    End Using
+                End Using
+            End Using
 
             PrintText = PrintText & vbCr & vbCr
 
