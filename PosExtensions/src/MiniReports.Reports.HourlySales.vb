@@ -33,62 +33,65 @@ Partial Public Class MiniReports
 
             sql = sql.Replace("Hour([TimeDateStamp])", "datepart(""hh"",[TimeDateStamp])")
 
-            Dim cn As New SqlConnection(ConnectionString.ConnString(False))
-            cn.Open()
+            Using cn As New SqlConnection(ConnectionString.ConnString(False))
+                cn.Open()
 
-            Dim cmd As New SqlCommand(sql, cn)
-            Dim dr As SqlDataReader = Await cmd.ExecuteReaderAsync
-            If dr.HasRows Then
+                Using cmd As New SqlCommand(sql, cn)
+                    Using dr As SqlDataReader = Await cmd.ExecuteReaderAsync
+                        If dr.HasRows Then
 
-                Do While Await dr.ReadAsync()
+                            Do While Await dr.ReadAsync()
 
-                    Dim gratuityAmount As Double = If(includeGratuities = True, Convert.ToDouble(dr("TotalGratuityAmount")), 0)
-                    Dim deliveryCharge As Double = If(includeDeliveryCharges = True, Convert.ToDouble(dr("TotalDeliveryCharge")), 0)
-                    Dim surchargeAmount As Double = If(includeSurcharges = True, Convert.ToDouble(dr("TotalSurchargeAmount")), 0)
+                                Dim gratuityAmount As Double = If(includeGratuities = True, Convert.ToDouble(dr("TotalGratuityAmount")), 0)
+                                Dim deliveryCharge As Double = If(includeDeliveryCharges = True, Convert.ToDouble(dr("TotalDeliveryCharge")), 0)
+                                Dim surchargeAmount As Double = If(includeSurcharges = True, Convert.ToDouble(dr("TotalSurchargeAmount")), 0)
 
-                    subTotal = Convert.ToDouble(dr("TotalSubtotal")) - Convert.ToDouble(dr("TotalDiscount")) + surchargeAmount + gratuityAmount + deliveryCharge
-                    If vatTax = False Then
-                        subTotal = subTotal + Convert.ToDouble(dr("TotalTax"))
-                    End If
+                                subTotal = Convert.ToDouble(dr("TotalSubtotal")) - Convert.ToDouble(dr("TotalDiscount")) + surchargeAmount + gratuityAmount + deliveryCharge
+                                If vatTax = False Then
+                                    subTotal = subTotal + Convert.ToDouble(dr("TotalTax"))
+                                End If
 
-                    grandtotal = grandtotal + subTotal
-                    countOfTicketId = countOfTicketId + Convert.ToInt32(dr("CountOfTicketId"))
-                    subTotalSubtotal = subTotalSubtotal + Convert.ToDouble(dr("TotalSubtotal"))
-                    deliveryChargeSubtotal = deliveryChargeSubtotal + Convert.ToDouble(dr("TotalDeliveryCharge"))
-                    surchargeAmountSubtotal = surchargeAmountSubtotal + Convert.ToDouble(dr("TotalSurchargeAmount"))
-                    gratuityAmountSubtotal = gratuityAmountSubtotal + Convert.ToDouble(dr("TotalGratuityAmount"))
-                    discountSubtotal = discountSubtotal + Convert.ToDouble(dr("TotalDiscount"))
-                    taxSubtotal = taxSubtotal + Convert.ToDouble(dr("TotalTax"))
+                                grandtotal = grandtotal + subTotal
+                                countOfTicketId = countOfTicketId + Convert.ToInt32(dr("CountOfTicketId"))
+                                subTotalSubtotal = subTotalSubtotal + Convert.ToDouble(dr("TotalSubtotal"))
+                                deliveryChargeSubtotal = deliveryChargeSubtotal + Convert.ToDouble(dr("TotalDeliveryCharge"))
+                                surchargeAmountSubtotal = surchargeAmountSubtotal + Convert.ToDouble(dr("TotalSurchargeAmount"))
+                                gratuityAmountSubtotal = gratuityAmountSubtotal + Convert.ToDouble(dr("TotalGratuityAmount"))
+                                discountSubtotal = discountSubtotal + Convert.ToDouble(dr("TotalDiscount"))
+                                taxSubtotal = taxSubtotal + Convert.ToDouble(dr("TotalTax"))
 
-                    reportText &= MiniReportFormat.CenterLineRpt("   " & _miniReportHelpers.HourToString(Convert.ToInt32(dr("SalesByHour"))), 40) & vbCr
+                                reportText &= MiniReportFormat.CenterLineRpt("   " & _miniReportHelpers.HourToString(Convert.ToInt32(dr("SalesByHour"))), 40) & vbCr
 
-                    reportText &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.Popups, "ORDER COUNT"), Convert.ToString(dr("CountOfTicketId"))) & vbCr
+                                reportText &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.Popups, "ORDER COUNT"), Convert.ToString(dr("CountOfTicketId"))) & vbCr
 
-                    reportText &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.Popups, "SUBTOTAL"), FormatCurrency(dr("TotalSubtotal"))) & vbCr
+                                reportText &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.Popups, "SUBTOTAL"), FormatCurrency(dr("TotalSubtotal"))) & vbCr
 
-                    If Convert.ToDouble(dr("TotalSurchargeAmount")) > 0 Then
-                        reportText &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.Popups, "SURCHARGE"), FormatCurrency(dr("TotalSurchargeAmount"))) & vbCr
-                    End If
-                    If Convert.ToDouble(dr("TotalGratuityAmount")) > 0 Then
-                        reportText &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.Popups, "GRATUITY"), FormatCurrency(dr("TotalGratuityAmount"))) & vbCr
-                    End If
-                    If Convert.ToDouble(dr("TotalDeliveryCharge")) > 0 Then
-                        reportText &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.Popups, "DELIVERY CHARGE"), FormatCurrency(dr("TotalDeliveryCharge"))) & vbCr
-                    End If
-                    If Convert.ToDouble(dr("TotalDiscount")) > 0 Then
-                        reportText &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.Popups, "DISCOUNT"), "-" & FormatCurrency(dr("TotalDiscount"))) & vbCr
-                    End If
-                    reportText &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.Popups, "TAX"), FormatCurrency(dr("TotalTax"))) & vbCr
+                                If Convert.ToDouble(dr("TotalSurchargeAmount")) > 0 Then
+                                    reportText &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.Popups, "SURCHARGE"), FormatCurrency(dr("TotalSurchargeAmount"))) & vbCr
+                                End If
+                                If Convert.ToDouble(dr("TotalGratuityAmount")) > 0 Then
+                                    reportText &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.Popups, "GRATUITY"), FormatCurrency(dr("TotalGratuityAmount"))) & vbCr
+                                End If
+                                If Convert.ToDouble(dr("TotalDeliveryCharge")) > 0 Then
+                                    reportText &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.Popups, "DELIVERY CHARGE"), FormatCurrency(dr("TotalDeliveryCharge"))) & vbCr
+                                End If
+                                If Convert.ToDouble(dr("TotalDiscount")) > 0 Then
+                                    reportText &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.Popups, "DISCOUNT"), "-" & FormatCurrency(dr("TotalDiscount"))) & vbCr
+                                End If
+                                reportText &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.Popups, "TAX"), FormatCurrency(dr("TotalTax"))) & vbCr
 
-                    reportText &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.Popups, "TOTAL"), FormatCurrency(subTotal)) & vbCr & vbCr
-                Loop
+                                reportText &= MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.Popups, "TOTAL"), FormatCurrency(subTotal)) & vbCr & vbCr
+                            Loop
 
-                reportText &= Await _miniReportHelpers.SalesTotalsSummary(grandtotal, countOfTicketId, subTotalSubtotal, surchargeAmountSubtotal, gratuityAmountSubtotal, deliveryChargeSubtotal, discountSubtotal, taxSubtotal)
-            End If
-            dr.Close()
-            cmd.Dispose()
-            cn.Close()
-            cn.Dispose()
+                            reportText &= Await _miniReportHelpers.SalesTotalsSummary(grandtotal, countOfTicketId, subTotalSubtotal, surchargeAmountSubtotal, gratuityAmountSubtotal, deliveryChargeSubtotal, discountSubtotal, taxSubtotal)
+                        End If
+                        dr.Close()
+                    End Using
+                    cmd.Dispose()
+                End Using
+                cn.Close()
+                cn.Dispose()
+            End Using
             Return New MiniReportInfo With {.Sql = sql, .ReportText = reportText}
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
