@@ -24,35 +24,38 @@ Partial Public Class MiniReports
             strSql = strSql & "Where (Tickets.Void = 0) And (TicketDetails.ItemStatusId <> 3) And Tickets.TimeDateStamp Between " & strStartDateUS & " And " & strEndDateUS
             strSql += " GROUP BY ItemTypes.ItemTypeId"
 
-            Dim cn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
-            cn.Open()
+            Using cn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
+                cn.Open()
 
-            Dim cmd As New SqlClient.SqlCommand(strSql, cn)
+                Using cmd As New SqlClient.SqlCommand(strSql, cn)
 
-            Dim dr As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync()
+                    Using dr As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync()
 
-            If dr.HasRows Then
-                While Await dr.ReadAsync()
-                    outtext += MiniReportFormat.ExpandLineRpt("   " + Left(Await _miniReportHelpers.FormatItemTypeDescription(Convert.ToInt32(dr("ItemTypeId"))), 20) + " (" + Convert.ToString(dr("CountOfItemTypeId")) + ")", FormatCurrency(Convert.ToDouble(dr("SumOfPrice")))) + vbCr
+                        If dr.HasRows Then
+                            While Await dr.ReadAsync()
+                                outtext += MiniReportFormat.ExpandLineRpt("   " + Left(Await _miniReportHelpers.FormatItemTypeDescription(Convert.ToInt32(dr("ItemTypeId"))), 20) + " (" + Convert.ToString(dr("CountOfItemTypeId")) + ")", FormatCurrency(Convert.ToDouble(dr("SumOfPrice")))) + vbCr
 
-                    TotalDollars += Convert.ToDouble(dr("SumOfPrice"))
-                    TotalQty += Convert.ToInt32(dr("CountOfItemTypeId"))
-                End While
+                                TotalDollars += Convert.ToDouble(dr("SumOfPrice"))
+                                TotalQty += Convert.ToInt32(dr("CountOfItemTypeId"))
+                            End While
 
-                outtext += MiniReportFormat.ExpandLineRpt(String.Empty, "........") + vbCr
+                            outtext += MiniReportFormat.ExpandLineRpt(String.Empty, "........") + vbCr
 
-                outtext += MiniReportFormat.ExpandLineRpt("   " + Await _translations.TranStr(eScreenID.MiniReports, "TOTAL SALES") + " (" + TotalQty.ToString + ")", FormatCurrency(TotalDollars)) + vbCr
+                            outtext += MiniReportFormat.ExpandLineRpt("   " + Await _translations.TranStr(eScreenID.MiniReports, "TOTAL SALES") + " (" + TotalQty.ToString + ")", FormatCurrency(TotalDollars)) + vbCr
 
-                outtext += vbCr + vbCr
-                outtext += vbCr + vbCr
-                outtext += vbCr + vbCr
-            End If
+                            outtext += vbCr + vbCr
+                            outtext += vbCr + vbCr
+                            outtext += vbCr + vbCr
+                        End If
 
-            dr.Close()
-            cmd.Dispose()
+                        dr.Close()
+                    End Using
+                    cmd.Dispose()
+                End Using
 
-            cn.Close()
-            cn.Dispose()
+                cn.Close()
+                cn.Dispose()
+            End Using
 
             Result = New MiniReportInfo() With {
                 .Sql = strSql,
