@@ -11,12 +11,12 @@ Partial Public Class MiniReports
 
 
   Public Shared Async Function TimeSheetReport(managerReport As Boolean, strStartDateUS As String, strEndDateUS As String, strStartDateLocal As String, strEndDateLocal As String, vatTax As Boolean, miniReportHeaderText As MiniReportHeaderText) As Task(Of MiniReportInfo)
+    Dim conn As SqlConnection = Nothing
+    Dim conn2 As SqlConnection = Nothing
+    Dim dr As SqlDataReader = Nothing
+    Dim dr2 As SqlDataReader = Nothing
     Try
       Dim cmd As New SqlCommand()
-      Dim conn As SqlConnection
-      Dim conn2 As SqlConnection
-      Dim dr As SqlDataReader
-      Dim dr2 As SqlDataReader
       Dim sSql As String = String.Empty
       Dim sSql2 As String = String.Empty
       Dim ReportText As String = vbCr
@@ -120,6 +120,7 @@ Partial Public Class MiniReports
                 bonusPayRecord = False
 
               Catch ex As Exception
+                ErrorLog.WriteErrorLog(ex, "TimeSheetReport")
               End Try
             End While
           End If
@@ -141,6 +142,11 @@ Partial Public Class MiniReports
     Catch ex As Exception
       ErrorLog.WriteErrorLog(ex, "TimeSheetReport")
       Return Nothing
+    Finally
+      dr?.Close()
+      dr2?.Close()
+      conn?.Dispose()
+      conn2?.Dispose()
     End Try
   End Function
 
