@@ -88,82 +88,88 @@ Partial Public Class MiniReports
             sSql = "Select ItemTypeId From ItemTypes Order By ItemTypeId Asc"
             ' The item-type reader stays open while each per-type query runs, so those queries use
             ' this second connection rather than sharing one.
-            Dim ConnItemTypes As New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString)
-            ConnItemTypes.Open()
-            Dim Conn As New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString)
-            Conn.Open()
-            oCmdItemTypes = New SqlCommand(sSql, ConnItemTypes)
-            oRdrItemTypes = Await oCmdItemTypes.ExecuteReaderAsync
-            If Not managerReport Then
-                ReportHeaderText &= Await _miniReportHelpers.PrintDateRange(strStartDateLocal, strEndDateLocal)
-            End If 'managerRpt()
-            If oRdrItemTypes.HasRows Then
-                Do While Await oRdrItemTypes.ReadAsync
-                    If Not managerReport Then
-                        sSql = "SELECT TicketDetails.ItemName, Sum([Quantity]) AS CountOfItemName, " &
-                        "Sum(TicketDetails.Price * Cast(TicketDetails.Quantity as float)) AS SumOfPrice FROM Tickets INNER JOIN (ItemTypes INNER JOIN " &
-                        "TicketDetails ON ItemTypes.ItemTypeId = TicketDetails.ItemTypeId) ON Tickets.TicketId = TicketDetails.TicketId Where "
-                        ' Both ends of the range are inclusive.
-                        sSql = sSql & " (Tickets.TimeDateStamp >= @StartDate And Tickets.TimeDateStamp <= @EndDate) And "
-                        ' Void tickets and status 3 lines are left out. Lines priced at zero or
-                        ' less are also left out, so free items never show.
-                        sSql = sSql & "(((Tickets.Void) " &
-                        "= 0) And ((TicketDetails.Price) > 0) And (TicketDetails.ItemStatusId <> 3) And ((TicketDetails.ItemTypeId) = " & Convert.ToString(oRdrItemTypes("ItemTypeId"))
-                        sSql = sSql & ")) GROUP BY TicketDetails.ItemName Order By TicketDetails.ItemName"
-                    Else
+            Using ConnItemTypes As New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString)
+                ConnItemTypes.Open()
+                Using Conn As New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString)
+                    Conn.Open()
+                    oCmdItemTypes = New SqlCommand(sSql, ConnItemTypes)
+                    oRdrItemTypes = Await oCmdItemTypes.ExecuteReaderAsync
+                    Using oRdrItemTypes
+                        If Not managerReport Then
+                            ReportHeaderText &= Await _miniReportHelpers.PrintDateRange(strStartDateLocal, strEndDateLocal)
+                        End If 'managerRpt()
+                        If oRdrItemTypes.HasRows Then
+                            Do While Await oRdrItemTypes.ReadAsync
+                                If Not managerReport Then
+                                    sSql = "SELECT TicketDetails.ItemName, Sum([Quantity]) AS CountOfItemName, " &
+                                    "Sum(TicketDetails.Price * Cast(TicketDetails.Quantity as float)) AS SumOfPrice FROM Tickets INNER JOIN (ItemTypes INNER JOIN " &
+                                    "TicketDetails ON ItemTypes.ItemTypeId = TicketDetails.ItemTypeId) ON Tickets.TicketId = TicketDetails.TicketId Where "
+                                    ' Both ends of the range are inclusive.
+                                    sSql = sSql & " (Tickets.TimeDateStamp >= @StartDate And Tickets.TimeDateStamp <= @EndDate) And "
+                                    ' Void tickets and status 3 lines are left out. Lines priced at zero or
+                                    ' less are also left out, so free items never show.
+                                    sSql = sSql & "(((Tickets.Void) " &
+                                    "= 0) And ((TicketDetails.Price) > 0) And (TicketDetails.ItemStatusId <> 3) And ((TicketDetails.ItemTypeId) = " & Convert.ToString(oRdrItemTypes("ItemTypeId"))
+                                    sSql = sSql & ")) GROUP BY TicketDetails.ItemName Order By TicketDetails.ItemName"
+                                Else
 
-                        ' Without a date range, the manager report covers every unarchived ticket
-                        ' instead.
-                        sSql = "SELECT TicketDetails.ItemName, Sum([Quantity]) AS CountOfItemName, Sum(TicketDetails.Price * Cast(TicketDetails.Quantity as Float)) AS SumOfPrice FROM Tickets INNER JOIN (ItemTypes INNER JOIN " &
-                                "TicketDetails ON ItemTypes.ItemTypeId = TicketDetails.ItemTypeId) ON Tickets.TicketId = TicketDetails.TicketId Where (((Tickets.Archived) = 0) And ((Tickets.Void) " &
-                                "= 0) And ((TicketDetails.Price) > 0) And (TicketDetails.ItemStatusId <> 3) And ((TicketDetails.ItemTypeId) = " & Convert.ToString(oRdrItemTypes("ItemTypeId")) & ")) GROUP BY TicketDetails.ItemName Order By TicketDetails.ItemName"
-                    End If
+                                    ' Without a date range, the manager report covers every unarchived ticket
+                                    ' instead.
+                                    sSql = "SELECT TicketDetails.ItemName, Sum([Quantity]) AS CountOfItemName, Sum(TicketDetails.Price * Cast(TicketDetails.Quantity as Float)) AS SumOfPrice FROM Tickets INNER JOIN (ItemTypes INNER JOIN " &
+                                            "TicketDetails ON ItemTypes.ItemTypeId = TicketDetails.ItemTypeId) ON Tickets.TicketId = TicketDetails.TicketId Where (((Tickets.Archived) = 0) And ((Tickets.Void) " &
+                                            "= 0) And ((TicketDetails.Price) > 0) And (TicketDetails.ItemStatusId <> 3) And ((TicketDetails.ItemTypeId) = " & Convert.ToString(oRdrItemTypes("ItemTypeId")) & ")) GROUP BY TicketDetails.ItemName Order By TicketDetails.ItemName"
+                                End If
 
-                    sSql = sSql.Replace("cDbl(TicketDetails.Quantity)", "cast(TicketDetails.Quantity as money)")
-                    oCmd = New SqlCommand(sSql, Conn)
-                    If Not managerReport Then
-                        oCmd.Parameters.AddWithValue("@StartDate", DateParameterValue(strStartDateUS))
-                        oCmd.Parameters.AddWithValue("@EndDate", DateParameterValue(strEndDateUS))
-                    End If
-                    oRdr = Await oCmd.ExecuteReaderAsync
-                    ' A type with no matching rows gets no heading, lines or subtotal.
-                    If oRdr.HasRows Then
-                        IR = 0
-                        dSubTotal = 0
+                                sSql = sSql.Replace("cDbl(TicketDetails.Quantity)", "cast(TicketDetails.Quantity as money)")
+                                oCmd = New SqlCommand(sSql, Conn)
+                                If Not managerReport Then
+                                    oCmd.Parameters.AddWithValue("@StartDate", DateParameterValue(strStartDateUS))
+                                    oCmd.Parameters.AddWithValue("@EndDate", DateParameterValue(strEndDateUS))
+                                End If
+                                oRdr = Await oCmd.ExecuteReaderAsync
+                                Using oRdr
+                                    ' A type with no matching rows gets no heading, lines or subtotal.
+                                    If oRdr.HasRows Then
+                                        IR = 0
+                                        dSubTotal = 0
 
-                        Do While oRdr.Read 'HEADER LOOP
-                            IR += 1
-                            dSubTotal += Convert.ToDouble(oRdr("SumOfPrice"))
-                            ' The translated category heading goes in only once, before that
-                            ' type's first item.
-                            If IR = 1 Then
-                                ReportHeaderText &= vbCr & MiniReportFormat.CenterLineRpt(" " & Await _translations.TranStr(eScreenID.Reports, UCase(ItemTypeToString(Convert.ToInt32(oRdrItemTypes("ItemTypeId"))))), 40)
-                            End If
+                                        Do While oRdr.Read 'HEADER LOOP
+                                            IR += 1
+                                            dSubTotal += Convert.ToDouble(oRdr("SumOfPrice"))
+                                            ' The translated category heading goes in only once, before that
+                                            ' type's first item.
+                                            If IR = 1 Then
+                                                ReportHeaderText &= vbCr & MiniReportFormat.CenterLineRpt(" " & Await _translations.TranStr(eScreenID.Reports, UCase(ItemTypeToString(Convert.ToInt32(oRdrItemTypes("ItemTypeId"))))), 40)
+                                            End If
 
-                            ' The name is left-trimmed, stripped of asterisks and cut to 14
-                            ' characters. For example, "  *Large Pepperoni Pizza" prints as "Large
-                            ' Pepperon". The count shows two decimals.
-                            ReportHeaderText &= vbCr & MiniReportFormat.ExpandLineRpt(" " & Left(Replace(LTrim(Convert.ToString(oRdr("ItemName"))), "*", String.Empty), 14) & " (" & FormatNumber(oRdr("CountOfItemName"), 2).ToString & ")", FormatCurrency(oRdr("SumOfPrice")))
-                        Loop
-                        ' The subtotal is reset for each type, so the grand total is the sum of
-                        ' the per-type subtotals.
-                        dGrandTotal += dSubTotal
-                        ReportHeaderText &= vbCr & MiniReportFormat.ExpandLineRpt(" ", "__________")
-                        ReportHeaderText &= vbCr & MiniReportFormat.ExpandLineRpt(" ", FormatCurrency(dSubTotal))
+                                            ' The name is left-trimmed, stripped of asterisks and cut to 14
+                                            ' characters. For example, "  *Large Pepperoni Pizza" prints as "Large
+                                            ' Pepperon". The count shows two decimals.
+                                            ReportHeaderText &= vbCr & MiniReportFormat.ExpandLineRpt(" " & Left(Replace(LTrim(Convert.ToString(oRdr("ItemName"))), "*", String.Empty), 14) & " (" & FormatNumber(oRdr("CountOfItemName"), 2).ToString & ")", FormatCurrency(oRdr("SumOfPrice")))
+                                        Loop
+                                        ' The subtotal is reset for each type, so the grand total is the sum of
+                                        ' the per-type subtotals.
+                                        dGrandTotal += dSubTotal
+                                        ReportHeaderText &= vbCr & MiniReportFormat.ExpandLineRpt(" ", "__________")
+                                        ReportHeaderText &= vbCr & MiniReportFormat.ExpandLineRpt(" ", FormatCurrency(dSubTotal))
 
-                    End If
+                                    End If
 
-                    oRdr.Close()
-                Loop
-            End If 'oRdrItemTypes.HasRows
+                                    oRdr.Close()
+                                End Using
+                            Loop
+                        End If 'oRdrItemTypes.HasRows
 
-            oRdrItemTypes.Close()
-            oCmdItemTypes.Dispose()
-            oCmd.Dispose()
-            Conn.Close()
-            Conn.Dispose()
-            ConnItemTypes.Close()
-            ConnItemTypes.Dispose()
+                        oRdrItemTypes.Close()
+                    End Using
+                    oCmdItemTypes.Dispose()
+                    oCmd.Dispose()
+                    Conn.Close()
+                    Conn.Dispose()
+                End Using
+                ConnItemTypes.Close()
+                ConnItemTypes.Dispose()
+            End Using
 
             ' Only positive-priced rows are summed, so a zero total means nothing was printed and
             ' the total block is skipped.
