@@ -44,7 +44,7 @@ Partial Public Class MiniReportsManagerScreen
                         txt = txt & ExpandLineRpt("   " & orderType, "ORDER " & item.TicketId) & System.Environment.NewLine
                         txt = txt & ExpandLineRpt("   " & nameOfTransaction, FormatCurrency(item.Amount)) & System.Environment.NewLine
                         ' Trim removes the trailing space when FirstName is empty.
-                        txt = txt & ExpandLineRpt("   " & Trim(cashierText & ": " & userTran.LastName & " " & userTran.FirstName), "POS " & item.TerminalId) & System.Environment.NewLine
+                        txt = txt & ExpandLineRpt("   " & Trim(cashierText & ": " & userTran?.LastName & " " & userTran?.FirstName), "POS " & item.TerminalId) & System.Environment.NewLine
                         txt = txt & System.Environment.NewLine
 
                         reportTotal += item.Amount
