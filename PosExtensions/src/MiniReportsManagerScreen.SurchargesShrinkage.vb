@@ -88,52 +88,55 @@ Partial Public Class MiniReportsManagerScreen
             ' A TicketDetailsId of 0 marks usage that was not made by a sale.
             sql &= "Where TicketDetailsId = 0 And Archived = 0"
 
-            Dim cn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
-            cn.Open()
-            Dim cmd As New SqlClient.SqlCommand(sql, cn)
-            Dim rs As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync()
+            Using cn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
+                cn.Open()
+                Using cmd As New SqlClient.SqlCommand(sql, cn)
+                    Using rs As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync()
 
-            ' Rows with a null ItemName are skipped later, so the header and a 0 total can still
-            ' print.
-            If rs.HasRows Then
-                r &= vbCr & ExpandLineRpt(String.Empty, Await _translations.TranStr(eScreenID.PointOfSale, "SHRINKAGE QTY/COST")) & vbCr
+                        ' Rows with a null ItemName are skipped later, so the header and a 0 total can still
+                        ' print.
+                        If rs.HasRows Then
+                            r &= vbCr & ExpandLineRpt(String.Empty, Await _translations.TranStr(eScreenID.PointOfSale, "SHRINKAGE QTY/COST")) & vbCr
 
-                Do While Await rs.ReadAsync()
-                    If IsDBNullStd(rs!ItemName) = True Then Continue Do
+                            Do While Await rs.ReadAsync()
+                                If IsDBNullStd(rs!ItemName) = True Then Continue Do
 
-                    ' Long names are cut to 18 characters plus "...", so a 25-character name
-                    ' prints as 21 characters.
-                    If Len(rs!ItemName) > 18 Then wh = "..." Else wh = String.Empty
-                    mu = StringOrDefault(rs!InventoryUnit, "-")
-                    Dim tc As String = FormatCurrency(DoubleOrDefault(rs!Cost, 0))
-                    ' A null Cost counts as 0 in both the line and the total.
-                    shrinkageTotal += DoubleOrDefault(rs!Cost, 0)
-                    Dim userName As String = Await MiscUtilities.UserFullNameFirstLast(IntOrDefault(rs!UserId, 0))
+                                ' Long names are cut to 18 characters plus "...", so a 25-character name
+                                ' prints as 21 characters.
+                                If Len(rs!ItemName) > 18 Then wh = "..." Else wh = String.Empty
+                                mu = StringOrDefault(rs!InventoryUnit, "-")
+                                Dim tc As String = FormatCurrency(DoubleOrDefault(rs!Cost, 0))
+                                ' A null Cost counts as 0 in both the line and the total.
+                                shrinkageTotal += DoubleOrDefault(rs!Cost, 0)
+                                Dim userName As String = Await MiscUtilities.UserFullNameFirstLast(IntOrDefault(rs!UserId, 0))
 
-                    ' A missing timestamp prints as the current time.
-                    Dim ts As Date = DateOrDefault(rs!TimeStamp, Now)
-                    r &= Environment.NewLine & ExpandLineRpt(" " & Left(Convert.ToString(rs!ItemName), 18) & wh,
-                                       "-" & FormatNumber(Convert.ToDouble(rs!QtyUsed), 2) & " " & mu &
-                                       "/" & FormatCurrency(tc)) &
-                        Environment.NewLine & ExpandLineRpt(" " & userName, ts.ToString)
+                                ' A missing timestamp prints as the current time.
+                                Dim ts As Date = DateOrDefault(rs!TimeStamp, Now)
+                                r &= Environment.NewLine & ExpandLineRpt(" " & Left(Convert.ToString(rs!ItemName), 18) & wh,
+                                                   "-" & FormatNumber(Convert.ToDouble(rs!QtyUsed), 2) & " " & mu &
+                                                   "/" & FormatCurrency(tc)) &
+                                    Environment.NewLine & ExpandLineRpt(" " & userName, ts.ToString)
 
-                    r &= Environment.NewLine
-                Loop
-                r &= vbCrLf & DashedLineRpt() & vbCr
+                                r &= Environment.NewLine
+                            Loop
+                            r &= vbCrLf & DashedLineRpt() & vbCr
 
-                r &= ExpandLineRpt("     " & Await _translations.TranStr(
-                    eScreenID.PointOfSale, "REPORT TOTAL"),
-                                         FormatCurrency(shrinkageTotal)) & vbCr
-                r &= DashedLineRpt() & vbCr
-            Else
-                r &= CenterLineRpt(Await _translations.TranStr(eScreenID.PointOfSale, "NO INVENTORY SHRINKAGE FOUND"), 40)
-            End If
+                            r &= ExpandLineRpt("     " & Await _translations.TranStr(
+                                eScreenID.PointOfSale, "REPORT TOTAL"),
+                                                     FormatCurrency(shrinkageTotal)) & vbCr
+                            r &= DashedLineRpt() & vbCr
+                        Else
+                            r &= CenterLineRpt(Await _translations.TranStr(eScreenID.PointOfSale, "NO INVENTORY SHRINKAGE FOUND"), 40)
+                        End If
 
 
-            rs.Close()
-            cmd.Dispose()
-            cn.Close()
-            cn.Dispose()
+                        rs.Close()
+                        cmd.Dispose()
+                        cn.Close()
+                        cn.Dispose()
+                    End Using
+                End Using
+            End Using
 
             r &= vbCr & vbCr
 
