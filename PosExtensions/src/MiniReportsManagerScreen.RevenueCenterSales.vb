@@ -51,31 +51,35 @@ Partial Public Class MiniReportsManagerScreen
         ' Each revenue center opens its own connection, which is closed at the end of the loop
         ' pass.
         newSqlConnection = New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-        newSqlConnection.Open()
+        Try
+          newSqlConnection.Open()
 
-        newSqlCommand = New SqlCommand(Sql, newSqlConnection)
-        newSqlCommand.Parameters.AddWithValue("@RevenueCenterId", ahh.RevenueCenterId)
-        dr = Await newSqlCommand.ExecuteReaderAsync
+          newSqlCommand = New SqlCommand(Sql, newSqlConnection)
+          newSqlCommand.Parameters.AddWithValue("@RevenueCenterId", ahh.RevenueCenterId)
+          dr = Await newSqlCommand.ExecuteReaderAsync
 
-        ' A revenue center with no matching rows gets no line at all.
-        If dr.HasRows = True Then
+          ' A revenue center with no matching rows gets no line at all.
+          If dr.HasRows = True Then
 
-          UnassignedPrinted = True
+            UnassignedPrinted = True
 
-          Do While Await dr.ReadAsync()
-            dblSubTotal = dblSubTotal + dr("SumOfPrice")
-          Loop
+            Do While Await dr.ReadAsync()
+              dblSubTotal = dblSubTotal + dr("SumOfPrice")
+            Loop
 
-          dblSumSubTotal += dblSubTotal
+            dblSumSubTotal += dblSubTotal
 
-          RptText = RptText + MiniReportFormat.ExpandLineRpt("   " + ahh.RevenueCenter1, FormatCurrency(dblSubTotal)) + vbCrLf
+            RptText = RptText + MiniReportFormat.ExpandLineRpt("   " + ahh.RevenueCenter1, FormatCurrency(dblSubTotal)) + vbCrLf
 
-        End If
-        newSqlCommand.Dispose()
+          End If
+          newSqlCommand.Dispose()
 
-        dr.Close()
-        newSqlConnection.Close()
-        newSqlConnection.Dispose()
+          dr.Close()
+          newSqlConnection.Close()
+          newSqlConnection.Dispose()
+        Finally
+          newSqlConnection.Dispose()
+        End Try
       Next
 
       Sql = "Select (TicketDetails.Price * TicketDetails.Quantity) AS SumOfPrice "
