@@ -53,32 +53,34 @@ Partial Public Class MiniReportsManagerScreen
             Dim mConnection As SqlConnection
 
             mConnection = New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-            mConnection.Open()
-            mCommand = New SqlCommand(sqlStr, mConnection)
+            Using mConnection
+                mConnection.Open()
+                mCommand = New SqlCommand(sqlStr, mConnection)
 
-            mReader = Await mCommand.ExecuteReaderAsync
+                mReader = Await mCommand.ExecuteReaderAsync
 
-            If mReader.HasRows Then
-                Do While Await mReader.ReadAsync()
+                If mReader.HasRows Then
+                    Do While Await mReader.ReadAsync()
 
-                    If ttlTransMode = False Or vatTax = True Then
-                        sumEmployeeItemsSoldByUserByIndex(mReader("UserId")) =
-                             sumEmployeeItemsSoldByUserByIndex(mReader("UserId")).ToString +
-                             mReader("SumOfPrice")
-                    Else
-                        ' Tax is applied by TaxRateId. For example, a SumOfPrice of 10 with a slot
-                        ' of 0.08 adds 10.80. A TaxRateId above 5 throws.
-                        sumEmployeeItemsSoldByUserByIndex(mReader("UserId")) =
-                          sumEmployeeItemsSoldByUserByIndex(mReader("UserId")) +
-                            mReader("SumOfPrice") + mReader("SumOfPrice") * SumEmployeeItemsSold(mReader("TaxRateId"))
+                        If ttlTransMode = False Or vatTax = True Then
+                            sumEmployeeItemsSoldByUserByIndex(mReader("UserId")) =
+                                 sumEmployeeItemsSoldByUserByIndex(mReader("UserId")).ToString +
+                                 mReader("SumOfPrice")
+                        Else
+                            ' Tax is applied by TaxRateId. For example, a SumOfPrice of 10 with a slot
+                            ' of 0.08 adds 10.80. A TaxRateId above 5 throws.
+                            sumEmployeeItemsSoldByUserByIndex(mReader("UserId")) =
+                              sumEmployeeItemsSoldByUserByIndex(mReader("UserId")) +
+                                mReader("SumOfPrice") + mReader("SumOfPrice") * SumEmployeeItemsSold(mReader("TaxRateId"))
 
-                    End If
-                Loop
-            End If
-            mReader.Close()
-            mCommand.Dispose()
-            mConnection.Close()
-            mConnection.Dispose()
+                        End If
+                    Loop
+                End If
+                mReader.Close()
+                mCommand.Dispose()
+                mConnection.Close()
+                mConnection.Dispose()
+            End Using
 
             ' Only UserIds 1 to 10000 are printed. Totals of zero or less are left out.
             For userIncrement = 1 To 10000 'max userId right now
