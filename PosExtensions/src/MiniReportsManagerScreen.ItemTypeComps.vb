@@ -10,16 +10,18 @@ Partial Public Class MiniReportsManagerScreen
     ''' Logs any exception and returns Nothing, so callers must handle a null report.
     ''' </summary>
     Public Async Function CompsByItemType() As Task(Of MiniReportInfo)
+        Dim sqlConn As SqlConnection = Nothing
+        Dim sqlConn2 As SqlConnection = Nothing
         Try
             Dim cmd2 As New SqlCommand
             Dim strLine As String = String.Empty
             Dim total As Double = 0
             Dim strSql As String = "Select ItemTypeId From ItemTypes Order By ItemTypeId Asc"
-            Dim sqlConn As New SqlConnection(ConnectionString.ConnString(False))
+            sqlConn = New SqlConnection(ConnectionString.ConnString(False))
             sqlConn.Open()
             ' A second connection is needed because masterdr keeps sqlConn busy while each
             ' per-type query runs.
-            Dim sqlConn2 As New SqlConnection(ConnectionString.ConnString(False))
+            sqlConn2 = New SqlConnection(ConnectionString.ConnString(False))
             sqlConn2.Open()
             Dim cmd As New SqlCommand(strSql, sqlConn)
 
@@ -80,6 +82,9 @@ Partial Public Class MiniReportsManagerScreen
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
             Return Nothing
+        Finally
+            sqlConn2?.Dispose()
+            sqlConn?.Dispose()
         End Try
     End Function
 
