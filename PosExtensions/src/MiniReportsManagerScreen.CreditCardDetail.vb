@@ -47,42 +47,43 @@ Partial Public Class MiniReportsManagerScreen
                 sql &= "FROM Transactions WHERE Archived = 0 And Void = 0 And (TransactionTypeId = 2 Or TransactionTypeId = 3 Or TransactionTypeId = 18)  ORDER BY TransactionId, TicketId"
             End If
 
-            Dim con As New SqlConnection(ConnectionString.ConnString(False))
-            con.Open()
-            Dim cmd As New SqlCommand(sql, con)
+            Using con As New SqlConnection(ConnectionString.ConnString(False))
+                con.Open()
+                Dim cmd As New SqlCommand(sql, con)
 
-            Dim rd As SqlDataReader = Await cmd.ExecuteReaderAsync()
-            ' With no rows, the text holds only the totals plus the closing line break.
-            If rd.HasRows Then
-                Do While Await rd.ReadAsync()
-                    If ccMethod() <> 0 Then
-                        ' POSTAUTH and GRATUITY rows print only the Gratuity, marked with "+".
-                        ' Other rows print TxAmount plus Gratuity, so 20.00 and 3.00 show as
-                        ' 23.00.
-                        If rd("CCTransactionTypeAbb") = "POSTAUTH" Or rd("CCTransactionTypeAbb") = "GRATUITY" Then
-                            tempO = tempO & vbCr & ExpandLineRpt("  " & Await TranStr(eScreenID.Order, "Order") & "# " & rd("TicketId"), UCase(rd("CardIssuer")) + " " & rd("CCTransactionTypeAbb")) & vbCrLf
-                            tempO &= ExpandLineRpt("  CC Trans# " & rd("TransactionId"), "+" & FormatCurrency(rd("Gratuity"))) & vbCrLf
+                Dim rd As SqlDataReader = Await cmd.ExecuteReaderAsync()
+                ' With no rows, the text holds only the totals plus the closing line break.
+                If rd.HasRows Then
+                    Do While Await rd.ReadAsync()
+                        If ccMethod() <> 0 Then
+                            ' POSTAUTH and GRATUITY rows print only the Gratuity, marked with "+".
+                            ' Other rows print TxAmount plus Gratuity, so 20.00 and 3.00 show as
+                            ' 23.00.
+                            If rd("CCTransactionTypeAbb") = "POSTAUTH" Or rd("CCTransactionTypeAbb") = "GRATUITY" Then
+                                tempO = tempO & vbCr & ExpandLineRpt("  " & Await TranStr(eScreenID.Order, "Order") & "# " & rd("TicketId"), UCase(rd("CardIssuer")) + " " & rd("CCTransactionTypeAbb")) & vbCrLf
+                                tempO &= ExpandLineRpt("  CC Trans# " & rd("TransactionId"), "+" & FormatCurrency(rd("Gratuity"))) & vbCrLf
+                            Else
+                                tempO = tempO & vbCr & ExpandLineRpt("  " & Await TranStr(eScreenID.Order, "Order") & "# " & rd("TicketId"), Trim(UCase(rd("CardIssuer"))) & " " & rd("CCTransactionTypeAbb")) & vbCrLf
+                                tempO &= ExpandLineRpt("  CC Trans# " & rd("TransactionId"), FormatCurrency(rd("TxAmount") + rd("Gratuity"))) & vbCrLf
+                            End If
                         Else
-                            tempO = tempO & vbCr & ExpandLineRpt("  " & Await TranStr(eScreenID.Order, "Order") & "# " & rd("TicketId"), Trim(UCase(rd("CardIssuer"))) & " " & rd("CCTransactionTypeAbb")) & vbCrLf
-                            tempO &= ExpandLineRpt("  CC Trans# " & rd("TransactionId"), FormatCurrency(rd("TxAmount") + rd("Gratuity"))) & vbCrLf
+                            ' BankCheckNumber and TransactionTypeId pass through CInt, so a
+                            ' non-numeric value throws and the whole report returns Nothing.
+                            tempO = tempO & vbCr & ExpandLineRpt("  " & Await TranStr(eScreenID.Order, "ORDER") & "# " & rd("TicketId"), Await TransactionTypeNameFromTransactionTypeId(CInt(rd("TransactionTypeId"))) & "-" & Await sCardType(CInt(rd("BankCheckNumber")))) & vbCrLf
+                            tempO &= ExpandLineRpt("  CC Trans# " & rd("TransactionId"), Await TranStr(eScreenID.Order, "AUTH CODE") & "-" & rd("ExtAuthCode")) & vbCrLf
+                            tempO &= ExpandLineRpt("  " & Await TranStr(eScreenID.Order, "SUBTOTAL") & " " & FormatCurrency(rd("Amount")) & " ", Await TranStr(eScreenID.Order, "GRATUITY") & " " & FormatCurrency(rd("GratuityAmount"))) & vbCrLf
+                            ' The total is Amount plus GratuityAmount, so a subtotal of 20.00 and a
+                            ' gratuity of 3.00 print 23.00.
+                            tempO &= ExpandLineRpt("  " & Await TranStr(eScreenID.Order, "TOTAL"), FormatCurrency(rd("Amount") + rd("GratuityAmount"))) & vbCrLf
                         End If
-                    Else
-                        ' BankCheckNumber and TransactionTypeId pass through CInt, so a
-                        ' non-numeric value throws and the whole report returns Nothing.
-                        tempO = tempO & vbCr & ExpandLineRpt("  " & Await TranStr(eScreenID.Order, "ORDER") & "# " & rd("TicketId"), Await TransactionTypeNameFromTransactionTypeId(CInt(rd("TransactionTypeId"))) & "-" & Await sCardType(CInt(rd("BankCheckNumber")))) & vbCrLf
-                        tempO &= ExpandLineRpt("  CC Trans# " & rd("TransactionId"), Await TranStr(eScreenID.Order, "AUTH CODE") & "-" & rd("ExtAuthCode")) & vbCrLf
-                        tempO &= ExpandLineRpt("  " & Await TranStr(eScreenID.Order, "SUBTOTAL") & " " & FormatCurrency(rd("Amount")) & " ", Await TranStr(eScreenID.Order, "GRATUITY") & " " & FormatCurrency(rd("GratuityAmount"))) & vbCrLf
-                        ' The total is Amount plus GratuityAmount, so a subtotal of 20.00 and a
-                        ' gratuity of 3.00 print 23.00.
-                        tempO &= ExpandLineRpt("  " & Await TranStr(eScreenID.Order, "TOTAL"), FormatCurrency(rd("Amount") + rd("GratuityAmount"))) & vbCrLf
-                    End If
-                Loop
-            End If
-            ' The reader is closed before its connection.
-            rd.Close()
-            cmd.Dispose()
-            con.Close()
-            con.Dispose()
+                    Loop
+                End If
+                ' The reader is closed before its connection.
+                rd.Close()
+                cmd.Dispose()
+                con.Close()
+                con.Dispose()
+            End Using
             tempO &= vbCr & vbCrLf
 
             ' Sql holds only the detail query, not the totals query.
