@@ -10,10 +10,10 @@ Partial Public Class MiniReportsManagerScreen
 
     Public Async Function CreditCardGratuitiesReport() As Task(Of MiniReportInfo)
 
-        Dim CCGrat As SqlDataReader
-        Dim HdrDR As SqlDataReader
-        Dim CnGs As SqlConnection
-        Dim CnGsHdr As SqlConnection
+        Dim CCGrat As SqlDataReader = Nothing
+        Dim HdrDR As SqlDataReader = Nothing
+        Dim CnGs As SqlConnection = Nothing
+        Dim CnGsHdr As SqlConnection = Nothing
         Dim i_Sql As String
 
         Try
@@ -111,6 +111,11 @@ Partial Public Class MiniReportsManagerScreen
             ErrorLog.WriteErrorLog(ex)
             ' On any error the caller receives Nothing, not an empty report.
             Return Nothing
+        Finally
+            CCGrat?.Dispose()
+            HdrDR?.Dispose()
+            CnGs?.Dispose()
+            CnGsHdr?.Dispose()
         End Try
 
     End Function
