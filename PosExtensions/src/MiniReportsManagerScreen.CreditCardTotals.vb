@@ -74,63 +74,64 @@ Partial Public Class MiniReportsManagerScreen
             End If
 
             'set up connection and command objects
-            Dim conn As New SqlConnection(ConnectionString.ConnString(False))
-            conn.Open()
-            Dim cmd As New SqlCommand(sql, conn)
+            Using conn As New SqlConnection(ConnectionString.ConnString(False))
+                conn.Open()
+                Dim cmd As New SqlCommand(sql, conn)
 
-            'let's execute the above sql and return a datareader that contains the results to thr above sql string
-            Dim dr As SqlDataReader
-            dr = Await cmd.ExecuteReaderAsync
+                'let's execute the above sql and return a datareader that contains the results to thr above sql string
+                Dim dr As SqlDataReader
+                dr = Await cmd.ExecuteReaderAsync
 
-            'now that we have the datareader, check to see if it contains something
-            If dr.HasRows = True Then
+                'now that we have the datareader, check to see if it contains something
+                If dr.HasRows = True Then
 
-                'now our datareader is loaded with results, let's use it
-                'the below while..end while loop will iterate through datareader
+                    'now our datareader is loaded with results, let's use it
+                    'the below while..end while loop will iterate through datareader
 
-                While Await dr.ReadAsync
+                    While Await dr.ReadAsync
 
-                    ' This test must pick the same branch as the one that built the query, because
-                    ' card rows carry CardIssuer and TxCount while cheque rows only carry
-                    ' BankCheckNumber.
-                    If ccMethod() <> tCCProcessingMethod.ccNone Then
+                        ' This test must pick the same branch as the one that built the query, because
+                        ' card rows carry CardIssuer and TxCount while cheque rows only carry
+                        ' BankCheckNumber.
+                        If ccMethod() <> tCCProcessingMethod.ccNone Then
 
-                        If lastOpenPreauth = 1 AndAlso (CCProcessingMethod() = tCCProcessingMethod.ccNetCard) Then
-                            cRpt &= vbCr & _
-                                            centerLineRpt(Await _translations.TranStr(Enums.eScreenID.PosForm,
-                                             "OPEN PREAUTHS Not INCLUDED"), 40) & vbCrLf
+                            If lastOpenPreauth = 1 AndAlso (CCProcessingMethod() = tCCProcessingMethod.ccNetCard) Then
+                                cRpt &= vbCr & _
+                                                centerLineRpt(Await _translations.TranStr(Enums.eScreenID.PosForm,
+                                                 "OPEN PREAUTHS Not INCLUDED"), 40) & vbCrLf
+
+                            End If
+
+                            cRpt &= vbCr & expandLineRpt("  " & dr("CardIssuer") + " (" & dr("TxCount").ToString + ")", FormatCurrency(dr("TotalAmount")))
+
+                        Else
+
+                            cRpt &= vbCr & expandLineRpt("  " & Await _miniReportHelpers.sCardType(dr("BankCheckNumber")), FormatCurrency(dr("TotalAmount")))
 
                         End If
 
-                        cRpt &= vbCr & expandLineRpt("  " & dr("CardIssuer") + " (" & dr("TxCount").ToString + ")", FormatCurrency(dr("TotalAmount")))
+                        ' The grand total adds up the per-group sums, so issuer groups of 12.50 and
+                        ' 7.50 print TOTAL 20.00, with gratuity already included.
+                        totals += dr("TotalAmount")
 
-                    Else
+                    End While
 
-                        cRpt &= vbCr & expandLineRpt("  " & Await _miniReportHelpers.sCardType(dr("BankCheckNumber")), FormatCurrency(dr("TotalAmount")))
+                End If
 
-                    End If
+                ' With no rows, or with sums that net to zero or less, the total block is left out and
+                ' an empty report text is returned.
+                If totals > 0 Then
+                    cRpt &= vbCr & ExpandLineRpt(String.Empty, "________") & vbCrLf
+                    cRpt &= ExpandLineRpt(String.Empty, "¯¯¯¯¯¯¯¯") & vbCrLf
+                    cRpt &= ExpandLineRpt(" ", "TOTAL: " & FormatCurrency(totals)) & vbCrLf
 
-                    ' The grand total adds up the per-group sums, so issuer groups of 12.50 and
-                    ' 7.50 print TOTAL 20.00, with gratuity already included.
-                    totals += dr("TotalAmount")
-
-                End While
-
-            End If
-
-            ' With no rows, or with sums that net to zero or less, the total block is left out and
-            ' an empty report text is returned.
-            If totals > 0 Then
-                cRpt &= vbCr & ExpandLineRpt(String.Empty, "________") & vbCrLf
-                cRpt &= ExpandLineRpt(String.Empty, "¯¯¯¯¯¯¯¯") & vbCrLf
-                cRpt &= ExpandLineRpt(" ", "TOTAL: " & FormatCurrency(totals)) & vbCrLf
-
-            End If
-            'clean up
-            dr.Close()
-            cmd.Dispose()
-            conn.Close()
-            conn.Dispose()
+                End If
+                'clean up
+                dr.Close()
+                cmd.Dispose()
+                conn.Close()
+                conn.Dispose()
+            End Using
 
             Dim mrInfo As New MiniReportInfo
 
