@@ -13,6 +13,8 @@ Partial Public Class MiniReportsManagerScreen
     ''' </summary>    
     Public Async Function MandatoryGratuities() As Threading.Tasks.Task(Of MiniReportInfo)
         ' Any failure is logged and Nothing is returned, so callers must handle a Nothing result.
+        Dim ConGrat As SqlClient.SqlConnection = Nothing
+        Dim ConTickets As SqlClient.SqlConnection = Nothing
         Try
             ' Created up front so the Dispose at the end has an object even when no user matches.
             Dim SQLCmd As New SqlClient.SqlCommand
@@ -35,14 +37,14 @@ Partial Public Class MiniReportsManagerScreen
             ' repeats the same filters, so every listed user yields rows.
             GratSql = "SELECT DISTINCT UserId From Tickets Where GratuityAmount > 0 And Void = 0 And Archived = 0"
 
-            Dim ConGrat As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
+            ConGrat = New SqlClient.SqlConnection(ConnectionString.ConnString(False))
 
             ConGrat.Open()
 
             ' A second connection is needed because ConGrat stays busy while ReadGrat is open, and
             ' the per-user readers run inside that loop. One connection cannot host two open
             ' readers without multiple active result sets.
-            Dim ConTickets As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
+            ConTickets = New SqlClient.SqlConnection(ConnectionString.ConnString(False))
 
             ConTickets.Open()
             GratCmd = New SqlClient.SqlCommand(GratSql, ConGrat)
@@ -115,6 +117,8 @@ Partial Public Class MiniReportsManagerScreen
 
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
+            If ConGrat IsNot Nothing Then ConGrat.Dispose()
+            If ConTickets IsNot Nothing Then ConTickets.Dispose()
             Return Nothing
         End Try
     End Function
@@ -124,6 +128,8 @@ Partial Public Class MiniReportsManagerScreen
     ''' of the non-cash gratuities in the current shift
     ''' </summary>    
     Public Async Function NonCashGratuitiesDetailReport() As Threading.Tasks.Task(Of MiniReportInfo)
+        Dim ConGrat As SqlClient.SqlConnection = Nothing
+        Dim ConTickets As SqlClient.SqlConnection = Nothing
         Try
             Dim SQLCmd As SqlClient.SqlCommand
             Dim ReadGrat As SqlClient.SqlDataReader
@@ -140,12 +146,12 @@ Partial Public Class MiniReportsManagerScreen
             GratSql = GratSql & "(((Transactions.GratuityAmount)>0) And ((Tickets.Archived)=0) And ((Tickets.Void)=0) And ((Transactions.Archived)=0) "
             GratSql = GratSql & "And ((Transactions.Void)=0)) GROUP BY Tickets.UserId;"
 
-            Dim ConGrat As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
+            ConGrat = New SqlClient.SqlConnection(ConnectionString.ConnString(False))
             ConGrat.Open()
 
             Dim GratCmd As New SqlClient.SqlCommand(GratSql, ConGrat)
 
-            Dim ConTickets As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
+            ConTickets = New SqlClient.SqlConnection(ConnectionString.ConnString(False))
             ConTickets.Open()
 
             ' Assigned here so the SQLCmd.Dispose below has an object even when ReadGrat has no
@@ -163,7 +169,7 @@ Partial Public Class MiniReportsManagerScreen
                     GratSql = "SELECT TransactionTypes.TransactionType, Tickets.UserId, Transactions.GratuityAmount, Transactions.TicketId "
                     GratSql &= "FROM TransactionTypes INNER JOIN (Tickets INNER JOIN Transactions ON Tickets.TicketId = Transactions.TicketId) "
                     GratSql &= "ON TransactionTypes.TransactionTypeId = Transactions.TransactionTypeId "
-                    GratSql &= "WHERE (((Tickets.Archived)=0) And ((Tickets.Void)=0) And ((Transactions.Void)=0) "
+                    GratSql &= "WHERE (((Tickets.Archived)=0) And ((Tickets.Void)=0) And ((Transactions.Archived)=0) And ((Transactions.Void)=0) "
                     GratSql &= "And ((Tickets.UserId)= @UserId) And ((Transactions.GratuityAmount)>0))"
 
                     SQLCmd = New SqlClient.SqlCommand(GratSql, ConTickets)
@@ -210,6 +216,8 @@ Partial Public Class MiniReportsManagerScreen
 
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
+            If ConGrat IsNot Nothing Then ConGrat.Dispose()
+            If ConTickets IsNot Nothing Then ConTickets.Dispose()
             Return Nothing
         End Try
     End Function
