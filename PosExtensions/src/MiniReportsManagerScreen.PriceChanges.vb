@@ -34,61 +34,62 @@ Partial Public Class MiniReportsManagerScreen
                 sql = sql.Replace(" +[Tax1]+[Tax2]+[Tax3]", String.Empty)
             End If
 
-            Dim sqlConn As New SqlConnection(ConnectionString.ConnString(False))
-            sqlConn.Open()
-            Dim comm As New SqlClient.SqlCommand(sql, sqlConn)
+            Using sqlConn As New SqlConnection(ConnectionString.ConnString(False))
+                sqlConn.Open()
+                Dim comm As New SqlClient.SqlCommand(sql, sqlConn)
 
-            reader = Await comm.ExecuteReaderAsync()
+                reader = Await comm.ExecuteReaderAsync()
 
-            ' With no matching rows, only the "no price changes" line is built and no total is
-            ' printed.
-            If reader.HasRows Then
-                Do While Await reader.ReadAsync()
-                    ' Order type and ticket number
-                    rep &= vbCr & ExpandLineRpt(" " & Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "ORDER") & "# " & reader("TicketId"), Await _miniReportHelpers.GetOrderTypeNameFromID(CInt(reader("OrderTypeId"))))
-                    ' User name section
-                    rep &= vbCr & ExpandLineRpt(" " & Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "SERVER") & ":", Await MiscUtilities.UserFirstLastInitial(CInt(reader("UserId"))))
-                    Itm = DbHelpers.StringOrDefault(reader("ItemName"), String.Empty)
-                    ' Item names longer than 20 characters are cut to fit the report line.
-                    rep &= vbCr & ExpandLineRpt(" " & Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "ITEM") & ":", Left(Itm, 20))
-                    rep &= vbCr & ExpandLineRpt(" " & Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "ORIGINAL PRICE") & ":", FormatCurrency(reader("OriginalPrice")))
-                    rep &= vbCr & ExpandLineRpt(" " & Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "New PRICE") & ":", FormatCurrency(reader("Price")))
-                    rep &= vbCr & ExpandLineRpt(" " & Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "QUANTITY") & ":", reader("Quantity"))
+                ' With no matching rows, only the "no price changes" line is built and no total is
+                ' printed.
+                If reader.HasRows Then
+                    Do While Await reader.ReadAsync()
+                        ' Order type and ticket number
+                        rep &= vbCr & ExpandLineRpt(" " & Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "ORDER") & "# " & reader("TicketId"), Await _miniReportHelpers.GetOrderTypeNameFromID(CInt(reader("OrderTypeId"))))
+                        ' User name section
+                        rep &= vbCr & ExpandLineRpt(" " & Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "SERVER") & ":", Await MiscUtilities.UserFirstLastInitial(CInt(reader("UserId"))))
+                        Itm = DbHelpers.StringOrDefault(reader("ItemName"), String.Empty)
+                        ' Item names longer than 20 characters are cut to fit the report line.
+                        rep &= vbCr & ExpandLineRpt(" " & Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "ITEM") & ":", Left(Itm, 20))
+                        rep &= vbCr & ExpandLineRpt(" " & Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "ORIGINAL PRICE") & ":", FormatCurrency(reader("OriginalPrice")))
+                        rep &= vbCr & ExpandLineRpt(" " & Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "New PRICE") & ":", FormatCurrency(reader("Price")))
+                        rep &= vbCr & ExpandLineRpt(" " & Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "QUANTITY") & ":", reader("Quantity"))
 
-                    ' Difference is (original − new) × quantity, so a price cut counts positive.
-                    ' Example: 10.00 cut to 8.00 with quantity 3 gives 6.00, printed with a
-                    ' leading "-".
-                    sd = (reader("OriginalPrice") - reader("Price")) * reader("Quantity")
-                    sg += sd
-                    ' Positive means the item sold below its original price and prints "-"; a
-                    ' raise or a zero quantity prints "+". The amount itself is always shown
-                    ' unsigned.
-                    If sd > 0 Then
-                        rep &= vbCr & ExpandLineRpt(" " & Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "DIFFERENCE") & ":", "- " & FormatCurrency(Math.Abs(sd)).ToString) & vbCrLf
+                        ' Difference is (original − new) × quantity, so a price cut counts positive.
+                        ' Example: 10.00 cut to 8.00 with quantity 3 gives 6.00, printed with a
+                        ' leading "-".
+                        sd = (reader("OriginalPrice") - reader("Price")) * reader("Quantity")
+                        sg += sd
+                        ' Positive means the item sold below its original price and prints "-"; a
+                        ' raise or a zero quantity prints "+". The amount itself is always shown
+                        ' unsigned.
+                        If sd > 0 Then
+                            rep &= vbCr & ExpandLineRpt(" " & Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "DIFFERENCE") & ":", "- " & FormatCurrency(Math.Abs(sd)).ToString) & vbCrLf
+                        Else
+                            rep &= vbCr & ExpandLineRpt(" " & Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "DIFFERENCE") & ":", "+ " & FormatCurrency(Math.Abs(sd)).ToString) & vbCrLf
+                        End If
+                    Loop
+
+                    rep &= vbCrLf & DashedLineRpt() & vbCrLf
+
+                    ' The net total follows the same sign rule, so markdowns and markups cancel each
+                    ' other out.
+                    If sg > 0 Then
+                        rep &= ExpandLineRpt("     " & Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "TOTAL DIFFERENCE"), "- " & FormatCurrency(Math.Abs(sg)).ToString) & vbCrLf
                     Else
-                        rep &= vbCr & ExpandLineRpt(" " & Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "DIFFERENCE") & ":", "+ " & FormatCurrency(Math.Abs(sd)).ToString) & vbCrLf
+                        rep &= ExpandLineRpt("     " & Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "TOTAL DIFFERENCE"), "+ " & FormatCurrency(Math.Abs(sg)).ToString) & vbCrLf
                     End If
-                Loop
 
-                rep &= vbCrLf & DashedLineRpt() & vbCrLf
-
-                ' The net total follows the same sign rule, so markdowns and markups cancel each
-                ' other out.
-                If sg > 0 Then
-                    rep &= ExpandLineRpt("     " & Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "TOTAL DIFFERENCE"), "- " & FormatCurrency(Math.Abs(sg)).ToString) & vbCrLf
+                    rep &= DashedLineRpt() & vbCrLf
                 Else
-                    rep &= ExpandLineRpt("     " & Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "TOTAL DIFFERENCE"), "+ " & FormatCurrency(Math.Abs(sg)).ToString) & vbCrLf
+                    rep &= vbCr & CenterLineRpt(Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "NO PRICE CHANGES FOUND"), 40)
                 End If
 
-                rep &= DashedLineRpt() & vbCrLf
-            Else
-                rep &= vbCr & CenterLineRpt(Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "NO PRICE CHANGES FOUND"), 40)
-            End If
-
-            reader.Close()
-            comm.Dispose()
-            sqlConn.Close()
-            sqlConn.Dispose()
+                reader.Close()
+                comm.Dispose()
+                sqlConn.Close()
+                sqlConn.Dispose()
+            End Using
 
             rep &= vbCr
 
