@@ -34,50 +34,51 @@ Partial Public Class MiniReportsManagerScreen
         "Inventory.ItemName"
 
             'BUILD ROWS OF DATA...
-            Dim SqlConn = New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-            SqlConn.Open()
-            Dim SqlComm As New SqlClient.SqlCommand(sSql, SqlConn)
-            Dim sdr As SqlClient.SqlDataReader = Await SqlComm.ExecuteReaderAsync()
+            Using SqlConn = New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+                SqlConn.Open()
+                Dim SqlComm As New SqlClient.SqlCommand(sSql, SqlConn)
+                Dim sdr As SqlClient.SqlDataReader = Await SqlComm.ExecuteReaderAsync()
 
-            ' With no matching rows, no total line is written and the report text is only the two
-            ' trailing line breaks.
-            If sdr.HasRows Then
-                Do While Await sdr.ReadAsync()
-                    Dim sItemName As String
-                    ' Names are cut to 20 characters after a leading space so each row fits the
-                    ' narrow receipt.
-                    sItemName = " " & Microsoft.VisualBasic.Strings.Left(sdr.Item("ItemName"), 20)
+                ' With no matching rows, no total line is written and the report text is only the two
+                ' trailing line breaks.
+                If sdr.HasRows Then
+                    Do While Await sdr.ReadAsync()
+                        Dim sItemName As String
+                        ' Names are cut to 20 characters after a leading space so each row fits the
+                        ' narrow receipt.
+                        sItemName = " " & Microsoft.VisualBasic.Strings.Left(sdr.Item("ItemName"), 20)
 
-                    Dim sQty As String = Microsoft.VisualBasic.Strings.FormatNumber(sdr.Item("SumOfQtyUsed"), 2)
+                        Dim sQty As String = Microsoft.VisualBasic.Strings.FormatNumber(sdr.Item("SumOfQtyUsed"), 2)
 
 
-                    sResults &= vbCr & MiniReportFormat.ExpandLineRpt(sItemName, sQty & " " & Await _miniReportHelpers.GetInvUnitAbb(sdr.Item("InventoryId")))
+                        sResults &= vbCr & MiniReportFormat.ExpandLineRpt(sItemName, sQty & " " & Await _miniReportHelpers.GetInvUnitAbb(sdr.Item("InventoryId")))
 
-                    Dim sCost As String = " " & Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "Cost") & ": " & Microsoft.VisualBasic.Strings.FormatCurrency(CDbl(sdr.Item("SumOfCost")))
+                        Dim sCost As String = " " & Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "Cost") & ": " & Microsoft.VisualBasic.Strings.FormatCurrency(CDbl(sdr.Item("SumOfCost")))
 
-                    Dim sInStock = Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "In Stock")
+                        Dim sInStock = Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "In Stock")
 
-                    Dim qty As Double = Await InventoryHelpers.GetInventoryItemQuantityRemaining(sdr.Item("InventoryId"))
-                    Dim sPull As String = Microsoft.VisualBasic.Strings.FormatNumber(qty, 2)
-                    Dim sUnit As String = Await _miniReportHelpers.GetInvUnitAbb(sdr.Item("InventoryId"))
+                        Dim qty As Double = Await InventoryHelpers.GetInventoryItemQuantityRemaining(sdr.Item("InventoryId"))
+                        Dim sPull As String = Microsoft.VisualBasic.Strings.FormatNumber(qty, 2)
+                        Dim sUnit As String = Await _miniReportHelpers.GetInvUnitAbb(sdr.Item("InventoryId"))
 
-                    sResults &= vbCr & MiniReportFormat.ExpandLineRpt(sCost, " " & sInStock & ": " & sPull & " " & sUnit) & vbCrLf
+                        sResults &= vbCr & MiniReportFormat.ExpandLineRpt(sCost, " " & sInStock & ": " & sPull & " " & sUnit) & vbCrLf
 
-                    ' The grand total is the sum of the printed per-item costs, e.g. 12.50 + 7.25
-                    ' = 19.75.
-                    dSum += CDbl(sdr.Item("SumOfCost"))
-                Loop
+                        ' The grand total is the sum of the printed per-item costs, e.g. 12.50 + 7.25
+                        ' = 19.75.
+                        dSum += CDbl(sdr.Item("SumOfCost"))
+                    Loop
 
-                sResults &= vbCr & MiniReportFormat.DashedLineRpt() & vbCrLf
+                    sResults &= vbCr & MiniReportFormat.DashedLineRpt() & vbCrLf
 
-                Dim sText = sResults
-                ' The total line is centred to a width of 40 characters.
-                sResults = sText & MiniReportFormat.CenterLineRpt(Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "TOTAL COST") & ": " & Microsoft.VisualBasic.Strings.FormatCurrency(dSum), 40) & vbCrLf
-            End If
-            sdr.Close()
-            SqlComm.Dispose()
-            SqlConn.Close()
-            SqlConn.Dispose()
+                    Dim sText = sResults
+                    ' The total line is centred to a width of 40 characters.
+                    sResults = sText & MiniReportFormat.CenterLineRpt(Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "TOTAL COST") & ": " & Microsoft.VisualBasic.Strings.FormatCurrency(dSum), 40) & vbCrLf
+                End If
+                sdr.Close()
+                SqlComm.Dispose()
+                SqlConn.Close()
+                SqlConn.Dispose()
+            End Using
 
 
             sResults &= vbCrLf & vbCrLf
