@@ -150,6 +150,7 @@ Partial Public Class MiniReportsManagerScreen
             command.Dispose()
             connection.Close()
             connection.Dispose()
+            innerConnection.Dispose()
 
             reportData &= Environment.NewLine & MiniReportFormat.DashedLineRpt()
             Dim reportLine As String = FormatNumber(totalHours / 60, 2) & " " & Await _translations.TranStr(eScreenID.MiniReportsManagerScreen, "Hrs")
