@@ -34,51 +34,52 @@ Partial Public Class MiniReportsManagerScreen
                 ' dropped from TicketAmount.
                 sql = sql.Replace("+[Tax1]+[Tax2]+[Tax3]", String.Empty)
             End If
-            Dim cn As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-            cn.Open()
-            Dim cmd As New SqlCommand(sql, cn)
-            dr = Await cmd.ExecuteReaderAsync
-            If dr.HasRows Then
-                Do While Await dr.ReadAsync
-                    voidTotal += dr("TicketAmount")
+            Using cn As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+                cn.Open()
+                Dim cmd As New SqlCommand(sql, cn)
+                dr = Await cmd.ExecuteReaderAsync
+                If dr.HasRows Then
+                    Do While Await dr.ReadAsync
+                        voidTotal += dr("TicketAmount")
 
-                    Dim order As String = " " & Await _translations.TranStr(eScreenID.All, "ORDER") & "# "
-                    Dim temp As String = order & dr("TicketId")
-                    Dim orderTypeName As String = Await _miniReportHelpers.GetOrderTypeNameFromID(dr("OrderTypeId"))
-                    Dim reportTitle As String = " " & Await _translations.TranStr(eScreenID.All, "SERVER") & ":"
-                    txtLine &= vbCr & MiniReportFormat.ExpandLineRpt(temp, orderTypeName)
-                    Dim tempUser As String = Await MiscUtilities.UserFirstLastInitial(dr("UserId"))
-                    txtLine &= vbCr & MiniReportFormat.ExpandLineRpt(reportTitle, tempUser)
-                    reportTitle = " " & Await _translations.TranStr(eScreenID.All, "VOID BY") & ":"
-                    Dim tempVoidUser As String = Await MiscUtilities.UserFirstLastInitial(dr("VoidUserId"))
-                    txtLine &= vbCr & MiniReportFormat.ExpandLineRpt(reportTitle, tempVoidUser)
+                        Dim order As String = " " & Await _translations.TranStr(eScreenID.All, "ORDER") & "# "
+                        Dim temp As String = order & dr("TicketId")
+                        Dim orderTypeName As String = Await _miniReportHelpers.GetOrderTypeNameFromID(dr("OrderTypeId"))
+                        Dim reportTitle As String = " " & Await _translations.TranStr(eScreenID.All, "SERVER") & ":"
+                        txtLine &= vbCr & MiniReportFormat.ExpandLineRpt(temp, orderTypeName)
+                        Dim tempUser As String = Await MiscUtilities.UserFirstLastInitial(dr("UserId"))
+                        txtLine &= vbCr & MiniReportFormat.ExpandLineRpt(reportTitle, tempUser)
+                        reportTitle = " " & Await _translations.TranStr(eScreenID.All, "VOID BY") & ":"
+                        Dim tempVoidUser As String = Await MiscUtilities.UserFirstLastInitial(dr("VoidUserId"))
+                        txtLine &= vbCr & MiniReportFormat.ExpandLineRpt(reportTitle, tempVoidUser)
 
-                    reportTitle = " " & Await _translations.TranStr(eScreenID.All, "REASON") & ":"
-                    Dim tempReason As String = Await TempRoutinesNeedToUpdate.VoidReasonFromId(dr("VoidReasonId"))
-                    txtLine &= vbCr & MiniReportFormat.ExpandLineRpt(reportTitle, tempReason)
+                        reportTitle = " " & Await _translations.TranStr(eScreenID.All, "REASON") & ":"
+                        Dim tempReason As String = Await TempRoutinesNeedToUpdate.VoidReasonFromId(dr("VoidReasonId"))
+                        txtLine &= vbCr & MiniReportFormat.ExpandLineRpt(reportTitle, tempReason)
 
-                    reportTitle = " " & Await _translations.TranStr(eScreenID.All, "TOTAL") & ":"
-                    txtLine &= vbCr & MiniReportFormat.ExpandLineRpt(reportTitle, Microsoft.VisualBasic.Strings.FormatCurrency(dr("TicketAmount"))) & vbCrLf
+                        reportTitle = " " & Await _translations.TranStr(eScreenID.All, "TOTAL") & ":"
+                        txtLine &= vbCr & MiniReportFormat.ExpandLineRpt(reportTitle, Microsoft.VisualBasic.Strings.FormatCurrency(dr("TicketAmount"))) & vbCrLf
 
-                Loop
-                ' The grand total block appears only when the summed amount is above zero.
-                If voidTotal > 0 Then
-                    txtLine &= vbCrLf & MiniReportFormat.DashedLineRpt() & vbCrLf
-                    Dim reportTitle As String = Await _translations.TranStr(eScreenID.All, "REPORT TOTAL")
-                    txtLine &= MiniReportFormat.ExpandLineRpt("     " & reportTitle, Microsoft.VisualBasic.Strings.FormatCurrency((voidTotal))) & vbCrLf
-                    txtLine &= MiniReportFormat.DashedLineRpt() & vbCrLf
+                    Loop
+                    ' The grand total block appears only when the summed amount is above zero.
+                    If voidTotal > 0 Then
+                        txtLine &= vbCrLf & MiniReportFormat.DashedLineRpt() & vbCrLf
+                        Dim reportTitle As String = Await _translations.TranStr(eScreenID.All, "REPORT TOTAL")
+                        txtLine &= MiniReportFormat.ExpandLineRpt("     " & reportTitle, Microsoft.VisualBasic.Strings.FormatCurrency((voidTotal))) & vbCrLf
+                        txtLine &= MiniReportFormat.DashedLineRpt() & vbCrLf
+                    End If
+                Else
+                    ' This runs only when the query returns no rows, and the message is centred in 40
+                    ' characters.
+                    Dim reportTitle As String = Await _translations.TranStr(eScreenID.All, "NO VOIDS FOUND")
+                    txtLine &= vbCr & MiniReportFormat.CenterLineRpt(reportTitle, 40)
                 End If
-            Else
-                ' This runs only when the query returns no rows, and the message is centred in 40
-                ' characters.
-                Dim reportTitle As String = Await _translations.TranStr(eScreenID.All, "NO VOIDS FOUND")
-                txtLine &= vbCr & MiniReportFormat.CenterLineRpt(reportTitle, 40)
-            End If
 
-            dr.Close()
-            cmd.Dispose()
-            cn.Close()
-            cn.Dispose()
+                dr.Close()
+                cmd.Dispose()
+                cn.Close()
+                cn.Dispose()
+            End Using
             txtLine &= vbCr
             ' Sql holds the query after the column removals above.
             Dim tmp As New MiniReportInfo With {.Sql = sql, .ReportText = txtLine}
