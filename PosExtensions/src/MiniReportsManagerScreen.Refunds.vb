@@ -10,11 +10,13 @@ Partial Public Class MiniReportsManagerScreen
     ''' Nothing is returned, so callers must handle Nothing.
     ''' </summary>
     Public Async Function RefundsReport() As Task(Of MiniReportInfo)
+        Dim conn As SqlConnection = Nothing
+        Dim cmd As SqlCommand = Nothing
+        Dim dr As SqlDataReader = Nothing
         Try
             Dim mySql As String
             Dim myReportText As String = String.Empty
             Dim total As Double = 0
-            Dim dr As SqlDataReader
 
             ' Example: Subtotal 20, Discount 2, Tax1 1.50, GratuityAmount 3 gives TicketAmount
             ' 22.50, or 19.50 once gratuity is removed. A NULL in any summed column makes that
@@ -34,9 +36,9 @@ Partial Public Class MiniReportsManagerScreen
                 mySql = mySql.Replace("+[Tax1]+[Tax2]+[Tax3]", String.Empty)
             End If
 
-            Dim conn As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+            conn = New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
             conn.Open()
-            Dim cmd As New SqlCommand(mySql, conn)
+            cmd = New SqlCommand(mySql, conn)
             dr = Await cmd.ExecuteReaderAsync
             ' Only an empty result prints the "none found" line.
             If dr.HasRows Then
@@ -88,6 +90,9 @@ Partial Public Class MiniReportsManagerScreen
             Return New MiniReportInfo With {.Sql = mySql, .ReportText = myReportText}
         Catch ex As Exception
             SettingsHelpers.ErrorLog.WriteErrorLog(ex)
+            If dr IsNot Nothing Then dr.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If conn IsNot Nothing Then conn.Dispose()
             Return Nothing
         End Try
     End Function
