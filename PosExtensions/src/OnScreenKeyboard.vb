@@ -14,23 +14,24 @@ Public Class OnScreenKeyboard
             Dim englishKey As String
             Dim displayKey As String
 
-            Dim sqlCon As New SqlClient.SqlConnection(ConnectionString.ConnString)
-            sqlCon.Open()
-            Dim sqlCmd As New SqlClient.SqlCommand(selectCmd, sqlCon)
-            Dim rsKeyboardMap As SqlClient.SqlDataReader = Await sqlCmd.ExecuteReaderAsync
+            Using sqlCon As New SqlClient.SqlConnection(ConnectionString.ConnString)
+                sqlCon.Open()
+                Dim sqlCmd As New SqlClient.SqlCommand(selectCmd, sqlCon)
+                Dim rsKeyboardMap As SqlClient.SqlDataReader = Await sqlCmd.ExecuteReaderAsync
 
-            Do While Await rsKeyboardMap.ReadAsync
-                englishKey = DbHelpers.StringOrDefault(rsKeyboardMap.Item("EnglishText"), String.Empty)
-                displayKey = DbHelpers.StringOrDefault(rsKeyboardMap.Item("DisplayText"), String.Empty)
-                If englishKey.Length > 0 AndAlso displayKey.Length > 0 Then
-                    Dim k As New KeyboardMap
-                    k.KeyboardMapId = DbHelpers.IntOrDefault(rsKeyboardMap.Item("KeyboardMapId"), 0)
-                    k.EnglishText = englishKey
-                    k.DisplayText = displayKey
-                    kbMap.Add(k)
-                End If
-            Loop
-            sqlCmd.Dispose() : rsKeyboardMap.Close() : sqlCon.Close() : sqlCon.Dispose()
+                Do While Await rsKeyboardMap.ReadAsync
+                    englishKey = DbHelpers.StringOrDefault(rsKeyboardMap.Item("EnglishText"), String.Empty)
+                    displayKey = DbHelpers.StringOrDefault(rsKeyboardMap.Item("DisplayText"), String.Empty)
+                    If englishKey.Length > 0 AndAlso displayKey.Length > 0 Then
+                        Dim k As New KeyboardMap
+                        k.KeyboardMapId = DbHelpers.IntOrDefault(rsKeyboardMap.Item("KeyboardMapId"), 0)
+                        k.EnglishText = englishKey
+                        k.DisplayText = displayKey
+                        kbMap.Add(k)
+                    End If
+                Loop
+                sqlCmd.Dispose() : rsKeyboardMap.Close() : sqlCon.Close() : sqlCon.Dispose()
+            End Using
 
             Return kbMap
         Catch ex As Exception
