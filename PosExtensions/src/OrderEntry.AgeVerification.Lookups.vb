@@ -15,26 +15,28 @@ Partial Public Class OrderEntry
 			strSql = "Select * From AgeVerificationMethods"
 			Dim SqlConnection1 As SqlClient.SqlConnection
 			SqlConnection1 = New SqlClient.SqlConnection(ConnectionString.ConnString)
-			SqlConnection1.Open()
-			Dim cmd As SqlClient.SqlCommand
-			cmd = New SqlClient.SqlCommand(strSql, SqlConnection1)
-			Dim reader As SqlClient.SqlDataReader
-			reader = Await cmd.ExecuteReaderAsync()
-			While Await reader.ReadAsync()
-				Dim AgeVerificationMethod As New AgeVerificationMethod
-				With AgeVerificationMethod
-					.AgeVerificationMethodId = IntOrDefault(reader.Item("AgeVerificationMethodId"))
-					.AgeVerificationMethod1 = StringOrDefault(reader.Item("AgeVerificationMethod"), Await _translations.TranStr(eScreenID.NoScreen, "ERROR"))
-					.ButtonPosition = IntOrDefault(reader.Item("ButtonPosition"))
-					.KeyboardPrompt = StringOrDefault(reader.Item("KeyboardPrompt"), Await _translations.TranStr(eScreenID.NoScreen, "ERROR"))
-					.ShowKeyboard = BoolOrDefault(reader.Item("ShowKeyboard"))
-				End With
-				returnThis.Add(AgeVerificationMethod)
-			End While
-			cmd.Dispose()
-			reader.Close()
-			SqlConnection1.Close()
-			SqlConnection1.Dispose()
+			Using SqlConnection1
+				SqlConnection1.Open()
+				Dim cmd As SqlClient.SqlCommand
+				cmd = New SqlClient.SqlCommand(strSql, SqlConnection1)
+				Dim reader As SqlClient.SqlDataReader
+				reader = Await cmd.ExecuteReaderAsync()
+				While Await reader.ReadAsync()
+					Dim AgeVerificationMethod As New AgeVerificationMethod
+					With AgeVerificationMethod
+						.AgeVerificationMethodId = IntOrDefault(reader.Item("AgeVerificationMethodId"))
+						.AgeVerificationMethod1 = StringOrDefault(reader.Item("AgeVerificationMethod"), Await _translations.TranStr(eScreenID.NoScreen, "ERROR"))
+						.ButtonPosition = IntOrDefault(reader.Item("ButtonPosition"))
+						.KeyboardPrompt = StringOrDefault(reader.Item("KeyboardPrompt"), Await _translations.TranStr(eScreenID.NoScreen, "ERROR"))
+						.ShowKeyboard = BoolOrDefault(reader.Item("ShowKeyboard"))
+					End With
+					returnThis.Add(AgeVerificationMethod)
+				End While
+				cmd.Dispose()
+				reader.Close()
+				SqlConnection1.Close()
+				SqlConnection1.Dispose()
+			End Using
 			Return returnThis
 		Catch ex As Exception
 			ErrorLog.WriteErrorLog(ex)
@@ -55,34 +57,36 @@ Partial Public Class OrderEntry
 			strSql &= " Order By AgeVerificationLogId Desc"
 			Dim SqlConnection1 As SqlClient.SqlConnection
 			SqlConnection1 = New SqlClient.SqlConnection(ConnectionString.ConnString)
-			SqlConnection1.Open()
-			Dim cmd As SqlClient.SqlCommand
-			cmd = New SqlClient.SqlCommand(CleanSql(strSql), SqlConnection1)
-			cmd.Parameters.AddWithValue("@TicketId", orderId)
-			reader = Await cmd.ExecuteReaderAsync()
-			' When the ticket has no log row, alog is returned with its default values rather
-			' than Nothing.
-			While Await reader.ReadAsync()
-				With alog
-					.AgeVerificationMethod.AgeVerificationMethodId = IntOrDefault(reader.Item("AgeVerificationMethodId"))
-					' A missing birthdate is passed to GetAgeVerified as the current time.
-					.Birthdate = DateOrDefault(reader.Item("Birthdate"), Now)
-					.Description = StringOrDefault(reader.Item("Description"), String.Empty)
-					.AgeVerified = GetAgeVerified(.Birthdate)
-					' The full method is loaded only for an id above zero; otherwise
-					' AgeVerificationMethod keeps just the id read above.
-					If .AgeVerificationMethod.AgeVerificationMethodId > 0 Then
-						' This replaces the object with a fresh lookup on its own connection;
-						' if that lookup fails it returns Nothing, so AgeVerificationMethod
-						' can end up Nothing.
-						.AgeVerificationMethod = Await GetAgeVerificationMethod(CInt(reader.Item("AgeVerificationMethodId")))
-					End If
-				End With
-			End While
-			reader.Close()
-			cmd.Dispose()
-			SqlConnection1.Close()
-			SqlConnection1.Dispose()
+			Using SqlConnection1
+				SqlConnection1.Open()
+				Dim cmd As SqlClient.SqlCommand
+				cmd = New SqlClient.SqlCommand(CleanSql(strSql), SqlConnection1)
+				cmd.Parameters.AddWithValue("@TicketId", orderId)
+				reader = Await cmd.ExecuteReaderAsync()
+				' When the ticket has no log row, alog is returned with its default values rather
+				' than Nothing.
+				While Await reader.ReadAsync()
+					With alog
+						.AgeVerificationMethod.AgeVerificationMethodId = IntOrDefault(reader.Item("AgeVerificationMethodId"))
+						' A missing birthdate is passed to GetAgeVerified as the current time.
+						.Birthdate = DateOrDefault(reader.Item("Birthdate"), Now)
+						.Description = StringOrDefault(reader.Item("Description"), String.Empty)
+						.AgeVerified = GetAgeVerified(.Birthdate)
+						' The full method is loaded only for an id above zero; otherwise
+						' AgeVerificationMethod keeps just the id read above.
+						If .AgeVerificationMethod.AgeVerificationMethodId > 0 Then
+							' This replaces the object with a fresh lookup on its own connection;
+							' if that lookup fails it returns Nothing, so AgeVerificationMethod
+							' can end up Nothing.
+							.AgeVerificationMethod = Await GetAgeVerificationMethod(CInt(reader.Item("AgeVerificationMethodId")))
+						End If
+					End With
+				End While
+				reader.Close()
+				cmd.Dispose()
+				SqlConnection1.Close()
+				SqlConnection1.Dispose()
+			End Using
 			Return alog
 		Catch ex As Exception
 			ErrorLog.WriteErrorLog(ex)
@@ -102,25 +106,27 @@ Partial Public Class OrderEntry
 			strSql = "Select * From AgeVerificationMethods Where AgeVerificationMethodId = @AgeVerificationMethodId"
 			Dim SqlConnection1 As SqlClient.SqlConnection
 			SqlConnection1 = New SqlClient.SqlConnection(ConnectionString.ConnString)
-			SqlConnection1.Open()
-			Dim cmd As SqlClient.SqlCommand
-			cmd = New SqlClient.SqlCommand(CleanSql(strSql), SqlConnection1)
-			cmd.Parameters.AddWithValue("@AgeVerificationMethodId", AgeVerificationMethodId)
-			reader = Await cmd.ExecuteReaderAsync()
-			While Await reader.ReadAsync()
-				With ageMeth
-					.AgeVerificationMethodId = IntOrDefault(reader.Item("AgeVerificationMethodId"))
-					' Unlike the list query, no translated ERROR fallback is passed here.
-					.AgeVerificationMethod1 = StringOrDefault(reader.Item("AgeVerificationMethod"))
-					.ButtonPosition = IntOrDefault(reader.Item("ButtonPosition"))
-					.ShowKeyboard = BoolOrDefault(reader.Item("ShowKeyboard"))
-					.KeyboardPrompt = StringOrDefault(reader.Item("KeyboardPrompt"))
-				End With
-			End While
-			reader.Close()
-			cmd.Dispose()
-			SqlConnection1.Close()
-			SqlConnection1.Dispose()
+			Using SqlConnection1
+				SqlConnection1.Open()
+				Dim cmd As SqlClient.SqlCommand
+				cmd = New SqlClient.SqlCommand(CleanSql(strSql), SqlConnection1)
+				cmd.Parameters.AddWithValue("@AgeVerificationMethodId", AgeVerificationMethodId)
+				reader = Await cmd.ExecuteReaderAsync()
+				While Await reader.ReadAsync()
+					With ageMeth
+						.AgeVerificationMethodId = IntOrDefault(reader.Item("AgeVerificationMethodId"))
+						' Unlike the list query, no translated ERROR fallback is passed here.
+						.AgeVerificationMethod1 = StringOrDefault(reader.Item("AgeVerificationMethod"))
+						.ButtonPosition = IntOrDefault(reader.Item("ButtonPosition"))
+						.ShowKeyboard = BoolOrDefault(reader.Item("ShowKeyboard"))
+						.KeyboardPrompt = StringOrDefault(reader.Item("KeyboardPrompt"))
+					End With
+				End While
+				reader.Close()
+				cmd.Dispose()
+				SqlConnection1.Close()
+				SqlConnection1.Dispose()
+			End Using
 			Return ageMeth
 		Catch ex As Exception
 			ErrorLog.WriteErrorLog(ex)
