@@ -37,22 +37,23 @@ Partial Public Class OrderEntry
             strSql &= "Where AgeVerificationMethod = @AgeVerificationMethod "
             strSql &= "Order By AgeVerificationMethodId Desc "
 
-            Dim mConn = New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-            mConn.Open()
+            Using mConn = New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+                mConn.Open()
 
-            Dim cmd As New SqlClient.SqlCommand(strSql, mConn)
-            cmd.Parameters.AddWithValue("@AgeVerificationMethod", AgeVerificationMethod.AgeVerificationMethod1)
-            Dim rd As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync
+                Dim cmd As New SqlClient.SqlCommand(strSql, mConn)
+                cmd.Parameters.AddWithValue("@AgeVerificationMethod", AgeVerificationMethod.AgeVerificationMethod1)
+                Dim rd As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync
 
-            ' Top 1 yields at most one row. If nothing matches, thisID stays 0.
-            While Await rd.ReadAsync
-                thisID = DbHelpers.IntOrDefault(rd.Item("AgeVerificationMethodId"), 0)
-            End While
+                ' Top 1 yields at most one row. If nothing matches, thisID stays 0.
+                While Await rd.ReadAsync
+                    thisID = DbHelpers.IntOrDefault(rd.Item("AgeVerificationMethodId"), 0)
+                End While
 
-            cmd.Dispose()
-            rd.Close()
-            mConn.Close()
-            mConn.Dispose()
+                cmd.Dispose()
+                rd.Close()
+                mConn.Close()
+                mConn.Dispose()
+            End Using
 
             Return thisID
 
