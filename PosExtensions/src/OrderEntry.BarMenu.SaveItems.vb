@@ -37,7 +37,7 @@ Partial Public Class OrderEntry
             Dim cn As New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
             cn.Open()
             Dim Cmd As New SqlClient.SqlCommand(Sql, cn)
-            Cmd.Parameters.AddWithValue("@SpecialName", BarMenuSpecial.SpecialName.ToString)
+            Cmd.Parameters.AddWithValue("@SpecialName", If(BarMenuSpecial.SpecialName, ""))
 
             Dim Dt As Data.SqlClient.SqlDataReader = Await Cmd.ExecuteReaderAsync()
             While Await Dt.ReadAsync
