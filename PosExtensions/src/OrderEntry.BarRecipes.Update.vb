@@ -16,7 +16,8 @@ Partial Class OrderEntry
                 If recipe.BarRecipeId = 0 Then
                     'New
                     sql = "Insert Into BarRecipes (BarRecipeName, BarRecipeIngredients, BarRecipeDesc, ImageId, BarRecipeCategoryId) "
-                    sql = sql & "Values(@BarRecipeName, @BarRecipeIngredients, @BarRecipeDesc, @ImageId, @BarRecipeCategoryId)"
+                    sql = sql & "Values(@BarRecipeName, @BarRecipeIngredients, @BarRecipeDesc, @ImageId, @BarRecipeCategoryId); "
+                    sql = sql & "Select Cast(SCOPE_IDENTITY() As Int)"
                 Else
                     'Update
                     sql = "Update BarRecipes Set BarRecipeName = @BarRecipeName, BarRecipeIngredients = @BarRecipeIngredients, "
@@ -40,13 +41,17 @@ Partial Class OrderEntry
                     If recipe.BarRecipeId <> 0 Then
                         saveCmd.Parameters.AddWithValue("@BarRecipeId", recipe.BarRecipeId)
                     End If
-                    Await saveCmd.ExecuteNonQueryAsync()
+                    If recipe.BarRecipeId = 0 Then
+                        id = Convert.ToInt32(Await saveCmd.ExecuteScalarAsync())
+                    Else
+                        Await saveCmd.ExecuteNonQueryAsync()
+                    End If
                 End Using
             End Using
 
-            ' For an insert, the new id is taken as the largest BarRecipeId in the table. It is
-            ' read on a second connection after the save has finished.
-            If recipe.BarRecipeId = 0 Then
+            ' For an insert, the new id is returned by the insert itself. Only if none came back
+            ' is the largest BarRecipeId read on a second connection after the save has finished.
+            If recipe.BarRecipeId = 0 AndAlso id = 0 Then
                 sql = "Select Top 1 BarRecipeId From BarRecipes Order By BarRecipeId Desc"
                 Dim dr As SqlDataReader
                 Dim cn As New SqlConnection(ConnectionString.ConnString(False))
@@ -61,7 +66,7 @@ Partial Class OrderEntry
                 dr.Close()
                 cn.Close()
                 cn.Dispose()
-            Else
+            ElseIf recipe.BarRecipeId <> 0 Then
                 id = recipe.BarRecipeId
             End If
 
