@@ -19,22 +19,25 @@ Partial Public Class OrderEntry
 
             Sql = "Select BarTabId From CreditCardTransactions Where TransactionTypeId = 4 And BarTabId = " & BarTabId.ToString
 
-            Dim cn As New SqlConnection(ConnectionString.ConnString(False))
-            cn.Open()
-            Dim cm As New SqlCommand(Sql, cn)
-            Dim dr As SqlDataReader = Await cm.ExecuteReaderAsync
-            Do While Await dr.ReadAsync
-                ' Rows already match the given id, so a tab id of 0 or less always gives False
-                ' even if such rows exist.
-                If dr("BarTabId") > 0 Then
-                    Result = True
-                    Exit Do
-                End If
-            Loop
-            cm.Dispose()
-            dr.Close()
-            cn.Close()
-            cn.Dispose()
+            Using cn As New SqlConnection(ConnectionString.ConnString(False))
+                cn.Open()
+                Using cm As New SqlCommand(Sql, cn)
+                    Using dr As SqlDataReader = Await cm.ExecuteReaderAsync
+                        Do While Await dr.ReadAsync
+                            ' Rows already match the given id, so a tab id of 0 or less always gives False
+                            ' even if such rows exist.
+                            If dr("BarTabId") > 0 Then
+                                Result = True
+                                Exit Do
+                            End If
+                        Loop
+                        cm.Dispose()
+                        dr.Close()
+                        cn.Close()
+                        cn.Dispose()
+                    End Using
+                End Using
+            End Using
 
             Return Result
 
@@ -67,19 +70,22 @@ Partial Public Class OrderEntry
             Dim Result As String = String.Empty
 
             Sql = "SELECT CustomerName From BarTabs Where BarTabId = " & barTabId
-            Dim cn As New SqlConnection(ConnectionString.ConnString(False))
-            cn.Open()
-            Dim cm As New SqlCommand(Sql, cn)
-            Dim dr As SqlDataReader = Await cm.ExecuteReaderAsync
-            Do While Await dr.ReadAsync
-                ' A null name reads as empty. With no row the result stays empty, and if several
-                ' rows match, the last one read wins.
-                Result = DbHelpers.StringOrDefault(dr("CustomerName"), String.Empty)
-            Loop
-            cm.Dispose()
-            dr.Close()
-            cn.Close()
-            cn.Dispose()
+            Using cn As New SqlConnection(ConnectionString.ConnString(False))
+                cn.Open()
+                Using cm As New SqlCommand(Sql, cn)
+                    Using dr As SqlDataReader = Await cm.ExecuteReaderAsync
+                        Do While Await dr.ReadAsync
+                            ' A null name reads as empty. With no row the result stays empty, and if several
+                            ' rows match, the last one read wins.
+                            Result = DbHelpers.StringOrDefault(dr("CustomerName"), String.Empty)
+                        Loop
+                        cm.Dispose()
+                        dr.Close()
+                        cn.Close()
+                        cn.Dispose()
+                    End Using
+                End Using
+            End Using
 
             Return Result
 
@@ -99,20 +105,23 @@ Partial Public Class OrderEntry
 
             Sql = "Select Top 1 PreAuthTransactionId From BarTabs Where TicketId = " & orderId.ToString & " Order By TicketId Desc"
 
-            Dim cn As New SqlConnection(ConnectionString.ConnString(False))
-            cn.Open()
-            Dim cm As New SqlCommand(Sql, cn)
-            Dim dr As SqlDataReader = Await cm.ExecuteReaderAsync
-            Do While Await dr.ReadAsync
-                ' A null pre-auth id counts as 0, so only a positive id marks the tab as
-                ' pre-authorised.
-                Dim val As Integer = DbHelpers.IntOrDefault(dr("PreAuthTransactionId"), 0)
-                Result = (val > 0)
-            Loop
-            cm.Dispose()
-            dr.Close()
-            cn.Close()
-            cn.Dispose()
+            Using cn As New SqlConnection(ConnectionString.ConnString(False))
+                cn.Open()
+                Using cm As New SqlCommand(Sql, cn)
+                    Using dr As SqlDataReader = Await cm.ExecuteReaderAsync
+                        Do While Await dr.ReadAsync
+                            ' A null pre-auth id counts as 0, so only a positive id marks the tab as
+                            ' pre-authorised.
+                            Dim val As Integer = DbHelpers.IntOrDefault(dr("PreAuthTransactionId"), 0)
+                            Result = (val > 0)
+                        Loop
+                        cm.Dispose()
+                        dr.Close()
+                        cn.Close()
+                        cn.Dispose()
+                    End Using
+                End Using
+            End Using
 
             Return Result
         Catch ex As Exception
