@@ -37,21 +37,23 @@ Partial Public Class OrderEntry
             Dim found As Boolean = False
 
             sql = "Select BarTabId From CreditCardTransactions Where TransactionTypeId = 5 And BarTabId = " & barTabId.ToString
-            Dim cn As New SqlConnection(SettingsHelpers.ConnectionString.ConnString())
-            cn.Open()
-            Dim cmd As New SqlCommand(sql, cn)
-            reader = Await cmd.ExecuteReaderAsync
-            While Await reader.ReadAsync 'go through the rows
-                If reader("BarTabId") > 0 Then
-                    found = True
-                    ' One match is enough.
-                    Exit While
-                End If
-            End While
-            cmd.Dispose()
-            reader.Close()
-            cn.Close()
-            cn.Dispose()
+            Using cn As New SqlConnection(SettingsHelpers.ConnectionString.ConnString())
+                cn.Open()
+                Using cmd As New SqlCommand(sql, cn)
+                    reader = Await cmd.ExecuteReaderAsync
+                    While Await reader.ReadAsync 'go through the rows
+                        If reader("BarTabId") > 0 Then
+                            found = True
+                            ' One match is enough.
+                            Exit While
+                        End If
+                    End While
+                    cmd.Dispose()
+                    reader.Close()
+                    cn.Close()
+                    cn.Dispose()
+                End Using
+            End Using
             Return found
         Catch ex As Exception
             SettingsHelpers.ErrorLog.WriteErrorLog(ex)
