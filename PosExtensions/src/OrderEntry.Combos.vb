@@ -18,37 +18,40 @@ Partial Public Class OrderEntry
             Dim Coms As New List(Of Combo)
 
             strSql = "Select * From Combos Order By Description"
-            Dim cn As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-            cn.Open()
-            Dim cmd As New SqlCommand(DatabaseRoutines.CleanSql(strSql), cn)
-            Dim dr As SqlDataReader = Await cmd.ExecuteReaderAsync
-            Dim Com As Combo
-            While Await dr.ReadAsync
-                Com = New Combo
-                Com.ComboID = IntOrDefault(dr("ComboID"), 0)
-                Com.Description = StringOrDefault(dr("Description"), "COMBO")
-                Com.Disable = BoolOrDefault(dr("Disable"), False)
-                Com.Price = DoubleOrDefault(dr("Price"), 0)
-                Com.Upsize = DoubleOrDefault(dr("Upsize"), 0)
-                ' NULL dates in Expires, TimeOn and TimeOff become the current time rather than
-                ' staying empty.
-                Com.Expires = DateOrDefault(dr("Expires"), Now)
-                Com.TimeOn = DateOrDefault(dr("TimeOn"), Now)
-                ' Keeps only the time of day, so 11:30:00 on any date gives a span of 11:30:00.
-                Com.TimeSpanOn = New TimeSpan(Hour(CDate(dr("TimeOn"))), Minute(CDate(dr("TimeOn"))), Second(CDate(dr("TimeOn"))))
-                Com.TimeOff = DateOrDefault(dr("TimeOff"), Now)
-                Com.TimeSpanOff = New TimeSpan(Hour(CDate(dr("TimeOff"))), Minute(CDate(dr("TimeOff"))), Second(CDate(dr("TimeOff"))))
-                Com.Category1 = IntOrDefault(dr("Category1"), 0)
-                Com.Category2 = IntOrDefault(dr("Category2"), 0)
-                Com.Category3 = IntOrDefault(dr("Category3"), 0)
-                Com.Category4 = IntOrDefault(dr("Category4"), 0)
-                Com.Category5 = IntOrDefault(dr("Category5"), 0)
-                Coms.Add(Com)
-            End While
-            dr.Close()
-            cmd.Dispose()
-            cn.Close()
-            cn.Dispose()
+            Using cn As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+                cn.Open()
+                Using cmd As New SqlCommand(DatabaseRoutines.CleanSql(strSql), cn)
+                    Using dr As SqlDataReader = Await cmd.ExecuteReaderAsync
+                        Dim Com As Combo
+                        While Await dr.ReadAsync
+                            Com = New Combo
+                            Com.ComboID = IntOrDefault(dr("ComboID"), 0)
+                            Com.Description = StringOrDefault(dr("Description"), "COMBO")
+                            Com.Disable = BoolOrDefault(dr("Disable"), False)
+                            Com.Price = DoubleOrDefault(dr("Price"), 0)
+                            Com.Upsize = DoubleOrDefault(dr("Upsize"), 0)
+                            ' NULL dates in Expires, TimeOn and TimeOff become the current time rather than
+                            ' staying empty.
+                            Com.Expires = DateOrDefault(dr("Expires"), Now)
+                            Com.TimeOn = DateOrDefault(dr("TimeOn"), Now)
+                            ' Keeps only the time of day, so 11:30:00 on any date gives a span of 11:30:00.
+                            Com.TimeSpanOn = New TimeSpan(Hour(Com.TimeOn.Value), Minute(Com.TimeOn.Value), Second(Com.TimeOn.Value))
+                            Com.TimeOff = DateOrDefault(dr("TimeOff"), Now)
+                            Com.TimeSpanOff = New TimeSpan(Hour(Com.TimeOff.Value), Minute(Com.TimeOff.Value), Second(Com.TimeOff.Value))
+                            Com.Category1 = IntOrDefault(dr("Category1"), 0)
+                            Com.Category2 = IntOrDefault(dr("Category2"), 0)
+                            Com.Category3 = IntOrDefault(dr("Category3"), 0)
+                            Com.Category4 = IntOrDefault(dr("Category4"), 0)
+                            Com.Category5 = IntOrDefault(dr("Category5"), 0)
+                            Coms.Add(Com)
+                        End While
+                        dr.Close()
+                        cmd.Dispose()
+                        cn.Close()
+                        cn.Dispose()
+                    End Using
+                End Using
+            End Using
 
             Return Coms
 
@@ -102,29 +105,34 @@ Partial Public Class OrderEntry
                 strSql &= .Category4.ToString & ", "
                 strSql &= .Category5.ToString
                 strSql &= ")"
+                strSql &= " Select Cast(SCOPE_IDENTITY() As Int)"
                 Using cnInsert As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
                     Await cnInsert.OpenAsync()
                     Using cmdInsert As New SqlCommand(strSql, cnInsert)
                         ' Left cuts the description to 50 characters to fit the NVarChar(50)
                         ' parameter.
                         cmdInsert.Parameters.Add("@Description", SqlDbType.NVarChar, 50).Value = Left(.Description, 50)
-                        Await cmdInsert.ExecuteNonQueryAsync()
+                        intReturn = IntOrDefault(Await cmdInsert.ExecuteScalarAsync(), 0)
                     End Using
                 End Using
             End With
-            ' The new id is read as the highest ComboID in the table after the insert.
-            strSql = "Select Top 1 ComboID From Combos Order By ComboID Desc "
-            Dim cn As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-            cn.Open()
-            Dim cmd As New SqlCommand(strSql, cn)
-            Dim dr As SqlDataReader = Await cmd.ExecuteReaderAsync
-            While Await dr.ReadAsync
-                intReturn = IntOrDefault(dr("ComboID"), 0)
-            End While
-            cmd.Dispose()
-            dr.Close()
-            cn.Close()
-            cn.Dispose()
+            ' The new id returned by the insert is read back from the table to confirm it.
+            strSql = "Select Top 1 ComboID From Combos Where ComboID = @ComboID"
+            Using cn As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+                cn.Open()
+                Using cmd As New SqlCommand(strSql, cn)
+                    cmd.Parameters.Add("@ComboID", SqlDbType.Int).Value = intReturn
+                    Using dr As SqlDataReader = Await cmd.ExecuteReaderAsync
+                        While Await dr.ReadAsync
+                            intReturn = IntOrDefault(dr("ComboID"), 0)
+                        End While
+                        cmd.Dispose()
+                        dr.Close()
+                        cn.Close()
+                        cn.Dispose()
+                    End Using
+                End Using
+            End Using
             Return intReturn
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
