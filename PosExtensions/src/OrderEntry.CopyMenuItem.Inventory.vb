@@ -26,31 +26,33 @@ Partial Public Class OrderEntry
                 SelectCommand = SelectCommand.Replace("ItemTypeId = 1", "ItemTypeId = 2")
             End If
 
-            Dim oCn As New SqlConnection(SettingsHelpers.ConnectionString.ConnString())
-            oCn.Open()
+            Using oCn As New SqlConnection(SettingsHelpers.ConnectionString.ConnString())
+                oCn.Open()
 
-            Dim oCm As New SqlCommand(SelectCommand, oCn)
-            Dim oRd As SqlDataReader = Await oCm.ExecuteReaderAsync
+                Dim oCm As New SqlCommand(SelectCommand, oCn)
+                Using oRd As SqlDataReader = Await oCm.ExecuteReaderAsync
 
-            While Await oRd.ReadAsync
+                    While Await oRd.ReadAsync
 
-                ' Str always uses a period as the decimal separator and adds a leading space for
-                ' non-negative values, e.g. Str(2.5) gives " 2.5", which fits straight into the
-                ' SQL text.
-                Dim InventoryQuantity As String = Str(oRd.Item("Quantity"))
+                        ' Str always uses a period as the decimal separator and adds a leading space for
+                        ' non-negative values, e.g. Str(2.5) gives " 2.5", which fits straight into the
+                        ' SQL text.
+                        Dim InventoryQuantity As String = Str(oRd.Item("Quantity"))
 
-                Dim InsertCommand As String = "Insert Into InventoryItemAssignments (ItemTypeId, ItemId, Quantity, InventoryId) " & _
-                    "Values (" & If(IsBarMenu, 2, 1).ToString & ", " & NewItemId.ToString & ", " & InventoryQuantity & ", " & oRd.Item("InventoryId").ToString & ")"
+                        Dim InsertCommand As String = "Insert Into InventoryItemAssignments (ItemTypeId, ItemId, Quantity, InventoryId) " & _
+                            "Values (" & If(IsBarMenu, 2, 1).ToString & ", " & NewItemId.ToString & ", " & InventoryQuantity & ", " & oRd.Item("InventoryId").ToString & ")"
 
-                Await mAdo.SqlExecuteAsync(InsertCommand)
+                        Await mAdo.SqlExecuteAsync(InsertCommand)
 
-            End While
+                    End While
 
-            oCm.Dispose()
+                    oCm.Dispose()
 
-            oRd.Close()
-            oCn.Close()
-            oCn.Dispose()
+                    oRd.Close()
+                    oCn.Close()
+                    oCn.Dispose()
+                End Using
+            End Using
 
             ' Also True when the source item has no assignments; nothing is copied then.
             Return True
