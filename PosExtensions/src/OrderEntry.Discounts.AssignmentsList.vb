@@ -21,41 +21,43 @@ Partial Public Class OrderEntry
             ' leading space in the base query keeps this clause separate.
             If discountId > 0 Then _Query += "And DiscountId = @DiscountId"
 
-            Dim conn As New SqlConnection(ConnString(False))
-            conn.Open()
-            Dim command As New SqlCommand(_Query, conn)
-            ' The parameter is added under the same test as the clause, so the query and its
-            ' parameters always match.
-            If discountId > 0 Then command.Parameters.Add("@DiscountId", SqlDbType.Int).Value = discountId
-            Dim dr = Await command.ExecuteReaderAsync
-            While Await dr.ReadAsync
-                Dim ada As New DiscountAssignment
-                With ada
-                    .DiscountAssignmentId = dr("DiscountAssignmentID")
-                    .DiscountId = dr("DiscountId")
-                    .MenuType = dr("MenuType")
-                    .ItemId = dr("ItemId")
-                    .Qty = dr("Qty")
-                    .Mandatory = dr("Mandatory")
-                    .IncludeModifiers = dr("IncludeModifiers")
-                    .ItemType = dr("ItemType")
-                    .Amount = DbHelpers.DoubleOrDefault(dr("Amount"), 0)
+            Using conn As New SqlConnection(ConnString(False))
+                conn.Open()
+                Dim command As New SqlCommand(_Query, conn)
+                ' The parameter is added under the same test as the clause, so the query and its
+                ' parameters always match.
+                If discountId > 0 Then command.Parameters.Add("@DiscountId", SqlDbType.Int).Value = discountId
+                Using dr = Await command.ExecuteReaderAsync
+                    While Await dr.ReadAsync
+                        Dim ada As New DiscountAssignment
+                        With ada
+                            .DiscountAssignmentId = dr("DiscountAssignmentID")
+                            .DiscountId = dr("DiscountId")
+                            .MenuType = dr("MenuType")
+                            .ItemId = dr("ItemId")
+                            .Qty = dr("Qty")
+                            .Mandatory = dr("Mandatory")
+                            .IncludeModifiers = dr("IncludeModifiers")
+                            .ItemType = dr("ItemType")
+                            .Amount = DbHelpers.DoubleOrDefault(dr("Amount"), 0)
 
-                    ' StoreId is read only in call-center mode. Otherwise every assignment gets
-                    ' store 0.
-                    If StartupParameters.IsCallCenter Then
-                        .StoreId = DbHelpers.StringOrDefault(dr("StoreId"), String.Empty)
-                    Else
-                        .StoreId = 0
-                    End If
-                End With
-                AllDiscountAssignments.Add(ada)
-            End While
-            command.Dispose()
-            dr.Close()
-            conn.Close()
-            conn.Dispose()
-            Return AllDiscountAssignments
+                            ' StoreId is read only in call-center mode. Otherwise every assignment gets
+                            ' store 0.
+                            If StartupParameters.IsCallCenter Then
+                                .StoreId = DbHelpers.StringOrDefault(dr("StoreId"), String.Empty)
+                            Else
+                                .StoreId = 0
+                            End If
+                        End With
+                        AllDiscountAssignments.Add(ada)
+                    End While
+                    command.Dispose()
+                    dr.Close()
+                    conn.Close()
+                    conn.Dispose()
+                    Return AllDiscountAssignments
+                End Using
+            End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
             ' On failure callers get Nothing rather than an empty list.
@@ -74,7 +76,7 @@ Partial Public Class OrderEntry
             Dim dr = Await command.ExecuteReaderAsync
             ' With no matching row the result stays 0. With several rows, the last one read wins.
             While Await dr.ReadAsync
-                RequiredChoices = dr("RequiredChoices")
+                RequiredChoices = DbHelpers.IntOrDefault(dr("RequiredChoices"), 0)
             End While
             command.Dispose()
             dr.Close()
@@ -83,9 +85,9 @@ Partial Public Class OrderEntry
             Return RequiredChoices
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
-            ' Nothing converts to 0 for Integer, so a failure looks like a discount needing no
+            ' The error is passed on, so a failure is not taken for a discount needing no
             ' choices.
-            Return Nothing
+            Throw
         End Try
     End Function
 
