@@ -21,7 +21,7 @@ Partial Public Class OrderEntry
 				row.DiscountCalculationAmountDescription = If(row.Calculation = 0, "FIXED " & FormatCurrency(row.Amount), FormatNumber(row.Amount, 0) & " PERCENT OFF")
 				' When start and end give the same short time, no time window is shown, only the
 				' expiry date.
-				row.DiscountExpiresDescription = If(row.StartTime.Value.ToShortTimeString = row.EndTime.Value.ToShortTimeString, "EXPIRES " & row.EndDate.Value.ToShortDateString, Format(row.StartTime, "h:mm tt") & " - " & Format(row.EndTime, "h:mm tt") & " EXPIRES " & row.EndDate.Value.ToShortDateString)
+				row.DiscountExpiresDescription = If(row.StartTime.GetValueOrDefault().ToShortTimeString = row.EndTime.GetValueOrDefault().ToShortTimeString, "EXPIRES " & row.EndDate.Value.ToShortDateString, Format(row.StartTime, "h:mm tt") & " - " & Format(row.EndTime, "h:mm tt") & " EXPIRES " & row.EndDate.Value.ToShortDateString)
 				Dim startTime = Common.DbHelpers.DateOrDefault(row.StartTime, CDate(System.DateTime.MinValue.ToShortTimeString))
 				row.TimeSpanOn = New TimeSpan(Hour(startTime), Minute(startTime), Second(startTime))
 				' Keeps only the short-time text, so seconds kept in TimeSpanOn are dropped here.
