@@ -45,22 +45,25 @@ Partial Public Class OrderEntry
                         SQL = "Select MenuCategoryId, MenuCategoryName From MenuCategories Where MenuTypeId = 2 And Visibility = 2 Order By MenuCategoryName"
                     End If
             End Select
-            Dim cn As New SqlConnection(ConnectionString.ConnString(False))
-            cn.Open()
-            Dim cmd As New SqlCommand(SQL, cn)
-            Dim dr As SqlDataReader = Await cmd.ExecuteReaderAsync
-            While Await dr.ReadAsync
-                ' A null id becomes 0 and a null name becomes "-", so every row still yields a
-                ' pair.
-                Dim Value As Integer = DbHelpers.IntOrDefault(dr(0), 0)
-                Dim Description As String = DbHelpers.StringOrDefault(dr(1), "-")
-                ReturnItem.Add(New DescriptionIntegerValuePair With {.Value = Value, .Description = Description})
-            End While
-            cmd.Dispose()
-            dr.Close()
-            cn.Close()
-            cn.Dispose()
-            Return ReturnItem
+            Using cn As New SqlConnection(ConnectionString.ConnString(False))
+                cn.Open()
+                Using cmd As New SqlCommand(SQL, cn)
+                    Using dr As SqlDataReader = Await cmd.ExecuteReaderAsync
+                        While Await dr.ReadAsync
+                            ' A null id becomes 0 and a null name becomes "-", so every row still yields a
+                            ' pair.
+                            Dim Value As Integer = DbHelpers.IntOrDefault(dr(0), 0)
+                            Dim Description As String = DbHelpers.StringOrDefault(dr(1), "-")
+                            ReturnItem.Add(New DescriptionIntegerValuePair With {.Value = Value, .Description = Description})
+                        End While
+                        cmd.Dispose()
+                        dr.Close()
+                        cn.Close()
+                        cn.Dispose()
+                        Return ReturnItem
+                    End Using
+                End Using
+            End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
             Return Nothing
