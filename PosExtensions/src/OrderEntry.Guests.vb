@@ -10,23 +10,26 @@ Partial Public Class OrderEntry
         Dim toReturn As New List(Of Short)
         Try
             Dim sQuery As String = "SELECT DISTINCT GuestId FROM TicketDetails WHERE TicketDetails.TicketId = @TicketId"
-            Dim myConn As New SqlConnection(ConnectionString.ConnString())
-            myConn.Open()
-            Dim cmd = New SqlCommand(sQuery, myConn)
-            cmd.Parameters.Add("@TicketId", SqlDbType.Int).Value = orderId
-            Dim reader As SqlDataReader = Await cmd.ExecuteReaderAsync()
+            Using myConn As New SqlConnection(ConnectionString.ConnString())
+                myConn.Open()
+                Using cmd = New SqlCommand(sQuery, myConn)
+                    cmd.Parameters.Add("@TicketId", SqlDbType.Int).Value = orderId
+                    Using reader As SqlDataReader = Await cmd.ExecuteReaderAsync()
 
-            While Await reader.ReadAsync()
-                ' A NULL GuestId cannot convert to Short. It throws and goes to the catch.
-                toReturn.Add(reader("GuestId"))
-            End While
+                        While Await reader.ReadAsync()
+                            ' A NULL GuestId cannot convert to Short. It throws and goes to the catch.
+                            toReturn.Add(reader("GuestId"))
+                        End While
 
-            cmd.Dispose()
-            reader.Close()
-            myConn.Close()
-            myConn.Dispose()
+                        cmd.Dispose()
+                        reader.Close()
+                        myConn.Close()
+                        myConn.Dispose()
 
-            Return toReturn
+                        Return toReturn
+                    End Using
+                End Using
+            End Using
 
 
         Catch ex As Exception
