@@ -16,25 +16,26 @@ Partial Public Class OrderEntry
             sQuery += "TicketDetails.ItemTypeId=2 OR TicketDetails.ItemTypeId=3 OR TicketDetails.ItemTypeId=4 OR TicketDetails.ItemTypeId=5 OR "
             sQuery += "TicketDetails.ItemTypeId=7 OR TicketDetails.ItemTypeId=10) AND TicketDetails.TicketId= @TicketId"
 
-            Dim myConn As New SqlConnection(ConnectionString.ConnString())
-            myConn.Open()
+            Using myConn As New SqlConnection(ConnectionString.ConnString())
+                myConn.Open()
 
-            Dim cmd = New SqlCommand(sQuery, myConn)
-            cmd.Parameters.Add("@TicketId", SqlDbType.Int).Value = orderId
-            Dim reader As SqlDataReader = Await cmd.ExecuteReaderAsync()
+                Dim cmd = New SqlCommand(sQuery, myConn)
+                cmd.Parameters.Add("@TicketId", SqlDbType.Int).Value = orderId
+                Dim reader As SqlDataReader = Await cmd.ExecuteReaderAsync()
 
 
-            While Await reader.ReadAsync
-                ' SUM without GROUP BY yields one row, which is NULL when no line matches. The
-                ' count then falls back to 1, not 0.
-                itemCount = If(Not IsDBNullStd(reader("SumOfQuantity")), reader("SumOfQuantity"), 1)
+                While Await reader.ReadAsync
+                    ' SUM without GROUP BY yields one row, which is NULL when no line matches. The
+                    ' count then falls back to 1, not 0.
+                    itemCount = If(Not IsDBNullStd(reader("SumOfQuantity")), reader("SumOfQuantity"), 1)
 
-            End While
+                End While
 
-            cmd.Dispose()
-            reader.Close()
-            myConn.Close()
-            myConn.Dispose()
+                cmd.Dispose()
+                reader.Close()
+                myConn.Close()
+                myConn.Dispose()
+            End Using
 
             Return itemCount
         Catch ex As Exception
