@@ -39,10 +39,10 @@ Partial Public Class OrderEntry
     End Function
 
     Public Shared Async Function BarUpchargeEnabledFromBarMenuItemId(barItemId As Integer, upchargeId As Integer) As Task(Of Boolean)
+        Dim s As SqlConnection = Nothing
         Try
             Dim sd As SqlDataReader
             Dim sc As SqlCommand
-            Dim s As SqlConnection
             Dim temp As String = ""
             Dim hasUpcharge As String = ""
             ' The column name is built from upchargeId, so it must match an existing column:
@@ -70,14 +70,17 @@ Partial Public Class OrderEntry
             ErrorLog.WriteErrorLog(ex, "BarUpchargeEnabledFromBarMenuItemId")
             Return False
 
+        Finally
+            If s IsNot Nothing Then s.Dispose()
+
         End Try
     End Function
 
     Public Shared Async Function BarUpchargeNameFromBarMenuItemId(barItemId As Integer, upchargeId As Integer) As Task(Of String)
+        Dim s As SqlConnection = Nothing
         Try
             Dim sd As SqlDataReader
             Dim sc As SqlCommand
-            Dim s As SqlConnection
             Dim temp As String = ""
             Dim upchargeName As String = ""
             ' Same column rule as the enabled check, with a Desc suffix: upchargeId 3 reads
@@ -102,6 +105,9 @@ Partial Public Class OrderEntry
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex, "BarUpchargeNameFromBarMenuItemId")
             Return ""
+
+        Finally
+            If s IsNot Nothing Then s.Dispose()
 
         End Try
     End Function
