@@ -7,21 +7,24 @@ Partial Public Class OrderEntry
             Dim categoryName As String = String.Empty
             Dim labelText As String = String.Empty
             Dim sql As String = "Select MenuCategoryName From MenuCategories Where MenuCategoryId = @MenuCategoryId"
-            Dim connection As New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-            connection.Open()
-            Dim command As New SqlClient.SqlCommand(sql, connection)
-            command.Parameters.AddWithValue("@MenuCategoryId", menuCategoryId)
-            Dim reader As SqlClient.SqlDataReader = Await command.ExecuteReaderAsync()
-            ' If no row matches, the loop never runs and the empty string is returned; if several
-            ' rows match, the last one read wins.
-            While Await reader.ReadAsync()
-                labelText = Common.DbHelpers.StringOrDefault(reader("MenuCategoryName"), "Empty")
-            End While
-            command.Dispose()
-            reader.Close()
-            connection.Close()
-            connection.Dispose()
-            Return labelText
+            Using connection As New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+                connection.Open()
+                Using command As New SqlClient.SqlCommand(sql, connection)
+                    command.Parameters.AddWithValue("@MenuCategoryId", menuCategoryId)
+                    Using reader As SqlClient.SqlDataReader = Await command.ExecuteReaderAsync()
+                        ' If no row matches, the loop never runs and the empty string is returned; if several
+                        ' rows match, the last one read wins.
+                        While Await reader.ReadAsync()
+                            labelText = Common.DbHelpers.StringOrDefault(reader("MenuCategoryName"), "Empty")
+                        End While
+                        command.Dispose()
+                        reader.Close()
+                        connection.Close()
+                        connection.Dispose()
+                        Return labelText
+                    End Using
+                End Using
+            End Using
         Catch ex As Exception
             ' A failure returns Nothing, unlike the empty string returned when no row matches.
             SettingsHelpers.ErrorLog.WriteErrorLog(ex, "MenuCategoryNameFromId")
