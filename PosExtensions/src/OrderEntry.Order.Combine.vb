@@ -33,46 +33,48 @@ Partial Public Class OrderEntry
                 strSql = strSql.Replace("Void = 0 Order", "Void = 0 And UserId = @userId Order")
             End If
 
-            Dim connection As New SqlConnection(ConnectionString.ConnString(False))
-            connection.Open()
-            Dim commandSql As New SqlCommand(strSql, connection)
-            commandSql.Parameters.AddWithValue("@excludeOrderId", excludeOrderId)
-            commandSql.Parameters.AddWithValue("@userId", userId)
+            Using connection As New SqlConnection(ConnectionString.ConnString(False))
+                connection.Open()
+                Dim commandSql As New SqlCommand(strSql, connection)
+                commandSql.Parameters.AddWithValue("@excludeOrderId", excludeOrderId)
+                commandSql.Parameters.AddWithValue("@userId", userId)
 
-            ' https://docs.microsoft.com/en-us/dotnet/framework/data/adonet/asynchronous-programming
-            ' https://stackoverflow.com/questions/17709758/sqldatareader-read-is-very-slow
-            Dim fetchData As SqlDataReader = Await commandSql.ExecuteReaderAsync()
-            While Await fetchData.ReadAsync
+                ' https://docs.microsoft.com/en-us/dotnet/framework/data/adonet/asynchronous-programming
+                ' https://stackoverflow.com/questions/17709758/sqldatareader-read-is-very-slow
+                Using fetchData As SqlDataReader = Await commandSql.ExecuteReaderAsync()
+                    While Await fetchData.ReadAsync
 
-                Dim orderData As New Ticket()
+                        Dim orderData As New Ticket()
 
-                orderData.TimeDateStamp = DbHelpers.DateOrDefault(fetchData("TimeDateStamp"), Now)
-                orderData.CustomerDetailsId = DbHelpers.IntOrDefault(fetchData("CustomerDetailsId"), 0)
-                orderData.Discount = DbHelpers.DoubleOrDefault(fetchData("Discount"), 0)
-                orderData.OrderId = DbHelpers.IntOrDefault(fetchData("TicketId"), 0)
-                orderData.TerminalId = DbHelpers.IntOrDefault(fetchData("TerminalId"), 1)
-                orderData.Guests = DbHelpers.IntOrDefault(fetchData("Guests"), 1)
-                orderData.SeatingChartId = DbHelpers.IntOrDefault(fetchData("SeatingChartId"), 0)
-                orderData.Subtotal = DbHelpers.DoubleOrDefault(fetchData("Subtotal"), 0)
-                orderData.Tax1 = DbHelpers.DoubleOrDefault(fetchData("Tax1"), 0)
-                orderData.Tax2 = DbHelpers.DoubleOrDefault(fetchData("Tax2"), 0)
-                orderData.Tax3 = DbHelpers.DoubleOrDefault(fetchData("Tax3"), 0)
-                orderData.OrderTypeId = DbHelpers.IntOrDefault(fetchData("OrderTypeId"), 1)
-                orderData.UserId = DbHelpers.IntOrDefault(fetchData("UserId"), 1)
-                orderData.DelayOrder = DbHelpers.BoolOrDefault(fetchData("DelayOrder"), False)
-                orderData.DelayOrderDateTime = DbHelpers.DateOrDefault(fetchData("DelayOrderDateTime"), Now)
-                orderData.CombineIsSelected = False
+                        orderData.TimeDateStamp = DbHelpers.DateOrDefault(fetchData("TimeDateStamp"), Now)
+                        orderData.CustomerDetailsId = DbHelpers.IntOrDefault(fetchData("CustomerDetailsId"), 0)
+                        orderData.Discount = DbHelpers.DoubleOrDefault(fetchData("Discount"), 0)
+                        orderData.OrderId = DbHelpers.IntOrDefault(fetchData("TicketId"), 0)
+                        orderData.TerminalId = DbHelpers.IntOrDefault(fetchData("TerminalId"), 1)
+                        orderData.Guests = DbHelpers.IntOrDefault(fetchData("Guests"), 1)
+                        orderData.SeatingChartId = DbHelpers.IntOrDefault(fetchData("SeatingChartId"), 0)
+                        orderData.Subtotal = DbHelpers.DoubleOrDefault(fetchData("Subtotal"), 0)
+                        orderData.Tax1 = DbHelpers.DoubleOrDefault(fetchData("Tax1"), 0)
+                        orderData.Tax2 = DbHelpers.DoubleOrDefault(fetchData("Tax2"), 0)
+                        orderData.Tax3 = DbHelpers.DoubleOrDefault(fetchData("Tax3"), 0)
+                        orderData.OrderTypeId = DbHelpers.IntOrDefault(fetchData("OrderTypeId"), 1)
+                        orderData.UserId = DbHelpers.IntOrDefault(fetchData("UserId"), 1)
+                        orderData.DelayOrder = DbHelpers.BoolOrDefault(fetchData("DelayOrder"), False)
+                        orderData.DelayOrderDateTime = DbHelpers.DateOrDefault(fetchData("DelayOrderDateTime"), Now)
+                        orderData.CombineIsSelected = False
 
-                orders.Add(orderData)
+                        orders.Add(orderData)
 
-            End While
+                    End While
 
 
-            commandSql.Dispose()
-            fetchData.Close()
+                    commandSql.Dispose()
+                    fetchData.Close()
+                End Using
 
-            connection.Close()
-            connection.Dispose()
+                connection.Close()
+                connection.Dispose()
+            End Using
 
 
 
