@@ -18,21 +18,23 @@ Partial Public Class OrderEntry
 
       sql = "Select StoreId From Tickets Where TicketId = @TicketId"
 
-      Dim conn As New SqlConnection(ConnectionString.ConnString(False))
-      conn.Open()
+      Using conn As New SqlConnection(ConnectionString.ConnString(False))
+        conn.Open()
 
-      Dim cmd As New SqlCommand(sql, conn)
-      cmd.Parameters.AddWithValue("@TicketId", orderId)
-      dr = Await cmd.ExecuteReaderAsync
-      ' If several rows match, the last one read wins.
-      While Await dr.ReadAsync
-        storeId = StringOrDefault(dr("StoreId"), String.Empty)
-      End While
-      cmd.Dispose()
-      dr.Close()
+        Using cmd As New SqlCommand(sql, conn)
+          cmd.Parameters.AddWithValue("@TicketId", orderId)
+          dr = Await cmd.ExecuteReaderAsync
+          ' If several rows match, the last one read wins.
+          While Await dr.ReadAsync
+            storeId = StringOrDefault(dr("StoreId"), String.Empty)
+          End While
+          cmd.Dispose()
+          dr.Close()
 
-      conn.Close()
-      conn.Dispose()
+          conn.Close()
+          conn.Dispose()
+        End Using
+      End Using
 
       Return storeId
 
@@ -54,19 +56,21 @@ Partial Public Class OrderEntry
 
       sql = "Select Distinct GuestId From TicketDetails Where TicketId = " & orderId
 
-      Dim conn As New SqlConnection(ConnectionString.ConnString(False))
-      conn.Open()
+      Using conn As New SqlConnection(ConnectionString.ConnString(False))
+        conn.Open()
 
-      Dim cmd As New SqlCommand(DatabaseRoutines.CleanSql(sql), conn)
-      dr = Await cmd.ExecuteReaderAsync
-      ' Each row is one distinct GuestId, and a NULL GuestId counts as one guest.
-      While Await dr.ReadAsync
-        guestCount += 1
-      End While
-      dr.Close()
+        Using cmd As New SqlCommand(DatabaseRoutines.CleanSql(sql), conn)
+          dr = Await cmd.ExecuteReaderAsync
+          ' Each row is one distinct GuestId, and a NULL GuestId counts as one guest.
+          While Await dr.ReadAsync
+            guestCount += 1
+          End While
+          dr.Close()
 
-      conn.Close()
-      conn.Dispose()
+          conn.Close()
+          conn.Dispose()
+        End Using
+      End Using
 
       Return guestCount
 
