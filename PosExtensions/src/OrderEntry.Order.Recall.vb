@@ -15,21 +15,24 @@ Partial Public Class OrderEntry
         Try
             Dim strSQL = "Select TableCaption From SeatingChartDetails Where SeatingChartId = @SeatingChartId"
 
-            Dim connPos As New SqlConnection(ConnectionString.ConnString(False))
-            connPos.Open()
-            Dim cmdPos As New SqlCommand(strSQL, connPos)
-            cmdPos.Parameters.AddWithValue("@SeatingChartId", seatingChartDetailsId)
-            Dim readerPos As SqlDataReader = Await cmdPos.ExecuteReaderAsync()
-            ' Every matching row overwrites retVal, so the last row's caption wins; no matching
-            ' row leaves "Error".
-            While Await readerPos.ReadAsync
-                ' A NULL caption also yields "Error".
-                retVal = If(Not DbHelpers.IsDBNullStd(readerPos("TableCaption")), readerPos("TableCaption"), "Error")
-            End While
-            cmdPos.Dispose()
-            readerPos.Close()
-            connPos.Close()
-            connPos.Dispose()
+            Using connPos As New SqlConnection(ConnectionString.ConnString(False))
+                connPos.Open()
+                Using cmdPos As New SqlCommand(strSQL, connPos)
+                    cmdPos.Parameters.AddWithValue("@SeatingChartId", seatingChartDetailsId)
+                    Using readerPos As SqlDataReader = Await cmdPos.ExecuteReaderAsync()
+                        ' Every matching row overwrites retVal, so the last row's caption wins; no matching
+                        ' row leaves "Error".
+                        While Await readerPos.ReadAsync
+                            ' A NULL caption also yields "Error".
+                            retVal = If(Not DbHelpers.IsDBNullStd(readerPos("TableCaption")), readerPos("TableCaption"), "Error")
+                        End While
+                        cmdPos.Dispose()
+                        readerPos.Close()
+                        connPos.Close()
+                        connPos.Dispose()
+                    End Using
+                End Using
+            End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
             ' Callers get the same "Error" for a failure, a missing row or a NULL caption.
