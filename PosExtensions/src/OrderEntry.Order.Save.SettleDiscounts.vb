@@ -35,17 +35,21 @@ Partial Public Class OrderEntry
         Dim i = 1
         Try
             Dim sql As String = "Select Top 1 GuestId From TicketDetails Where TicketId = " & orderId & " Order By GuestId Desc"
-            Dim currConn As New SqlConnection(ConnectionString.ConnString(False))
-            currConn.Open()
-            Dim rs = Await (New SqlCommand(DatabaseRoutines.CleanSql(sql), currConn)).ExecuteReaderAsync
-            ' Top 1 with descending order means this loop runs at most once.
-            While Await rs.ReadAsync
-                Dim newGuestId As Integer = DbHelpers.IntOrDefault(rs!GuestId, 1)
-                i = newGuestId
-            End While
-            rs.Close()
-            currConn.Close()
-            currConn.Dispose()
+            Using currConn As New SqlConnection(ConnectionString.ConnString(False))
+                currConn.Open()
+                Using cmd As New SqlCommand(DatabaseRoutines.CleanSql(sql), currConn)
+                    Using rs = Await cmd.ExecuteReaderAsync
+                        ' Top 1 with descending order means this loop runs at most once.
+                        While Await rs.ReadAsync
+                            Dim newGuestId As Integer = DbHelpers.IntOrDefault(rs!GuestId, 1)
+                            i = newGuestId
+                        End While
+                        rs.Close()
+                        currConn.Close()
+                        currConn.Dispose()
+                    End Using
+                End Using
+            End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
             ' An error and an order with no detail lines both yield 1, so callers cannot tell them
