@@ -36,7 +36,7 @@ Partial Public Class OrderEntry
                     sql &= "BarTaxInc3, OrderTypeId, SeatingChartId, Discount, TerminalId, SRMStatus, SplitUserId, DelayOrder, DelayOrderDateTime, "
                     sql &= "OrderStarted, GratuityTypeID, GratuityAmount, DeliveryCharge, SurchargeAmount, LoyaltyCardId, LoyaltyCardBonus, WebOrderId, [Notes], LoyaltyCardTrack"
                     sql &= $"{If(Not SettingsHelpers.StartupParameters.IsCallCenter(), ", CallCenterTicketId) ", ")")}"
-                    sql &= "VALUES(" & myOrder.UserId & "," & myOrder.CustomerDetailsId & ", '" & EscapeSqlText(myOrder.CustomerName) & "', " & Str(myOrder.Subtotal) & "," & order.Guests & "," & Str(myOrder.Tax1) & "," & Str(myOrder.Tax2) & "," & Str(myOrder.Tax3) & "," & Str(myOrder.BarTaxInc1) & "," & Str(myOrder.BarTaxInc2) & "," &
+                    sql &= "VALUES(" & myOrder.UserId & "," & myOrder.CustomerDetailsId.GetValueOrDefault & ", '" & EscapeSqlText(myOrder.CustomerName) & "', " & Str(myOrder.Subtotal) & "," & order.Guests & "," & Str(myOrder.Tax1) & "," & Str(myOrder.Tax2) & "," & Str(myOrder.Tax3) & "," & Str(myOrder.BarTaxInc1) & "," & Str(myOrder.BarTaxInc2) & "," &
                                    Str(myOrder.BarTaxInc3) & "," & myOrder.OrderTypeId & "," & myOrder.SeatingChartId & "," & Str(myOrder.Discount) & "," & myOrder.TerminalId & ", " &
                                    "0, " & Common.DbHelpers.IntOrDefault(myOrder.SplitUserId, 0) & "," & CStr(Math.Abs(If(myOrder.DelayOrder, 1, 0))) & ", " & MiscUtilities.MakeUSDate(myOrder.DelayOrderDateTime.GetValueOrDefault) & ", GetDate(), " &
                                    $"{myOrder.GratuityTypeID.GetValueOrDefault}, {Str(myOrder.GratuityAmount.GetValueOrDefault)}, {Str(myOrder.DeliveryCharge.GetValueOrDefault)}, {Str(myOrder.SurchargeAmount.GetValueOrDefault)}, {myOrder.LoyaltyCard.LoyaltyCardId}, {Str(myOrder.LoyaltyBonusAmount)}, " &
@@ -152,7 +152,7 @@ Partial Public Class OrderEntry
                             sql = sql.Replace(", '" & record.PreptextLanguage2, ", N'" & record.PreptextLanguage2)
                         Else
                             sql = "Update TicketDetails Set GuestId = " & record.GuestId.GetValueOrDefault & ", HoldDateTime = " & MiscUtilities.MakeUSDate(record.HoldDateTime.GetValueOrDefault) & ", RemovedItemReasonId = " & record.RemovedItemReasonId & ", ItemStatusId = " & CStr(ani) & ", Quantity = " & Str(record.Qty)
-                            sql = sql & ", ItemName = N'" & EscapeSqlText(CStr(Strings.Left(record.ItemName, 50))) & "'"
+                            sql = sql & ", ItemName = N'" & EscapeSqlText(CStr(Strings.Left(record.ItemName, 100))) & "'"
                             sql = sql & ", IsSpecialPrice = " & CStr(If(record.IsSpecialPrice.HasValue, Math.Abs(CInt(record.IsSpecialPrice)), 0))
                             sql = sql & ", Deposit = " & record.BottleDeposit & ", Price = " & Str(record.PriceEach)
                             sql = sql & ", LineItemDiscountAmount = " & Str(record.LineItemDiscountAmount) & ", LineItemDiscountValue = " & Str(record.LineItemDiscountValue) & ", LineItemDiscountType = " & record.LineItemDiscountType & ", GuestName = N'" & EscapeSqlText(record.GuestName) & "', " &
@@ -236,7 +236,7 @@ Partial Public Class OrderEntry
                 Else
                     For Each record In orderDetails.ToList
 
-                        Dim ani As Integer = record.ItemStatusID
+                        Dim ani As Integer = record.ItemStatusID.GetValueOrDefault
                         If ani = 0 Then ani = 1
 
                         If record.ItemType = Enums.eItemTypeId.Tip Then
@@ -249,8 +249,8 @@ Partial Public Class OrderEntry
                             sql &= "PreTaxDiscountAmount, PreTaxDiscountType, PreTaxDiscountName, PreTaxDiscountUserId, PreTaxDiscountId, PreTaxDiscountCount)"
                             sql &= "Values (" & newOrderId & ", GetDate(), " & record.GuestId & ", " & Str(record.Qty) & ", N'" & EscapeSqlText(Strings.Left(record.ItemName, 100)) & "', N'" & EscapeSqlText(Strings.Left(record.ItemNameLanguage2, 100)) & "', " & Str(record.PriceEach) & ", " & record.TaxRateId & ", " &
                                    record.ItemType & ", " & record.ItemId & ", " & record.MiscPrinterId & ", " & record.RemovedItemReasonId & ", " & ani & ", " & MiscUtilities.MakeUSDate(record.HoldDateTime.GetValueOrDefault) & ", " & Str(record.InitialQty) & ", " & Str(record.BottleDeposit) & ", '" & EscapeSqlText(record.PrepPrinterString) & "', '" & EscapeSqlText(record.LabelPrinterString) & "', N'" &
-                                   EscapeSqlText(If(Len(record.PrepText) > 0, record.PrepText, record.ItemName)) & "', N'" & EscapeSqlText(If(Len(record.PrepText2) > 0, record.PrepText2, record.ItemName)) & "', " & Str(record.InventoryAdjust) & ", '" & EscapeSqlText(Convert.ToString(record.OrderItemGuid)) & "', 0," & Str(record.LineItemDiscountAmount) & ", " & Str(record.LineItemDiscountValue) & ", " & record.LineItemDiscountType & ", " & Str(record.OriginalPrice) & ", " & If(record.RevenueCenterId, 0) & ", N'" & EscapeSqlText(record.GuestName) & "', N'" &
-                                   DatabaseRoutines.CleanSql(record.ItemNotes) & "', " & CStr(Math.Abs(CInt(record.IsSpecialPrice))) & ", " & record.UserId & ", " & record.CompUserId & ", " & record.LineDiscountUserId & ", " & record.PriceChangeUserId & ", " & record.VoidUserId & ", " &
+                                   EscapeSqlText(If(Len(record.PrepText) > 0, record.PrepText, record.ItemName)) & "', N'" & EscapeSqlText(If(Len(record.PrepText2) > 0, record.PrepText2, record.ItemName)) & "', " & Str(If(record.InventoryAdjust.HasValue, record.InventoryAdjust, 1)) & ", '" & EscapeSqlText(Convert.ToString(record.OrderItemGuid)) & "', 0," & Str(record.LineItemDiscountAmount) & ", " & Str(record.LineItemDiscountValue) & ", " & record.LineItemDiscountType & ", " & Str(If(record.OriginalPrice.HasValue, record.OriginalPrice, record.PriceEach)) & ", " & If(record.RevenueCenterId, 0) & ", N'" & EscapeSqlText(record.GuestName) & "', N'" &
+                                   DatabaseRoutines.CleanSql(record.ItemNotes) & "', " & CStr(If(record.IsSpecialPrice.HasValue, Math.Abs(CInt(record.IsSpecialPrice)), 0)) & ", " & record.UserId & ", " & record.CompUserId & ", " & record.LineDiscountUserId & ", " & record.PriceChangeUserId & ", " & record.VoidUserId & ", " &
                                    Str(FormatNumber(record.PreTaxDiscountAmount, 2, TriState.UseDefault, TriState.UseDefault, TriState.UseDefault)) & ", " & record.PreTaxDiscountType & ", N'" & EscapeSqlText(record.PreTaxDiscountName) & "', " & record.PreTaxDiscountUserId & ", " & record.PreTaxDiscountId & ", " & record.PreTaxDiscountCount.GetValueOrDefault & ")"
                             sql = sql.Replace(", '" & record.ItemName, ", N'" & record.ItemName)
                             sql = sql.Replace(", '" & record.PrepText, ", N'" & record.PrepText)
