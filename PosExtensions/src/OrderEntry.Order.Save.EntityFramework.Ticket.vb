@@ -123,7 +123,7 @@ Partial Public Class OrderEntry
 
                 If isCombineOrder Then
                     For Each tdt As TicketDetail In orderDetails.ToList
-                        Dim itmStatus As Integer = tdt.ItemStatusID
+                        Dim itmStatus As Integer = tdt.ItemStatusID.GetValueOrDefault
                         itmStatus = If(itmStatus = 0, 1, itmStatus)
                         If tdt.ItemType = 10 Then
                             tdt.PreptextLanguage2 = tdt.PrepText
@@ -159,7 +159,7 @@ Partial Public Class OrderEntry
                     For Each tdt As TicketDetail In orderDetails.ToList
                         Dim itmStatus As Integer = tdt.ItemStatusID.GetValueOrDefault
                         itmStatus = If(itmStatus = 0, 1, itmStatus)
-                        If tdt.TicketDetailsId = 0 Then
+                        If tdt.TicketDetailsId = 0 OrElse tdt.ItemType = 10 Then
                             tdt.PreptextLanguage2 = tdt.PrepText
                             If Not Len(tdt.LabelPrinterString) = 5 Then tdt.LabelPrinterString = "00000"
                             mSqlString = "Insert Into TicketDetails (TicketId, TimeDateStamp, GuestId, Quantity, ItemName, ItemNameLanguage2, Price, TaxRateId, "
@@ -181,7 +181,7 @@ Partial Public Class OrderEntry
                             mSqlString &= ", RemovedItemReasonId = " & tdt.RemovedItemReasonId & ", ItemStatusId = " & itmStatus.ToString & ", Quantity = " & Str(tdt.Qty)
                             mSqlString &= ", ItemName = N'" & EscapeSqlLiteral(Left(tdt.ItemName, 50).ToString) & "'"
                             mSqlString &= ", IsSpecialPrice = " & If(tdt.IsSpecialPrice IsNot Nothing, Math.Abs(CInt(tdt.IsSpecialPrice)), 0)
-                            mSqlString &= ", Deposit = " & tdt.BottleDeposit
+                            mSqlString &= ", Deposit = " & Str(tdt.BottleDeposit)
                             mSqlString &= ", Price = " & Str(tdt.PriceEach)
                             mSqlString &= ", LineItemDiscountAmount = " & Str(tdt.LineItemDiscountAmount) & ", LineItemDiscountValue = " & Str(tdt.LineItemDiscountValue) & ", LineItemDiscountType = " & tdt.LineItemDiscountType & ", GuestName = N'" & EscapeSqlLiteral(tdt.GuestName) & "', ItemNotes = N'" & DatabaseRoutines.CleanSql(tdt.ItemNotes) & "', "
                             mSqlString &= "UserId = " & tdt.UserId & ","
