@@ -20,21 +20,24 @@ Partial Public Class OrderEntry
             sql = "Select Top 1 " & "RefundReasonId" & " From RefundReasons " &
                   "Where RefundReason = @RefundReason " &
                   "Order By RefundReasonId Desc "
-            Dim dbConn As New SqlConnection(ConnectionString.ConnString(False))
-            dbConn.Open()
-            Dim dbCmd As New SqlCommand(sql, dbConn)
-            dbCmd.Parameters.AddWithValue("@RefundReason", If(refundReason.RefundReason1, String.Empty))
-            Dim dbRead As SqlDataReader = Await dbCmd.ExecuteReaderAsync
-            ' Top 1 returns at most one row. If no row matches, id stays 0, the same value
-            ' returned on failure.
-            While Await dbRead.ReadAsync
-                id = PosExtensions.Common.DbHelpers.IntOrDefault(dbRead.Item("RefundReasonId"), 0)
-            End While
+            Using dbConn As New SqlConnection(ConnectionString.ConnString(False))
+                dbConn.Open()
+                Using dbCmd As New SqlCommand(sql, dbConn)
+                    dbCmd.Parameters.AddWithValue("@RefundReason", If(refundReason.RefundReason1, String.Empty))
+                    Using dbRead As SqlDataReader = Await dbCmd.ExecuteReaderAsync
+                        ' Top 1 returns at most one row. If no row matches, id stays 0, the same value
+                        ' returned on failure.
+                        While Await dbRead.ReadAsync
+                            id = PosExtensions.Common.DbHelpers.IntOrDefault(dbRead.Item("RefundReasonId"), 0)
+                        End While
 
-            dbCmd.Dispose()
-            dbRead.Close()
-            dbConn.Close()
-            dbConn.Dispose()
+                        dbCmd.Dispose()
+                        dbRead.Close()
+                        dbConn.Close()
+                        dbConn.Dispose()
+                    End Using
+                End Using
+            End Using
             Return id
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex, "InsertRefundReasonAndReturnId")
