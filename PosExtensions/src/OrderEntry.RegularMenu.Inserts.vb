@@ -18,18 +18,22 @@ Partial Public Class OrderEntry
             Dim firstOptionalGroupId As Integer = 0
             Dim dr As SqlDataReader
             Dim query As String = "Select Top 1 OptionalGroupId From OptionalGroups Order By OptionalGroupId Desc"
-            Dim sqlConnection As SqlConnection = New SqlConnection(ConnString(False))
-            sqlConnection.Open()
-            Dim sqlCommand As SqlCommand = New SqlCommand(query, sqlConnection)
-            dr = Await sqlCommand.ExecuteReaderAsync
-            Do While Await dr.ReadAsync
-                firstOptionalGroupId = DbHelpers.IntOrDefault(dr("OptionalGroupId"), 0)
-            Loop
-            sqlCommand.Dispose()
-            dr.Close()
-            sqlConnection.Close()
-            sqlConnection.Dispose()
-            Return firstOptionalGroupId
+            Using sqlConnection As SqlConnection = New SqlConnection(ConnString(False))
+                sqlConnection.Open()
+                Using sqlCommand As SqlCommand = New SqlCommand(query, sqlConnection)
+                    dr = Await sqlCommand.ExecuteReaderAsync
+                    Using dr
+                        Do While Await dr.ReadAsync
+                            firstOptionalGroupId = DbHelpers.IntOrDefault(dr("OptionalGroupId"), 0)
+                        Loop
+                        sqlCommand.Dispose()
+                        dr.Close()
+                        sqlConnection.Close()
+                        sqlConnection.Dispose()
+                        Return firstOptionalGroupId
+                    End Using
+                End Using
+            End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
             ' Nothing for an Integer is 0, so callers see a failure the same way as an empty
@@ -54,7 +58,7 @@ Partial Public Class OrderEntry
                         .RegularItemId = item.RegularItemId,
                         .Price = item.Price.GetValueOrDefault,
                         .PriceByWeightSuffix = item.PriceByWeightSuffix,
-                        .PriceByWeightMultiplier = item.PriceByWeightMultiplier.Value})
+                        .PriceByWeightMultiplier = item.PriceByWeightMultiplier.GetValueOrDefault})
                 Next
             End Using
 
