@@ -63,30 +63,33 @@ Partial Public Class OrderEntry
             ' Sorted by category name, then item name, so entries from one category stay together.
             strSQL += " ORDER BY MenuCategories.MenuCategoryName, RegularMenu.ItemName"
 
-            Dim myConn = New SqlConnection(ConnectionString.ConnString(False))
-            myConn.Open()
-            Dim cmd As SqlCommand
-            Dim reader As SqlDataReader
-            cmd = New SqlCommand(strSQL, myConn)
-            reader = Await cmd.ExecuteReaderAsync
-            While Await reader.ReadAsync
-                modAssignment = New MenuModifierMappingEditorInfo
-                With modAssignment
-                    .MenuCategoryName = StringOrDefault(reader("MenuCategoryName"))
-                    .ItemName = StringOrDefault(reader("ItemName"))
-                    ' Produces text such as "Pizza: Margherita" from the category and item names.
-                    .DisplayName = .MenuCategoryName & ": " & .ItemName
-                    .RegularItemId = IntOrDefault(reader("RegularItemId"))
-                    .MenuOptionalMapID = IntOrDefault(reader("MenuOptionalMapID"))
-                    .Mandatory = BoolOrDefault(reader("Mandatory"))
-                End With
-                allAssignments.Add(modAssignment)
-            End While
-            cmd.Dispose()
-            reader.Close()
-            myConn.Close()
-            myConn.Dispose()
-            Return allAssignments
+            Using myConn = New SqlConnection(ConnectionString.ConnString(False))
+                myConn.Open()
+                Dim cmd As SqlCommand
+                Dim reader As SqlDataReader
+                cmd = New SqlCommand(strSQL, myConn)
+                reader = Await cmd.ExecuteReaderAsync
+                Using reader
+                    While Await reader.ReadAsync
+                        modAssignment = New MenuModifierMappingEditorInfo
+                        With modAssignment
+                            .MenuCategoryName = StringOrDefault(reader("MenuCategoryName"))
+                            .ItemName = StringOrDefault(reader("ItemName"))
+                            ' Produces text such as "Pizza: Margherita" from the category and item names.
+                            .DisplayName = .MenuCategoryName & ": " & .ItemName
+                            .RegularItemId = IntOrDefault(reader("RegularItemId"))
+                            .MenuOptionalMapID = IntOrDefault(reader("MenuOptionalMapID"))
+                            .Mandatory = BoolOrDefault(reader("Mandatory"))
+                        End With
+                        allAssignments.Add(modAssignment)
+                    End While
+                    cmd.Dispose()
+                    reader.Close()
+                End Using
+                myConn.Close()
+                myConn.Dispose()
+                Return allAssignments
+            End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
             ' Failure returns Nothing rather than an empty list, so callers must check for it.
@@ -106,55 +109,58 @@ Partial Public Class OrderEntry
                 strSQL = strSQL.Replace("Where Disable = 0", "Order By OptionalGroupDescription")
             End If
 
-            Dim myConn = New SqlConnection(ConnectionString.ConnString(False))
-            myConn.Open()
-            Dim cmd As SqlCommand
-            Dim reader As SqlDataReader
-            cmd = New SqlCommand(strSQL, myConn)
-            reader = Await cmd.ExecuteReaderAsync
-            While Await reader.ReadAsync
-                modGroup = New OptionalGroup
-                With modGroup
-                    .OptionalGroupId = IntOrDefault(reader("OptionalGroupId"))
-                    ' A missing description becomes "NULL " plus the id, so group 7 reads "NULL
-                    ' 7". Language2 then falls back to that text.
-                    .OptionalGroupDescription = StringOrDefault(reader("OptionalGroupDescription"), "NULL " & .OptionalGroupId.ToString)
-                    .Language2 = StringOrDefault(reader("Language2"), .OptionalGroupDescription)
-                    .Disable = BoolOrDefault(reader("Disable"))
-                    .Exclusive = BoolOrDefault(reader("Exclusive"))
-                    .OptionalLevel1 = IntOrDefault(reader("OptionalLevel1"))
-                    .OptionalLevel2 = IntOrDefault(reader("OptionalLevel2"))
-                    .OptionalLevel3 = IntOrDefault(reader("OptionalLevel3"))
-                    .OptionalLevel4 = IntOrDefault(reader("OptionalLevel4"))
-                    .OptionalLevel5 = IntOrDefault(reader("OptionalLevel5"))
-                    .Markup = DoubleOrDefault(reader("Markup"))
-                    .OptionalType = IntOrDefault(reader("OptionalType"))
-                    .IngredientsIncluded = IntOrDefault(reader("IngredientsIncluded"))
-                    .IngredientsPrefix = StringOrDefault(reader("IngredientsPrefix"))
-                    .MaximumAllowed = DoubleOrDefault(reader("MaximumAllowed"))
-                    .PreventDuplicateModifierLevels = If(BoolOrDefault(reader("PreventDuplicateModifierLevels")), True, False)
-                    .dnBackground = StringOrDefault(reader("dnBackground"), "DarkSlateGray")
-                    .dnForeground = StringOrDefault(reader("dnForeground"), "White")
-                    Dim rowsInt = IntOrDefault(reader("Rows"), 1)
-                    Dim columnsInt = IntOrDefault(reader("Columns"), 1)
-                    ' A stored zero or negative size is clamped to 1 as well as a null one. For
-                    ' example, Rows = 0 and Columns = 4 gives a 1 x 4 grid.
-                    .Rows = If(rowsInt > 0, rowsInt, 1)
-                    .Columns = If(columnsInt > 0, columnsInt, 1)
-                    If StartupParameters.IsCallCenter Then
-                        .StoreId = StringOrDefault(reader("StoreId"))
-                    Else
-                        ' Outside a call center every group is tagged with store 0.
-                        .StoreId = 0
-                    End If
-                End With
-                allGroups.Add(modGroup)
-            End While
-            cmd.Dispose()
-            reader.Close()
-            myConn.Close()
-            myConn.Dispose()
-            Return allGroups
+            Using myConn = New SqlConnection(ConnectionString.ConnString(False))
+                myConn.Open()
+                Dim cmd As SqlCommand
+                Dim reader As SqlDataReader
+                cmd = New SqlCommand(strSQL, myConn)
+                reader = Await cmd.ExecuteReaderAsync
+                Using reader
+                    While Await reader.ReadAsync
+                        modGroup = New OptionalGroup
+                        With modGroup
+                            .OptionalGroupId = IntOrDefault(reader("OptionalGroupId"))
+                            ' A missing description becomes "NULL " plus the id, so group 7 reads "NULL
+                            ' 7". Language2 then falls back to that text.
+                            .OptionalGroupDescription = StringOrDefault(reader("OptionalGroupDescription"), "NULL " & .OptionalGroupId.ToString)
+                            .Language2 = StringOrDefault(reader("Language2"), .OptionalGroupDescription)
+                            .Disable = BoolOrDefault(reader("Disable"))
+                            .Exclusive = BoolOrDefault(reader("Exclusive"))
+                            .OptionalLevel1 = IntOrDefault(reader("OptionalLevel1"))
+                            .OptionalLevel2 = IntOrDefault(reader("OptionalLevel2"))
+                            .OptionalLevel3 = IntOrDefault(reader("OptionalLevel3"))
+                            .OptionalLevel4 = IntOrDefault(reader("OptionalLevel4"))
+                            .OptionalLevel5 = IntOrDefault(reader("OptionalLevel5"))
+                            .Markup = DoubleOrDefault(reader("Markup"))
+                            .OptionalType = IntOrDefault(reader("OptionalType"))
+                            .IngredientsIncluded = IntOrDefault(reader("IngredientsIncluded"))
+                            .IngredientsPrefix = StringOrDefault(reader("IngredientsPrefix"))
+                            .MaximumAllowed = DoubleOrDefault(reader("MaximumAllowed"))
+                            .PreventDuplicateModifierLevels = If(BoolOrDefault(reader("PreventDuplicateModifierLevels")), True, False)
+                            .dnBackground = StringOrDefault(reader("dnBackground"), "DarkSlateGray")
+                            .dnForeground = StringOrDefault(reader("dnForeground"), "White")
+                            Dim rowsInt = IntOrDefault(reader("Rows"), 1)
+                            Dim columnsInt = IntOrDefault(reader("Columns"), 1)
+                            ' A stored zero or negative size is clamped to 1 as well as a null one. For
+                            ' example, Rows = 0 and Columns = 4 gives a 1 x 4 grid.
+                            .Rows = If(rowsInt > 0, rowsInt, 1)
+                            .Columns = If(columnsInt > 0, columnsInt, 1)
+                            If StartupParameters.IsCallCenter Then
+                                .StoreId = StringOrDefault(reader("StoreId"))
+                            Else
+                                ' Outside a call center every group is tagged with store 0.
+                                .StoreId = 0
+                            End If
+                        End With
+                        allGroups.Add(modGroup)
+                    End While
+                    cmd.Dispose()
+                    reader.Close()
+                End Using
+                myConn.Close()
+                myConn.Dispose()
+                Return allGroups
+            End Using
 
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
