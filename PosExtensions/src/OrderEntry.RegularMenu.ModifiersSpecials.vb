@@ -32,65 +32,66 @@ Partial Public Class OrderEntry
             End If
 
             Dim connStr = ConnectionString.ConnString(False)
-            Dim myConnection = New SqlConnection(connStr)
-            myConnection.Open()
-            Dim myCommand = New SqlCommand(mySelectQuery, myConnection)
-            Dim myReader As SqlDataReader = Await myCommand.ExecuteReaderAsync
+            Using myConnection = New SqlConnection(connStr)
+                myConnection.Open()
+                Dim myCommand = New SqlCommand(mySelectQuery, myConnection)
+                Dim myReader As SqlDataReader = Await myCommand.ExecuteReaderAsync
 
-            While Await myReader.ReadAsync()
-                Dim modifierName = Common.DbHelpers.StringOrDefault(myReader("OptionalName"), "MODIFIER")
-                Dim modifierPrepText = Common.DbHelpers.StringOrDefault(myReader("PrepText"), String.Empty)
-                ' Inside the initializer .OptionalName is the value already assigned, so ItemName
-                ' and a blank PrepText both fall back to the name, or to "MODIFIER" when the name
-                ' is blank.
-                Dim myOptional = New _Optional With {
-                    .OptionalId = Common.DbHelpers.IntOrDefault(myReader("OptionalId"), 0),
-                    .RevenueCenterId = Common.DbHelpers.IntOrDefault(myReader("RevenueCenterId"), 0),
-                    .OptionalGroupId = Common.DbHelpers.IntOrDefault(myReader("OptionalGroupId"), 0),
-                    .OptionalName = If(modifierName.Length > 0, modifierName, "MODIFIER"),
-                    .ItemName = .OptionalName,
-                    .Language2 = Common.DbHelpers.StringOrDefault(myReader("Language2"), String.Empty),
-                    .PrepText = If(modifierPrepText.Length > 0, modifierPrepText, .OptionalName),
-                    .Visibility = Common.DbHelpers.IntOrDefault(myReader("Visibility"), 2),
-                    .OptionalType = Common.DbHelpers.IntOrDefault(myReader("OptionalType"), 0),
-                    .ButtonPosition = Common.DbHelpers.IntOrDefault(myReader("ButtonPosition"), 0),
-                    .StoreOnly = Common.DbHelpers.BoolOrDefault(myReader("StoreOnly"), False),
-                    .WebOnly = Common.DbHelpers.BoolOrDefault(myReader("WebOnly"), False),
-                    .Price = Common.DbHelpers.DoubleOrDefault(myReader("Price"), 0)
-                    }
-                ' These lines read myOptional.Price and so must follow the initializer. A missing
-                ' level takes the base price, e.g. Price 2.50 with PriceLevel3 null gives
-                ' PriceLevel3 2.50.
-                myOptional.PriceLevel1 = Common.DbHelpers.DoubleOrDefault(myReader("PriceLevel1"), myOptional.Price.GetValueOrDefault())
-                myOptional.PriceLevel2 = Common.DbHelpers.DoubleOrDefault(myReader("PriceLevel2"), myOptional.Price.GetValueOrDefault())
-                myOptional.PriceLevel3 = Common.DbHelpers.DoubleOrDefault(myReader("PriceLevel3"), myOptional.Price.GetValueOrDefault())
-                myOptional.PriceLevel4 = Common.DbHelpers.DoubleOrDefault(myReader("PriceLevel4"), myOptional.Price.GetValueOrDefault())
-                myOptional.PriceLevel5 = Common.DbHelpers.DoubleOrDefault(myReader("PriceLevel5"), myOptional.Price.GetValueOrDefault())
-                myOptional.ButtonImageId = Common.DbHelpers.IntOrDefault(myReader("ButtonImageId"), 0)
-                myOptional.RecipeImageId = Common.DbHelpers.IntOrDefault(myReader("RecipeImageId"), 0)
-                myOptional.dnButtonBackground = Common.DbHelpers.StringOrDefault(myReader("dnButtonBackground"), "DarkSlateGray")
-                myOptional.dnButtonImagePathFill = Common.DbHelpers.StringOrDefault(myReader("dnButtonImagePathFill"), "White")
-                myOptional.dnButtonForeground = Common.DbHelpers.StringOrDefault(myReader("dnButtonForeground"), "White")
-                myOptional.dnImageType = Common.DbHelpers.IntOrDefault(myReader("dnImageType"), 0)
-                myOptional.dnImagePathId = Common.DbHelpers.IntOrDefault(myReader("dnImagePathId"), 0)
-                myOptional.ERPID = Common.DbHelpers.StringOrDefault(myReader("ERPID"), String.Empty)
-                myOptional.VectorImage = Common.DbHelpers.StringOrDefault(myReader("VectorImage"), String.Empty)
-                myOptional.BitmapImage = Common.DbHelpers.IsByteNullOrEmpty(myReader("BitmapImage"), Nothing)
-                ' Guid.Parse throws on text that is not a GUID, so one unreadable RowGuid sends
-                ' the whole call to the Catch block and no list is returned.
-                myOptional.RowGuid = System.Guid.Parse(Common.DbHelpers.StringOrDefault(myReader("RowGuid"), String.Empty))
-                ' Outside call-center mode StoreId is not read and is always an empty string.
-                If StartupParameters.IsCallCenter() Then myOptional.StoreId = Common.DbHelpers.StringOrDefault(myReader("StoreId"), String.Empty) Else myOptional.StoreId = ""
-                lstOptionals.Add(myOptional)
-            End While
+                While Await myReader.ReadAsync()
+                    Dim modifierName = Common.DbHelpers.StringOrDefault(myReader("OptionalName"), "MODIFIER")
+                    Dim modifierPrepText = Common.DbHelpers.StringOrDefault(myReader("PrepText"), String.Empty)
+                    ' Inside the initializer .OptionalName is the value already assigned, so ItemName
+                    ' and a blank PrepText both fall back to the name, or to "MODIFIER" when the name
+                    ' is blank.
+                    Dim myOptional = New _Optional With {
+                        .OptionalId = Common.DbHelpers.IntOrDefault(myReader("OptionalId"), 0),
+                        .RevenueCenterId = Common.DbHelpers.IntOrDefault(myReader("RevenueCenterId"), 0),
+                        .OptionalGroupId = Common.DbHelpers.IntOrDefault(myReader("OptionalGroupId"), 0),
+                        .OptionalName = If(modifierName.Length > 0, modifierName, "MODIFIER"),
+                        .ItemName = .OptionalName,
+                        .Language2 = Common.DbHelpers.StringOrDefault(myReader("Language2"), String.Empty),
+                        .PrepText = If(modifierPrepText.Length > 0, modifierPrepText, .OptionalName),
+                        .Visibility = Common.DbHelpers.IntOrDefault(myReader("Visibility"), 2),
+                        .OptionalType = Common.DbHelpers.IntOrDefault(myReader("OptionalType"), 0),
+                        .ButtonPosition = Common.DbHelpers.IntOrDefault(myReader("ButtonPosition"), 0),
+                        .StoreOnly = Common.DbHelpers.BoolOrDefault(myReader("StoreOnly"), False),
+                        .WebOnly = Common.DbHelpers.BoolOrDefault(myReader("WebOnly"), False),
+                        .Price = Common.DbHelpers.DoubleOrDefault(myReader("Price"), 0)
+                        }
+                    ' These lines read myOptional.Price and so must follow the initializer. A missing
+                    ' level takes the base price, e.g. Price 2.50 with PriceLevel3 null gives
+                    ' PriceLevel3 2.50.
+                    myOptional.PriceLevel1 = Common.DbHelpers.DoubleOrDefault(myReader("PriceLevel1"), myOptional.Price.GetValueOrDefault())
+                    myOptional.PriceLevel2 = Common.DbHelpers.DoubleOrDefault(myReader("PriceLevel2"), myOptional.Price.GetValueOrDefault())
+                    myOptional.PriceLevel3 = Common.DbHelpers.DoubleOrDefault(myReader("PriceLevel3"), myOptional.Price.GetValueOrDefault())
+                    myOptional.PriceLevel4 = Common.DbHelpers.DoubleOrDefault(myReader("PriceLevel4"), myOptional.Price.GetValueOrDefault())
+                    myOptional.PriceLevel5 = Common.DbHelpers.DoubleOrDefault(myReader("PriceLevel5"), myOptional.Price.GetValueOrDefault())
+                    myOptional.ButtonImageId = Common.DbHelpers.IntOrDefault(myReader("ButtonImageId"), 0)
+                    myOptional.RecipeImageId = Common.DbHelpers.IntOrDefault(myReader("RecipeImageId"), 0)
+                    myOptional.dnButtonBackground = Common.DbHelpers.StringOrDefault(myReader("dnButtonBackground"), "DarkSlateGray")
+                    myOptional.dnButtonImagePathFill = Common.DbHelpers.StringOrDefault(myReader("dnButtonImagePathFill"), "White")
+                    myOptional.dnButtonForeground = Common.DbHelpers.StringOrDefault(myReader("dnButtonForeground"), "White")
+                    myOptional.dnImageType = Common.DbHelpers.IntOrDefault(myReader("dnImageType"), 0)
+                    myOptional.dnImagePathId = Common.DbHelpers.IntOrDefault(myReader("dnImagePathId"), 0)
+                    myOptional.ERPID = Common.DbHelpers.StringOrDefault(myReader("ERPID"), String.Empty)
+                    myOptional.VectorImage = Common.DbHelpers.StringOrDefault(myReader("VectorImage"), String.Empty)
+                    myOptional.BitmapImage = Common.DbHelpers.IsByteNullOrEmpty(myReader("BitmapImage"), Nothing)
+                    ' Guid.Parse throws on text that is not a GUID, so one unreadable RowGuid sends
+                    ' the whole call to the Catch block and no list is returned.
+                    myOptional.RowGuid = System.Guid.Parse(Common.DbHelpers.StringOrDefault(myReader("RowGuid"), String.Empty))
+                    ' Outside call-center mode StoreId is not read and is always an empty string.
+                    If StartupParameters.IsCallCenter() Then myOptional.StoreId = Common.DbHelpers.StringOrDefault(myReader("StoreId"), String.Empty) Else myOptional.StoreId = ""
+                    lstOptionals.Add(myOptional)
+                End While
 
-            myCommand.Dispose()
-            myReader.Close()
+                myCommand.Dispose()
+                myReader.Close()
 
-            myConnection.Close()
+                myConnection.Close()
 
-            myConnection.Dispose()
-            Return lstOptionals
+                myConnection.Dispose()
+                Return lstOptionals
+            End Using
 
         Catch ex As Exception
             ' The caller gets Nothing, not an empty list, so it must check for Nothing before
@@ -116,45 +117,46 @@ Partial Public Class OrderEntry
                 mySelectQuery = mySelectQuery.Replace(" Where Disable = 0", String.Empty)
             End If
             Dim connStr = ConnectionString.ConnString(False)
-            Dim myConnection = New SqlConnection(connStr)
-            myConnection.Open()
-            Dim myCommand = New SqlCommand(mySelectQuery, myConnection)
-            Dim myReader As SqlDataReader = Await myCommand.ExecuteReaderAsync
+            Using myConnection = New SqlConnection(connStr)
+                myConnection.Open()
+                Dim myCommand = New SqlCommand(mySelectQuery, myConnection)
+                Dim myReader As SqlDataReader = Await myCommand.ExecuteReaderAsync
 
-            While Await myReader.ReadAsync()
-                ' Only the hour, minute and second of StartTime and EndTime are kept. A null time
-                ' falls back to the default Date, i.e. midnight, giving a TimeSpan of 00:00:00.
-                ' For example, 14:30:00 gives TimeSpanOn 14:30:00 and, under en-US culture,
-                ' StartTime "2:30 PM". CInt on a null SpecialPriceId throws, which ends the read
-                ' in the Catch block.
-                Dim mySpecial = New RegularMenuSpecial With {
-                    .SpecialPriceId = CInt(myReader("SpecialPriceId")),
-                    .RegularItemId = myReader("RegularItemId"),
-                    .TimeSpanOn = New TimeSpan(Microsoft.VisualBasic.DateAndTime.Hour(CDate(Common.DbHelpers.DateOrDefault(myReader("StartTime"), CDate(Nothing).ToShortTimeString))), Microsoft.VisualBasic.DateAndTime.Minute(CDate(Common.DbHelpers.DateOrDefault(myReader("StartTime"), CDate(Nothing).ToShortTimeString))), Microsoft.VisualBasic.DateAndTime.Second(CDate(Common.DbHelpers.DateOrDefault(myReader("StartTime"), CDate(Nothing).ToShortTimeString)))),
-                    .StartTime = CDate(Common.DbHelpers.DateOrDefault(myReader("StartTime"), CDate(Nothing).ToShortTimeString)).ToShortTimeString,
-                    .TimeSpanOff = New TimeSpan(Microsoft.VisualBasic.DateAndTime.Hour(CDate(Common.DbHelpers.DateOrDefault(myReader("EndTime"), CDate(Nothing).ToShortTimeString))), Microsoft.VisualBasic.DateAndTime.Minute(CDate(Common.DbHelpers.DateOrDefault(myReader("EndTime"), CDate(Nothing).ToShortTimeString))), Microsoft.VisualBasic.DateAndTime.Second(CDate(Common.DbHelpers.DateOrDefault(myReader("EndTime"), CDate(Nothing).ToShortTimeString)))),
-                    .EndTime = CDate(Common.DbHelpers.DateOrDefault(myReader("EndTime"), CDate(Nothing).ToShortTimeString)).ToShortTimeString,
-                    .DayOfWeek = Common.DbHelpers.IntOrDefault(myReader("DayOfWeek"), 0),
-                    .PriceMethod = Common.DbHelpers.IntOrDefault(myReader("PriceMethod"), 0),
-                    .Price = Common.DbHelpers.DoubleOrDefault(myReader("Price"), 0),
-                    .ApplyDiscountOptionals = myReader("ApplyDiscountOptionals"),
-                    .Disable = myReader("Disable"),
-                    .SpecialType = Common.DbHelpers.IntOrDefault(myReader("SpecialType"), 0),
-                    .MenuCategoryId = Common.DbHelpers.IntOrDefault(myReader("MenuCategoryId"), 0)
-                }
-                ' Outside call-center mode StoreId is not read and is set to 0.
-                If StartupParameters.IsCallCenter() Then mySpecial.StoreId = Common.DbHelpers.StringOrDefault(myReader("StoreId"), String.Empty) Else mySpecial.StoreId = 0
-                lstSpecials.Add(mySpecial)
-            End While
+                While Await myReader.ReadAsync()
+                    ' Only the hour, minute and second of StartTime and EndTime are kept. A null time
+                    ' falls back to the default Date, i.e. midnight, giving a TimeSpan of 00:00:00.
+                    ' For example, 14:30:00 gives TimeSpanOn 14:30:00 and, under en-US culture,
+                    ' StartTime "2:30 PM". CInt on a null SpecialPriceId throws, which ends the read
+                    ' in the Catch block.
+                    Dim mySpecial = New RegularMenuSpecial With {
+                        .SpecialPriceId = CInt(myReader("SpecialPriceId")),
+                        .RegularItemId = myReader("RegularItemId"),
+                        .TimeSpanOn = New TimeSpan(Microsoft.VisualBasic.DateAndTime.Hour(CDate(Common.DbHelpers.DateOrDefault(myReader("StartTime"), CDate(Nothing).ToShortTimeString))), Microsoft.VisualBasic.DateAndTime.Minute(CDate(Common.DbHelpers.DateOrDefault(myReader("StartTime"), CDate(Nothing).ToShortTimeString))), Microsoft.VisualBasic.DateAndTime.Second(CDate(Common.DbHelpers.DateOrDefault(myReader("StartTime"), CDate(Nothing).ToShortTimeString)))),
+                        .StartTime = CDate(Common.DbHelpers.DateOrDefault(myReader("StartTime"), CDate(Nothing).ToShortTimeString)).ToShortTimeString,
+                        .TimeSpanOff = New TimeSpan(Microsoft.VisualBasic.DateAndTime.Hour(CDate(Common.DbHelpers.DateOrDefault(myReader("EndTime"), CDate(Nothing).ToShortTimeString))), Microsoft.VisualBasic.DateAndTime.Minute(CDate(Common.DbHelpers.DateOrDefault(myReader("EndTime"), CDate(Nothing).ToShortTimeString))), Microsoft.VisualBasic.DateAndTime.Second(CDate(Common.DbHelpers.DateOrDefault(myReader("EndTime"), CDate(Nothing).ToShortTimeString)))),
+                        .EndTime = CDate(Common.DbHelpers.DateOrDefault(myReader("EndTime"), CDate(Nothing).ToShortTimeString)).ToShortTimeString,
+                        .DayOfWeek = Common.DbHelpers.IntOrDefault(myReader("DayOfWeek"), 0),
+                        .PriceMethod = Common.DbHelpers.IntOrDefault(myReader("PriceMethod"), 0),
+                        .Price = Common.DbHelpers.DoubleOrDefault(myReader("Price"), 0),
+                        .ApplyDiscountOptionals = myReader("ApplyDiscountOptionals"),
+                        .Disable = myReader("Disable"),
+                        .SpecialType = Common.DbHelpers.IntOrDefault(myReader("SpecialType"), 0),
+                        .MenuCategoryId = Common.DbHelpers.IntOrDefault(myReader("MenuCategoryId"), 0)
+                    }
+                    ' Outside call-center mode StoreId is not read and is set to 0.
+                    If StartupParameters.IsCallCenter() Then mySpecial.StoreId = Common.DbHelpers.StringOrDefault(myReader("StoreId"), String.Empty) Else mySpecial.StoreId = 0
+                    lstSpecials.Add(mySpecial)
+                End While
 
-            myCommand.Dispose()
-            myReader.Close()
+                myCommand.Dispose()
+                myReader.Close()
 
-            myConnection.Close()
+                myConnection.Close()
 
-            myConnection.Dispose()
+                myConnection.Dispose()
 
-            Return lstSpecials
+                Return lstSpecials
+            End Using
 
         Catch ex As Exception
             Call WriteErrorLog(ex, "RegularMenuSpecialsList")
