@@ -107,7 +107,7 @@ Partial Public Class OrderEntry
                 Await InventoryHelpers.ReturnItemsToInventory(orderItem.TicketDetailsId, True, orderItem.TicketId.Value)
                 For Each modifier As TicketDetail In orderItem.Modifiers
                     modifier.OrderItemGuid = newGuid
-                    orderItem.TicketDetailsId = 0
+                    modifier.TicketDetailsId = 0
                     modifier.InventoryAddedQty = 0
                     Await InventoryHelpers.ReturnItemsToInventory(modifier.TicketDetailsId, True, orderItem.TicketId.Value)
                 Next
