@@ -21,18 +21,21 @@ Partial Public Class OrderEntry
             ' The new id is looked up by reason text, newest first. If several rows share the
             ' text, the highest id is returned.
             sSql = "Select Top 1 RemovedItemReasonId From RemovedItemReasons Where RemovedItemReason = '" & DatabaseRoutines.CleanSql(RemovedItemReason.RemovedItemReason1) & "' Order By RemovedItemReasonId Desc "
-            Dim oConn As New SqlConnection(ConnectionString.ConnString(False))
-            oConn.Open()
-            Dim oComm As New SqlCommand(sSql, oConn)
-            Dim oData As SqlDataReader = Await oComm.ExecuteReaderAsync
-            ' At most one row comes back. nIdItem stays 0 when nothing matches.
-            Do While Await oData.ReadAsync
-                nIdItem = PosExtensions.Common.DbHelpers.IntOrDefault(oData.Item("RemovedItemReasonId"))
-            Loop
-            oComm.Dispose()
-            oData.Close()
-            oConn.Close()
-            oConn.Dispose()
+            Using oConn As New SqlConnection(ConnectionString.ConnString(False))
+                oConn.Open()
+                Using oComm As New SqlCommand(sSql, oConn)
+                    Using oData As SqlDataReader = Await oComm.ExecuteReaderAsync
+                        ' At most one row comes back. nIdItem stays 0 when nothing matches.
+                        Do While Await oData.ReadAsync
+                            nIdItem = PosExtensions.Common.DbHelpers.IntOrDefault(oData.Item("RemovedItemReasonId"))
+                        Loop
+                        oComm.Dispose()
+                        oData.Close()
+                        oConn.Close()
+                        oConn.Dispose()
+                    End Using
+                End Using
+            End Using
             Return nIdItem
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
@@ -61,35 +64,37 @@ Partial Public Class OrderEntry
                 If IsBackOffice Then sSql = sSql.Replace(" And (Disabled = 0)", String.Empty)
             End If
             Dim oReader As SqlDataReader
-            Dim oConn As New SqlConnection(ConnectionString.ConnString(False))
-            oConn.Open()
-            Dim oComm As New SqlCommand(sSql, oConn)
-            ' A Nothing StoreId is sent as an empty string, not DBNull.
-            oComm.Parameters.AddWithValue("@StoreId", If(StoreId, String.Empty))
-            oReader = Await oComm.ExecuteReaderAsync
-            Do While Await oReader.ReadAsync
-                ' Rows with a null reason text are skipped.
-                If Not PosExtensions.Common.DbHelpers.IsDBNullStd(oReader("RemovedItemReason")) Then
-                    Dim oReason As New LormeTia.RemovedItemReason
-                    With oReason
-                        .RemovedItemReasonId = oReader("RemovedItemReasonId")
-                        .ButtonPosition = oReader("ButtonPosition")
-                        .RemovedItemReason1 = oReader("RemovedItemReason")
-                        ' Always False, even for disabled rows returned to back office.
-                        .Disabled = False
-                        If StartupParameters.IsCallCenter Then
-                            .StoreId = PosExtensions.Common.DbHelpers.StringOrDefault(oReader("StoreId"))
-                        Else
-                            .StoreId = 0
+            Using oConn As New SqlConnection(ConnectionString.ConnString(False))
+                oConn.Open()
+                Using oComm As New SqlCommand(sSql, oConn)
+                    ' A Nothing StoreId is sent as an empty string, not DBNull.
+                    oComm.Parameters.AddWithValue("@StoreId", If(StoreId, String.Empty))
+                    oReader = Await oComm.ExecuteReaderAsync
+                    Do While Await oReader.ReadAsync
+                        ' Rows with a null reason text are skipped.
+                        If Not PosExtensions.Common.DbHelpers.IsDBNullStd(oReader("RemovedItemReason")) Then
+                            Dim oReason As New LormeTia.RemovedItemReason
+                            With oReason
+                                .RemovedItemReasonId = oReader("RemovedItemReasonId")
+                                .ButtonPosition = oReader("ButtonPosition")
+                                .RemovedItemReason1 = oReader("RemovedItemReason")
+                                ' Read from the row, so disabled rows returned to back office keep their state.
+                                .Disabled = Not PosExtensions.Common.DbHelpers.IsDBNullStd(oReader("Disabled")) AndAlso CBool(oReader("Disabled"))
+                                If StartupParameters.IsCallCenter Then
+                                    .StoreId = PosExtensions.Common.DbHelpers.StringOrDefault(oReader("StoreId"))
+                                Else
+                                    .StoreId = 0
+                                End If
+                            End With
+                            lstReasons.Add(oReason)
                         End If
-                    End With
-                    lstReasons.Add(oReason)
-                End If
-            Loop
-            oComm.Dispose()
-            oReader.Close()
-            oConn.Close()
-            oConn.Dispose()
+                    Loop
+                    oComm.Dispose()
+                    oReader.Close()
+                    oConn.Close()
+                    oConn.Dispose()
+                End Using
+            End Using
             Return lstReasons
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
