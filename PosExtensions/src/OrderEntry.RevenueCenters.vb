@@ -21,24 +21,27 @@ Partial Public Class OrderEntry
             End If
 
             Dim myReader As SqlDataReader
-            Dim localConn As New SqlConnection(ConnectionString.ConnString(False))
-            localConn.Open()
-            Dim cmd6 As New SqlCommand(sql, localConn)
-            ' The parameter is added in both modes; the query without @StoreId ignores it. A
-            ' Nothing storeId becomes an empty string, so call-center mode then matches only rows
-            ' whose StoreId is ''.
-            cmd6.Parameters.AddWithValue("@StoreId", If(storeId, String.Empty))
-            myReader = Await cmd6.ExecuteReaderAsync()
-            While Await myReader.ReadAsync()
-                Dim revObj As New RevenueCenter
-                revObj.RevenueCenterId = IntOrDefault(myReader("RevenueCenterId"), 0)
-                revObj.RevenueCenter1 = StringOrDefault(myReader("RevenueCenter"), 1)
-                revObjList.Add(revObj)
-            End While
-            cmd6.Dispose()
-            myReader.Close()
-            localConn.Close()
-            localConn.Dispose()
+            Using localConn As New SqlConnection(ConnectionString.ConnString(False))
+                localConn.Open()
+                Dim cmd6 As New SqlCommand(sql, localConn)
+                ' The parameter is added in both modes; the query without @StoreId ignores it. A
+                ' Nothing storeId becomes an empty string, so call-center mode then matches only rows
+                ' whose StoreId is ''.
+                cmd6.Parameters.AddWithValue("@StoreId", If(storeId, String.Empty))
+                myReader = Await cmd6.ExecuteReaderAsync()
+                Using myReader
+                    While Await myReader.ReadAsync()
+                        Dim revObj As New RevenueCenter
+                        revObj.RevenueCenterId = IntOrDefault(myReader("RevenueCenterId"), 0)
+                        revObj.RevenueCenter1 = StringOrDefault(myReader("RevenueCenter"), 1)
+                        revObjList.Add(revObj)
+                    End While
+                    cmd6.Dispose()
+                    myReader.Close()
+                    localConn.Close()
+                    localConn.Dispose()
+                End Using
+            End Using
             Return revObjList
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
@@ -60,18 +63,21 @@ Partial Public Class OrderEntry
             ' names the newest row wins. Returns 0 if no row matches.
             sql = "Select Top 1 RevenueCenterId From RevenueCenters Where RevenueCenter = @RevenueCenter Order By RevenueCenterId Desc "
             Dim myReader As SqlDataReader
-            Dim localConn As New SqlConnection(ConnectionString.ConnString(False))
-            localConn.Open()
-            Dim cmd6 As New SqlCommand(sql, localConn)
-            cmd6.Parameters.AddWithValue("@RevenueCenter", If(RevenueCenter.RevenueCenter1, String.Empty))
-            myReader = Await cmd6.ExecuteReaderAsync()
-            Do While Await myReader.ReadAsync()
-                id = IntOrDefault(myReader("RevenueCenterId"), 0)
-            Loop
-            cmd6.Dispose()
-            myReader.Close()
-            localConn.Close()
-            localConn.Dispose()
+            Using localConn As New SqlConnection(ConnectionString.ConnString(False))
+                localConn.Open()
+                Dim cmd6 As New SqlCommand(sql, localConn)
+                cmd6.Parameters.AddWithValue("@RevenueCenter", If(RevenueCenter.RevenueCenter1, String.Empty))
+                myReader = Await cmd6.ExecuteReaderAsync()
+                Using myReader
+                    Do While Await myReader.ReadAsync()
+                        id = IntOrDefault(myReader("RevenueCenterId"), 0)
+                    Loop
+                    cmd6.Dispose()
+                    myReader.Close()
+                    localConn.Close()
+                    localConn.Dispose()
+                End Using
+            End Using
             Return id
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
