@@ -30,44 +30,47 @@ Partial Public Class OrderEntry
         Try
             Dim list As New List(Of Tax)
             Dim sql As String = "Select * From Taxes"
-            Dim cn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
-            cn.Open()
-            Dim cmd As New SqlClient.SqlCommand(sql, cn)
-            Dim dr = Await cmd.ExecuteReaderAsync
-            Do While Await dr.ReadAsync()
-                Dim taxItem As New Tax
-                With taxItem
-                    .TaxRateId = dr("TaxRateId")
-                    .Enabled = dr("Enabled")
-                    .TaxName = dr("TaxName")
-                    .ShortName = dr("ShortName")
-                    .Tax1Alias = dr("Tax1Alias")
-                    .Tax1Abb = dr("Tax1Abb")
-                    .Tax1Value = dr("Tax1Value")
-                    .Tax1Minimum = dr("Tax1Minimum")
-                    .Tax2Alias = dr("Tax2Alias")
-                    .Tax2Abb = dr("Tax2Abb")
-                    .Tax2Value = dr("Tax2Value")
-                    .Tax2Minimum = dr("Tax2Minimum")
-                    .Tax3Alias = dr("Tax3Alias")
-                    .Tax3Abb = dr("Tax3Abb")
-                    .Tax3Value = dr("Tax3Value")
-                    .Tax3Minimum = dr("Tax3Minimum")
-                    ' StoreId is read from the row only for call centers; otherwise it is always
-                    ' 0.
-                    If StartupParameters.IsCallCenter() Then
-                        .StoreId = DbHelpers.StringOrDefault(dr("StoreId"), String.Empty)
-                    Else
-                        .StoreId = 0
-                    End If
-                End With
-                list.Add(taxItem)
-            Loop
-            cmd.Dispose()
-            dr.Close()
-            cn.Close()
-            cn.Dispose()
-            Return list
+            Using cn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
+                cn.Open()
+                Using cmd As New SqlClient.SqlCommand(sql, cn)
+                    Using dr = Await cmd.ExecuteReaderAsync
+                        Do While Await dr.ReadAsync()
+                            Dim taxItem As New Tax
+                            With taxItem
+                                .TaxRateId = dr("TaxRateId")
+                                .Enabled = dr("Enabled")
+                                .TaxName = dr("TaxName")
+                                .ShortName = dr("ShortName")
+                                .Tax1Alias = dr("Tax1Alias")
+                                .Tax1Abb = dr("Tax1Abb")
+                                .Tax1Value = dr("Tax1Value")
+                                .Tax1Minimum = dr("Tax1Minimum")
+                                .Tax2Alias = dr("Tax2Alias")
+                                .Tax2Abb = dr("Tax2Abb")
+                                .Tax2Value = dr("Tax2Value")
+                                .Tax2Minimum = dr("Tax2Minimum")
+                                .Tax3Alias = dr("Tax3Alias")
+                                .Tax3Abb = dr("Tax3Abb")
+                                .Tax3Value = dr("Tax3Value")
+                                .Tax3Minimum = dr("Tax3Minimum")
+                                ' StoreId is read from the row only for call centers; otherwise it is always
+                                ' 0.
+                                If StartupParameters.IsCallCenter() Then
+                                    .StoreId = DbHelpers.StringOrDefault(dr("StoreId"), String.Empty)
+                                Else
+                                    .StoreId = 0
+                                End If
+                            End With
+                            list.Add(taxItem)
+                        Loop
+                        cmd.Dispose()
+                        dr.Close()
+                        cn.Close()
+                        cn.Dispose()
+                        Return list
+                    End Using
+                End Using
+            End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
             Return Nothing
