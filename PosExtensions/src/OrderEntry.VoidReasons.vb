@@ -31,42 +31,44 @@ Partial Public Class OrderEntry
             If IncludeHidden = True Then
                 sql = "Select * From VoidReasons"
             End If
-            Dim Conn As New SqlConnection(ConnectionString.ConnString(False))
-            Conn.Open()
-            Dim Cmd As New SqlCommand(sql, Conn)
-            ' Only the call-center query names @StoreId. A null StoreId is sent as an empty
-            ' string.
-            If sql.Contains("@StoreId") Then Cmd.Parameters.AddWithValue("@StoreId", If(StoreId, String.Empty))
-            Dim rdr As SqlDataReader = Await Cmd.ExecuteReaderAsync()
+            Using Conn As New SqlConnection(ConnectionString.ConnString(False))
+                Conn.Open()
+                Dim Cmd As New SqlCommand(sql, Conn)
+                ' Only the call-center query names @StoreId. A null StoreId is sent as an empty
+                ' string.
+                If sql.Contains("@StoreId") Then Cmd.Parameters.AddWithValue("@StoreId", If(StoreId, String.Empty))
+                Using rdr As SqlDataReader = Await Cmd.ExecuteReaderAsync()
 
-            Dim reason As LormeTia.VoidReason
-            While Await rdr.ReadAsync
+                    Dim reason As LormeTia.VoidReason
+                    While Await rdr.ReadAsync
 
-                reason = New LormeTia.VoidReason
+                        reason = New LormeTia.VoidReason
 
-                ' Null columns fall back to defaults: id 0, button position 1, text "-", and not
-                ' disabled.
-                reason.VoidReasonId = DbHelpers.IntOrDefault(
-                    rdr("VoidReasonId"), 0)
+                        ' Null columns fall back to defaults: id 0, button position 1, text "-", and not
+                        ' disabled.
+                        reason.VoidReasonId = DbHelpers.IntOrDefault(
+                            rdr("VoidReasonId"), 0)
 
-                reason.ButtonPosition = DbHelpers.IntOrDefault(
-                    rdr("ButtonPosition"), 1)
+                        reason.ButtonPosition = DbHelpers.IntOrDefault(
+                            rdr("ButtonPosition"), 1)
 
-                reason.VoidReason1 = DbHelpers.StringOrDefault(
-                    rdr("VoidReason"), "-")
+                        reason.VoidReason1 = DbHelpers.StringOrDefault(
+                            rdr("VoidReason"), "-")
 
-                reason.Disabled = DbHelpers.BoolOrDefault(
-                    rdr("Disabled"), False)
+                        reason.Disabled = DbHelpers.BoolOrDefault(
+                            rdr("Disabled"), False)
 
 
-                reasons.Add(reason)
+                        reasons.Add(reason)
 
-            End While
+                    End While
 
-            Cmd.Dispose()
-            rdr.Close()
-            Conn.Close()
-            Conn.Dispose()
+                    Cmd.Dispose()
+                    rdr.Close()
+                    Conn.Close()
+                    Conn.Dispose()
+                End Using
+            End Using
 
 
             Return reasons
@@ -113,25 +115,27 @@ Partial Public Class OrderEntry
                   "Order By VoidReasonId Desc "
 
 
-            Dim Conn1 As New SqlConnection(ConnectionString.ConnString(False))
-            Conn1.Open()
-            Dim Cmd1 As New SqlCommand(sql, Conn1)
-            Cmd1.Parameters.AddWithValue("@VoidReason", If(voidReason.VoidReason1, String.Empty))
+            Using Conn1 As New SqlConnection(ConnectionString.ConnString(False))
+                Conn1.Open()
+                Dim Cmd1 As New SqlCommand(sql, Conn1)
+                Cmd1.Parameters.AddWithValue("@VoidReason", If(voidReason.VoidReason1, String.Empty))
 
-            Dim rdr As SqlDataReader = Await Cmd1.ExecuteReaderAsync()
+                Using rdr As SqlDataReader = Await Cmd1.ExecuteReaderAsync()
 
-            While Await rdr.ReadAsync
+                    While Await rdr.ReadAsync
 
-                VoidReasonId = DbHelpers.IntOrDefault(
-                    rdr("VoidReasonId"), 0)
+                        VoidReasonId = DbHelpers.IntOrDefault(
+                            rdr("VoidReasonId"), 0)
 
 
-            End While
+                    End While
 
-            Cmd1.Dispose()
-            rdr.Close()
-            Conn1.Close()
-            Conn1.Dispose()
+                    Cmd1.Dispose()
+                    rdr.Close()
+                    Conn1.Close()
+                    Conn1.Dispose()
+                End Using
+            End Using
 
             Return VoidReasonId
 
