@@ -9,6 +9,9 @@ Public Module OrderFunctions
     ''' 50.00 - (29.00 + 10.00) = 11.00. Any error returns 0, the same value as a fully paid ticket.
     ''' </summary>
     Public Async Function GetTicketBalance(orderId As Integer, vatTax As Boolean) As Task(Of Double)
+        Dim cn As SqlConnection = Nothing
+        Dim cmd As SqlCommand = Nothing
+        Dim dr As SqlDataReader = Nothing
         Try
             Dim sSQL As String = String.Empty
             Dim dTotal As Double = 0.0
@@ -18,12 +21,12 @@ Public Module OrderFunctions
             ' Only the transaction types listed here count toward the amount paid.
             sSQL &= "(TransactionTypeId<=10 Or TransactionTypeId=18 Or TransactionTypeId=13 Or TransactionTypeId=14 Or TransactionTypeId>19)"
 
-            Dim cn As New SqlConnection(SettingsHelpers.ConnectionString.ConnString)
+            cn = New SqlConnection(SettingsHelpers.ConnectionString.ConnString)
             cn.Open()
 
-            Dim cmd As New SqlCommand(sSQL, cn)
+            cmd = New SqlCommand(sSQL, cn)
             cmd.Parameters.AddWithValue("@TicketId", orderId)
-            Dim dr As SqlDataReader = Await cmd.ExecuteReaderAsync()
+            dr = Await cmd.ExecuteReaderAsync()
             While Await dr.ReadAsync
                 ' Card fees are subtracted so that only Amount plus CashDiscount, less fees,
                 ' reduces the balance.
@@ -67,6 +70,10 @@ Public Module OrderFunctions
             Call SettingsHelpers.ErrorLog.WriteErrorLog(ex, "GetTicketBalance")
 
             Return 0.0
+        Finally
+            If dr IsNot Nothing Then dr.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
     End Function
 
@@ -75,9 +82,9 @@ Public Module OrderFunctions
             Dim sSQL As String = String.Empty
             Dim dTaxTotal As Double = 0.0
 
-            ' The sum includes Subtotal as well as the tax columns. A NULL in any column makes the
+            ' The sum covers the tax columns only. A NULL in any column makes the
             ' whole sum NULL, the assignment below then throws, and 0 is returned.
-            sSQL = "Select Subtotal+Tax1+Tax2+Tax3+BarTaxInc1+BarTaxInc2+BarTaxInc3 As TotalTax From Tickets Where TicketId = @TicketId"
+            sSQL = "Select Tax1+Tax2+Tax3+BarTaxInc1+BarTaxInc2+BarTaxInc3 As TotalTax From Tickets Where TicketId = @TicketId"
 
             Dim cn As New SqlConnection(SettingsHelpers.ConnectionString.ConnString)
             cn.Open()
