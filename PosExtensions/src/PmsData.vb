@@ -36,18 +36,19 @@ Public Class PmsData
             ' Reads back the highest RoomChargeId for this user and terminal, which is expected to
             ' be the row just inserted.
             sqlString = "Select Top 1 RoomChargeId From RoomCharges Where UserId = " & userId.ToString & " And TerminalId = " & posStationId.ToString & " Order By RoomChargeId Desc"
-            Dim connection As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-            connection.Open()
-            Dim cmd2 As New SqlCommand(sqlString, connection)
-            Dim myReader2 As SqlDataReader = Await cmd2.ExecuteReaderAsync
-            ' If no row matches, the loop never runs and 0 is returned.
-            While Await myReader2.ReadAsync
-                RoomChargeId = Convert.ToInt32(myReader2.Item("RoomChargeId"))
-            End While
-            cmd2.Dispose() 'clean up
-            myReader2.Close()
-            connection.Close()
-            connection.Dispose() 'clean up
+            Using connection As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+                connection.Open()
+                Dim cmd2 As New SqlCommand(sqlString, connection)
+                Dim myReader2 As SqlDataReader = Await cmd2.ExecuteReaderAsync
+                ' If no row matches, the loop never runs and 0 is returned.
+                While Await myReader2.ReadAsync
+                    RoomChargeId = Convert.ToInt32(myReader2.Item("RoomChargeId"))
+                End While
+                cmd2.Dispose() 'clean up
+                myReader2.Close()
+                connection.Close()
+                connection.Dispose() 'clean up
+            End Using
             Return RoomChargeId
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
