@@ -50,21 +50,23 @@ Public Class PmsSignatureSlip
             If roomChargeId <> 0 Then
                 Dim sql As String = "Select * From RoomCharges Where RoomChargeId = @RoomChargeId"
                 Dim rdr As SqlClient.SqlDataReader
-                Dim locCn As New SqlClient.SqlConnection(ConnString(False))
-                locCn.Open()
-                Dim locCmd As New SqlClient.SqlCommand(sql, locCn)
-                locCmd.Parameters.AddWithValue("@RoomChargeId", roomChargeId)
-                ' If no row matches, Text stays empty and an empty string is returned.
-                rdr = Await locCmd.ExecuteReaderAsync
-                Do While (Await rdr.ReadAsync())
-                    ' The server is taken from the user on the charge's order, and the cashier is
-                    ' the user stored on the charge.
-                    Text = Await FormatRoomChargeSignatureSlip(Convert.ToInt32(rdr("RoomChargeId")), Convert.ToInt32(rdr("TicketId")), Await Utilities.MiscUtilities.UserIdFromOrderId(Convert.ToInt32(rdr("TicketId"))), Convert.ToInt32(rdr("UserId")), Convert.ToString(rdr("Folio")), Convert.ToString(rdr("RoomNum")), Convert.ToDateTime(rdr("TimeDateStamp")), Convert.ToDouble(rdr("TxAmount")), Convert.ToDouble(rdr("GratuityAmount")))
-                Loop
-                locCmd.Dispose()
-                rdr.Close()
-                locCn.Close()
-                locCn.Dispose()
+                Using locCn As New SqlClient.SqlConnection(ConnString(False))
+                    locCn.Open()
+                    Using locCmd As New SqlClient.SqlCommand(sql, locCn)
+                        locCmd.Parameters.AddWithValue("@RoomChargeId", roomChargeId)
+                        ' If no row matches, Text stays empty and an empty string is returned.
+                        rdr = Await locCmd.ExecuteReaderAsync
+                        Do While (Await rdr.ReadAsync())
+                            ' The server is taken from the user on the charge's order, and the cashier is
+                            ' the user stored on the charge.
+                            Text = Await FormatRoomChargeSignatureSlip(Convert.ToInt32(rdr("RoomChargeId")), Convert.ToInt32(rdr("TicketId")), Await Utilities.MiscUtilities.UserIdFromOrderId(Convert.ToInt32(rdr("TicketId"))), Convert.ToInt32(rdr("UserId")), Convert.ToString(rdr("Folio")), Convert.ToString(rdr("RoomNum")), Convert.ToDateTime(rdr("TimeDateStamp")), Convert.ToDouble(rdr("TxAmount")), Convert.ToDouble(rdr("GratuityAmount")))
+                        Loop
+                        locCmd.Dispose()
+                        rdr.Close()
+                        locCn.Close()
+                        locCn.Dispose()
+                    End Using
+                End Using
             Else
                 Text = Await FormatRoomChargeSignatureSlip(roomChargeId, orderId, serverId, cashierId, folio, roomNum, Now, amount, gratuity)
             End If
@@ -136,9 +138,9 @@ Public Class PmsSignatureSlip
                 workStr = workStr & vbNewLine & CenterRcptLine(locStr2)
             End If
             If Len(Trim(locFmtString)) > 0 Then
-                ' No newline is added here. This text follows the line feed that ends the first
-                ' disclaimer when that one is printed.
-                workStr = workStr & CenterRcptLine(locFmtString)
+                ' A newline is added here only when the first disclaimer is not printed. Otherwise
+                ' this text follows the line feed that ends the first disclaimer.
+                workStr = workStr & If(Len(Trim(locStr2)) > 0, "", vbNewLine) & CenterRcptLine(locFmtString)
             End If
             '
             workstr2 = workStr
