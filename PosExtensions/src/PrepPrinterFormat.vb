@@ -197,7 +197,7 @@ Public Class PrepPrinterFormat
     Public Shared Function PrintRemoteTicketAlert(ByVal strHeaderLine As String, ByVal printerId As Integer, ByVal prnt As PrepPrinterSettings) As String
         Try
             Dim strBlock As String = String.Empty
-            If ReceiptPrinter.PrepPrinterMode(printerId) = LormeTia.Enums.ePrinterMode.ModeChar Then
+            If ReceiptPrinter.PrepPrinterMode(printerId) = LormeTia.Enums.ePrinterMode.ModePage Then
                 strBlock = strBlock & ChrW(27) & "a" & ChrW(1)
                 strBlock = strBlock & ChrW(27) & "r" & ChrW(1)
                 strBlock = strBlock & ChrW(27) & "!" & ChrW(PrepPrinterHeaderFooterFontSize(printerId, True, prnt))
