@@ -28,7 +28,8 @@ Public Class PriceRulesHelpers
             Using dbContext = New AppDBContext
                 ' With no stored rule, a disabled rule with Id 0 for this item is returned
                 ' instead.
-                Dim result = Await dbContext.PriceRules.Where(Function(x) x.ItemId = itemId AndAlso x.ItemTypeId = itemTypeId).DefaultIfEmpty(New PriceRule With {.ItemId = itemId, .ItemTypeId = itemTypeId, .IsEnabled = False}).FirstOrDefaultAsync()
+                Dim result = Await dbContext.PriceRules.Where(Function(x) x.ItemId = itemId AndAlso x.ItemTypeId = itemTypeId).FirstOrDefaultAsync()
+                If result Is Nothing Then result = New PriceRule With {.ItemId = itemId, .ItemTypeId = itemTypeId, .IsEnabled = False}
                 Return result
             End Using
         Catch ex As Exception
