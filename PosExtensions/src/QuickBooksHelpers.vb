@@ -9,6 +9,7 @@ Imports SettingsHelpers
 Public Class QuickBooksHelpers
     Public Shared Async Function GetItemSalesTotal(itemTypeId As Integer, dtStartBusinessDay As Date,
                                                    dtEndBusinessDay As Date, includeArchivedOrders As Boolean) As Task(Of Double)
+        Dim cn As SqlConnection = Nothing
         Try
             Dim dSalesTotal As Double = 0.0
 
@@ -32,7 +33,7 @@ Public Class QuickBooksHelpers
             If includeArchivedOrders Then strSql = Replace(strSql, "Tickets.Archived <> 0 And ", "")
             strSql = DatabaseRoutines.CleanSql(strSql)
 
-            Dim cn As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+            cn = New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
             cn.Open()
             Dim cmd As New SqlCommand(strSql, cn)
 
@@ -54,6 +55,7 @@ Public Class QuickBooksHelpers
 
             Return dSalesTotal
         Catch ex As Exception
+            If cn IsNot Nothing Then cn.Close()
             ErrorLog.WriteErrorLog(ex, "GetItemSalesTotal")
             Return 0.0
         End Try
@@ -69,6 +71,7 @@ Public Class QuickBooksHelpers
     ''' <returns>Double, the sales tax total</returns>
     Public Shared Async Function GetSalesTaxTotal(lSalesTaxId As Integer, dtStartBusinessDay As Date,
                                                   dtEndBusinessDay As Date, includeArchivedOrders As Boolean) As Task(Of Double)
+        Dim cn As SqlConnection = Nothing
         Try
             Dim dSalesTaxTotal As Double = 0.0
 
@@ -88,7 +91,7 @@ Public Class QuickBooksHelpers
             If includeArchivedOrders Then strSql = Replace(strSql, "Tickets.Archived <> 0 And ", "")
             strSql = DatabaseRoutines.CleanSql(strSql)
 
-            Dim cn As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+            cn = New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
             cn.Open()
 
             Dim cmd As New SqlCommand(strSql, cn)
@@ -110,6 +113,7 @@ Public Class QuickBooksHelpers
 
             Return dSalesTaxTotal
         Catch ex As Exception
+            If cn IsNot Nothing Then cn.Close()
             ErrorLog.WriteErrorLog(ex, "GetSalesTaxTotal")
             Return 0.0
         End Try
@@ -206,9 +210,9 @@ Public Class QuickBooksHelpers
             Dim dSalesTotal As Double = 0.0
 
             Dim strSql As String       'holds the sql query
-            ' No date range or archive filter applies. Each row overwrites the result, so the
-            ' value comes from the first column of the last row read; no rows gives 0.0.
-            strSql = "Select * from TicketDetails Where ItemTypeId = " & lItemTypeId
+            ' No date range or archive filter applies. Sum returns one row, which is DBNull when
+            ' no row matches and gives 0.0.
+            strSql = "Select Sum(Convert(Float,[Quantity])*Convert(Float,[Price])) As TotalSales from TicketDetails Where ItemTypeId = " & lItemTypeId
             strSql = DatabaseRoutines.CleanSql(strSql)
 
             Dim cn As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
@@ -243,7 +247,7 @@ Public Class QuickBooksHelpers
 
             Dim strSql As String       'holds the sql query
             ' Same query and reading as GetMenuCategorySalesTotal.
-            strSql = "Select * from TicketDetails Where ItemTypeId = " & lItemTypeId
+            strSql = "Select Sum(Convert(Float,[Quantity])*Convert(Float,[Price])) As TotalSales from TicketDetails Where ItemTypeId = " & lItemTypeId
             strSql = DatabaseRoutines.CleanSql(strSql)
 
             Dim cn As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
@@ -412,12 +416,13 @@ Public Class QuickBooksHelpers
     End Function
 
     Public Shared Async Function QbGetWelsanexTaxNameValue(taxGroupId As Integer) As Task(Of String)
+        Dim cn As SqlConnection = Nothing
         Try
             ' With no Taxes row at TaxRateId = 1 the loop never runs, and an empty string is
             ' returned rather than the fallback name.
             Dim nameValue = ""
 
-            Dim cn As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+            cn = New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
             cn.Open()
 
             ' Column names are built from taxGroupId, e.g. 3 reads Tax3Alias and Tax3Value. A
@@ -438,6 +443,7 @@ Public Class QuickBooksHelpers
 
             Return nameValue
         Catch ex As Exception
+            If cn IsNot Nothing Then cn.Close()
             ErrorLog.WriteErrorLog(ex, "QbGetWelsanexTaxNameValue")
             Return "Sales Tax Group " & taxGroupId
         End Try
@@ -486,16 +492,15 @@ Public Class QuickBooksHelpers
                 Else
                     middle = ""
                 End If
-                ' Trim only strips the ends, so a missing middle name leaves two spaces inside:
-                ' "Ann", "", "Lee" gives "Ann  Lee". Columns 4 to 6 are read by position and must
-                ' stay in the Select order. ShiftStart and ShiftEnd keep only the date, so the
-                ' shift times are lost.
+                ' Doubled spaces left by a missing middle name are collapsed: "Ann", "", "Lee"
+                ' gives "Ann Lee". Columns 4 to 6 are read by position and must stay in the
+                ' Select order. ShiftStart and ShiftEnd keep both the date and the time.
                 timeSheets.Add(New QbTimeSheet With
                     {
-                    .FullName = Trim(first & " " & middle & " " & last),
+                    .FullName = Trim(Replace(first & " " & middle & " " & last, "  ", " ")),
                     .PermissionName = rdr(4),
-                    .ShiftStart = CDate(rdr(5)).ToLongDateString,
-                    .ShiftEnd = CDate(rdr(6)).ToLongDateString
+                    .ShiftStart = CDate(rdr(5)),
+                    .ShiftEnd = CDate(rdr(6))
                     })
             Loop
             rdr.Close()
@@ -510,6 +515,7 @@ Public Class QuickBooksHelpers
     End Function
 
     Public Shared Async Function QbUpdateLogList(recordCount As Integer, statusCode As Integer) As Task(Of IEnumerable(Of QBUpdateLog))
+        Dim cn As SqlConnection = Nothing
         Try
             Dim updateLogList As New List(Of QBUpdateLog)
             Dim strSql As String
@@ -526,7 +532,7 @@ Public Class QuickBooksHelpers
             End Select
             strSql &= "Order By QBUpdateLogId Desc"
 
-            Dim cn As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+            cn = New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
             cn.Open()
 
             Dim cmd As New SqlCommand(strSql, cn)
@@ -548,6 +554,7 @@ Public Class QuickBooksHelpers
             cn.Close()
             Return updateLogList
         Catch ex As Exception
+            If cn IsNot Nothing Then cn.Close()
             ErrorLog.WriteErrorLog(ex, "QbUpdateLogList")
             Return New List(Of QBUpdateLog)
         End Try
