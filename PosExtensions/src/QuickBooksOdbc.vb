@@ -132,14 +132,27 @@ Public Class QuickBooksOdbc
                 If existingItem Is Nothing Then
                     db.InventoryItems.Add(inventoryitem)
                 Else
-                    ' Modified state writes every column of the new object. For an existing item
-                    ' this includes the zeroed quantities and reset counts set above.
+                    ' Only the columns taken from QuickBooks are marked modified. Quantities, costs,
+                    ' counts and other stored data of the existing item are kept.
                     inventoryitem.InventoryId = existingItem.InventoryId
                     ' The context can't track two entities with the same key, so the loaded row is
                     ' detached before the replacement is attached.
                     db.Entry(existingItem).State = EntityState.Detached
                     db.InventoryItems.Attach(inventoryitem)
-                    db.Entry(inventoryitem).State = EntityState.Modified
+                    Dim entry = db.Entry(inventoryitem)
+                    entry.Property(Function(x) x.ItemName).IsModified = True
+                    entry.Property(Function(x) x.InventoryCategoryId).IsModified = True
+                    entry.Property(Function(x) x.AisleId).IsModified = True
+                    entry.Property(Function(x) x.RetailAisleId).IsModified = True
+                    entry.Property(Function(x) x.SupplierId).IsModified = True
+                    entry.Property(Function(x) x.SecondarySupplierId).IsModified = True
+                    entry.Property(Function(x) x.InventoryUnitId).IsModified = True
+                    entry.Property(Function(x) x.UnitSKU).IsModified = True
+                    entry.Property(Function(x) x.PackSKU).IsModified = True
+                    entry.Property(Function(x) x.CaseSKU).IsModified = True
+                    entry.Property(Function(x) x.ReorderLevel).IsModified = True
+                    entry.Property(Function(x) x.MaximumQuantity).IsModified = True
+                    entry.Property(Function(x) x.TimeDateStamp).IsModified = True
 
                 End If
 
