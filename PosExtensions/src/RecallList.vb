@@ -97,9 +97,9 @@ Public Class RecallList
                 If isUberEats Then Qry &= " And (Len(UberEatsOrderId) > 0 And CheckIn = 0) "
 
                 If orderAscending Then
-                    Qry &= If(delayedOrdersOnly, " Order By DelayOrderDateTime Desc", " Order By TicketId Desc")
-                Else
                     Qry &= If(delayedOrdersOnly, " Order By DelayOrderDateTime Asc", " Order By TicketId Asc")
+                Else
+                    Qry &= If(delayedOrdersOnly, " Order By DelayOrderDateTime Desc", " Order By TicketId Desc")
                 End If
 
                 ' This rewrite must run after the Order By clause is appended, and it depends on
@@ -119,99 +119,100 @@ Public Class RecallList
             End If
 
             Dim conString As String = SettingsHelpers.ConnectionString.ConnString(False)
-            Dim sqlConnection1 As New System.Data.SqlClient.SqlConnection(conString)
-            sqlConnection1.Open()
-            Dim reader As SqlDataReader
-            Dim command As SqlCommand = New SqlCommand(Qry, sqlConnection1)
-            ' All three parameters are always added. SQL Server ignores the ones the built query
-            ' does not reference.
-            command.Parameters.AddWithValue("@UserId", userId)
-            command.Parameters.AddWithValue("@OrderTypeId", orderTypesFilterCommandIndex)
-            command.Parameters.AddWithValue("@TicketId", orderId)
-            reader = Await command.ExecuteReaderAsync
-            Dim order As OrderRecallList
-            Do While Await reader.ReadAsync()
-                order = New OrderRecallList With {.Keywords = String.Empty}
+            Using sqlConnection1 As New System.Data.SqlClient.SqlConnection(conString)
+                sqlConnection1.Open()
+                Dim reader As SqlDataReader
+                Dim command As SqlCommand = New SqlCommand(Qry, sqlConnection1)
+                ' All three parameters are always added. SQL Server ignores the ones the built query
+                ' does not reference.
+                command.Parameters.AddWithValue("@UserId", userId)
+                command.Parameters.AddWithValue("@OrderTypeId", orderTypesFilterCommandIndex)
+                command.Parameters.AddWithValue("@TicketId", orderId)
+                reader = Await command.ExecuteReaderAsync
+                Dim order As OrderRecallList
+                Do While Await reader.ReadAsync()
+                    order = New OrderRecallList With {.Keywords = String.Empty}
 
-                With order
-                    .OrderTypeId = PosExtensions.Common.DbHelpers.IntOrDefault(reader("OrderTypeId"), 0)
-                    .OrderId = PosExtensions.Common.DbHelpers.IntOrDefault(reader("TicketId"), 0)
-                    .WebOrderId = PosExtensions.Common.DbHelpers.IntOrDefault(reader("WebOrderId"), 0)
-                    .CallCenterTicketId = PosExtensions.Common.DbHelpers.IntOrDefault(reader("CallCenterTicketId"), 0)
-                    .BarTabId = PosExtensions.Common.DbHelpers.IntOrDefault(reader("BarTabId"), 0)
-                    .UserId = PosExtensions.Common.DbHelpers.IntOrDefault(reader("UserId"), 0)
-                    .SplitMethod = PosExtensions.Common.DbHelpers.IntOrDefault(reader("Split"), 0)
-                    .DelayOrder = PosExtensions.Common.DbHelpers.BoolOrDefault(reader("DelayOrder"), False)
-                    .Void = PosExtensions.Common.DbHelpers.BoolOrDefault(reader("Void"), False)
-                    'If Settled orders start to display the Void button must disabled and the Reactivate button must be visible
-                    .VoidVisible = Not order.Void
-                    .Settled = PosExtensions.Common.DbHelpers.BoolOrDefault(reader("Settled"), False)
-                    .IsCheckedIn = PosExtensions.Common.DbHelpers.BoolOrDefault(reader("CheckIn"), False)
-                    .Archived = PosExtensions.Common.DbHelpers.BoolOrDefault(reader("Archived"), False)
-                    .DrawerReset = PosExtensions.Common.DbHelpers.BoolOrDefault(reader("DrawerReset"), False)
-                    .CustomerDetailsId = PosExtensions.Common.DbHelpers.IntOrDefault(reader("CustomerDetailsId"), 0)
-                    .SeatingChartId = PosExtensions.Common.DbHelpers.IntOrDefault(reader("SeatingChartId"), 0)
-                    ' A null start time or time stamp shows as the current time rather than
-                    ' failing the row.
-                    .OrderStarted = PosExtensions.Common.DbHelpers.DateOrDefault(reader("OrderStarted"), Now)
-                    .TimeDateStamp = PosExtensions.Common.DbHelpers.DateOrDefault(reader("TimeDateStamp"), Now)
-                    .DeliveryStatus = PosExtensions.Common.DbHelpers.IntOrDefault(reader("DeliveryStatus"), 0)
-                    .IsDeliveryInProgress = .DeliveryStatus <> 0
-                    .UberEatsOrderId = PosExtensions.Common.DbHelpers.StringOrDefault(reader("UberEatsOrderId"), "")
+                    With order
+                        .OrderTypeId = PosExtensions.Common.DbHelpers.IntOrDefault(reader("OrderTypeId"), 0)
+                        .OrderId = PosExtensions.Common.DbHelpers.IntOrDefault(reader("TicketId"), 0)
+                        .WebOrderId = PosExtensions.Common.DbHelpers.IntOrDefault(reader("WebOrderId"), 0)
+                        .CallCenterTicketId = PosExtensions.Common.DbHelpers.IntOrDefault(reader("CallCenterTicketId"), 0)
+                        .BarTabId = PosExtensions.Common.DbHelpers.IntOrDefault(reader("BarTabId"), 0)
+                        .UserId = PosExtensions.Common.DbHelpers.IntOrDefault(reader("UserId"), 0)
+                        .SplitMethod = PosExtensions.Common.DbHelpers.IntOrDefault(reader("Split"), 0)
+                        .DelayOrder = PosExtensions.Common.DbHelpers.BoolOrDefault(reader("DelayOrder"), False)
+                        .Void = PosExtensions.Common.DbHelpers.BoolOrDefault(reader("Void"), False)
+                        'If Settled orders start to display the Void button must disabled and the Reactivate button must be visible
+                        .VoidVisible = Not order.Void
+                        .Settled = PosExtensions.Common.DbHelpers.BoolOrDefault(reader("Settled"), False)
+                        .IsCheckedIn = PosExtensions.Common.DbHelpers.BoolOrDefault(reader("CheckIn"), False)
+                        .Archived = PosExtensions.Common.DbHelpers.BoolOrDefault(reader("Archived"), False)
+                        .DrawerReset = PosExtensions.Common.DbHelpers.BoolOrDefault(reader("DrawerReset"), False)
+                        .CustomerDetailsId = PosExtensions.Common.DbHelpers.IntOrDefault(reader("CustomerDetailsId"), 0)
+                        .SeatingChartId = PosExtensions.Common.DbHelpers.IntOrDefault(reader("SeatingChartId"), 0)
+                        ' A null start time or time stamp shows as the current time rather than
+                        ' failing the row.
+                        .OrderStarted = PosExtensions.Common.DbHelpers.DateOrDefault(reader("OrderStarted"), Now)
+                        .TimeDateStamp = PosExtensions.Common.DbHelpers.DateOrDefault(reader("TimeDateStamp"), Now)
+                        .DeliveryStatus = PosExtensions.Common.DbHelpers.IntOrDefault(reader("DeliveryStatus"), 0)
+                        .IsDeliveryInProgress = .DeliveryStatus <> 0
+                        .UberEatsOrderId = PosExtensions.Common.DbHelpers.StringOrDefault(reader("UberEatsOrderId"), "")
 
-                    ' The driver is looked up only for tickets with a delivery status. Each such
-                    ' row opens its own context.
-                    If .DeliveryStatus <> 0 Then .DriverId = DriverId(.OrderId)
+                        ' The driver is looked up only for tickets with a delivery status. Each such
+                        ' row opens its own context.
+                        If .DeliveryStatus <> 0 Then .DriverId = DriverId(.OrderId)
 
-                    ' Each amount is rounded to 2 decimals before summing. For example, subtotal
-                    ' 20.00 - discount 2.00 + gratuity 3.00 + surcharge 0 + delivery 5.00 = 26.00.
-                    ' With tax 1.60 and vatTax False the total is 27.6.
-                    Dim orderTotal As Double = CDbl(FormatNumber(reader("Subtotal"), 2)) - CDbl(FormatNumber(reader("Discount"), 2)) +
-                        CDbl(FormatNumber(reader("GratuityAmount"), 2)) + CDbl(FormatNumber(reader("SurchargeAmount"), 2)) +
-                        CDbl(FormatNumber(reader("DeliveryCharge"), 2))
+                        ' Each amount is rounded to 2 decimals before summing. For example, subtotal
+                        ' 20.00 - discount 2.00 + gratuity 3.00 + surcharge 0 + delivery 5.00 = 26.00.
+                        ' With tax 1.60 and vatTax False the total is 27.6.
+                        Dim orderTotal As Double = CDbl(FormatNumber(reader("Subtotal"), 2)) - CDbl(FormatNumber(reader("Discount"), 2)) +
+                            CDbl(FormatNumber(reader("GratuityAmount"), 2)) + CDbl(FormatNumber(reader("SurchargeAmount"), 2)) +
+                            CDbl(FormatNumber(reader("DeliveryCharge"), 2))
 
-                    ' With vatTax True the three tax columns stay out of the total, the same flag
-                    ' BalanceDue passes to GetTicketTotal.
-                    If vatTax = False Then orderTotal += CDbl(FormatNumber(reader("Tax1") + reader("Tax2") + reader("Tax3"), 2))
-                    ' CStr does not pad decimals, so 27.60 is stored as "27.6".
-                    .OrderTotal = CStr(orderTotal)
+                        ' With vatTax True the three tax columns stay out of the total, the same flag
+                        ' BalanceDue passes to GetTicketTotal.
+                        If vatTax = False Then orderTotal += CDbl(FormatNumber(reader("Tax1") + reader("Tax2") + reader("Tax3"), 2))
+                        ' CStr does not pad decimals, so 27.60 is stored as "27.6".
+                        .OrderTotal = CStr(orderTotal)
 
-                    .Notes = PosExtensions.Common.DbHelpers.StringOrDefault(reader("Notes"), "")
-                    .DelayOrderDateTime = PosExtensions.Common.DbHelpers.DateOrDefault(reader("DelayOrderDateTime"), Now)
-                    .CustomerName = PosExtensions.Common.DbHelpers.StringOrDefault(reader("CustomerName"), "")
+                        .Notes = PosExtensions.Common.DbHelpers.StringOrDefault(reader("Notes"), "")
+                        .DelayOrderDateTime = PosExtensions.Common.DbHelpers.DateOrDefault(reader("DelayOrderDateTime"), Now)
+                        .CustomerName = PosExtensions.Common.DbHelpers.StringOrDefault(reader("CustomerName"), "")
 
-                    ' App calls skip these four per-ticket queries, so balance, prep count and the
-                    ' card and time-session flags keep their defaults.
-                    If isApp = False Then
-                        .BalanceDue = Await BalanceDue(.OrderId, vatTax)
+                        ' App calls skip these four per-ticket queries, so balance, prep count and the
+                        ' card and time-session flags keep their defaults.
+                        If isApp = False Then
+                            .BalanceDue = Await BalanceDue(.OrderId, vatTax)
 
-                        .PrepTicketCount = Await PrepTicketCount(.OrderId)
+                            .PrepTicketCount = Await PrepTicketCount(.OrderId)
 
-                        .OrderHasCreditCardTransactions = Await OrderHasCreditCardTransactions(.OrderId)
+                            .OrderHasCreditCardTransactions = Await OrderHasCreditCardTransactions(.OrderId)
 
-                        .OrderHasOpenTimeSessions = Await OrderEntry.OrderHasOpenTimeSessions(.OrderId)
-                    End If
+                            .OrderHasOpenTimeSessions = Await OrderEntry.OrderHasOpenTimeSessions(.OrderId)
+                        End If
 
-                    If .CustomerDetailsId > 0 Then
-                        ' phoneSettings is Nothing when reading the phone settings failed.
-                        .CustomerNamePhone = Await _customerInfo.GetCustomerNamePhone(.CustomerDetailsId, phoneSettings)
-                    End If
+                        If .CustomerDetailsId > 0 Then
+                            ' phoneSettings is Nothing when reading the phone settings failed.
+                            .CustomerNamePhone = Await _customerInfo.GetCustomerNamePhone(.CustomerDetailsId, phoneSettings)
+                        End If
 
-                    If .SeatingChartId > 0 Then
-                        .TableStatusId = Await SeatingChartHelpers.GetTableStatus(.SeatingChartId)
-                    Else
-                        ' A TableStatusId of 0 means the ticket has no seating chart table.
-                        .TableStatusId = 0
-                    End If
+                        If .SeatingChartId > 0 Then
+                            .TableStatusId = Await SeatingChartHelpers.GetTableStatus(.SeatingChartId)
+                        Else
+                            ' A TableStatusId of 0 means the ticket has no seating chart table.
+                            .TableStatusId = 0
+                        End If
 
-                End With
-                viewData.Add(order)
-            Loop
-            command.Dispose()
-            reader.Close()
-            sqlConnection1.Close()
-            sqlConnection1.Dispose()
-            Return viewData
+                    End With
+                    viewData.Add(order)
+                Loop
+                command.Dispose()
+                reader.Close()
+                sqlConnection1.Close()
+                sqlConnection1.Dispose()
+                Return viewData
+            End Using
         Catch ex As Exception
             SettingsHelpers.ErrorLog.WriteErrorLog(ex, "GetOrders", "C:\Users\PosUser\Desktop\Amigo9\.Net Projects\PosExtensionsShared\Recall\RecallList.vb", 194)
             ' Any failure returns Nothing, not an empty list, so callers must test for Nothing.
