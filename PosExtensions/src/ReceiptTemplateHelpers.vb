@@ -66,7 +66,10 @@ Public Class ReceiptTemplateHelpers
     Public Shared Async Function SetDefaultReceiptTemplate(template As LormeTia.ReceiptTemplate) As Task(Of Boolean)
         Try
             Using db As New AppDBContext
-                db.ReceiptTemplates.Remove(template)
+                Dim all = Await db.ReceiptTemplates.ToListAsync
+                For Each t In all
+                    t.IsDefault = (t.Id = template.Id)
+                Next
                 Await db.SaveChangesAsync
             End Using
             Return True
@@ -84,7 +87,7 @@ Public Class ReceiptTemplateHelpers
                 Dim template = Await db.ReceiptTemplates.FirstOrDefaultAsync(Function(x) x.Id = templateId)
                 ' A missing template throws here, so the caller gets the error text instead of a
                 ' receipt. Every line, including the last, is written back with a trailing CRLF.
-                For Each line As String In template.Template.Split(vbCrLf)
+                For Each line As String In template.Template.Split({vbCrLf}, StringSplitOptions.None)
                     txt &= line & vbCrLf
                 Next
                 Return txt
