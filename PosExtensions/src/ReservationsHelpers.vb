@@ -45,7 +45,7 @@ Public Class ReservationsHelpers
     Public Shared Async Function DeleteReservation(reservation As Reservation) As Task(Of Boolean)
         Try
             Using db = New AppDBContext
-                db.Reservations.Remove(reservation)
+                db.Entry(reservation).State = Entity.EntityState.Deleted
                 Await db.SaveChangesAsync
                 Return True
             End Using
