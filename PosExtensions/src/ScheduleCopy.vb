@@ -25,38 +25,41 @@ Public Class ScheduleCopy
             End If
             Sql &= " Order By ShiftId Asc"
 
-            Dim con As New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-            con.Open()
+            Using con As New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+                con.Open()
 
-            Dim com As New SqlClient.SqlCommand(Sql, con)
-            com.Parameters.AddWithValue("@StartDate", DateTimeHelpers.StandardDate(StartDate))
-            com.Parameters.AddWithValue("@EndDate", DateTimeHelpers.StandardDate(EndDate))
-            com.Parameters.AddWithValue("@PermissionId", PermissionId)
-            com.Parameters.AddWithValue("@UserId", UserId)
-            Dim rs As SqlClient.SqlDataReader = Await com.ExecuteReaderAsync
+                Using com As New SqlClient.SqlCommand(Sql, con)
+                    com.Parameters.AddWithValue("@StartDate", DateTimeHelpers.StandardDate(StartDate))
+                    com.Parameters.AddWithValue("@EndDate", DateTimeHelpers.StandardDate(EndDate))
+                    com.Parameters.AddWithValue("@PermissionId", PermissionId)
+                    com.Parameters.AddWithValue("@UserId", UserId)
+                    Using rs As SqlClient.SqlDataReader = Await com.ExecuteReaderAsync
 
-            ' The no-rows case returns early with its own code, so an empty range is not reported
-            ' as an error.
-            If Not rs.HasRows Then
-                com.Dispose()
-                rs.Close()
-                con.Close()
-                con.Dispose()
+                        ' The no-rows case returns early with its own code, so an empty range is not reported
+                        ' as an error.
+                        If Not rs.HasRows Then
+                            com.Dispose()
+                            rs.Close()
+                            con.Close()
+                            con.Dispose()
 
-                Return -2
-            End If
+                            Return -2
+                        End If
 
-            ' InsertNewEntry catches and logs its own errors. A failure on one entry does not stop
-            ' the rest from being copied.
-            Do While Await rs.ReadAsync
-                Await InsertNewEntry(rs("UserId"), rs("SchDate"), rs("ShiftId"), rs("PermissionId"), SelectedRange)
-            Loop
-            com.Dispose()
-            rs.Close()
-            con.Close()
-            con.Dispose()
+                        ' InsertNewEntry catches and logs its own errors. A failure on one entry does not stop
+                        ' the rest from being copied.
+                        Do While Await rs.ReadAsync
+                            Await InsertNewEntry(rs("UserId"), rs("SchDate"), rs("ShiftId"), rs("PermissionId"), SelectedRange)
+                        Loop
+                        com.Dispose()
+                        rs.Close()
+                        con.Close()
+                        con.Dispose()
 
-            Return 0
+                        Return 0
+                    End Using
+                End Using
+            End Using
         Catch ex As Exception
             SettingsHelpers.ErrorLog.WriteErrorLog(ex)
             Return -1
@@ -119,7 +122,7 @@ Public Class ScheduleCopy
             CurrentDate = Utilities.DateTimeHelpers.CalculateWeekStartingDate(CurrentSchDate,
                                                                               Await Utilities.DateTimeHelpers.BusinessWeekStartDay)
             For i = 0 To 6
-                If Weekday(DateAdd("d", i - 1, CurrentDate), FirstDayOfWeek.Sunday) = Weekday(oldSchDate, FirstDayOfWeek.Sunday) Then
+                If Weekday(DateAdd("d", i, CurrentDate), FirstDayOfWeek.Sunday) = Weekday(oldSchDate, FirstDayOfWeek.Sunday) Then
                     CurrentDate = DateAdd("d", i, CurrentDate)
                     Exit For
                 End If
@@ -155,36 +158,43 @@ Public Class ScheduleCopy
                 Return False
             End If
 
-            sql = "Select * From Schedule Where UserId = @UserId And SchDate = @SchDate"
+            sql = "Select * From Schedule Where UserId = @UserId And SchDate >= @SchDate And SchDate < @NextDate"
 
             con = New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-            con.Open()
+            Using con
+                con.Open()
 
-            com = New SqlClient.SqlCommand(sql, con)
-            com.Parameters.AddWithValue("@UserId", UserId)
-            ' ToShortDateString removes the time part, so the lookup is by day and not by shift
-            ' time.
-            com.Parameters.AddWithValue("@SchDate", Utilities.DateTimeHelpers.StandardDate(SchDate.ToShortDateString))
-            rs = Await com.ExecuteReaderAsync
+                com = New SqlClient.SqlCommand(sql, con)
+                Using com
+                    com.Parameters.AddWithValue("@UserId", UserId)
+                    ' ToShortDateString removes the time part, so the lookup is by day and not by shift
+                    ' time.
+                    com.Parameters.AddWithValue("@SchDate", Utilities.DateTimeHelpers.StandardDate(SchDate.ToShortDateString))
+                    com.Parameters.AddWithValue("@NextDate", Utilities.DateTimeHelpers.StandardDate(SchDate.AddDays(1).ToShortDateString))
+                    rs = Await com.ExecuteReaderAsync
+                    Using rs
 
-            If Not rs.HasRows Then
-                com.Dispose()
-                rs.Close()
-                con.Close()
-                con.Dispose()
+                        If Not rs.HasRows Then
+                            com.Dispose()
+                            rs.Close()
+                            con.Close()
+                            con.Dispose()
 
-                Return False
-            End If
+                            Return False
+                        End If
 
-            Do While Await rs.ReadAsync
-                TestBool = Await ShiftOverlap(ShiftId, rs("ShiftId"))
-            Loop
-            com.Dispose()
-            rs.Close()
-            con.Close()
-            con.Dispose()
+                        Do While Await rs.ReadAsync
+                            If Await ShiftOverlap(ShiftId, rs("ShiftId")) Then TestBool = True
+                        Loop
+                        com.Dispose()
+                        rs.Close()
+                        con.Close()
+                        con.Dispose()
 
-            Return TestBool
+                        Return TestBool
+                    End Using
+                End Using
+            End Using
         Catch ex As Exception
             SettingsHelpers.ErrorLog.WriteErrorLog(ex)
             Return False
@@ -239,7 +249,7 @@ Public Class ScheduleCopy
             Return BasePay
         Catch ex As Exception
             SettingsHelpers.ErrorLog.WriteErrorLog(ex)
-            Return 0.0
+            Throw
         End Try
     End Function
 
