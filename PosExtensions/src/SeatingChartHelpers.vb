@@ -118,10 +118,10 @@ Public Class SeatingChartHelpers
         Try
             If seatingChartDetailsId = 0 Then Return False
             Using dbContext As New LormeTia.AppDBContext
-                ' A ticket keeps the table in use until it is settled, voided or archived. CheckIn
-                ' is not part of this filter.
+                ' A ticket keeps the table in use until it is settled, voided, archived or checked
+                ' in.
                 Dim countOfOrders = Await dbContext.Tickets.CountAsync(Function(x) x.SeatingChartId = seatingChartDetailsId AndAlso x.Settled = 0 AndAlso
-                                                      x.Void = 0 AndAlso x.Archived = 0)
+                                                      x.CheckIn = 0 AndAlso x.Void = 0 AndAlso x.Archived = 0)
                 Return countOfOrders > 0
             End Using
         Catch ex As Exception
@@ -340,22 +340,23 @@ Public Class SeatingChartHelpers
         ' When cross edit is off, only tickets owned by userId are returned.
         If allowCrossEdit = False Then SQL &= " And UserId = " & userId
 
-            Dim mDb As New System.Data.SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-            mDb.Open() 'Open Connection
-            Dim mCmd As New System.Data.SqlClient.SqlCommand(SQL, mDb)
-            Dim mDr As System.Data.SqlClient.SqlDataReader
-            mDr = Await mCmd.ExecuteReaderAsync()
-            While Await mDr.ReadAsync
-                Dim oOrder As New LormeTia.OrderWithDetails
-                ' Each open ticket is loaded through OrderEntry while this reader is still open.
-                oOrder.Order = Await OrderEntry.GetOrder(mDr.Item("TicketId"))
-                For Each d In Await OrderEntry.GetOrderDetails(mDr.Item("TicketId"), itemNameLength, False, "")
-                    oOrder.OrderDetails.Add(d)
-                Next
-                returnList.Add(oOrder)
-            End While
-            mCmd.Dispose()
-            mDr.Close() : mDb.Close() : mDb.Dispose() 'Reader & Connection Close
+            Using mDb As New System.Data.SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+                mDb.Open() 'Open Connection
+                Dim mCmd As New System.Data.SqlClient.SqlCommand(SQL, mDb)
+                Dim mDr As System.Data.SqlClient.SqlDataReader
+                mDr = Await mCmd.ExecuteReaderAsync()
+                While Await mDr.ReadAsync
+                    Dim oOrder As New LormeTia.OrderWithDetails
+                    ' Each open ticket is loaded through OrderEntry while this reader is still open.
+                    oOrder.Order = Await OrderEntry.GetOrder(mDr.Item("TicketId"))
+                    For Each d In Await OrderEntry.GetOrderDetails(mDr.Item("TicketId"), itemNameLength, False, "")
+                        oOrder.OrderDetails.Add(d)
+                    Next
+                    returnList.Add(oOrder)
+                End While
+                mCmd.Dispose()
+                mDr.Close() : mDb.Close() : mDb.Dispose() 'Reader & Connection Close
+            End Using
 
             Return returnList
         Catch ex As Exception
@@ -403,23 +404,24 @@ Public Class SeatingChartHelpers
             ' SeatingChartId > 0 leaves out open tickets that have no table assigned.
             SQL = "Select SeatingChartId, TimeDateStamp, UserId, Guests From Tickets Where CheckIn = 0 And Void = 0 And Settled = 0 And Archived = 0 And SeatingChartId > 0"
 
-            Dim mDb As New System.Data.SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-            mDb.Open() 'Open Connection
-            Dim mCmd As New System.Data.SqlClient.SqlCommand(SQL, mDb)
-            Dim mDr As System.Data.SqlClient.SqlDataReader
-            mDr = Await mCmd.ExecuteReaderAsync()
-            While Await mDr.ReadAsync
-                Dim item As New LormeTia.TableInUseInfo
-                With item
-                    .SeatingChartDetailsId = mDr.Item("SeatingChartID")
-                    .TimeDateStamp = mDr.Item("TimeDateStamp")
-                    .UserId = mDr.Item("UserId")
-                    .Guests = mDr.Item("Guests")
-                End With
-                returnList.Add(item)
-            End While
-            mCmd.Dispose()
-            mDr.Close() : mDb.Close() : mDb.Dispose() 'Reader & Connection Close
+            Using mDb As New System.Data.SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+                mDb.Open() 'Open Connection
+                Dim mCmd As New System.Data.SqlClient.SqlCommand(SQL, mDb)
+                Dim mDr As System.Data.SqlClient.SqlDataReader
+                mDr = Await mCmd.ExecuteReaderAsync()
+                While Await mDr.ReadAsync
+                    Dim item As New LormeTia.TableInUseInfo
+                    With item
+                        .SeatingChartDetailsId = mDr.Item("SeatingChartID")
+                        .TimeDateStamp = mDr.Item("TimeDateStamp")
+                        .UserId = mDr.Item("UserId")
+                        .Guests = mDr.Item("Guests")
+                    End With
+                    returnList.Add(item)
+                End While
+                mCmd.Dispose()
+                mDr.Close() : mDb.Close() : mDb.Dispose() 'Reader & Connection Close
+            End Using
             Return returnList
         Catch ex As Exception
             SettingsHelpers.ErrorLog.WriteErrorLog(ex)
