@@ -25,32 +25,38 @@ Partial Public Class ServerLiabilityReport
             strSQL = "SELECT PaidOutAmount, TerminalId, TimeDateStamp From PaidOutTransactions Where UserId = @UserId And Void = 0 And Archived = 0 And PaidOutReasonId = @PaidOutReasonId"
 
             DBConnection = New SqlConnection(ConnectionString.ConnString(False))
-            DBConnection.Open()
-            DBCommand = New SqlCommand(strSQL, DBConnection)
-            DBCommand.Parameters.AddWithValue("@UserId", UserId)
-            DBCommand.Parameters.AddWithValue("@PaidOutReasonId", payoutReasonId)
-            reader = Await DBCommand.ExecuteReaderAsync
-            If reader.HasRows Then
-                strLiabilityTextLog = strLiabilityTextLog & MiniReportFormat.CenterLineRpt("*", 40) & VBNewLine
-                strTemp = strLiabilityTextLog
-                strLiabilityTextLog = strTemp & MiniReportFormat.CenterLineRpt(Await _translations.TranStr(eScreenID.MultipleScreens, "REIMBURSED (CURRENT BUSINESS DAY)"), 40) & VBNewLine
-                Do While Await reader.ReadAsync
-                    strTemp = strLiabilityTextLog
-                    strLiabilityTextLog = strTemp & MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.MultipleScreens, "STATION") & " " & reader.Item("TerminalId") & " " & Format(reader.Item("TimeDateStamp"), "h:mm tt"), FormatNumber(reader.Item("PaidOutAmount"), 2)) & VBNewLine
-                    ' Each amount is rounded to cents before it is added, so the total matches the
-                    ' printed lines.
-                    dblAmount = dblAmount + FormatNumber(reader.Item("PaidOutAmount"), 2)
-                Loop
-                strLiabilityTextLog = strLiabilityTextLog & MiniReportFormat.ExpandLineRpt("         ", "---------------") & VBNewLine
-                strTemp = strLiabilityTextLog
-                strLiabilityTextLog = strTemp & MiniReportFormat.ExpandLineRpt("         ", Await _translations.TranStr(eScreenID.MultipleScreens, "TOTAL") & ":  " & FormatNumber(dblAmount, 2)) & VBNewLine & VBNewLine
-            End If
+            Using DBConnection
+                DBConnection.Open()
+                DBCommand = New SqlCommand(strSQL, DBConnection)
+                Using DBCommand
+                    DBCommand.Parameters.AddWithValue("@UserId", UserId)
+                    DBCommand.Parameters.AddWithValue("@PaidOutReasonId", payoutReasonId)
+                    reader = Await DBCommand.ExecuteReaderAsync
+                    Using reader
+                        If reader.HasRows Then
+                            strLiabilityTextLog = strLiabilityTextLog & MiniReportFormat.CenterLineRpt("*", 40) & VBNewLine
+                            strTemp = strLiabilityTextLog
+                            strLiabilityTextLog = strTemp & MiniReportFormat.CenterLineRpt(Await _translations.TranStr(eScreenID.MultipleScreens, "REIMBURSED (CURRENT BUSINESS DAY)"), 40) & VBNewLine
+                            Do While Await reader.ReadAsync
+                                strTemp = strLiabilityTextLog
+                                strLiabilityTextLog = strTemp & MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.MultipleScreens, "STATION") & " " & reader.Item("TerminalId") & " " & Format(reader.Item("TimeDateStamp"), "h:mm tt"), FormatNumber(reader.Item("PaidOutAmount"), 2)) & VBNewLine
+                                ' Each amount is rounded to cents before it is added, so the total matches the
+                                ' printed lines.
+                                dblAmount = dblAmount + FormatNumber(reader.Item("PaidOutAmount"), 2)
+                            Loop
+                            strLiabilityTextLog = strLiabilityTextLog & MiniReportFormat.ExpandLineRpt("         ", "---------------") & VBNewLine
+                            strTemp = strLiabilityTextLog
+                            strLiabilityTextLog = strTemp & MiniReportFormat.ExpandLineRpt("         ", Await _translations.TranStr(eScreenID.MultipleScreens, "TOTAL") & ":  " & FormatNumber(dblAmount, 2)) & VBNewLine & VBNewLine
+                        End If
 
-            DBCommand.Dispose()
-            reader.Close()
-            DBConnection.Close()
+                        DBCommand.Dispose()
+                        reader.Close()
+                        DBConnection.Close()
 
-            DBConnection.Dispose()
+                        DBConnection.Dispose()
+                    End Using
+                End Using
+            End Using
 
             ' Zero when nothing matches.
             cashAlreadyPaidOut = dblAmount
