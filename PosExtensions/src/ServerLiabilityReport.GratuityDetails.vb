@@ -39,45 +39,49 @@ Partial Public Class ServerLiabilityReport
             strSQL = strSQL & "((Tickets.UserId)= @UserId));"
 
             DBConnection = New SqlConnection(ConnectionString.ConnString(False))
-            DBConnection.Open()
-            DBCommand = New SqlCommand(strSQL, DBConnection)
-            DBCommand.Parameters.AddWithValue("@UserId", userId)
+            Using DBConnection
+                DBConnection.Open()
+                DBCommand = New SqlCommand(strSQL, DBConnection)
+                DBCommand.Parameters.AddWithValue("@UserId", userId)
 
-            reader = Await DBCommand.ExecuteReaderAsync
+                reader = Await DBCommand.ExecuteReaderAsync
+                Using reader
 
-            ' With no rows, the total stays 0 and no fee line is written.
-            If reader.HasRows Then
+                    ' With no rows, the total stays 0 and no fee line is written.
+                    If reader.HasRows Then
 
-                If gratDisplay Then
-                    strLiabilityTextLog = strLiabilityTextLog & MiniReportFormat.CenterLineRpt("*", 40) & VBNewLine
-                    strTemp = strLiabilityTextLog
-                    strLiabilityTextLog = strTemp & MiniReportFormat.CenterLineRpt(Await _translations.TranStr(eScreenID.MultipleScreens, "NON-CASH TIPS"), 40) & VBNewLine
-                End If
+                        If gratDisplay Then
+                            strLiabilityTextLog = strLiabilityTextLog & MiniReportFormat.CenterLineRpt("*", 40) & VBNewLine
+                            strTemp = strLiabilityTextLog
+                            strLiabilityTextLog = strTemp & MiniReportFormat.CenterLineRpt(Await _translations.TranStr(eScreenID.MultipleScreens, "NON-CASH TIPS"), 40) & VBNewLine
+                        End If
 
-                Do While Await reader.ReadAsync
-                    intTxCount = intTxCount + 1
-                    If gratDisplay Then
-                        strTemp = strLiabilityTextLog
-                        strLiabilityTextLog = strTemp & MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.MultipleScreens, "ORDER") & " " & reader("TicketId") & "/" & Left(reader("TransactionType"), 11), FormatNumber(reader("GratuityAmount"), 2)) & VBNewLine
+                        Do While Await reader.ReadAsync
+                            intTxCount = intTxCount + 1
+                            If gratDisplay Then
+                                strTemp = strLiabilityTextLog
+                                strLiabilityTextLog = strTemp & MiniReportFormat.ExpandLineRpt("   " & Await _translations.TranStr(eScreenID.MultipleScreens, "ORDER") & " " & reader("TicketId") & "/" & Left(reader("TransactionType"), 11), FormatNumber(reader("GratuityAmount"), 2)) & VBNewLine
+                            End If
+                            ' Summed even when the listing is hidden, because the summary and the fee both
+                            ' depend on it.
+                            sngTotal = sngTotal + reader("GratuityAmount")
+                        Loop
+
+                        If gratDisplay Then
+                            strTemp = strLiabilityTextLog
+                            strLiabilityTextLog = strTemp & MiniReportFormat.ExpandLineRpt("         ", "---------------") & VBNewLine
+                            strTemp = strLiabilityTextLog
+                            strLiabilityTextLog = strTemp & MiniReportFormat.ExpandLineRpt("         ", Await _translations.TranStr(eScreenID.MultipleScreens, "TOTAL") & " (" & intTxCount.ToString() & "):  " & FormatNumber(sngTotal, 2)) & VBNewLine & VBNewLine
+                        End If
+
                     End If
-                    ' Summed even when the listing is hidden, because the summary and the fee both
-                    ' depend on it.
-                    sngTotal = sngTotal + reader("GratuityAmount")
-                Loop
 
-                If gratDisplay Then
-                    strTemp = strLiabilityTextLog
-                    strLiabilityTextLog = strTemp & MiniReportFormat.ExpandLineRpt("         ", "---------------") & VBNewLine
-                    strTemp = strLiabilityTextLog
-                    strLiabilityTextLog = strTemp & MiniReportFormat.ExpandLineRpt("         ", Await _translations.TranStr(eScreenID.MultipleScreens, "TOTAL") & " (" & intTxCount.ToString() & "):  " & FormatNumber(sngTotal, 2)) & VBNewLine & VBNewLine
-                End If
-
-            End If
-
-            DBCommand.Dispose()
-            reader.Close()
-            DBConnection.Close()
-            DBConnection.Dispose()
+                    DBCommand.Dispose()
+                    reader.Close()
+                    DBConnection.Close()
+                    DBConnection.Dispose()
+                End Using
+            End Using
 
             'This is saved so that the merchant side api can later get the gratuity details.
             nonCashGratuitiesTotal = sngTotal
