@@ -34,35 +34,39 @@ Partial Public Class ServerLiabilityReport
 
 
             DBConnection = New SqlConnection(ConnectionString.ConnString(False))
-            DBConnection.Open()
-            DBCommand = New SqlCommand(strSQL, DBConnection)
-            DBCommand.Parameters.AddWithValue("@UserId", lUserId)
-            reader = Await DBCommand.ExecuteReaderAsync
-            If reader.HasRows Then
-                If mandatoryDisplay Then
-                    strLiabilityTextLog = strLiabilityTextLog & MiniReportFormat.CenterLineRpt("*", 40) & VBNewLine
-                    strHeader = strLiabilityTextLog
-                    strLiabilityTextLog = strHeader & MiniReportFormat.CenterLineRpt(Await _translations.TranStr(eScreenID.MultipleScreens, "MANDATORY GRATUITIES"), 40) & VBNewLine
-                End If
-                Do While Await reader.ReadAsync
-                    intTotalItems = intTotalItems + 1
-                    If mandatoryDisplay Then
-                        strAmount = strLiabilityTextLog
-                        ' The running count numbers each line as (1), (2) and so on.
-                        strAdd = intTotalItems
-                        strLiabilityTextLog = strAmount & MiniReportFormat.ExpandLineRpt("   (" & strAdd & ") " & Await _translations.TranStr(eScreenID.MultipleScreens, "ORDER") & " " & reader("TicketId"), FormatNumber(reader("GratuityAmount"), 2)) & VBNewLine
+            Using DBConnection
+                DBConnection.Open()
+                DBCommand = New SqlCommand(strSQL, DBConnection)
+                DBCommand.Parameters.AddWithValue("@UserId", lUserId)
+                reader = Await DBCommand.ExecuteReaderAsync
+                Using reader
+                    If reader.HasRows Then
+                        If mandatoryDisplay Then
+                            strLiabilityTextLog = strLiabilityTextLog & MiniReportFormat.CenterLineRpt("*", 40) & VBNewLine
+                            strHeader = strLiabilityTextLog
+                            strLiabilityTextLog = strHeader & MiniReportFormat.CenterLineRpt(Await _translations.TranStr(eScreenID.MultipleScreens, "MANDATORY GRATUITIES"), 40) & VBNewLine
+                        End If
+                        Do While Await reader.ReadAsync
+                            intTotalItems = intTotalItems + 1
+                            If mandatoryDisplay Then
+                                strAmount = strLiabilityTextLog
+                                ' The running count numbers each line as (1), (2) and so on.
+                                strAdd = intTotalItems
+                                strLiabilityTextLog = strAmount & MiniReportFormat.ExpandLineRpt("   (" & strAdd & ") " & Await _translations.TranStr(eScreenID.MultipleScreens, "ORDER") & " " & reader("TicketId"), FormatNumber(reader("GratuityAmount"), 2)) & VBNewLine
+                            End If
+                            sngTotal = sngTotal + reader("GratuityAmount")
+                        Loop
+                        If mandatoryDisplay Then
+                            strTemp = strLiabilityTextLog
+                            strLiabilityTextLog = strTemp & MiniReportFormat.ExpandLineRpt("         ", Await _translations.TranStr(eScreenID.MultipleScreens, "TOTAL") & " (" & intTotalItems.ToString & "):  " & FormatNumber(sngTotal, 2)) & VBNewLine & VBNewLine
+                        End If
                     End If
-                    sngTotal = sngTotal + reader("GratuityAmount")
-                Loop
-                If mandatoryDisplay Then
-                    strTemp = strLiabilityTextLog
-                    strLiabilityTextLog = strTemp & MiniReportFormat.ExpandLineRpt("         ", Await _translations.TranStr(eScreenID.MultipleScreens, "TOTAL") & " (" & intTotalItems.ToString & "):  " & FormatNumber(sngTotal, 2)) & VBNewLine & VBNewLine
-                End If
-            End If
-            DBCommand.Dispose()
-            reader.Close()
-            DBConnection.Close()
-            DBConnection.Dispose()
+                    DBCommand.Dispose()
+                    reader.Close()
+                    DBConnection.Close()
+                    DBConnection.Dispose()
+                End Using
+            End Using
             ' Zero when no rows match.
             mandatoryGratuitiesTotal = sngTotal
             Return strLiabilityTextLog
