@@ -18,9 +18,9 @@ Partial Public Class ServerLiabilityReport
         Try
             Dim strSQL As String = String.Empty
             Dim strAmount As String = String.Empty
-            Dim DBConnection As SqlConnection
-            Dim DBCommand As SqlCommand
-            Dim dr As SqlDataReader
+            Dim DBConnection As SqlConnection = Nothing
+            Dim DBCommand As SqlCommand = Nothing
+            Dim dr As SqlDataReader = Nothing
             Dim intTotalItems As Integer = 0
             Dim dblSubTotal As Double
 
@@ -51,58 +51,64 @@ Partial Public Class ServerLiabilityReport
             If blnVAT Then strSQL = strSQL.Replace("[Tax1]+[Tax2]+[Tax3]+", String.Empty)
 
 
-            DBConnection = New SqlConnection(ConnectionString.ConnString(False))
-            DBConnection.Open()
-            DBCommand = New SqlCommand(strSQL, DBConnection)
-            DBCommand.Parameters.AddWithValue("@UserId", lUserId)
-            dr = Await DBCommand.ExecuteReaderAsync
+            Try
+                DBConnection = New SqlConnection(ConnectionString.ConnString(False))
+                DBConnection.Open()
+                DBCommand = New SqlCommand(strSQL, DBConnection)
+                DBCommand.Parameters.AddWithValue("@UserId", lUserId)
+                dr = Await DBCommand.ExecuteReaderAsync
 
-            If dr.HasRows Then
+                If dr.HasRows Then
 
-                strTemp = strLiabilityTextLog
-                strLiabilityTextLog = strTemp & MiniReportFormat.CenterLineRpt(Await _translations.TranStr(eScreenID.MultipleScreens, "ORDERS"), 40) & VBNewLine
+                    strTemp = strLiabilityTextLog
+                    strLiabilityTextLog = strTemp & MiniReportFormat.CenterLineRpt(Await _translations.TranStr(eScreenID.MultipleScreens, "ORDERS"), 40) & VBNewLine
 
-                Do While Await dr.ReadAsync
-                    intTotalItems = intTotalItems + 1
+                    Do While Await dr.ReadAsync
+                        intTotalItems = intTotalItems + 1
 
-                    ' The balance comes from OrderFunctions.GetTicketBalance, separately from the
-                    ' TicketTotal column. A zero balance shows as SETTLED.
-                    dblAmount = Await OrderFunctions.GetTicketBalance(dr.Item("TicketId"), blnVAT)
+                        ' The balance comes from OrderFunctions.GetTicketBalance, separately from the
+                        ' TicketTotal column. A zero balance shows as SETTLED.
+                        dblAmount = Await OrderFunctions.GetTicketBalance(dr.Item("TicketId"), blnVAT)
 
-                    If dblAmount <> 0 Then
-                        strColumnHeader = FormatCurrency(dblAmount, -1) & " " & Await _translations.TranStr(eScreenID.MultipleScreens, "OWED")
-                    Else
-                        strColumnHeader = Await _translations.TranStr(eScreenID.MultipleScreens, "SETTLED")
-                    End If
+                        If dblAmount <> 0 Then
+                            strColumnHeader = FormatCurrency(dblAmount, -1) & " " & Await _translations.TranStr(eScreenID.MultipleScreens, "OWED")
+                        Else
+                            strColumnHeader = Await _translations.TranStr(eScreenID.MultipleScreens, "SETTLED")
+                        End If
+
+                        If subtotalDisplay Then
+                            strTemp = strLiabilityTextLog
+                            strLiabilityTextLog = strTemp & MiniReportFormat.ExpandLineRpt("   #" & dr("TicketId") & "/" & FormatCurrency(dr("TicketTotal"), -1), strColumnHeader) & VBNewLine
+                        End If
+
+                        Dim newDetails As New LiabilityReportOpenOrderInfo
+                        newDetails.OrderId = dr("TicketId")
+                        newDetails.BalanceDue = dblAmount
+                        openOrders.Add(newDetails)
+
+                        ' Each order total is rounded to cents before it is added, so the sum matches
+                        ' the printed lines.
+                        dblSubTotal = dblSubTotal + FormatNumber(dr("TicketTotal"), 2)
+                    Loop
 
                     If subtotalDisplay Then
                         strTemp = strLiabilityTextLog
-                        strLiabilityTextLog = strTemp & MiniReportFormat.ExpandLineRpt("   #" & dr("TicketId") & "/" & FormatCurrency(dr("TicketTotal"), -1), strColumnHeader) & VBNewLine
+                        strLiabilityTextLog = strTemp & MiniReportFormat.ExpandLineRpt("         ", "---------------") & VBNewLine
                     End If
 
-                    Dim newDetails As New LiabilityReportOpenOrderInfo
-                    newDetails.OrderId = dr("TicketId")
-                    newDetails.BalanceDue = dblAmount
-                    openOrders.Add(newDetails)
-
-                    ' Each order total is rounded to cents before it is added, so the sum matches
-                    ' the printed lines.
-                    dblSubTotal = dblSubTotal + FormatNumber(dr("TicketTotal"), 2)
-                Loop
-
-                If subtotalDisplay Then
-                    strTemp = strLiabilityTextLog
-                    strLiabilityTextLog = strTemp & MiniReportFormat.ExpandLineRpt("         ", "---------------") & VBNewLine
+                    strLiabilityTextLog = strLiabilityTextLog & MiniReportFormat.ExpandLineRpt("         ", Await _translations.TranStr(eScreenID.MultipleScreens, "ORDERS") & " " & Await _translations.TranStr(eScreenID.MultipleScreens, "TOTAL") & " (" & intTotalItems.ToString & "):  " & FormatNumber(dblSubTotal, 2)) & VBNewLine & VBNewLine
                 End If
 
-                strLiabilityTextLog = strLiabilityTextLog & MiniReportFormat.ExpandLineRpt("         ", Await _translations.TranStr(eScreenID.MultipleScreens, "ORDERS") & " " & Await _translations.TranStr(eScreenID.MultipleScreens, "TOTAL") & " (" & intTotalItems.ToString & "):  " & FormatNumber(dblSubTotal, 2)) & VBNewLine & VBNewLine
-            End If
 
-
-            DBCommand.Dispose()
-            dr.Close()
-            DBConnection.Close()
-            DBConnection.Dispose()
+                DBCommand.Dispose()
+                dr.Close()
+                DBConnection.Close()
+                DBConnection.Dispose()
+            Finally
+                If dr IsNot Nothing Then dr.Close()
+                If DBCommand IsNot Nothing Then DBCommand.Dispose()
+                If DBConnection IsNot Nothing Then DBConnection.Dispose()
+            End Try
 
             ' Zero when the server has no qualifying orders.
             ordersTotal = FormatNumber(dblSubTotal, 2)
