@@ -12,6 +12,7 @@ Partial Public Class ServerLiabilityReport
     ''' </summary>
     Public Async Function ServerLiabilityReportInfo(userId As Integer) As Task(Of LiabilityReportInfo)
 
+        Dim dbConnection As SqlClient.SqlConnection = Nothing
         Try
             Dim strSQL As String = String.Empty
             Dim strLiabilityTextLog As String = String.Empty
@@ -28,7 +29,7 @@ Partial Public Class ServerLiabilityReport
             End If
 
             Dim hasTickets As Boolean = False
-            Dim dbConnection As New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+            dbConnection = New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
             dbConnection.Open()
             Dim dbCommand = New SqlClient.SqlCommand(strSQL, dbConnection)
             dbCommand.Parameters.AddWithValue("@UserId", userId)
@@ -172,8 +173,8 @@ Partial Public Class ServerLiabilityReport
             ' tickets.
             If hasTickets AndAlso userId = 0 Then 'more than one user has orders
 
-                ' Grouped by TicketId, so each row is one unsettled ticket.
-                strSQL = "Select Count(TicketId) As CountOfTicketId From Tickets Where Tickets.Settled = 0 And Tickets.Void = 0 And Tickets.Archived = 0 Group By Tickets.TicketId"
+                ' A single row holds the count of all unsettled tickets.
+                strSQL = "Select Count(TicketId) As CountOfTicketId From Tickets Where Tickets.Settled = 0 And Tickets.Void = 0 And Tickets.Archived = 0"
 
                 dbConnection = New SqlClient.SqlConnection(ConnectionString.ConnString(False))
                 dbConnection.Open()
@@ -211,6 +212,7 @@ Partial Public Class ServerLiabilityReport
 
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex, "ServerLiabilityReportInfo")
+            If dbConnection IsNot Nothing Then dbConnection.Dispose()
             Return Nothing
         End Try
 
