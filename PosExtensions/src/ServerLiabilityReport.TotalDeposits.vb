@@ -11,11 +11,11 @@ Partial Public Class ServerLiabilityReport
     ''' subtracts from what the server owes.
     ''' </summary>
     Private Async Function strTotalServerDeposits(ServerId As Integer) As Task(Of String)
+        Dim DBConnection As SqlConnection = Nothing
+        Dim DBCommand As SqlCommand = Nothing
+        Dim reader As SqlDataReader = Nothing
         Try
             Dim strSQL As String = String.Empty
-            Dim DBConnection As SqlConnection
-            Dim DBCommand As SqlCommand
-            Dim reader As SqlDataReader
             Dim strTemp As String = String.Empty
             Dim strLiabilityTextLog As String = String.Empty
             Dim strHeader As String
@@ -60,6 +60,9 @@ Partial Public Class ServerLiabilityReport
             Return strLiabilityTextLog
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex, "strTotalServerDeposits")
+            reader?.Close()
+            DBCommand?.Dispose()
+            DBConnection?.Dispose()
             Return String.Empty
         End Try
     End Function
