@@ -15,11 +15,11 @@ Partial Public Class ServerLiabilityReport
     ''' </summary>
     Private Async Function strTransactionDetails(UserId As Integer) As Task(Of String)
 
+        Dim DBConnection As SqlConnection = Nothing
+        Dim reader As SqlDataReader = Nothing
         Try
             Dim strSQL As String = String.Empty
-            Dim DBConnection As SqlConnection
             Dim DBCommand As SqlCommand
-            Dim reader As SqlDataReader
             Dim intTransactionsTotal As Integer = 0
             Dim strTemp As String = String.Empty
             Dim strLiabilityTextLog As String = String.Empty
@@ -47,13 +47,12 @@ Partial Public Class ServerLiabilityReport
 
             If reader.HasRows Then
 
-                intTransactionsTotal = intTransactionsTotal + 1
-
                 strTemp = strLiabilityTextLog
                 strLiabilityTextLog = strTemp & MiniReportFormat.CenterLineRpt("*", 40) & VBNewLine
                 strTemp = strLiabilityTextLog
                 strLiabilityTextLog = strTemp & MiniReportFormat.CenterLineRpt(Await _translations.TranStr(eScreenID.MultipleScreens, "TRANSACTIONS"), 40) & VBNewLine
                 Do While Await reader.ReadAsync
+                    intTransactionsTotal = intTransactionsTotal + 1
                     ' Summed whether or not the details are shown.
                     sngAmount = sngAmount + reader("SumOfAmount")
                     If details Then
@@ -82,6 +81,9 @@ Partial Public Class ServerLiabilityReport
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex, "strTransactionDetails")
             Return String.Empty
+        Finally
+            If reader IsNot Nothing Then reader.Close()
+            If DBConnection IsNot Nothing Then DBConnection.Dispose()
         End Try
 
     End Function
