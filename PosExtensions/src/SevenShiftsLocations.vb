@@ -31,8 +31,8 @@ Public Class SevenShiftsLocations
         Public Property state As String
         Public Property city As String
         Public Property formatted_address As String
-        Public Property lat As Integer
-        Public Property lng As Integer
+        Public Property lat As Double
+        Public Property lng As Double
         Public Property place_id As String
         Public Property timezone As String
         Public Property timezone_updated As Boolean
