@@ -1,9 +1,10 @@
 Public Class SqlServerHelpers
     Public Sub RunSqlServerScript(ByVal ScriptPath As String, Optional database As String = "master")
         Try
-            ' Every failure is swallowed, so callers get no sign that the script did not run.
+            ' Any failure is passed on, so callers learn that the script did not run.
             mCreateDatabaseFromScript.SqlServerScriptExecute(ScriptPath, database)
         Catch ex As Exception
+            Throw
         End Try
     End Sub
     Public Sub RunSqlServerScriptNewDb(ByVal scriptPath As String, ByVal newDbName As String, ByVal isCallCenter As Boolean, Optional database As String = "master")
@@ -26,6 +27,7 @@ Public Class SqlServerHelpers
             scriptPath = mCreateDatabaseFromScript.ReplaceInFileAndSaveNewFile(scriptPath, searchValue, replaceValue)
             mCreateDatabaseFromScript.SqlServerScriptExecute(scriptPath, database)
         Catch ex As Exception
+            Throw
         End Try
     End Sub
     Public Function SqlDatabaseExists(ByVal DBName As String) As Boolean
