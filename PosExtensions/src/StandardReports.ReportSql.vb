@@ -62,7 +62,7 @@ Partial Public Class StandardReports
                     sql += "Transactions.TransactionTypeId) ON Users.UserId = Transactions.UserId "
                     sql += "WHERE Transactions.Void = 0 AND Transactions.TimeDateStamp BETWEEN "
                     ' Uses >= so a transaction exactly at the threshold is listed.
-                    sql += t1 & " AND " & t2 & " And Transactions.Amount >= " & reportTransactionsLargeAmount
+                    sql += t1 & " AND " & t2 & " And Transactions.Amount >= " & reportTransactionsLargeAmount.ToString(System.Globalization.CultureInfo.InvariantCulture)
 
                 Case "Transactions By Order Type"
                     sql = "SELECT OrderTypes.OrderType, TransactionTypes.TransactionType, Count(Tickets.TicketId) AS CountOfTicketId, "
