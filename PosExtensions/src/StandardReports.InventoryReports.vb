@@ -18,30 +18,31 @@ Partial Public Class StandardReports
             Dim sqlDr As Data.SqlClient.SqlDataReader
             Dim sqlCmd As Data.SqlClient.SqlCommand
 
-            Dim con As New Data.SqlClient.SqlConnection(ConnectionString.ConnString(False))
-            con.Open()
+            Using con As New Data.SqlClient.SqlConnection(ConnectionString.ConnString(False))
+                con.Open()
 
-            sqlCmd = New Data.SqlClient.SqlCommand(sql, con)
+                sqlCmd = New Data.SqlClient.SqlCommand(sql, con)
 
-            sqlDr = Await sqlCmd.ExecuteReaderAsync
-            While Await sqlDr.ReadAsync
-                Dim iu As New InventoryUsageByCategoryReportInfo
-                With iu
-                    .InventoryCategory = DbHelpers.StringOrDefault(sqlDr.Item("InventoryCategory"), "")
-                    .ItemName = DbHelpers.StringOrDefault(sqlDr.Item("ItemName"), "")
-                    .InventoryUnit = DbHelpers.StringOrDefault(sqlDr.Item("InventoryUnit"), "")
-                    .SumQty = DbHelpers.DoubleOrDefault(sqlDr.Item("SumQty"), 0D)
-                    .SumCost = DbHelpers.DoubleOrDefault(sqlDr.Item("SumCost"), 0D)
+                sqlDr = Await sqlCmd.ExecuteReaderAsync
+                While Await sqlDr.ReadAsync
+                    Dim iu As New InventoryUsageByCategoryReportInfo
+                    With iu
+                        .InventoryCategory = DbHelpers.StringOrDefault(sqlDr.Item("InventoryCategory"), "")
+                        .ItemName = DbHelpers.StringOrDefault(sqlDr.Item("ItemName"), "")
+                        .InventoryUnit = DbHelpers.StringOrDefault(sqlDr.Item("InventoryUnit"), "")
+                        .SumQty = DbHelpers.DoubleOrDefault(sqlDr.Item("SumQty"), 0D)
+                        .SumCost = DbHelpers.DoubleOrDefault(sqlDr.Item("SumCost"), 0D)
 
-                End With
-                usages.Add(iu)
+                    End With
+                    usages.Add(iu)
 
-            End While
+                End While
 
-            sqlCmd.Dispose()
-            sqlDr.Close()
-            con.Close()
-            con.Dispose()
+                sqlCmd.Dispose()
+                sqlDr.Close()
+                con.Close()
+                con.Dispose()
+            End Using
 
             ' A query that returns no rows yields an empty list, not Nothing.
             Return usages
@@ -68,33 +69,34 @@ Partial Public Class StandardReports
             Dim sqlDr As Data.SqlClient.SqlDataReader
             Dim sqlCmd As Data.SqlClient.SqlCommand
 
-            Dim con As New Data.SqlClient.SqlConnection(ConnectionString.ConnString(False))
-            con.Open()
+            Using con As New Data.SqlClient.SqlConnection(ConnectionString.ConnString(False))
+                con.Open()
 
-            sqlCmd = New Data.SqlClient.SqlCommand(sql, con)
+                sqlCmd = New Data.SqlClient.SqlCommand(sql, con)
 
-            sqlDr = Await sqlCmd.ExecuteReaderAsync
-            ' Rows are added in the order the query returns them, so any ordering by DayNumber has
-            ' to come from the SQL.
-            While Await sqlDr.ReadAsync
-                Dim iu As New InventoryUsageByWeekdayReportInfo
-                With iu
-                    .DayNumber = DbHelpers.IntOrDefault(sqlDr.Item("DayNumber"), 0)
-                    .DayName = DbHelpers.StringOrDefault(sqlDr.Item("DayName"), "")
-                    .InventoryCategory = DbHelpers.StringOrDefault(sqlDr.Item("InventoryCategory"), "")
-                    .ItemName = DbHelpers.StringOrDefault(sqlDr.Item("ItemName"), "")
-                    .InventoryUnit = DbHelpers.StringOrDefault(sqlDr.Item("InventoryUnit"), "")
-                    .SumQty = DbHelpers.DoubleOrDefault(sqlDr.Item("SumQty"), 0D)
-                    .SumCost = DbHelpers.DoubleOrDefault(sqlDr.Item("SumCost"), 0D)
-                End With
-                usages.Add(iu)
+                sqlDr = Await sqlCmd.ExecuteReaderAsync
+                ' Rows are added in the order the query returns them, so any ordering by DayNumber has
+                ' to come from the SQL.
+                While Await sqlDr.ReadAsync
+                    Dim iu As New InventoryUsageByWeekdayReportInfo
+                    With iu
+                        .DayNumber = DbHelpers.IntOrDefault(sqlDr.Item("DayNumber"), 0)
+                        .DayName = DbHelpers.StringOrDefault(sqlDr.Item("DayName"), "")
+                        .InventoryCategory = DbHelpers.StringOrDefault(sqlDr.Item("InventoryCategory"), "")
+                        .ItemName = DbHelpers.StringOrDefault(sqlDr.Item("ItemName"), "")
+                        .InventoryUnit = DbHelpers.StringOrDefault(sqlDr.Item("InventoryUnit"), "")
+                        .SumQty = DbHelpers.DoubleOrDefault(sqlDr.Item("SumQty"), 0D)
+                        .SumCost = DbHelpers.DoubleOrDefault(sqlDr.Item("SumCost"), 0D)
+                    End With
+                    usages.Add(iu)
 
-            End While
+                End While
 
-            sqlCmd.Dispose()
-            sqlDr.Close()
-            con.Close()
-            con.Dispose()
+                sqlCmd.Dispose()
+                sqlDr.Close()
+                con.Close()
+                con.Dispose()
+            End Using
 
             Return usages
         Catch ex As Exception
@@ -143,37 +145,38 @@ Partial Public Class StandardReports
             Dim sqlDr As Data.SqlClient.SqlDataReader
             Dim sqlCmd As Data.SqlClient.SqlCommand
 
-            Dim con As New Data.SqlClient.SqlConnection(ConnectionString.ConnString(False))
-            con.Open()
+            Using con As New Data.SqlClient.SqlConnection(ConnectionString.ConnString(False))
+                con.Open()
 
-            sqlCmd = New Data.SqlClient.SqlCommand(sql, con)
+                sqlCmd = New Data.SqlClient.SqlCommand(sql, con)
 
-            sqlDr = Await sqlCmd.ExecuteReaderAsync
-            While Await sqlDr.ReadAsync
-                Dim iu As New InventoryReceivedBySupplierReportInfo
-                With iu
-                    .Supplier = DbHelpers.StringOrDefault(sqlDr.Item("Supplier"), "")
-                    .ItemName = DbHelpers.StringOrDefault(sqlDr.Item("ItemName"), "")
-                    .UnitCost = DbHelpers.DoubleOrDefault(sqlDr.Item("UnitCost"), 0D)
-                    .QtyReceived = DbHelpers.DoubleOrDefault(sqlDr.Item("QtyReceived"), 0D)
-                    .QtyRemaining = DbHelpers.DoubleOrDefault(sqlDr.Item("QtyRemaining"), 0D)
-                    .UserId = DbHelpers.IntOrDefault(sqlDr.Item("UserId"), 0)
-                    .InvoiceNumber = DbHelpers.StringOrDefault(sqlDr.Item("InvoiceNumber"), "")
-                    ' Now is passed as the second argument here, and it is evaluated afresh for
-                    ' each row.
-                    .TimeDateStamp = DbHelpers.DateOrDefault(sqlDr.Item("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
-                    .ReceivedBy = DbHelpers.StringOrDefault(sqlDr.Item("ReceivedBy"), "")
+                sqlDr = Await sqlCmd.ExecuteReaderAsync
+                While Await sqlDr.ReadAsync
+                    Dim iu As New InventoryReceivedBySupplierReportInfo
+                    With iu
+                        .Supplier = DbHelpers.StringOrDefault(sqlDr.Item("Supplier"), "")
+                        .ItemName = DbHelpers.StringOrDefault(sqlDr.Item("ItemName"), "")
+                        .UnitCost = DbHelpers.DoubleOrDefault(sqlDr.Item("UnitCost"), 0D)
+                        .QtyReceived = DbHelpers.DoubleOrDefault(sqlDr.Item("QtyReceived"), 0D)
+                        .QtyRemaining = DbHelpers.DoubleOrDefault(sqlDr.Item("QtyRemaining"), 0D)
+                        .UserId = DbHelpers.IntOrDefault(sqlDr.Item("UserId"), 0)
+                        .InvoiceNumber = DbHelpers.StringOrDefault(sqlDr.Item("InvoiceNumber"), "")
+                        ' Now is passed as the second argument here, and it is evaluated afresh for
+                        ' each row.
+                        .TimeDateStamp = DbHelpers.DateOrDefault(sqlDr.Item("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
+                        .ReceivedBy = DbHelpers.StringOrDefault(sqlDr.Item("ReceivedBy"), "")
 
-                    .InventoryUnitAbbreviation = DbHelpers.StringOrDefault(sqlDr.Item("InventoryUnitAbbreviation"), "")
-                End With
-                received.Add(iu)
+                        .InventoryUnitAbbreviation = DbHelpers.StringOrDefault(sqlDr.Item("InventoryUnitAbbreviation"), "")
+                    End With
+                    received.Add(iu)
 
-            End While
+                End While
 
-            sqlCmd.Dispose()
-            sqlDr.Close()
-            con.Close()
-            con.Dispose()
+                sqlCmd.Dispose()
+                sqlDr.Close()
+                con.Close()
+                con.Dispose()
+            End Using
 
             Return received
         Catch ex As Exception
