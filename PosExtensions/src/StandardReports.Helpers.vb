@@ -49,20 +49,24 @@ Partial Public Class StandardReports
                 ' nothing.
                 Dim sql = "Update ReportDefinitions Set ReportDefinition=@Report Where ButtonText=@ButtonText"
 
-                Dim FS = New System.IO.FileStream(SettingsHelpers.Folders.CustomReportsFolder.ToString & fi.Name.ToString, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
-                Dim data(FS.Length - 1) As Byte
-                FS.Read(data, 0, FS.Length)
+                Using FS = New System.IO.FileStream(SettingsHelpers.Folders.CustomReportsFolder.ToString & fi.Name.ToString, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
+                    Dim data(FS.Length - 1) As Byte
+                    FS.Read(data, 0, FS.Length)
+                End Using
 
                 dbc = New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-                dbc.Open()
-                Dim cmd = New SqlClient.SqlCommand(sql, dbc)
+                Using dbc
+                    dbc.Open()
+                    Using cmd = New SqlClient.SqlCommand(sql, dbc)
 
-                Dim reportDefinitionString = System.IO.File.ReadAllText(fi.FullName)
-                cmd.Parameters.AddWithValue("@Report", reportDefinitionString)
-                ' ButtonText is the file name with ".xml" removed, so "Daily.xml" matches "Daily".
-                cmd.Parameters.AddWithValue("@ButtonText", fi.Name.Replace(".xml", ""))
+                        Dim reportDefinitionString = System.IO.File.ReadAllText(fi.FullName)
+                        cmd.Parameters.AddWithValue("@Report", reportDefinitionString)
+                        ' ButtonText is the file name with ".xml" removed, so "Daily.xml" matches "Daily".
+                        cmd.Parameters.AddWithValue("@ButtonText", fi.Name.Replace(".xml", ""))
 
-                cmd.ExecuteNonQuery()
+                        cmd.ExecuteNonQuery()
+                    End Using
+                End Using
             Next
         Catch ex As Exception
             SettingsHelpers.ErrorLog.WriteErrorLog(ex)
@@ -94,8 +98,10 @@ Partial Public Class StandardReports
                     For Each rptBlock In reportDefinitions
                         'Write files
                         outfile = New System.IO.StreamWriter(SettingsHelpers.Folders.CustomReportsFolder & rptBlock.ButtonText & ".xml")
-                        outfile.Write(rptBlock.ReportDefinition1)
-                        outfile.Close()
+                        Using outfile
+                            outfile.Write(rptBlock.ReportDefinition1)
+                            outfile.Close()
+                        End Using
                     Next
 
                 End Using
