@@ -19,45 +19,47 @@ Partial Public Class StandardReports
             Dim customers As New List(Of OrderItemDiscountsReportInfo)
 
             Dim dr As SqlClient.SqlDataReader
-            Dim Cn = New SqlClient.SqlConnection(ConnectionString.ConnString(False))
-            Cn.Open()
+            Using Cn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
+                Cn.Open()
 
-            Dim Cmd As New SqlClient.SqlCommand(sql, Cn)
+                Using Cmd As New SqlClient.SqlCommand(sql, Cn)
 
-            dr = Await Cmd.ExecuteReaderAsync()
+                    dr = Await Cmd.ExecuteReaderAsync()
 
-            Dim discount As OrderItemDiscountsReportInfo
+                    Dim discount As OrderItemDiscountsReportInfo
 
-            Do While Await dr.ReadAsync
+                    Do While Await dr.ReadAsync
 
-                ' A row with no TimeDateStamp gets the current time, so it lands in today's date
-                ' range.
-                discount = New OrderItemDiscountsReportInfo With {
-                    .Quantity = DoubleOrDefault(dr("Quantity"), 0),
-                    .ItemId = IntOrDefault(dr("ItemId"), 0),
-                    .ItemName = StringOrDefault(dr("ItemName"), ""),
-                    .TicketId = IntOrDefault(dr("TicketId"), 0),
-                    .TimeDateStamp = DateOrDefault(dr("TimeDateStamp"), Now),
-                    .Price = DoubleOrDefault(dr("Price"), 0),
-                    .PreTaxDiscountAmount = DoubleOrDefault(dr("PreTaxDiscountAmount"), 0),
-                    .PreTaxDiscountType = IntOrDefault(dr("PreTaxDiscountType"), 0),
-                    .PreTaxDiscountName = StringOrDefault(dr("PreTaxDiscountName"), ""),
-                    .UserName = StringOrDefault(dr("UserName"), ""),
-                    .PreTaxDiscountId = IntOrDefault(dr("PreTaxDiscountId"), 0),
-                    .PreTaxDiscountUserId = IntOrDefault(dr("PreTaxDiscountUserId"), 0),
-                    .LastName = StringOrDefault(dr("LastName"), ""),
-                    .FirstName = StringOrDefault(dr("FirstName"), "")
-                }
+                        ' A row with no TimeDateStamp gets the current time, so it lands in today's date
+                        ' range.
+                        discount = New OrderItemDiscountsReportInfo With {
+                            .Quantity = DoubleOrDefault(dr("Quantity"), 0),
+                            .ItemId = IntOrDefault(dr("ItemId"), 0),
+                            .ItemName = StringOrDefault(dr("ItemName"), ""),
+                            .TicketId = IntOrDefault(dr("TicketId"), 0),
+                            .TimeDateStamp = DateOrDefault(dr("TimeDateStamp"), Now),
+                            .Price = DoubleOrDefault(dr("Price"), 0),
+                            .PreTaxDiscountAmount = DoubleOrDefault(dr("PreTaxDiscountAmount"), 0),
+                            .PreTaxDiscountType = IntOrDefault(dr("PreTaxDiscountType"), 0),
+                            .PreTaxDiscountName = StringOrDefault(dr("PreTaxDiscountName"), ""),
+                            .UserName = StringOrDefault(dr("UserName"), ""),
+                            .PreTaxDiscountId = IntOrDefault(dr("PreTaxDiscountId"), 0),
+                            .PreTaxDiscountUserId = IntOrDefault(dr("PreTaxDiscountUserId"), 0),
+                            .LastName = StringOrDefault(dr("LastName"), ""),
+                            .FirstName = StringOrDefault(dr("FirstName"), "")
+                        }
 
-                customers.Add(discount)
+                        customers.Add(discount)
 
-            Loop
+                    Loop
 
-            Cmd.Dispose()
+                    Cmd.Dispose()
 
-            dr.Close()
-            Cn.Close()
-            Cn.Dispose()
+                    dr.Close()
+                    Cn.Close()
+                    Cn.Dispose()
+                End Using
+            End Using
 
             Return customers
 
@@ -103,87 +105,89 @@ Partial Public Class StandardReports
             Dim dr As SqlClient.SqlDataReader
             Dim t As EmployeeHoursReportInfo
 
-            Dim Cn = New SqlClient.SqlConnection(ConnectionString.ConnString(False))
-            Cn.Open()
+            Using Cn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
+                Cn.Open()
 
-            Dim Cmd As New SqlClient.SqlCommand(sql, Cn)
+                Using Cmd As New SqlClient.SqlCommand(sql, Cn)
 
-            dr = Await Cmd.ExecuteReaderAsync()
+                    dr = Await Cmd.ExecuteReaderAsync()
 
-            Do While Await dr.ReadAsync
-                t = New EmployeeHoursReportInfo
+                    Do While Await dr.ReadAsync
+                        t = New EmployeeHoursReportInfo
 
-                With t
+                        With t
 
-                    .TimeSheetId = IntOrDefault(dr("TimeSheetId"), 0)
-                    .GratuitiesCash = DoubleOrDefault(dr("GratuitiesCash"), 0)
-                    .GratuitiesNonCash = DoubleOrDefault(dr("GratuitiesNonCash"), 0)
-                    .GratuitiesTotal = DoubleOrDefault(dr("GratuitiesTotal"), 0)
-                    .TipableSales = DoubleOrDefault(dr("TipableSales"), 0)
-                    .Permission = StringOrDefault(dr("Permission"), "")
-                    .TimeSheetId = IntOrDefault(dr("TimeSheetId"), 0)
-                    .UserId = IntOrDefault(dr("UserId"), 0)
-                    .FirstName = StringOrDefault(dr("FirstName"), "")
-                    .MiddleName = StringOrDefault(dr("MiddleName"), "")
-                    .LastName = StringOrDefault(dr("LastName"), "")
-                    ' An open shift with a null ShiftEnd is shown as ending now.
-                    .ShiftStart = DateOrDefault(dr("ShiftStart"), Now)
-                    .ShiftEnd = DateOrDefault(dr("ShiftEnd"), Now)
-                    .ShiftDuration = DoubleOrDefault(dr("ShiftDuration"), 0)
-                    .HourlyPay = DoubleOrDefault(dr("HourlyPay"), 0)
-                    .OtHours1 = DoubleOrDefault(dr("OTHours1"), 0)
-                    .OtHours2 = DoubleOrDefault(dr("OTHours2"), 0)
-                    .LaborCost = DoubleOrDefault(dr("LaborCost"), 0)
+                            .TimeSheetId = IntOrDefault(dr("TimeSheetId"), 0)
+                            .GratuitiesCash = DoubleOrDefault(dr("GratuitiesCash"), 0)
+                            .GratuitiesNonCash = DoubleOrDefault(dr("GratuitiesNonCash"), 0)
+                            .GratuitiesTotal = DoubleOrDefault(dr("GratuitiesTotal"), 0)
+                            .TipableSales = DoubleOrDefault(dr("TipableSales"), 0)
+                            .Permission = StringOrDefault(dr("Permission"), "")
+                            .TimeSheetId = IntOrDefault(dr("TimeSheetId"), 0)
+                            .UserId = IntOrDefault(dr("UserId"), 0)
+                            .FirstName = StringOrDefault(dr("FirstName"), "")
+                            .MiddleName = StringOrDefault(dr("MiddleName"), "")
+                            .LastName = StringOrDefault(dr("LastName"), "")
+                            ' An open shift with a null ShiftEnd is shown as ending now.
+                            .ShiftStart = DateOrDefault(dr("ShiftStart"), Now)
+                            .ShiftEnd = DateOrDefault(dr("ShiftEnd"), Now)
+                            .ShiftDuration = DoubleOrDefault(dr("ShiftDuration"), 0)
+                            .HourlyPay = DoubleOrDefault(dr("HourlyPay"), 0)
+                            .OtHours1 = DoubleOrDefault(dr("OTHours1"), 0)
+                            .OtHours2 = DoubleOrDefault(dr("OTHours2"), 0)
+                            .LaborCost = DoubleOrDefault(dr("LaborCost"), 0)
 
-                    ' Each row makes its own break lookup, keyed by the TimeSheetId read above.
-                    Dim breaks As List(Of TimeSheetBreak) = Await StandardReports.TimeSheetBreaks(.TimeSheetId)
+                            ' Each row makes its own break lookup, keyed by the TimeSheetId read above.
+                            Dim breaks As List(Of TimeSheetBreak) = Await StandardReports.TimeSheetBreaks(.TimeSheetId)
 
-                    .BreaksCount = breaks.Count
+                            .BreaksCount = breaks.Count
 
-                    Dim breaksTotal As Integer = 0
+                            Dim breaksTotal As Integer = 0
 
-                    Dim breaksDesc As String = ""
-                    Dim breakNum As Integer = 1
+                            Dim breaksDesc As String = ""
+                            Dim breakNum As Integer = 1
 
-                    For Each tsb As TimeSheetBreak In breaks
+                            For Each tsb As TimeSheetBreak In breaks
 
-                        ' The break length is counted in whole minutes and later converted to
-                        ' hours.
-                        Dim breakTime As Integer = DateDiff("n", Convert.ToDateTime(tsb.BreakStart), Convert.ToDateTime(tsb.BreakEnd))
+                                ' The break length is counted in whole minutes and later converted to
+                                ' hours.
+                                Dim breakTime As Integer = DateDiff("n", Convert.ToDateTime(tsb.BreakStart), Convert.ToDateTime(tsb.BreakEnd))
 
-                        breaksTotal = breaksTotal + breakTime
+                                breaksTotal = breaksTotal + breakTime
 
-                        ' A 12:00 to 12:30 break appends "(1) 12:00 PM - 12:30 PM  0.50 Hrs". The
-                        ' exact time text follows the current culture.
-                        breaksDesc = breaksDesc & "(" & breakNum & ") " & Convert.ToDateTime(tsb.BreakStart).ToShortTimeString & " - " & Convert.ToDateTime(tsb.BreakEnd).ToShortTimeString & "  " & FormatNumber(breakTime / 60, 2) & " Hrs     "
-                        breakNum = breakNum + 1
+                                ' A 12:00 to 12:30 break appends "(1) 12:00 PM - 12:30 PM  0.50 Hrs". The
+                                ' exact time text follows the current culture.
+                                breaksDesc = breaksDesc & "(" & breakNum & ") " & Convert.ToDateTime(tsb.BreakStart).ToShortTimeString & " - " & Convert.ToDateTime(tsb.BreakEnd).ToShortTimeString & "  " & FormatNumber(breakTime / 60, 2) & " Hrs     "
+                                breakNum = breakNum + 1
 
-                    Next
+                            Next
 
-                    ' The total in hours is rounded to two places, so 45 minutes gives 0.75.
-                    .BreaksDuration = FormatNumber(breaksTotal / 60, 2)
-                    .BreaksDescription = If(.BreaksCount > 0, "Breaks: " & breaksDesc, "No breaks this shift")
+                            ' The total in hours is rounded to two places, so 45 minutes gives 0.75.
+                            .BreaksDuration = FormatNumber(breaksTotal / 60, 2)
+                            .BreaksDescription = If(.BreaksCount > 0, "Breaks: " & breaksDesc, "No breaks this shift")
 
-                    ' The setting is read again for every row and defaults to not deducting.
-                    Dim deduct = Await MiscUtilities.GetBool("TimeClockDeductBreaks", False)
+                            ' The setting is read again for every row and defaults to not deducting.
+                            Dim deduct = Await MiscUtilities.GetBool("TimeClockDeductBreaks", False)
 
-                    If deduct Then
-                        ' Both values are in hours, so an 8.00 hour shift with 0.75 of breaks
-                        ' becomes 7.25.
-                        .ShiftDuration = .ShiftDuration - .BreaksDuration
-                    End If
+                            If deduct Then
+                                ' Both values are in hours, so an 8.00 hour shift with 0.75 of breaks
+                                ' becomes 7.25.
+                                .ShiftDuration = .ShiftDuration - .BreaksDuration
+                            End If
 
-                End With
+                        End With
 
-                List.Add(t)
+                        List.Add(t)
 
-            Loop
+                    Loop
 
-            Cmd.Dispose()
+                    Cmd.Dispose()
 
-            dr.Close()
-            Cn.Close()
-            Cn.Dispose()
+                    dr.Close()
+                    Cn.Close()
+                    Cn.Dispose()
+                End Using
+            End Using
 
             Return List
 
