@@ -41,29 +41,31 @@ Partial Public Class StandardReports
     As Task(Of IEnumerable(Of TaxCollectedByMonthReportInfo))
         Try
             Dim returnValue As New List(Of TaxCollectedByMonthReportInfo)
-            Dim conn As New SqlClient.SqlConnection(ConnectionString.ConnString)
-            conn.Open()
-            Dim cmd As New SqlClient.SqlCommand(sql, conn)
-            Dim reader = Await cmd.ExecuteReaderAsync
-            Do While Await reader.ReadAsync
-                Dim info As New TaxCollectedByMonthReportInfo
-                ' A null or empty value falls back to the 0 passed here, so the row is still kept.
-                info.SumTax1 = DbHelpers.DoubleOrDefault(reader("SumTax1"), 0)
-                info.SumTax2 = DbHelpers.DoubleOrDefault(reader("SumTax2"), 0)
-                info.SumTax3 = DbHelpers.DoubleOrDefault(reader("SumTax3"), 0)
-                info.SumSubtotal = DbHelpers.DoubleOrDefault(reader("SumSubtotal"), 0)
-                info.GratuitiesTotal = DbHelpers.DoubleOrDefault(reader("GratuitiesTotal"), 0)
-                info.SurchargeTotal = DbHelpers.DoubleOrDefault(reader("SurchargeTotal"), 0)
-                info.DiscountTotal = DbHelpers.DoubleOrDefault(reader("DiscountTotal"), 0)
-                ' A null year or month becomes 0 rather than dropping the row.
-                info.TaxYear = DbHelpers.IntOrDefault(reader("TaxYear"), 0)
-                info.TaxMonth = DbHelpers.IntOrDefault(reader("TaxMonth"), 0)
-                returnValue.Add(info)
-            Loop
-            cmd.Dispose()
-            reader.Close()
-            conn.Close()
-            conn.Dispose()
+            Using conn As New SqlClient.SqlConnection(ConnectionString.ConnString)
+                conn.Open()
+                Dim cmd As New SqlClient.SqlCommand(sql, conn)
+                Using reader = Await cmd.ExecuteReaderAsync
+                    Do While Await reader.ReadAsync
+                        Dim info As New TaxCollectedByMonthReportInfo
+                        ' A null or empty value falls back to the 0 passed here, so the row is still kept.
+                        info.SumTax1 = DbHelpers.DoubleOrDefault(reader("SumTax1"), 0)
+                        info.SumTax2 = DbHelpers.DoubleOrDefault(reader("SumTax2"), 0)
+                        info.SumTax3 = DbHelpers.DoubleOrDefault(reader("SumTax3"), 0)
+                        info.SumSubtotal = DbHelpers.DoubleOrDefault(reader("SumSubtotal"), 0)
+                        info.GratuitiesTotal = DbHelpers.DoubleOrDefault(reader("GratuitiesTotal"), 0)
+                        info.SurchargeTotal = DbHelpers.DoubleOrDefault(reader("SurchargeTotal"), 0)
+                        info.DiscountTotal = DbHelpers.DoubleOrDefault(reader("DiscountTotal"), 0)
+                        ' A null year or month becomes 0 rather than dropping the row.
+                        info.TaxYear = DbHelpers.IntOrDefault(reader("TaxYear"), 0)
+                        info.TaxMonth = DbHelpers.IntOrDefault(reader("TaxMonth"), 0)
+                        returnValue.Add(info)
+                    Loop
+                    cmd.Dispose()
+                    reader.Close()
+                    conn.Close()
+                    conn.Dispose()
+                End Using
+            End Using
             Return returnValue
         Catch ex As Exception
             ' Any failure discards the rows already read and returns Nothing, not a partial list.
@@ -79,27 +81,29 @@ Partial Public Class StandardReports
     As Task(Of IEnumerable(Of TaxCollectedByCalendarWeekReportInfo))
         Try
             Dim returnValue As New List(Of TaxCollectedByCalendarWeekReportInfo)
-            Dim conn As New SqlClient.SqlConnection(ConnectionString.ConnString)
-            conn.Open()
-            Dim cmd As New SqlClient.SqlCommand(sql, conn)
-            Dim reader = Await cmd.ExecuteReaderAsync
-            Do While Await reader.ReadAsync
-                Dim info As New TaxCollectedByCalendarWeekReportInfo
-                info.SumTax1 = DbHelpers.DoubleOrDefault(reader("SumTax1"), 0)
-                info.SumTax2 = DbHelpers.DoubleOrDefault(reader("SumTax2"), 0)
-                info.SumTax3 = DbHelpers.DoubleOrDefault(reader("SumTax3"), 0)
-                info.SumSubtotal = DbHelpers.DoubleOrDefault(reader("SumSubtotal"), 0)
-                info.GratuitiesTotal = DbHelpers.DoubleOrDefault(reader("GratuitiesTotal"), 0)
-                info.SurchargeTotal = DbHelpers.DoubleOrDefault(reader("SurchargeTotal"), 0)
-                info.DiscountTotal = DbHelpers.DoubleOrDefault(reader("DiscountTotal"), 0)
-                info.TaxYear = DbHelpers.IntOrDefault(reader("TaxYear"), 0)
-                info.TaxWeek = DbHelpers.IntOrDefault(reader("TaxWeek"), 0)
-                returnValue.Add(info)
-            Loop
-            cmd.Dispose()
-            reader.Close()
-            conn.Close()
-            conn.Dispose()
+            Using conn As New SqlClient.SqlConnection(ConnectionString.ConnString)
+                conn.Open()
+                Dim cmd As New SqlClient.SqlCommand(sql, conn)
+                Using reader = Await cmd.ExecuteReaderAsync
+                    Do While Await reader.ReadAsync
+                        Dim info As New TaxCollectedByCalendarWeekReportInfo
+                        info.SumTax1 = DbHelpers.DoubleOrDefault(reader("SumTax1"), 0)
+                        info.SumTax2 = DbHelpers.DoubleOrDefault(reader("SumTax2"), 0)
+                        info.SumTax3 = DbHelpers.DoubleOrDefault(reader("SumTax3"), 0)
+                        info.SumSubtotal = DbHelpers.DoubleOrDefault(reader("SumSubtotal"), 0)
+                        info.GratuitiesTotal = DbHelpers.DoubleOrDefault(reader("GratuitiesTotal"), 0)
+                        info.SurchargeTotal = DbHelpers.DoubleOrDefault(reader("SurchargeTotal"), 0)
+                        info.DiscountTotal = DbHelpers.DoubleOrDefault(reader("DiscountTotal"), 0)
+                        info.TaxYear = DbHelpers.IntOrDefault(reader("TaxYear"), 0)
+                        info.TaxWeek = DbHelpers.IntOrDefault(reader("TaxWeek"), 0)
+                        returnValue.Add(info)
+                    Loop
+                    cmd.Dispose()
+                    reader.Close()
+                    conn.Close()
+                    conn.Dispose()
+                End Using
+            End Using
             Return returnValue
         Catch ex As Exception
             SettingsHelpers.ErrorLog.WriteErrorLog(ex, "TaxCollectedByCalendarWeekReport")
@@ -114,29 +118,31 @@ Partial Public Class StandardReports
     As Task(Of IEnumerable(Of TaxCollectedByBusinessDayReportInfo))
         Try
             Dim returnValue As New List(Of TaxCollectedByBusinessDayReportInfo)
-            Dim conn As New SqlClient.SqlConnection(ConnectionString.ConnString)
-            conn.Open()
-            Dim cmd As New SqlClient.SqlCommand(sql, conn)
-            Dim reader = Await cmd.ExecuteReaderAsync
-            Do While Await reader.ReadAsync
-                Dim info As New TaxCollectedByBusinessDayReportInfo
-                info.SumTax1 = DbHelpers.DoubleOrDefault(reader("SumTax1"), 0)
-                info.SumTax2 = DbHelpers.DoubleOrDefault(reader("SumTax2"), 0)
-                info.SumTax3 = DbHelpers.DoubleOrDefault(reader("SumTax3"), 0)
-                info.SumSubtotal = DbHelpers.DoubleOrDefault(reader("SumSubtotal"), 0)
-                info.GratuitiesTotal = DbHelpers.DoubleOrDefault(reader("GratuitiesTotal"), 0)
-                info.SurchargeTotal = DbHelpers.DoubleOrDefault(reader("SurchargeTotal"), 0)
-                info.DiscountTotal = DbHelpers.DoubleOrDefault(reader("DiscountTotal"), 0)
-                info.TaxYear = DbHelpers.IntOrDefault(reader("TaxYear"), 0)
-                ' The business day is read as text, not as a number, and a null becomes an empty
-                ' string.
-                info.TaxDay = DbHelpers.StringOrDefault(reader("TaxDay"), "")
-                returnValue.Add(info)
-            Loop
-            cmd.Dispose()
-            reader.Close()
-            conn.Close()
-            conn.Dispose()
+            Using conn As New SqlClient.SqlConnection(ConnectionString.ConnString)
+                conn.Open()
+                Dim cmd As New SqlClient.SqlCommand(sql, conn)
+                Using reader = Await cmd.ExecuteReaderAsync
+                    Do While Await reader.ReadAsync
+                        Dim info As New TaxCollectedByBusinessDayReportInfo
+                        info.SumTax1 = DbHelpers.DoubleOrDefault(reader("SumTax1"), 0)
+                        info.SumTax2 = DbHelpers.DoubleOrDefault(reader("SumTax2"), 0)
+                        info.SumTax3 = DbHelpers.DoubleOrDefault(reader("SumTax3"), 0)
+                        info.SumSubtotal = DbHelpers.DoubleOrDefault(reader("SumSubtotal"), 0)
+                        info.GratuitiesTotal = DbHelpers.DoubleOrDefault(reader("GratuitiesTotal"), 0)
+                        info.SurchargeTotal = DbHelpers.DoubleOrDefault(reader("SurchargeTotal"), 0)
+                        info.DiscountTotal = DbHelpers.DoubleOrDefault(reader("DiscountTotal"), 0)
+                        info.TaxYear = DbHelpers.IntOrDefault(reader("TaxYear"), 0)
+                        ' The business day is read as text, not as a number, and a null becomes an empty
+                        ' string.
+                        info.TaxDay = DbHelpers.StringOrDefault(reader("TaxDay"), "")
+                        returnValue.Add(info)
+                    Loop
+                    cmd.Dispose()
+                    reader.Close()
+                    conn.Close()
+                    conn.Dispose()
+                End Using
+            End Using
             Return returnValue
         Catch ex As Exception
             SettingsHelpers.ErrorLog.WriteErrorLog(ex, "TaxCollectedByBusinessDayReport")
