@@ -17,44 +17,47 @@ Partial Public Class StandardReports
             ' row.
             Dim remainingCases = Await InventoryHelpers.GetInventoryQuantityRemaining()
             Dim lReports As New List(Of InventoryItemsSummaryReportInfo)
-            Dim conn As New SqlConnection(ConnString)
-            conn.Open()
-            Dim cmd As New SqlCommand(sql, conn)
-            Dim rdr As SqlDataReader = Await cmd.ExecuteReaderAsync
-            While Await rdr.ReadAsync
-                Dim report As New InventoryItemsSummaryReportInfo
+            Using conn As New SqlConnection(ConnString)
+                conn.Open()
+                Using cmd As New SqlCommand(sql, conn)
+                    Using rdr As SqlDataReader = Await cmd.ExecuteReaderAsync
+                        While Await rdr.ReadAsync
+                            Dim report As New InventoryItemsSummaryReportInfo
 
-                report.InventoryCategory = StringOrDefault(rdr("InventoryCategory"), "")
-                report.InventoryId = IntOrDefault(rdr("InventoryId"), 0)
-                report.ItemName = StringOrDefault(rdr("ItemName"), "")
-                ' A NULL stamp becomes the current local time, so such rows show when the report
-                ' ran.
-                report.TimeDateStamp = DateOrDefault(rdr("TimeDateStamp"), Now)
-                report.Supplier = StringOrDefault(rdr("Supplier"), "")
-                report.CaseSKU = StringOrDefault(rdr("CaseSKU"), "")
-                report.CaseCost = DoubleOrDefault(rdr("CaseCost"), 0)
-                report.ReorderLevel = DoubleOrDefault(rdr("ReorderLevel"), 0)
-                report.MaximumQuantity = DoubleOrDefault(rdr("MaximumQuantity"), 0)
-                report.ItemsPerPack = IntOrDefault(rdr("ItemsPerPack"), 0)
-                report.PacksPerCase = IntOrDefault(rdr("PacksPerCase"), 0)
-                report.CurrentQuantityEstimate = DoubleOrDefault(rdr("CurrentQuantityEstimate"), 0)
-                report.CurrentQuantityActual = DoubleOrDefault(rdr("CurrentQuantityActual"), 0)
-                report.AisleName = StringOrDefault(rdr("AisleName"), "")
-                report.InventoryUnitAbbreviation = StringOrDefault(rdr("InventoryUnitAbbreviation"), "")
+                            report.InventoryCategory = StringOrDefault(rdr("InventoryCategory"), "")
+                            report.InventoryId = IntOrDefault(rdr("InventoryId"), 0)
+                            report.ItemName = StringOrDefault(rdr("ItemName"), "")
+                            ' A NULL stamp becomes the current local time, so such rows show when the report
+                            ' ran.
+                            report.TimeDateStamp = DateOrDefault(rdr("TimeDateStamp"), Now)
+                            report.Supplier = StringOrDefault(rdr("Supplier"), "")
+                            report.CaseSKU = StringOrDefault(rdr("CaseSKU"), "")
+                            report.CaseCost = DoubleOrDefault(rdr("CaseCost"), 0)
+                            report.ReorderLevel = DoubleOrDefault(rdr("ReorderLevel"), 0)
+                            report.MaximumQuantity = DoubleOrDefault(rdr("MaximumQuantity"), 0)
+                            report.ItemsPerPack = IntOrDefault(rdr("ItemsPerPack"), 0)
+                            report.PacksPerCase = IntOrDefault(rdr("PacksPerCase"), 0)
+                            report.CurrentQuantityEstimate = DoubleOrDefault(rdr("CurrentQuantityEstimate"), 0)
+                            report.CurrentQuantityActual = DoubleOrDefault(rdr("CurrentQuantityActual"), 0)
+                            report.AisleName = StringOrDefault(rdr("AisleName"), "")
+                            report.InventoryUnitAbbreviation = StringOrDefault(rdr("InventoryUnitAbbreviation"), "")
 
-                ' Matches on IntegerValue = InventoryId. If an id appears more than once in the
-                ' remaining quantities, only the first entry is used.
-                Dim ii = remainingCases.Where(Function(w) w.IntegerValue = report.InventoryId).FirstOrDefault()
-                ' This overwrites the CurrentQuantityActual read from the query. An item with no
-                ' entry in the remaining quantities gets 0, whatever the query returned.
-                report.CurrentQuantityActual = If(ii Is Nothing, 0, ii.DoubleValue)
+                            ' Matches on IntegerValue = InventoryId. If an id appears more than once in the
+                            ' remaining quantities, only the first entry is used.
+                            Dim ii = remainingCases.Where(Function(w) w.IntegerValue = report.InventoryId).FirstOrDefault()
+                            ' This overwrites the CurrentQuantityActual read from the query. An item with no
+                            ' entry in the remaining quantities gets 0, whatever the query returned.
+                            report.CurrentQuantityActual = If(ii Is Nothing, 0, ii.DoubleValue)
 
-                lReports.Add(report)
-            End While
-            cmd.Dispose()
-            rdr.Close()
-            conn.Close()
-            conn.Dispose()
+                            lReports.Add(report)
+                        End While
+                        cmd.Dispose()
+                        rdr.Close()
+                        conn.Close()
+                        conn.Dispose()
+                    End Using
+                End Using
+            End Using
             Return lReports
         Catch ex As Exception
             WriteErrorLog(ex)
@@ -66,25 +69,28 @@ Partial Public Class StandardReports
     Public Shared Async Function InventoryUsageSummaryReport(sql As String) As Task(Of IEnumerable(Of InventoryUsageSummaryReportInfo))
         Try
             Dim lReports As New List(Of InventoryUsageSummaryReportInfo)
-            Dim conn As New SqlConnection(ConnString)
-            conn.Open()
-            Dim cmd As New SqlCommand(sql, conn)
-            Dim rdr As SqlDataReader = Await cmd.ExecuteReaderAsync
-            While Await rdr.ReadAsync
-                Dim report As New InventoryUsageSummaryReportInfo
+            Using conn As New SqlConnection(ConnString)
+                conn.Open()
+                Using cmd As New SqlCommand(sql, conn)
+                    Using rdr As SqlDataReader = Await cmd.ExecuteReaderAsync
+                        While Await rdr.ReadAsync
+                            Dim report As New InventoryUsageSummaryReportInfo
 
-                report.ItemName = StringOrDefault(rdr("ItemName"), "")
-                report.InventoryUnit = StringOrDefault(rdr("InventoryUnit"), "")
-                report.Supplier = StringOrDefault(rdr("Supplier"), "")
-                report.SumQty = DoubleOrDefault(rdr("SumQty"), 0)
-                report.SumCost = DoubleOrDefault(rdr("SumCost"), 0)
+                            report.ItemName = StringOrDefault(rdr("ItemName"), "")
+                            report.InventoryUnit = StringOrDefault(rdr("InventoryUnit"), "")
+                            report.Supplier = StringOrDefault(rdr("Supplier"), "")
+                            report.SumQty = DoubleOrDefault(rdr("SumQty"), 0)
+                            report.SumCost = DoubleOrDefault(rdr("SumCost"), 0)
 
-                lReports.Add(report)
-            End While
-            cmd.Dispose()
-            rdr.Close()
-            conn.Close()
-            conn.Dispose()
+                            lReports.Add(report)
+                        End While
+                        cmd.Dispose()
+                        rdr.Close()
+                        conn.Close()
+                        conn.Dispose()
+                    End Using
+                End Using
+            End Using
             Return lReports
         Catch ex As Exception
             WriteErrorLog(ex)
@@ -95,24 +101,27 @@ Partial Public Class StandardReports
     Public Shared Async Function InventoryUsageBySupplierReport(sql As String) As Task(Of IEnumerable(Of InventoryUsageBySupplierReportInfo))
         Try
             Dim lReports As New List(Of InventoryUsageBySupplierReportInfo)
-            Dim conn As New SqlConnection(ConnString)
-            conn.Open()
-            Dim cmd As New SqlCommand(sql, conn)
-            Dim rdr As SqlDataReader = Await cmd.ExecuteReaderAsync
-            While Await rdr.ReadAsync
-                Dim report As New InventoryUsageBySupplierReportInfo
-                report.ItemName = StringOrDefault(rdr("ItemName"), "")
-                report.InventoryUnit = StringOrDefault(rdr("InventoryUnit"), "")
-                report.Supplier = StringOrDefault(rdr("Supplier"), "")
-                report.SumQty = DoubleOrDefault(rdr("SumQty"), 0)
-                report.SumCost = DoubleOrDefault(rdr("SumCost"), 0)
+            Using conn As New SqlConnection(ConnString)
+                conn.Open()
+                Using cmd As New SqlCommand(sql, conn)
+                    Using rdr As SqlDataReader = Await cmd.ExecuteReaderAsync
+                        While Await rdr.ReadAsync
+                            Dim report As New InventoryUsageBySupplierReportInfo
+                            report.ItemName = StringOrDefault(rdr("ItemName"), "")
+                            report.InventoryUnit = StringOrDefault(rdr("InventoryUnit"), "")
+                            report.Supplier = StringOrDefault(rdr("Supplier"), "")
+                            report.SumQty = DoubleOrDefault(rdr("SumQty"), 0)
+                            report.SumCost = DoubleOrDefault(rdr("SumCost"), 0)
 
-                lReports.Add(report)
-            End While
-            cmd.Dispose()
-            rdr.Close()
-            conn.Close()
-            conn.Dispose()
+                            lReports.Add(report)
+                        End While
+                        cmd.Dispose()
+                        rdr.Close()
+                        conn.Close()
+                        conn.Dispose()
+                    End Using
+                End Using
+            End Using
             Return lReports
         Catch ex As Exception
             WriteErrorLog(ex)
