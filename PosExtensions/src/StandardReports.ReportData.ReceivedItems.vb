@@ -19,35 +19,38 @@ Partial Public Class StandardReports
     Public Shared Async Function InventoryReceivedByCategoryReport(sql As String) As Task(Of IEnumerable(Of InventoryReceivedByCategoryReportInfo))
         Try
             Dim l As New List(Of InventoryReceivedByCategoryReportInfo)
-            Dim c As New SqlConnection(ConnectionString.ConnString)
+            Using c As New SqlConnection(ConnectionString.ConnString)
 
-            c.Open()
-            Dim cm As New SqlCommand(sql, c)
-            Dim rdr As SqlDataReader = Await cm.ExecuteReaderAsync
+                c.Open()
+                Using cm As New SqlCommand(sql, c)
+                    Using rdr As SqlDataReader = Await cm.ExecuteReaderAsync
 
-            ' The query must return every column named below. A missing column makes the reader's
-            ' indexer throw, and the whole report then comes back as Nothing rather than as
-            ' partial rows.
-            Do While Await rdr.ReadAsync
-                Dim inv As New InventoryReceivedByCategoryReportInfo With {
-            .Supplier = StringOrDefault(rdr("Supplier"), ""),
-            .ItemName = StringOrDefault(rdr("ItemName"), ""),
-            .UnitCost = DoubleOrDefault(rdr("UnitCost"), 0),
-            .QtyReceived = DoubleOrDefault(rdr("QtyReceived"), 0),
-            .QtyRemaining = DoubleOrDefault(rdr("QtyRemaining"), 0),
-            .UserId = IntOrDefault(rdr("UserId"), 0),
-            .InvoiceNumber = StringOrDefault(rdr("InvoiceNumber"), ""),
-            .TimeDateStamp = DateOrDefault(rdr("TimeDateStamp"), Now),
-            .ReceivedBy = StringOrDefault(rdr("ReceivedBy"), ""),
-            .InventoryUnitAbbreviation = StringOrDefault(rdr("InventoryUnitAbbreviation"), "")
-            }
+                        ' The query must return every column named below. A missing column makes the reader's
+                        ' indexer throw, and the whole report then comes back as Nothing rather than as
+                        ' partial rows.
+                        Do While Await rdr.ReadAsync
+                            Dim inv As New InventoryReceivedByCategoryReportInfo With {
+                        .Supplier = StringOrDefault(rdr("Supplier"), ""),
+                        .ItemName = StringOrDefault(rdr("ItemName"), ""),
+                        .UnitCost = DoubleOrDefault(rdr("UnitCost"), 0),
+                        .QtyReceived = DoubleOrDefault(rdr("QtyReceived"), 0),
+                        .QtyRemaining = DoubleOrDefault(rdr("QtyRemaining"), 0),
+                        .UserId = IntOrDefault(rdr("UserId"), 0),
+                        .InvoiceNumber = StringOrDefault(rdr("InvoiceNumber"), ""),
+                        .TimeDateStamp = DateOrDefault(rdr("TimeDateStamp"), Now),
+                        .ReceivedBy = StringOrDefault(rdr("ReceivedBy"), ""),
+                        .InventoryUnitAbbreviation = StringOrDefault(rdr("InventoryUnitAbbreviation"), "")
+                        }
 
-                l.Add(inv)
-            Loop
-            cm.Dispose()
-            rdr.Close()
-            c.Close()
-            c.Dispose()
+                            l.Add(inv)
+                        Loop
+                        cm.Dispose()
+                        rdr.Close()
+                        c.Close()
+                        c.Dispose()
+                    End Using
+                End Using
+            End Using
 
             Return l
 
@@ -69,24 +72,27 @@ Partial Public Class StandardReports
     Public Shared Async Function PluListReport(sql As String) As Task(Of IEnumerable(Of PLUListReportInfo))
         Try
             Dim l As New List(Of PLUListReportInfo)
-            Dim c As New SqlConnection(ConnectionString.ConnString)
-            c.Open()
-            Dim cm As New SqlCommand(sql, c)
-            Dim rdr As SqlDataReader = Await cm.ExecuteReaderAsync
+            Using c As New SqlConnection(ConnectionString.ConnString)
+                c.Open()
+                Using cm As New SqlCommand(sql, c)
+                    Using rdr As SqlDataReader = Await cm.ExecuteReaderAsync
 
-            ' The query must select ItemName, Price and PLU, or the first row read throws.
-            Do While Await rdr.ReadAsync
-                Dim i As New PLUListReportInfo With {
-                    .ItemName = StringOrDefault(rdr("ItemName"), ""),
-                    .Price = DoubleOrDefault(rdr("Price"), 0),
-                    .PLU = IntOrDefault(rdr("PLU"), 0)
-                    }
-                l.Add(i)
-            Loop
-            cm.Dispose()
-            rdr.Close()
-            c.Close()
-            c.Dispose()
+                        ' The query must select ItemName, Price and PLU, or the first row read throws.
+                        Do While Await rdr.ReadAsync
+                            Dim i As New PLUListReportInfo With {
+                                .ItemName = StringOrDefault(rdr("ItemName"), ""),
+                                .Price = DoubleOrDefault(rdr("Price"), 0),
+                                .PLU = IntOrDefault(rdr("PLU"), 0)
+                                }
+                            l.Add(i)
+                        Loop
+                        cm.Dispose()
+                        rdr.Close()
+                        c.Close()
+                        c.Dispose()
+                    End Using
+                End Using
+            End Using
 
             Return l
 
@@ -110,32 +116,35 @@ Partial Public Class StandardReports
 
         Try
             Dim l As New List(Of RetailItemsSummaryReportInfo)
-            Dim c As New SqlConnection(ConnectionString.ConnString)
+            Using c As New SqlConnection(ConnectionString.ConnString)
 
-            c.Open()
-            Dim cm As New SqlCommand(sql, c)
-            Dim rdr As SqlDataReader = Await cm.ExecuteReaderAsync
+                c.Open()
+                Using cm As New SqlCommand(sql, c)
+                    Using rdr As SqlDataReader = Await cm.ExecuteReaderAsync
 
-            ' All nine columns named below must be present in the result set, or the first row
-            ' read throws.
-            Do While Await rdr.ReadAsync
-                Dim ri As New RetailItemsSummaryReportInfo With {
-            .MenuCategoryName = StringOrDefault(rdr("MenuCategoryName"), ""),
-            .ItemName = StringOrDefault(rdr("ItemName"), ""),
-            .Price = DoubleOrDefault(rdr("Price"), 0),
-            .TaxRate = DoubleOrDefault(rdr("TaxRate"), 0),
-            .Deposit = DoubleOrDefault(rdr("Deposit"), 0),
-            .PriceByWeight = BoolOrDefault(rdr("PriceByWeight"), False),
-            .VerifyAge = BoolOrDefault(rdr("VerifyAge"), False),
-            .PLU = IntOrDefault(rdr("PLU"), 0),
-            .SKU = StringOrDefault(rdr("SKU"), "")
-            }
-                l.Add(ri)
-            Loop
-            cm.Dispose()
-            rdr.Close()
-            c.Close()
-            c.Dispose()
+                        ' All nine columns named below must be present in the result set, or the first row
+                        ' read throws.
+                        Do While Await rdr.ReadAsync
+                            Dim ri As New RetailItemsSummaryReportInfo With {
+                        .MenuCategoryName = StringOrDefault(rdr("MenuCategoryName"), ""),
+                        .ItemName = StringOrDefault(rdr("ItemName"), ""),
+                        .Price = DoubleOrDefault(rdr("Price"), 0),
+                        .TaxRate = DoubleOrDefault(rdr("TaxRate"), 0),
+                        .Deposit = DoubleOrDefault(rdr("Deposit"), 0),
+                        .PriceByWeight = BoolOrDefault(rdr("PriceByWeight"), False),
+                        .VerifyAge = BoolOrDefault(rdr("VerifyAge"), False),
+                        .PLU = IntOrDefault(rdr("PLU"), 0),
+                        .SKU = StringOrDefault(rdr("SKU"), "")
+                        }
+                            l.Add(ri)
+                        Loop
+                        cm.Dispose()
+                        rdr.Close()
+                        c.Close()
+                        c.Dispose()
+                    End Using
+                End Using
+            End Using
 
             Return l
         Catch ex As Exception
