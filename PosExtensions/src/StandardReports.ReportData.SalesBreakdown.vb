@@ -13,25 +13,27 @@ Partial Public Class StandardReports
     Public Shared Async Function RegularModifierSalesReport(sql As String) As Task(Of IEnumerable(Of RegularModifierSalesReportInfo))
         Try
             Dim reportInfoList As New List(Of RegularModifierSalesReportInfo)
-            Dim cn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
-            cn.Open()
-            Dim cmd As New SqlClient.SqlCommand(sql, cn)
-            Dim rdr = Await cmd.ExecuteReaderAsync()
-            Dim reportInfo As RegularModifierSalesReportInfo
-            ' A query with no rows yields an empty list, not Nothing.
-            While Await rdr.ReadAsync
-                reportInfo = New RegularModifierSalesReportInfo
-                ' The second argument is the fallback handed to the helper for this column.
-                reportInfo.OptionalGroupDescription = StringOrDefault(rdr.Item("OptionalGroupDescription"), "")
-                reportInfo.ItemName = StringOrDefault(rdr.Item("ItemName"), "")
-                reportInfo.SumOfQuantity = DoubleOrDefault(rdr.Item("SumOfQuantity"), 0.0)
-                reportInfo.SumOfPrice = DoubleOrDefault(rdr.Item("SumOfPrice"), 0.0)
-                reportInfoList.Add(reportInfo)
-            End While
-            cmd.Dispose()
-            rdr.Close()
-            cn.Close()
-            cn.Dispose()
+            Using cn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
+                cn.Open()
+                Dim cmd As New SqlClient.SqlCommand(sql, cn)
+                Using rdr = Await cmd.ExecuteReaderAsync()
+                    Dim reportInfo As RegularModifierSalesReportInfo
+                    ' A query with no rows yields an empty list, not Nothing.
+                    While Await rdr.ReadAsync
+                        reportInfo = New RegularModifierSalesReportInfo
+                        ' The second argument is the fallback handed to the helper for this column.
+                        reportInfo.OptionalGroupDescription = StringOrDefault(rdr.Item("OptionalGroupDescription"), "")
+                        reportInfo.ItemName = StringOrDefault(rdr.Item("ItemName"), "")
+                        reportInfo.SumOfQuantity = DoubleOrDefault(rdr.Item("SumOfQuantity"), 0.0)
+                        reportInfo.SumOfPrice = DoubleOrDefault(rdr.Item("SumOfPrice"), 0.0)
+                        reportInfoList.Add(reportInfo)
+                    End While
+                    cmd.Dispose()
+                    rdr.Close()
+                    cn.Close()
+                    cn.Dispose()
+                End Using
+            End Using
 
             Return reportInfoList
         Catch ex As Exception
@@ -49,23 +51,25 @@ Partial Public Class StandardReports
     Public Shared Async Function RetailSalesByCategoryReport(sql As String) As Task(Of IEnumerable(Of RetailSalesByCategoryReportInfo))
         Try
             Dim reportInfoList As New List(Of RetailSalesByCategoryReportInfo)
-            Dim cn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
-            cn.Open()
-            Dim cmd As New SqlClient.SqlCommand(sql, cn)
-            Dim rdr = Await cmd.ExecuteReaderAsync()
-            Dim reportInfo As RetailSalesByCategoryReportInfo
-            While Await rdr.ReadAsync
-                reportInfo = New RetailSalesByCategoryReportInfo
-                reportInfo.MenuCategoryName = StringOrDefault(rdr.Item("MenuCategoryName"), "")
-                reportInfo.ItemName = StringOrDefault(rdr.Item("ItemName"), "")
-                reportInfo.SumOfQuantity = DoubleOrDefault(rdr.Item("SumOfQuantity"), 0.0)
-                reportInfo.SumOfPrice = DoubleOrDefault(rdr.Item("SumOfPrice"), 0.0)
-                reportInfoList.Add(reportInfo)
-            End While
-            cmd.Dispose()
-            rdr.Close()
-            cn.Close()
-            cn.Dispose()
+            Using cn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
+                cn.Open()
+                Dim cmd As New SqlClient.SqlCommand(sql, cn)
+                Using rdr = Await cmd.ExecuteReaderAsync()
+                    Dim reportInfo As RetailSalesByCategoryReportInfo
+                    While Await rdr.ReadAsync
+                        reportInfo = New RetailSalesByCategoryReportInfo
+                        reportInfo.MenuCategoryName = StringOrDefault(rdr.Item("MenuCategoryName"), "")
+                        reportInfo.ItemName = StringOrDefault(rdr.Item("ItemName"), "")
+                        reportInfo.SumOfQuantity = DoubleOrDefault(rdr.Item("SumOfQuantity"), 0.0)
+                        reportInfo.SumOfPrice = DoubleOrDefault(rdr.Item("SumOfPrice"), 0.0)
+                        reportInfoList.Add(reportInfo)
+                    End While
+                    cmd.Dispose()
+                    rdr.Close()
+                    cn.Close()
+                    cn.Dispose()
+                End Using
+            End Using
 
             Return reportInfoList
         Catch ex As Exception
@@ -81,30 +85,32 @@ Partial Public Class StandardReports
     Public Shared Async Function SalesByHourReport(sql As String) As Task(Of IEnumerable(Of SalesByHourReportInfo))
         Try
             Dim reportInfoList As New List(Of SalesByHourReportInfo)
-            Dim cn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
-            cn.Open()
-            Dim cmd As New SqlClient.SqlCommand(sql, cn)
-            Dim rdr = Await cmd.ExecuteReaderAsync()
-            Dim reportInfo As SalesByHourReportInfo
-            While Await rdr.ReadAsync
-                reportInfo = New SalesByHourReportInfo
-                ' The hour is read through the integer helper, so the query should return it as a
-                ' number rather than as formatted text.
-                reportInfo.SalesByHour = IntOrDefault(rdr.Item("SalesByHour"), 0)
-                reportInfo.CountOfTicketId = IntOrDefault(rdr.Item("CountOfTicketId"), 0)
-                reportInfo.SumOfGuests = IntOrDefault(rdr.Item("SumOfGuests"), 0)
-                reportInfo.SumOfSubtotal = DoubleOrDefault(rdr.Item("SumOfSubtotal"), 0.0)
-                reportInfo.TotalTax = DoubleOrDefault(rdr.Item("TotalTax"), 0.0)
-                reportInfo.SumOfGratuityAmount = DoubleOrDefault(rdr.Item("SumOfGratuityAmount"), 0.0)
-                reportInfo.SumOfDiscount = DoubleOrDefault(rdr.Item("SumOfDiscount"), 0.0)
-                reportInfo.MaxOrder = DoubleOrDefault(rdr.Item("MaxOrder"), 0.0)
-                reportInfo.MinOrder = DoubleOrDefault(rdr.Item("MinOrder"), 0.0)
-                reportInfoList.Add(reportInfo)
-            End While
-            cmd.Dispose()
-            rdr.Close()
-            cn.Close()
-            cn.Dispose()
+            Using cn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
+                cn.Open()
+                Dim cmd As New SqlClient.SqlCommand(sql, cn)
+                Using rdr = Await cmd.ExecuteReaderAsync()
+                    Dim reportInfo As SalesByHourReportInfo
+                    While Await rdr.ReadAsync
+                        reportInfo = New SalesByHourReportInfo
+                        ' The hour is read through the integer helper, so the query should return it as a
+                        ' number rather than as formatted text.
+                        reportInfo.SalesByHour = IntOrDefault(rdr.Item("SalesByHour"), 0)
+                        reportInfo.CountOfTicketId = IntOrDefault(rdr.Item("CountOfTicketId"), 0)
+                        reportInfo.SumOfGuests = IntOrDefault(rdr.Item("SumOfGuests"), 0)
+                        reportInfo.SumOfSubtotal = DoubleOrDefault(rdr.Item("SumOfSubtotal"), 0.0)
+                        reportInfo.TotalTax = DoubleOrDefault(rdr.Item("TotalTax"), 0.0)
+                        reportInfo.SumOfGratuityAmount = DoubleOrDefault(rdr.Item("SumOfGratuityAmount"), 0.0)
+                        reportInfo.SumOfDiscount = DoubleOrDefault(rdr.Item("SumOfDiscount"), 0.0)
+                        reportInfo.MaxOrder = DoubleOrDefault(rdr.Item("MaxOrder"), 0.0)
+                        reportInfo.MinOrder = DoubleOrDefault(rdr.Item("MinOrder"), 0.0)
+                        reportInfoList.Add(reportInfo)
+                    End While
+                    cmd.Dispose()
+                    rdr.Close()
+                    cn.Close()
+                    cn.Dispose()
+                End Using
+            End Using
 
             Return reportInfoList
         Catch ex As Exception
@@ -119,25 +125,27 @@ Partial Public Class StandardReports
     Public Shared Async Function SalesByItemTypeReport(sql As String) As Task(Of IEnumerable(Of SalesByItemTypeReportInfo))
         Try
             Dim reportInfoList As New List(Of SalesByItemTypeReportInfo)
-            Dim cn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
-            cn.Open()
-            Dim cmd As New SqlClient.SqlCommand(sql, cn)
-            Dim rdr = Await cmd.ExecuteReaderAsync()
-            Dim reportInfo As SalesByItemTypeReportInfo
-            While Await rdr.ReadAsync
-                reportInfo = New SalesByItemTypeReportInfo
-                reportInfo.ReportCaption = StringOrDefault(rdr.Item("ReportCaption"), "")
-                reportInfo.CountOfItemName = IntOrDefault(rdr.Item("CountOfItemName"), 0)
-                reportInfo.ItemName = StringOrDefault(rdr.Item("ItemName"), "")
-                reportInfo.SumOfQuantity = DoubleOrDefault(rdr.Item("SumOfQuantity"), 0.0)
-                reportInfo.SumOfPrice = DoubleOrDefault(rdr.Item("SumOfPrice"), 0.0)
-                reportInfo.SumPriceTax = DoubleOrDefault(rdr.Item("SumPriceTax"), 0.0)
-                reportInfoList.Add(reportInfo)
-            End While
-            cmd.Dispose()
-            rdr.Close()
-            cn.Close()
-            cn.Dispose()
+            Using cn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
+                cn.Open()
+                Dim cmd As New SqlClient.SqlCommand(sql, cn)
+                Using rdr = Await cmd.ExecuteReaderAsync()
+                    Dim reportInfo As SalesByItemTypeReportInfo
+                    While Await rdr.ReadAsync
+                        reportInfo = New SalesByItemTypeReportInfo
+                        reportInfo.ReportCaption = StringOrDefault(rdr.Item("ReportCaption"), "")
+                        reportInfo.CountOfItemName = IntOrDefault(rdr.Item("CountOfItemName"), 0)
+                        reportInfo.ItemName = StringOrDefault(rdr.Item("ItemName"), "")
+                        reportInfo.SumOfQuantity = DoubleOrDefault(rdr.Item("SumOfQuantity"), 0.0)
+                        reportInfo.SumOfPrice = DoubleOrDefault(rdr.Item("SumOfPrice"), 0.0)
+                        reportInfo.SumPriceTax = DoubleOrDefault(rdr.Item("SumPriceTax"), 0.0)
+                        reportInfoList.Add(reportInfo)
+                    End While
+                    cmd.Dispose()
+                    rdr.Close()
+                    cn.Close()
+                    cn.Dispose()
+                End Using
+            End Using
 
             Return reportInfoList
         Catch ex As Exception
