@@ -13,31 +13,32 @@ Partial Public Class StandardReports
     Try
       Dim allinfo As New List(Of SalesByOrderTypeReportInfo)
 
-      Dim thConnection As New SqlConnection(ConnectionString.ConnString)
-      thConnection.Open()
-      Dim myCommand As New SqlCommand(sql, thConnection)
+      Using thConnection As New SqlConnection(ConnectionString.ConnString)
+        thConnection.Open()
+        Dim myCommand As New SqlCommand(sql, thConnection)
 
-      ' The connection is opened synchronously, but the query and row reads are awaited.
-      Dim oReader As SqlDataReader = Await myCommand.ExecuteReaderAsync
-      While Await oReader.ReadAsync
-        Dim t As New SalesByOrderTypeReportInfo With {
-          .OrderType = StringOrDefault(oReader("OrderType"), ""),
-          .CountOfTicketId = IntOrDefault(oReader("CountOfTicketId"), 0),
-          .SumOfGuests = IntOrDefault(oReader("SumOfGuests"), 0),
-          .SumOfSubtotal = DoubleOrDefault(oReader("SumOfSubtotal"), 0),
-          .TotalTax = DoubleOrDefault(oReader("TotalTax"), 0),
-          .SumOfGratuityAmount = DoubleOrDefault(oReader("SumOfGratuityAmount"), 0),
-          .SumOfDiscount = DoubleOrDefault(oReader("SumOfDiscount"), 0),
-          .MaxOrder = DoubleOrDefault(oReader("MaxOrder"), 0),
-          .MinOrder = DoubleOrDefault(oReader("MinOrder"), 0)
-        }
-        allinfo.Add(t)
-      End While
-      myCommand.Dispose()
-      oReader.Close()
-      thConnection.Close()
-      thConnection.Dispose()
-      Return allinfo
+        ' The connection is opened synchronously, but the query and row reads are awaited.
+        Dim oReader As SqlDataReader = Await myCommand.ExecuteReaderAsync
+        While Await oReader.ReadAsync
+          Dim t As New SalesByOrderTypeReportInfo With {
+            .OrderType = StringOrDefault(oReader("OrderType"), ""),
+            .CountOfTicketId = IntOrDefault(oReader("CountOfTicketId"), 0),
+            .SumOfGuests = IntOrDefault(oReader("SumOfGuests"), 0),
+            .SumOfSubtotal = DoubleOrDefault(oReader("SumOfSubtotal"), 0),
+            .TotalTax = DoubleOrDefault(oReader("TotalTax"), 0),
+            .SumOfGratuityAmount = DoubleOrDefault(oReader("SumOfGratuityAmount"), 0),
+            .SumOfDiscount = DoubleOrDefault(oReader("SumOfDiscount"), 0),
+            .MaxOrder = DoubleOrDefault(oReader("MaxOrder"), 0),
+            .MinOrder = DoubleOrDefault(oReader("MinOrder"), 0)
+          }
+          allinfo.Add(t)
+        End While
+        myCommand.Dispose()
+        oReader.Close()
+        thConnection.Close()
+        thConnection.Dispose()
+        Return allinfo
+      End Using
     Catch ex As Exception
       ' Every failure, from opening the connection to reading a row, ends here, and any rows
       ' already read are discarded.
@@ -52,30 +53,31 @@ Partial Public Class StandardReports
     Try
       Dim allinfo As New List(Of SalesByPosStationReportInfo)
 
-      Dim thConnection As New SqlConnection(ConnectionString.ConnString)
-      thConnection.Open()
-      Dim myCommand As New SqlCommand(sql, thConnection)
+      Using thConnection As New SqlConnection(ConnectionString.ConnString)
+        thConnection.Open()
+        Dim myCommand As New SqlCommand(sql, thConnection)
 
-      Dim oReader As SqlDataReader = Await myCommand.ExecuteReaderAsync()
-      While Await oReader.ReadAsync
-        Dim t As New SalesByPosStationReportInfo With {
-          .TerminalId = IntOrDefault(oReader("TerminalId"), 1),
-          .CountOfTicketId = IntOrDefault(oReader("CountOfTicketId"), 0),
-          .SumOfGuests = IntOrDefault(oReader("SumOfGuests"), 0),
-          .SumOfSubtotal = DoubleOrDefault(oReader("SumOfSubtotal"), 0),
-          .TotalTax = DoubleOrDefault(oReader("TotalTax"), 0),
-          .SumOfGratuityAmount = DoubleOrDefault(oReader("SumOfGratuityAmount"), 0),
-          .SumOfDiscount = DoubleOrDefault(oReader("SumOfDiscount"), 0),
-          .MaxOrder = DoubleOrDefault(oReader("MaxOrder"), 0),
-          .MinOrder = DoubleOrDefault(oReader("MinOrder"), 0)
-        }
-        allinfo.Add(t)
-      End While
-      myCommand.Dispose()
-      oReader.Close()
-      thConnection.Close()
-      thConnection.Dispose()
-      Return allinfo
+        Dim oReader As SqlDataReader = Await myCommand.ExecuteReaderAsync()
+        While Await oReader.ReadAsync
+          Dim t As New SalesByPosStationReportInfo With {
+            .TerminalId = IntOrDefault(oReader("TerminalId"), 1),
+            .CountOfTicketId = IntOrDefault(oReader("CountOfTicketId"), 0),
+            .SumOfGuests = IntOrDefault(oReader("SumOfGuests"), 0),
+            .SumOfSubtotal = DoubleOrDefault(oReader("SumOfSubtotal"), 0),
+            .TotalTax = DoubleOrDefault(oReader("TotalTax"), 0),
+            .SumOfGratuityAmount = DoubleOrDefault(oReader("SumOfGratuityAmount"), 0),
+            .SumOfDiscount = DoubleOrDefault(oReader("SumOfDiscount"), 0),
+            .MaxOrder = DoubleOrDefault(oReader("MaxOrder"), 0),
+            .MinOrder = DoubleOrDefault(oReader("MinOrder"), 0)
+          }
+          allinfo.Add(t)
+        End While
+        myCommand.Dispose()
+        oReader.Close()
+        thConnection.Close()
+        thConnection.Dispose()
+        Return allinfo
+      End Using
     Catch ex As Exception
       ErrorLog.WriteErrorLog(ex)
       Return Nothing
@@ -89,29 +91,30 @@ Partial Public Class StandardReports
     Try
       Dim allinfo As New List(Of SalesSubreport)
 
-      Dim thConnection As New SqlConnection(ConnectionString.ConnString)
-      thConnection.Open()
-      Dim myCommand As New SqlCommand(sql, thConnection)
+      Using thConnection As New SqlConnection(ConnectionString.ConnString)
+        thConnection.Open()
+        Dim myCommand As New SqlCommand(sql, thConnection)
 
-      Dim oReader As SqlDataReader = Await myCommand.ExecuteReaderAsync()
-      While Await oReader.ReadAsync
-        Dim t As New SalesSubreport With {
-          .CountOfTicketId = IntOrDefault(oReader("CountOfTicketId"), 0),
-          .SumOfGuests = IntOrDefault(oReader("SumOfGuests"), 0),
-          .SumOfSubtotal = DoubleOrDefault(oReader("SumOfSubtotal"), 0),
-          .TotalTax = DoubleOrDefault(oReader("TotalTax"), 0),
-          .SumOfGratuityAmount = DoubleOrDefault(oReader("SumOfGratuityAmount"), 0),
-          .SumOfDiscount = DoubleOrDefault(oReader("SumOfDiscount"), 0),
-          .MaxOrder = DoubleOrDefault(oReader("MaxOrder"), 0),
-          .MinOrder = DoubleOrDefault(oReader("MinOrder"), 0)
-        }
-        allinfo.Add(t)
-      End While
-      myCommand.Dispose()
-      oReader.Close()
-      thConnection.Close()
-      thConnection.Dispose()
-      Return allinfo
+        Dim oReader As SqlDataReader = Await myCommand.ExecuteReaderAsync()
+        While Await oReader.ReadAsync
+          Dim t As New SalesSubreport With {
+            .CountOfTicketId = IntOrDefault(oReader("CountOfTicketId"), 0),
+            .SumOfGuests = IntOrDefault(oReader("SumOfGuests"), 0),
+            .SumOfSubtotal = DoubleOrDefault(oReader("SumOfSubtotal"), 0),
+            .TotalTax = DoubleOrDefault(oReader("TotalTax"), 0),
+            .SumOfGratuityAmount = DoubleOrDefault(oReader("SumOfGratuityAmount"), 0),
+            .SumOfDiscount = DoubleOrDefault(oReader("SumOfDiscount"), 0),
+            .MaxOrder = DoubleOrDefault(oReader("MaxOrder"), 0),
+            .MinOrder = DoubleOrDefault(oReader("MinOrder"), 0)
+          }
+          allinfo.Add(t)
+        End While
+        myCommand.Dispose()
+        oReader.Close()
+        thConnection.Close()
+        thConnection.Dispose()
+        Return allinfo
+      End Using
     Catch ex As Exception
       ErrorLog.WriteErrorLog(ex)
       Return Nothing
