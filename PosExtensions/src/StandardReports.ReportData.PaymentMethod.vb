@@ -11,21 +11,23 @@ Partial Public Class StandardReports
         qry += " WHERE Transactions.TicketID = @orderId"
         Dim resp As String = ""
         Try
-            Dim myConnection As New System.Data.SqlClient.SqlConnection(ConnectionString.ConnString(False))
-            myConnection.Open()
-            Dim myCommand As New System.Data.SqlClient.SqlCommand(qry, myConnection)
-            ' The order id is sent as a parameter, never spliced into the SQL text.
-            myCommand.Parameters.AddWithValue("@orderId", orderId)
-            Dim reader As SqlDataReader = Await myCommand.ExecuteReaderAsync
+            Using myConnection As New System.Data.SqlClient.SqlConnection(ConnectionString.ConnString(False))
+                myConnection.Open()
+                Dim myCommand As New System.Data.SqlClient.SqlCommand(qry, myConnection)
+                ' The order id is sent as a parameter, never spliced into the SQL text.
+                myCommand.Parameters.AddWithValue("@orderId", orderId)
+                Using reader As SqlDataReader = Await myCommand.ExecuteReaderAsync
 
-            Do While Await reader.ReadAsync
-                resp += Trim(reader("TransactionType") & " " & FormatCurrency(reader("Amount")) & vbNewLine)
-            Loop
-            myCommand.Dispose()
-            reader.Close()
-            myConnection.Close()
-            myConnection.Dispose()
-            Return resp
+                    Do While Await reader.ReadAsync
+                        resp += Trim(reader("TransactionType") & " " & FormatCurrency(reader("Amount")) & vbNewLine)
+                    Loop
+                    myCommand.Dispose()
+                    reader.Close()
+                    myConnection.Close()
+                    myConnection.Dispose()
+                    Return resp
+                End Using
+            End Using
         Catch ex As Exception
             ' Failures give empty text, the same as an order with no payments, so callers cannot
             ' tell the two apart.
