@@ -16,36 +16,37 @@ Partial Public Class StandardReports
 
             Dim info As New List(Of RemovedItemsByOrderTypeReportInfo)
 
-            Dim conn = New SqlConnection(ConnectionString.ConnString(False))
-            conn.Open()
-            Dim comm = New SqlCommand(sql, conn)
-            Dim rdr As SqlDataReader
+            Using conn = New SqlConnection(ConnectionString.ConnString(False))
+                conn.Open()
+                Dim comm = New SqlCommand(sql, conn)
+                Dim rdr As SqlDataReader
 
-            rdr = Await comm.ExecuteReaderAsync
+                rdr = Await comm.ExecuteReaderAsync
 
-            ' Fields are read by column name, so the query must return every name used below. A
-            ' missing column throws, and the whole report then returns Nothing.
-            Do While Await rdr.ReadAsync()
-                Dim rii As New RemovedItemsByOrderTypeReportInfo
+                ' Fields are read by column name, so the query must return every name used below. A
+                ' missing column throws, and the whole report then returns Nothing.
+                Do While Await rdr.ReadAsync()
+                    Dim rii As New RemovedItemsByOrderTypeReportInfo
 
-                rii.ItemTypeDescription = StringOrDefault(rdr.Item("ItemTypeDescription"), "")
-                rii.Price = DoubleOrDefault(rdr.Item("Price"), 0)
-                rii.RemovedItemReason = StringOrDefault(rdr.Item("RemovedItemReason"), "")
-                ' The fallback is Now, the time the row is read, not a stored time.
-                rii.TimeDateStamp = DateOrDefault(rdr.Item("TimeDateStamp"), Now)
-                rii.ItemName = StringOrDefault(rdr.Item("ItemName"), "")
-                rii.OrderType = StringOrDefault(rdr.Item("OrderType"), "")
+                    rii.ItemTypeDescription = StringOrDefault(rdr.Item("ItemTypeDescription"), "")
+                    rii.Price = DoubleOrDefault(rdr.Item("Price"), 0)
+                    rii.RemovedItemReason = StringOrDefault(rdr.Item("RemovedItemReason"), "")
+                    ' The fallback is Now, the time the row is read, not a stored time.
+                    rii.TimeDateStamp = DateOrDefault(rdr.Item("TimeDateStamp"), Now)
+                    rii.ItemName = StringOrDefault(rdr.Item("ItemName"), "")
+                    rii.OrderType = StringOrDefault(rdr.Item("OrderType"), "")
 
-                info.Add(rii)
-            Loop
+                    info.Add(rii)
+                Loop
 
-            comm.Dispose()
-            rdr.Close()
+                comm.Dispose()
+                rdr.Close()
 
-            conn.Close()
-            conn.Dispose()
+                conn.Close()
+                conn.Dispose()
 
-            Return info
+                Return info
+            End Using
 
         Catch ex As Exception
 
@@ -69,35 +70,36 @@ Partial Public Class StandardReports
 
             Dim info As New List(Of VoidsReportInfo)
 
-            Dim conn = New SqlConnection(ConnectionString.ConnString(False))
-            conn.Open()
-            Dim comm = New SqlCommand(sql, conn)
-            Dim rdr As SqlDataReader
-            rdr = Await comm.ExecuteReaderAsync
+            Using conn = New SqlConnection(ConnectionString.ConnString(False))
+                conn.Open()
+                Dim comm = New SqlCommand(sql, conn)
+                Dim rdr As SqlDataReader
+                rdr = Await comm.ExecuteReaderAsync
 
-            Do While Await rdr.ReadAsync()
-                Dim vi As New VoidsReportInfo
-                vi.VoidReason = StringOrDefault(rdr.Item("VoidReason"), "")
-                vi.TicketId = IntOrDefault(rdr.Item("TicketId"), 0)
-                vi.TimeDateStamp = DateOrDefault(rdr.Item("TimeDateStamp"), Now)
-                ' Trim drops the joining space when a part is blank. Last "A" with an empty first
-                ' name gives "A", and both blank gives "".
-                vi.FullName = Trim(StringOrDefault(rdr.Item("LastName"), "") & " " & StringOrDefault(rdr.Item("FirstName"), ""))
-                vi.UserId = IntOrDefault(rdr.Item("UserId"), 0)
-                vi.OrderType = StringOrDefault(rdr.Item("OrderType"), "")
-                vi.TerminalId = IntOrDefault(rdr.Item("TerminalId"), 0)
-                vi.Subtotal = DoubleOrDefault(rdr.Item("Subtotal"), 0)
-                vi.Tax = DoubleOrDefault(rdr.Item("Tax"), 0)
-                info.Add(vi)
-            Loop
+                Do While Await rdr.ReadAsync()
+                    Dim vi As New VoidsReportInfo
+                    vi.VoidReason = StringOrDefault(rdr.Item("VoidReason"), "")
+                    vi.TicketId = IntOrDefault(rdr.Item("TicketId"), 0)
+                    vi.TimeDateStamp = DateOrDefault(rdr.Item("TimeDateStamp"), Now)
+                    ' Trim drops the joining space when a part is blank. Last "A" with an empty first
+                    ' name gives "A", and both blank gives "".
+                    vi.FullName = Trim(StringOrDefault(rdr.Item("LastName"), "") & " " & StringOrDefault(rdr.Item("FirstName"), ""))
+                    vi.UserId = IntOrDefault(rdr.Item("UserId"), 0)
+                    vi.OrderType = StringOrDefault(rdr.Item("OrderType"), "")
+                    vi.TerminalId = IntOrDefault(rdr.Item("TerminalId"), 0)
+                    vi.Subtotal = DoubleOrDefault(rdr.Item("Subtotal"), 0)
+                    vi.Tax = DoubleOrDefault(rdr.Item("Tax"), 0)
+                    info.Add(vi)
+                Loop
 
-            comm.Dispose()
-            rdr.Close()
+                comm.Dispose()
+                rdr.Close()
 
-            conn.Close()
-            conn.Dispose()
+                conn.Close()
+                conn.Dispose()
 
-            Return info
+                Return info
+            End Using
 
         Catch ex As Exception
 
@@ -118,46 +120,47 @@ Partial Public Class StandardReports
 
             Dim info As New List(Of CreditCardTransactionsByServerReportInfo)
 
-            Dim conn = New SqlConnection(ConnectionString.ConnString(False))
-            conn.Open()
-            Dim comm = New SqlCommand(sql, conn)
-            Dim rdr As SqlDataReader
-            rdr = Await comm.ExecuteReaderAsync
+            Using conn = New SqlConnection(ConnectionString.ConnString(False))
+                conn.Open()
+                Dim comm = New SqlCommand(sql, conn)
+                Dim rdr As SqlDataReader
+                rdr = Await comm.ExecuteReaderAsync
 
-            Do While Await rdr.ReadAsync()
-                Dim ci As New CreditCardTransactionsByServerReportInfo
-                ci.TicketId = IntOrDefault(rdr.Item("TicketId"), 0)
-                ci.TicketTotal = DoubleOrDefault(rdr.Item("TicketTotal"), 0)
-                ci.CCTransactionType = StringOrDefault(rdr.Item("CCTransactionType"), "")
-                ci.TransactionId = IntOrDefault(rdr.Item("TransactionId"), 0)
-                ci.TimeDateStamp = DateOrDefault(rdr.Item("TimeDateStamp"), Now)
-                ci.TxResult = StringOrDefault(rdr.Item("TxResult"), "")
-                ci.TxAuthNo = StringOrDefault(rdr.Item("TxAuthNo"), "")
-                ci.TxReference = StringOrDefault(rdr.Item("TxReference"), "")
-                ci.TxSeqNo = StringOrDefault(rdr.Item("TxSeqNo"), "")
-                ci.Swiped = BoolOrDefault(rdr.Item("Swiped"), False)
-                ci.CardIssuer = StringOrDefault(rdr.Item("CardIssuer"), "")
-                ci.CardMember = StringOrDefault(rdr.Item("CardMember"), "")
-                ci.TxAmount = DoubleOrDefault(rdr.Item("TxAmount"), 0)
-                ci.Gratuity = DoubleOrDefault(rdr.Item("Gratuity"), 0)
-                ci.Card4 = IntOrDefault(rdr.Item("Card4"), 0)
-                ci.BarTabId = IntOrDefault(rdr.Item("BarTabId"), 0)
-                ci.Void = IntOrDefault(rdr.Item("Void"), 0)
-                ci.FirstName = StringOrDefault(rdr.Item("FirstName"), "")
-                ci.LastName = StringOrDefault(rdr.Item("LastName"), "")
-                ci.UserId = IntOrDefault(rdr.Item("UserId"), 0)
+                Do While Await rdr.ReadAsync()
+                    Dim ci As New CreditCardTransactionsByServerReportInfo
+                    ci.TicketId = IntOrDefault(rdr.Item("TicketId"), 0)
+                    ci.TicketTotal = DoubleOrDefault(rdr.Item("TicketTotal"), 0)
+                    ci.CCTransactionType = StringOrDefault(rdr.Item("CCTransactionType"), "")
+                    ci.TransactionId = IntOrDefault(rdr.Item("TransactionId"), 0)
+                    ci.TimeDateStamp = DateOrDefault(rdr.Item("TimeDateStamp"), Now)
+                    ci.TxResult = StringOrDefault(rdr.Item("TxResult"), "")
+                    ci.TxAuthNo = StringOrDefault(rdr.Item("TxAuthNo"), "")
+                    ci.TxReference = StringOrDefault(rdr.Item("TxReference"), "")
+                    ci.TxSeqNo = StringOrDefault(rdr.Item("TxSeqNo"), "")
+                    ci.Swiped = BoolOrDefault(rdr.Item("Swiped"), False)
+                    ci.CardIssuer = StringOrDefault(rdr.Item("CardIssuer"), "")
+                    ci.CardMember = StringOrDefault(rdr.Item("CardMember"), "")
+                    ci.TxAmount = DoubleOrDefault(rdr.Item("TxAmount"), 0)
+                    ci.Gratuity = DoubleOrDefault(rdr.Item("Gratuity"), 0)
+                    ci.Card4 = IntOrDefault(rdr.Item("Card4"), 0)
+                    ci.BarTabId = IntOrDefault(rdr.Item("BarTabId"), 0)
+                    ci.Void = IntOrDefault(rdr.Item("Void"), 0)
+                    ci.FirstName = StringOrDefault(rdr.Item("FirstName"), "")
+                    ci.LastName = StringOrDefault(rdr.Item("LastName"), "")
+                    ci.UserId = IntOrDefault(rdr.Item("UserId"), 0)
 
 
-                info.Add(ci)
-            Loop
+                    info.Add(ci)
+                Loop
 
-            comm.Dispose()
-            rdr.Close()
+                comm.Dispose()
+                rdr.Close()
 
-            conn.Close()
-            conn.Dispose()
+                conn.Close()
+                conn.Dispose()
 
-            Return info
+                Return info
+            End Using
 
         Catch ex As Exception
 
