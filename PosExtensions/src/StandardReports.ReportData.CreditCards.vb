@@ -15,46 +15,49 @@ Partial Public Class StandardReports
         Try
             Dim trans As New List(Of CreditCardTransactionsByOrderIDReportInfo)
 
-            Dim con As New SqlConnection(ConnectionString.ConnString(False))
-            con.Open()
-            Dim cmd As New SqlCommand(sql, con)
+            Using con As New SqlConnection(ConnectionString.ConnString(False))
+                con.Open()
+                Using cmd As New SqlCommand(sql, con)
 
-            Dim reader As SqlDataReader = Await cmd.ExecuteReaderAsync()
+                    Using reader As SqlDataReader = Await cmd.ExecuteReaderAsync()
 
-            While Await reader.ReadAsync()
+                        While Await reader.ReadAsync()
 
-                Dim i As New CreditCardTransactionsByOrderIDReportInfo
+                            Dim i As New CreditCardTransactionsByOrderIDReportInfo
 
-                ' Missing numbers fall back to 0, so a 0 in these fields can mean the value was
-                ' absent rather than truly zero.
-                i.TicketId = IntOrDefault(reader("TicketId"), 0)
-                i.TicketTotal = DoubleOrDefault(reader("TicketTotal"), 0)
-                i.CCTransactionType = StringOrDefault(reader("CCTransactionType"), "")
-                i.TransactionId = IntOrDefault(reader("TransactionId"), 0)
-                ' A missing stamp becomes the time this row is read, so such rows sort and filter
-                ' as if they just happened.
-                i.TimeDateStamp = DateOrDefault(reader("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
-                i.TxResult = StringOrDefault(reader("TxResult"), "")
-                i.TxAuthNo = StringOrDefault(reader("TxAuthNo"), "")
-                i.TxReference = StringOrDefault(reader("TxReference"), "")
-                i.TxSeqNo = StringOrDefault(reader("TxSeqNo"), "")
-                i.Swiped = BoolOrDefault(reader("Swiped"), False)
-                i.CardIssuer = StringOrDefault(reader("CardIssuer"), "")
-                i.CardMember = StringOrDefault(reader("CardMember"), "")
-                i.TxAmount = DoubleOrDefault(reader("TxAmount"), 0)
-                i.Gratuity = DoubleOrDefault(reader("Gratuity"), 0)
-                i.Card4 = IntOrDefault(reader("Card4"), 0)
-                i.BarTabId = IntOrDefault(reader("BarTabId"), 0)
-                ' Void is read as a number. Any nonzero value counts as voided, and a missing
-                ' value falls back to 0, which counts as not voided.
-                i.Void = IntOrDefault(reader("Void"), 0) <> 0
-                trans.Add(i)
-            End While
-            cmd.Dispose()
-            reader.Close()
-            con.Close()
-            con.Dispose()
-            Return trans
+                            ' Missing numbers fall back to 0, so a 0 in these fields can mean the value was
+                            ' absent rather than truly zero.
+                            i.TicketId = IntOrDefault(reader("TicketId"), 0)
+                            i.TicketTotal = DoubleOrDefault(reader("TicketTotal"), 0)
+                            i.CCTransactionType = StringOrDefault(reader("CCTransactionType"), "")
+                            i.TransactionId = IntOrDefault(reader("TransactionId"), 0)
+                            ' A missing stamp becomes the time this row is read, so such rows sort and filter
+                            ' as if they just happened.
+                            i.TimeDateStamp = DateOrDefault(reader("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
+                            i.TxResult = StringOrDefault(reader("TxResult"), "")
+                            i.TxAuthNo = StringOrDefault(reader("TxAuthNo"), "")
+                            i.TxReference = StringOrDefault(reader("TxReference"), "")
+                            i.TxSeqNo = StringOrDefault(reader("TxSeqNo"), "")
+                            i.Swiped = BoolOrDefault(reader("Swiped"), False)
+                            i.CardIssuer = StringOrDefault(reader("CardIssuer"), "")
+                            i.CardMember = StringOrDefault(reader("CardMember"), "")
+                            i.TxAmount = DoubleOrDefault(reader("TxAmount"), 0)
+                            i.Gratuity = DoubleOrDefault(reader("Gratuity"), 0)
+                            i.Card4 = IntOrDefault(reader("Card4"), 0)
+                            i.BarTabId = IntOrDefault(reader("BarTabId"), 0)
+                            ' Void is read as a number. Any nonzero value counts as voided, and a missing
+                            ' value falls back to 0, which counts as not voided.
+                            i.Void = IntOrDefault(reader("Void"), 0) <> 0
+                            trans.Add(i)
+                        End While
+                        cmd.Dispose()
+                        reader.Close()
+                        con.Close()
+                        con.Dispose()
+                        Return trans
+                    End Using
+                End Using
+            End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
             ' Nothing means the query or a read failed. A query that finds no rows returns an
@@ -72,40 +75,43 @@ Partial Public Class StandardReports
         Try
             Dim trans As New List(Of CreditCardVoidsByOrderIDReportInfo)
 
-            Dim con As New SqlConnection(ConnectionString.ConnString(False))
-            con.Open()
-            Dim cmd As New SqlCommand(sql, con)
+            Using con As New SqlConnection(ConnectionString.ConnString(False))
+                con.Open()
+                Using cmd As New SqlCommand(sql, con)
 
-            Dim reader As SqlDataReader = Await cmd.ExecuteReaderAsync()
+                    Using reader As SqlDataReader = Await cmd.ExecuteReaderAsync()
 
-            While Await reader.ReadAsync()
+                        While Await reader.ReadAsync()
 
-                Dim i As New CreditCardVoidsByOrderIDReportInfo
+                            Dim i As New CreditCardVoidsByOrderIDReportInfo
 
-                i.TicketId = IntOrDefault(reader("TicketId"), 0)
-                i.TicketTotal = DoubleOrDefault(reader("TicketTotal"), 0)
-                i.CCTransactionType = StringOrDefault(reader("CCTransactionType"), "")
-                i.TransactionId = IntOrDefault(reader("TransactionId"), 0)
-                i.TimeDateStamp = DateOrDefault(reader("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
-                i.TxResult = StringOrDefault(reader("TxResult"), "")
-                i.TxAuthNo = StringOrDefault(reader("TxAuthNo"), "")
-                i.TxReference = StringOrDefault(reader("TxReference"), "")
-                i.TxSeqNo = StringOrDefault(reader("TxSeqNo"), "")
-                i.Swiped = BoolOrDefault(reader("Swiped"), False)
-                i.CardIssuer = StringOrDefault(reader("CardIssuer"), "")
-                i.CardMember = StringOrDefault(reader("CardMember"), "")
-                i.TxAmount = DoubleOrDefault(reader("TxAmount"), 0)
-                i.Gratuity = DoubleOrDefault(reader("Gratuity"), 0)
-                i.Card4 = IntOrDefault(reader("Card4"), 0)
-                i.BarTabId = IntOrDefault(reader("BarTabId"), 0)
-                i.Void = IntOrDefault(reader("Void"), 0) <> 0
-                trans.Add(i)
-            End While
-            cmd.Dispose()
-            reader.Close()
-            con.Close()
-            con.Dispose()
-            Return trans
+                            i.TicketId = IntOrDefault(reader("TicketId"), 0)
+                            i.TicketTotal = DoubleOrDefault(reader("TicketTotal"), 0)
+                            i.CCTransactionType = StringOrDefault(reader("CCTransactionType"), "")
+                            i.TransactionId = IntOrDefault(reader("TransactionId"), 0)
+                            i.TimeDateStamp = DateOrDefault(reader("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
+                            i.TxResult = StringOrDefault(reader("TxResult"), "")
+                            i.TxAuthNo = StringOrDefault(reader("TxAuthNo"), "")
+                            i.TxReference = StringOrDefault(reader("TxReference"), "")
+                            i.TxSeqNo = StringOrDefault(reader("TxSeqNo"), "")
+                            i.Swiped = BoolOrDefault(reader("Swiped"), False)
+                            i.CardIssuer = StringOrDefault(reader("CardIssuer"), "")
+                            i.CardMember = StringOrDefault(reader("CardMember"), "")
+                            i.TxAmount = DoubleOrDefault(reader("TxAmount"), 0)
+                            i.Gratuity = DoubleOrDefault(reader("Gratuity"), 0)
+                            i.Card4 = IntOrDefault(reader("Card4"), 0)
+                            i.BarTabId = IntOrDefault(reader("BarTabId"), 0)
+                            i.Void = IntOrDefault(reader("Void"), 0) <> 0
+                            trans.Add(i)
+                        End While
+                        cmd.Dispose()
+                        reader.Close()
+                        con.Close()
+                        con.Dispose()
+                        Return trans
+                    End Using
+                End Using
+            End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
             Return Nothing
@@ -121,35 +127,38 @@ Partial Public Class StandardReports
         Try
             Dim trans As New List(Of CreditCardTransactionsSummaryReportInfo)
 
-            Dim con As New SqlConnection(ConnectionString.ConnString(False))
-            con.Open()
-            Dim cmd As New SqlCommand(sql, con)
+            Using con As New SqlConnection(ConnectionString.ConnString(False))
+                con.Open()
+                Using cmd As New SqlCommand(sql, con)
 
-            Dim reader As SqlDataReader = Await cmd.ExecuteReaderAsync()
+                    Using reader As SqlDataReader = Await cmd.ExecuteReaderAsync()
 
-            While Await reader.ReadAsync()
+                        While Await reader.ReadAsync()
 
-                Dim i As New CreditCardTransactionsSummaryReportInfo
+                            Dim i As New CreditCardTransactionsSummaryReportInfo
 
-                i.TicketId = IntOrDefault(reader("TicketId"), 0)
-                i.CCTransactionType = StringOrDefault(reader("CCTransactionType"), "")
-                i.TimeDateStamp = DateOrDefault(reader("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
-                i.TxResult = StringOrDefault(reader("TxResult"), "")
-                i.TxSeqNo = StringOrDefault(reader("TxSeqNo"), "")
-                i.Swiped = BoolOrDefault(reader("Swiped"), False)
-                i.CardIssuer = StringOrDefault(reader("CardIssuer"), "")
-                i.CardMember = StringOrDefault(reader("CardMember"), "")
-                i.TxAmount = DoubleOrDefault(reader("TxAmount"), 0)
-                i.Gratuity = DoubleOrDefault(reader("Gratuity"), 0)
-                i.Card4 = IntOrDefault(reader("Card4"), 0)
-                i.TransactionId = IntOrDefault(reader("TransactionId"), 0)
-                trans.Add(i)
-            End While
-            cmd.Dispose()
-            reader.Close()
-            con.Close()
-            con.Dispose()
-            Return trans
+                            i.TicketId = IntOrDefault(reader("TicketId"), 0)
+                            i.CCTransactionType = StringOrDefault(reader("CCTransactionType"), "")
+                            i.TimeDateStamp = DateOrDefault(reader("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
+                            i.TxResult = StringOrDefault(reader("TxResult"), "")
+                            i.TxSeqNo = StringOrDefault(reader("TxSeqNo"), "")
+                            i.Swiped = BoolOrDefault(reader("Swiped"), False)
+                            i.CardIssuer = StringOrDefault(reader("CardIssuer"), "")
+                            i.CardMember = StringOrDefault(reader("CardMember"), "")
+                            i.TxAmount = DoubleOrDefault(reader("TxAmount"), 0)
+                            i.Gratuity = DoubleOrDefault(reader("Gratuity"), 0)
+                            i.Card4 = IntOrDefault(reader("Card4"), 0)
+                            i.TransactionId = IntOrDefault(reader("TransactionId"), 0)
+                            trans.Add(i)
+                        End While
+                        cmd.Dispose()
+                        reader.Close()
+                        con.Close()
+                        con.Dispose()
+                        Return trans
+                    End Using
+                End Using
+            End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
             Return Nothing
