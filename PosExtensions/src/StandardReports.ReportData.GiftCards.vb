@@ -16,33 +16,36 @@ Partial Public Class StandardReports
         Try
             Dim addRow As GiftCardSummaryActiveReportInfo
             Dim rowList As New List(Of GiftCardSummaryActiveReportInfo)
-            Dim Conn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
-            Conn.Open()
-            Dim MAx As New SqlClient.SqlCommand(sql, Conn)
-            Dim rs As SqlClient.SqlDataReader = Await MAx.ExecuteReaderAsync()
-            While Await rs.ReadAsync()
-                addRow = New GiftCardSummaryActiveReportInfo
+            Using Conn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
+                Conn.Open()
+                Using MAx As New SqlClient.SqlCommand(sql, Conn)
+                    Using rs As SqlClient.SqlDataReader = Await MAx.ExecuteReaderAsync()
+                        While Await rs.ReadAsync()
+                            addRow = New GiftCardSummaryActiveReportInfo
 
 
-                addRow.GiftCardID = Common.DbHelpers.IntOrDefault(rs("GiftCardID"), 0)
-                addRow.GiftCardStripe = Common.DbHelpers.StringOrDefault(rs("GiftCardStripe"), "")
-                addRow.SoldBy = Common.DbHelpers.StringOrDefault(rs("SoldBy"), "")
-                addRow.CurrentValue = Common.DbHelpers.DoubleOrDefault(rs("CurrentValue"), 0.0)
-                addRow.Disabled = Common.DbHelpers.BoolOrDefault(rs("Disabled"), False)
-                ' A card with no expiry date gets the time the report ran, so it looks as if it
-                ' expires now rather than never.
-                addRow.Expires = Common.DbHelpers.DateOrDefault(rs("Expires"), DateAndTime.Now)
-                ' A missing sale date also becomes the current time, so such cards sort as sold
-                ' most recently.
-                addRow.SoldOn = Common.DbHelpers.DateOrDefault(rs("SoldOn"), DateAndTime.Now)
+                            addRow.GiftCardID = Common.DbHelpers.IntOrDefault(rs("GiftCardID"), 0)
+                            addRow.GiftCardStripe = Common.DbHelpers.StringOrDefault(rs("GiftCardStripe"), "")
+                            addRow.SoldBy = Common.DbHelpers.StringOrDefault(rs("SoldBy"), "")
+                            addRow.CurrentValue = Common.DbHelpers.DoubleOrDefault(rs("CurrentValue"), 0.0)
+                            addRow.Disabled = Common.DbHelpers.BoolOrDefault(rs("Disabled"), False)
+                            ' A card with no expiry date gets the time the report ran, so it looks as if it
+                            ' expires now rather than never.
+                            addRow.Expires = Common.DbHelpers.DateOrDefault(rs("Expires"), DateAndTime.Now)
+                            ' A missing sale date also becomes the current time, so such cards sort as sold
+                            ' most recently.
+                            addRow.SoldOn = Common.DbHelpers.DateOrDefault(rs("SoldOn"), DateAndTime.Now)
 
-                rowList.Add(addRow)
+                            rowList.Add(addRow)
 
-            End While
-            MAx.Dispose()
-            rs.Close()
-            Conn.Close()
-            Conn.Dispose()
+                        End While
+                        MAx.Dispose()
+                        rs.Close()
+                        Conn.Close()
+                        Conn.Dispose()
+                    End Using
+                End Using
+            End Using
 
 
             Return rowList
@@ -63,31 +66,34 @@ Partial Public Class StandardReports
         Try
             Dim addRow As GiftCardTransactionsReportInfo
             Dim rowList As New List(Of GiftCardTransactionsReportInfo)
-            Dim Conn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
-            Conn.Open()
-            Dim MAx As New SqlClient.SqlCommand(sql, Conn)
-            Dim rs As SqlClient.SqlDataReader = Await MAx.ExecuteReaderAsync()
-            While Await rs.ReadAsync()
-                addRow = New GiftCardTransactionsReportInfo
+            Using Conn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
+                Conn.Open()
+                Using MAx As New SqlClient.SqlCommand(sql, Conn)
+                    Using rs As SqlClient.SqlDataReader = Await MAx.ExecuteReaderAsync()
+                        While Await rs.ReadAsync()
+                            addRow = New GiftCardTransactionsReportInfo
 
-                addRow.TransactionId = Common.DbHelpers.IntOrDefault(rs("TransactionId"), 0)
-                ' A missing timestamp becomes the time the report ran, which places that row at
-                ' the end of any date-ordered view.
-                addRow.TimeDateStamp = Common.DbHelpers.DateOrDefault(rs("TimeDateStamp"), DateAndTime.Now)
-                addRow.GiftCardStripe = Common.DbHelpers.StringOrDefault(rs("GiftCardStripe"), "")
-                addRow.TicketId = Common.DbHelpers.IntOrDefault(rs("TicketId"), 0)
-                addRow.Cashier = Common.DbHelpers.StringOrDefault(rs("Cashier"), "")
-                addRow.AddValueAmount = Common.DbHelpers.DoubleOrDefault(rs("AddValueAmount"), 0.0)
-                addRow.SaleAmount = Common.DbHelpers.DoubleOrDefault(rs("SaleAmount"), 0.0)
+                            addRow.TransactionId = Common.DbHelpers.IntOrDefault(rs("TransactionId"), 0)
+                            ' A missing timestamp becomes the time the report ran, which places that row at
+                            ' the end of any date-ordered view.
+                            addRow.TimeDateStamp = Common.DbHelpers.DateOrDefault(rs("TimeDateStamp"), DateAndTime.Now)
+                            addRow.GiftCardStripe = Common.DbHelpers.StringOrDefault(rs("GiftCardStripe"), "")
+                            addRow.TicketId = Common.DbHelpers.IntOrDefault(rs("TicketId"), 0)
+                            addRow.Cashier = Common.DbHelpers.StringOrDefault(rs("Cashier"), "")
+                            addRow.AddValueAmount = Common.DbHelpers.DoubleOrDefault(rs("AddValueAmount"), 0.0)
+                            addRow.SaleAmount = Common.DbHelpers.DoubleOrDefault(rs("SaleAmount"), 0.0)
 
 
-                rowList.Add(addRow)
+                            rowList.Add(addRow)
 
-            End While
-            MAx.Dispose()
-            rs.Close()
-            Conn.Close()
-            Conn.Dispose()
+                        End While
+                        MAx.Dispose()
+                        rs.Close()
+                        Conn.Close()
+                        Conn.Dispose()
+                    End Using
+                End Using
+            End Using
 
 
             Return rowList
@@ -105,30 +111,33 @@ Partial Public Class StandardReports
         Try
             Dim addRow As GiftCardTransactionsVoidsReportInfo
             Dim rowList As New List(Of GiftCardTransactionsVoidsReportInfo)
-            Dim Conn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
-            Conn.Open()
-            Dim MAx As New SqlClient.SqlCommand(sql, Conn)
-            Dim rs As SqlClient.SqlDataReader = Await MAx.ExecuteReaderAsync()
-            While Await rs.ReadAsync()
-                addRow = New GiftCardTransactionsVoidsReportInfo
+            Using Conn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
+                Conn.Open()
+                Using MAx As New SqlClient.SqlCommand(sql, Conn)
+                    Using rs As SqlClient.SqlDataReader = Await MAx.ExecuteReaderAsync()
+                        While Await rs.ReadAsync()
+                            addRow = New GiftCardTransactionsVoidsReportInfo
 
-                addRow.TransactionId = Common.DbHelpers.IntOrDefault(rs("TransactionId"), 0)
-                ' As in the transactions report, a missing timestamp becomes the current time.
-                addRow.TimeDateStamp = Common.DbHelpers.DateOrDefault(rs("TimeDateStamp"), DateAndTime.Now)
-                addRow.GiftCardStripe = Common.DbHelpers.StringOrDefault(rs("GiftCardStripe"), "")
-                addRow.TicketId = Common.DbHelpers.IntOrDefault(rs("TicketId"), 0)
-                addRow.Cashier = Common.DbHelpers.StringOrDefault(rs("Cashier"), "")
-                addRow.AddValueAmount = Common.DbHelpers.DoubleOrDefault(rs("AddValueAmount"), 0.0)
-                addRow.SaleAmount = Common.DbHelpers.DoubleOrDefault(rs("SaleAmount"), 0.0)
+                            addRow.TransactionId = Common.DbHelpers.IntOrDefault(rs("TransactionId"), 0)
+                            ' As in the transactions report, a missing timestamp becomes the current time.
+                            addRow.TimeDateStamp = Common.DbHelpers.DateOrDefault(rs("TimeDateStamp"), DateAndTime.Now)
+                            addRow.GiftCardStripe = Common.DbHelpers.StringOrDefault(rs("GiftCardStripe"), "")
+                            addRow.TicketId = Common.DbHelpers.IntOrDefault(rs("TicketId"), 0)
+                            addRow.Cashier = Common.DbHelpers.StringOrDefault(rs("Cashier"), "")
+                            addRow.AddValueAmount = Common.DbHelpers.DoubleOrDefault(rs("AddValueAmount"), 0.0)
+                            addRow.SaleAmount = Common.DbHelpers.DoubleOrDefault(rs("SaleAmount"), 0.0)
 
 
-                rowList.Add(addRow)
+                            rowList.Add(addRow)
 
-            End While
-            MAx.Dispose()
-            rs.Close()
-            Conn.Close()
-            Conn.Dispose()
+                        End While
+                        MAx.Dispose()
+                        rs.Close()
+                        Conn.Close()
+                        Conn.Dispose()
+                    End Using
+                End Using
+            End Using
 
 
             Return rowList
