@@ -15,42 +15,45 @@ Partial Public Class StandardReports
         As Task(Of IEnumerable(Of DiscountDefinitionsReportInfo))
         Try
             Dim reportInfo = New List(Of DiscountDefinitionsReportInfo)
-            Dim connection = New SqlConnection(ConnString(False))
-            connection.Open()
-            Dim command = New SqlCommand(sql, connection)
-            ' A query that returns no rows gives an empty list, not Nothing.
-            Dim reader As SqlDataReader = Await command.ExecuteReaderAsync
-            While Await reader.ReadAsync
-                Dim record = New DiscountDefinitionsReportInfo
-                With record
-                    .DiscountId = IntOrDefault(reader.Item("DiscountId"), 0)
-                    .DiscountName = StringOrDefault(reader.Item("DiscountName"), "")
-                    .Method = IntOrDefault(reader.Item("Method"), 0)
-                    .Amount = DoubleOrDefault(reader.Item("Amount"), 0D)
-                    .Calculation = IntOrDefault(reader.Item("Calculation"), 0)
-                    .Disable = BoolOrDefault(reader.Item("Disable"), False)
-                    ' A null date becomes the time that row is read, not a fixed marker. Rows with
-                    ' no start or end date show the current moment, and that moment can differ
-                    ' from row to row.
-                    .StartDate = DateOrDefault(reader.Item("StartDate"), Microsoft.VisualBasic.DateAndTime.Now)
-                    .EndDate = DateOrDefault(reader.Item("EndDate"), Microsoft.VisualBasic.DateAndTime.Now)
-                    .StartTime = DateOrDefault(reader.Item("StartTime"), Microsoft.VisualBasic.DateAndTime.Now)
-                    .EndTime = DateOrDefault(reader.Item("EndTime"), Microsoft.VisualBasic.DateAndTime.Now)
-                    .OrderMinimum = DoubleOrDefault(reader.Item("OrderMinimum"), 0D)
-                    .OrderTypeId = IntOrDefault(reader.Item("OrderTypeId"), 0)
-                    .IdenticalDiscountsPerTicket = IntOrDefault(reader.Item("IdenticalDiscountsPerTicket"), 0)
-                    .ItemsPerTicket = IntOrDefault(reader.Item("ItemsPerTicket"), 0)
-                    .AllowOtherDiscounts = BoolOrDefault(reader.Item("AllowOtherDiscounts"), False)
-                End With
-                reportInfo.Add(record)
-            End While
-            ' This cleanup runs only on the success path. The reader is closed before the
-            ' connection, so no open reader is left on it.
-            command.Dispose()
-            reader.Close()
-            connection.Close()
-            connection.Dispose()
-            Return reportInfo
+            Using connection = New SqlConnection(ConnString(False))
+                connection.Open()
+                Using command = New SqlCommand(sql, connection)
+                    ' A query that returns no rows gives an empty list, not Nothing.
+                    Using reader As SqlDataReader = Await command.ExecuteReaderAsync
+                        While Await reader.ReadAsync
+                            Dim record = New DiscountDefinitionsReportInfo
+                            With record
+                                .DiscountId = IntOrDefault(reader.Item("DiscountId"), 0)
+                                .DiscountName = StringOrDefault(reader.Item("DiscountName"), "")
+                                .Method = IntOrDefault(reader.Item("Method"), 0)
+                                .Amount = DoubleOrDefault(reader.Item("Amount"), 0D)
+                                .Calculation = IntOrDefault(reader.Item("Calculation"), 0)
+                                .Disable = BoolOrDefault(reader.Item("Disable"), False)
+                                ' A null date becomes the time that row is read, not a fixed marker. Rows with
+                                ' no start or end date show the current moment, and that moment can differ
+                                ' from row to row.
+                                .StartDate = DateOrDefault(reader.Item("StartDate"), Microsoft.VisualBasic.DateAndTime.Now)
+                                .EndDate = DateOrDefault(reader.Item("EndDate"), Microsoft.VisualBasic.DateAndTime.Now)
+                                .StartTime = DateOrDefault(reader.Item("StartTime"), Microsoft.VisualBasic.DateAndTime.Now)
+                                .EndTime = DateOrDefault(reader.Item("EndTime"), Microsoft.VisualBasic.DateAndTime.Now)
+                                .OrderMinimum = DoubleOrDefault(reader.Item("OrderMinimum"), 0D)
+                                .OrderTypeId = IntOrDefault(reader.Item("OrderTypeId"), 0)
+                                .IdenticalDiscountsPerTicket = IntOrDefault(reader.Item("IdenticalDiscountsPerTicket"), 0)
+                                .ItemsPerTicket = IntOrDefault(reader.Item("ItemsPerTicket"), 0)
+                                .AllowOtherDiscounts = BoolOrDefault(reader.Item("AllowOtherDiscounts"), False)
+                            End With
+                            reportInfo.Add(record)
+                        End While
+                        ' This cleanup runs only on the success path. The reader is closed before the
+                        ' connection, so no open reader is left on it.
+                        command.Dispose()
+                        reader.Close()
+                        connection.Close()
+                        connection.Dispose()
+                        Return reportInfo
+                    End Using
+                End Using
+            End Using
         Catch ex As Exception
             ' Any failure, including a missing column, is logged, and control then falls out of
             ' the Try. The awaited result is Nothing rather than an empty list, so callers must
@@ -67,26 +70,29 @@ Partial Public Class StandardReports
     Public Shared Async Function DiscountDetailsReport(ByVal sql As String) As Task(Of IEnumerable(Of DiscountDetailsReportInfo))
         Try
             Dim reportInfo = New List(Of DiscountDetailsReportInfo)
-            Dim connection = New SqlConnection(ConnString(False))
-            connection.Open()
-            Dim command = New SqlCommand(sql, connection)
-            Dim reader As SqlDataReader = Await command.ExecuteReaderAsync
-            While Await reader.ReadAsync
-                Dim record = New DiscountDetailsReportInfo
-                With record
-                    .TicketId = IntOrDefault(reader.Item("TicketId"), 0)
-                    .TimeDateStamp = DateOrDefault(reader.Item("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
-                    .UserName = StringOrDefault(reader.Item("UserName"), "")
-                    .DiscountName = StringOrDefault(reader.Item("DiscountName"), "")
-                    .TotalAmount = DoubleOrDefault(reader.Item("TotalAmount"), 0D)
-                End With
-                reportInfo.Add(record)
-            End While
-            command.Dispose()
-            reader.Close()
-            connection.Close()
-            connection.Dispose()
-            Return reportInfo
+            Using connection = New SqlConnection(ConnString(False))
+                connection.Open()
+                Using command = New SqlCommand(sql, connection)
+                    Using reader As SqlDataReader = Await command.ExecuteReaderAsync
+                        While Await reader.ReadAsync
+                            Dim record = New DiscountDetailsReportInfo
+                            With record
+                                .TicketId = IntOrDefault(reader.Item("TicketId"), 0)
+                                .TimeDateStamp = DateOrDefault(reader.Item("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
+                                .UserName = StringOrDefault(reader.Item("UserName"), "")
+                                .DiscountName = StringOrDefault(reader.Item("DiscountName"), "")
+                                .TotalAmount = DoubleOrDefault(reader.Item("TotalAmount"), 0D)
+                            End With
+                            reportInfo.Add(record)
+                        End While
+                        command.Dispose()
+                        reader.Close()
+                        connection.Close()
+                        connection.Dispose()
+                        Return reportInfo
+                    End Using
+                End Using
+            End Using
         Catch ex As Exception
             ' The tag passed to the log names which report failed. The result here is also
             ' Nothing.
@@ -99,25 +105,28 @@ Partial Public Class StandardReports
         As Task(Of IEnumerable(Of OneTimeDiscountsReportInfo))
         Try
             Dim reportInfo = New List(Of OneTimeDiscountsReportInfo)
-            Dim connection = New SqlConnection(ConnString(False))
-            connection.Open()
-            Dim command = New SqlCommand(sql, connection)
-            Dim reader As SqlDataReader = Await command.ExecuteReaderAsync
-            While Await reader.ReadAsync
-                Dim record = New OneTimeDiscountsReportInfo
-                With record
-                    .TicketId = IntOrDefault(reader.Item("TicketId"), 0)
-                    .TimeDateStamp = DateOrDefault(reader.Item("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
-                    .UserName = StringOrDefault(reader.Item("UserName"), "")
-                    .TotalAmount = DoubleOrDefault(reader.Item("TotalAmount"), 0D)
-                End With
-                reportInfo.Add(record)
-            End While
-            command.Dispose()
-            reader.Close()
-            connection.Close()
-            connection.Dispose()
-            Return reportInfo
+            Using connection = New SqlConnection(ConnString(False))
+                connection.Open()
+                Using command = New SqlCommand(sql, connection)
+                    Using reader As SqlDataReader = Await command.ExecuteReaderAsync
+                        While Await reader.ReadAsync
+                            Dim record = New OneTimeDiscountsReportInfo
+                            With record
+                                .TicketId = IntOrDefault(reader.Item("TicketId"), 0)
+                                .TimeDateStamp = DateOrDefault(reader.Item("TimeDateStamp"), Microsoft.VisualBasic.DateAndTime.Now)
+                                .UserName = StringOrDefault(reader.Item("UserName"), "")
+                                .TotalAmount = DoubleOrDefault(reader.Item("TotalAmount"), 0D)
+                            End With
+                            reportInfo.Add(record)
+                        End While
+                        command.Dispose()
+                        reader.Close()
+                        connection.Close()
+                        connection.Dispose()
+                        Return reportInfo
+                    End Using
+                End Using
+            End Using
         Catch ex As Exception
             WriteErrorLog(ex, "OneTimeDiscountsReport")
         End Try
@@ -131,25 +140,28 @@ Partial Public Class StandardReports
     Public Shared Async Function DiscountSummaryReport(ByVal sql As String) As Task(Of IEnumerable(Of DiscountSummaryReportInfo))
         Try
             Dim reportInfo = New List(Of DiscountSummaryReportInfo)
-            Dim connection = New SqlConnection(ConnString(False))
-            connection.Open()
-            Dim command = New SqlCommand(sql, connection)
-            Dim reader As SqlDataReader = Await command.ExecuteReaderAsync
-            While Await reader.ReadAsync
-                Dim record = New DiscountSummaryReportInfo
-                With record
-                    .DiscountName = StringOrDefault(reader.Item("DiscountName"), "")
-                    .SumOfTotalAmount = DoubleOrDefault(reader.Item("SumOfTotalAmount"), 0D)
-                    .CountOfTicketId = IntOrDefault(reader.Item("CountOfTicketId"), 0)
-                    .SumOfTotalItems = IntOrDefault(reader.Item("SumOfTotalItems"), 0)
-                End With
-                reportInfo.Add(record)
-            End While
-            command.Dispose()
-            reader.Close()
-            connection.Close()
-            connection.Dispose()
-            Return reportInfo
+            Using connection = New SqlConnection(ConnString(False))
+                connection.Open()
+                Using command = New SqlCommand(sql, connection)
+                    Using reader As SqlDataReader = Await command.ExecuteReaderAsync
+                        While Await reader.ReadAsync
+                            Dim record = New DiscountSummaryReportInfo
+                            With record
+                                .DiscountName = StringOrDefault(reader.Item("DiscountName"), "")
+                                .SumOfTotalAmount = DoubleOrDefault(reader.Item("SumOfTotalAmount"), 0D)
+                                .CountOfTicketId = IntOrDefault(reader.Item("CountOfTicketId"), 0)
+                                .SumOfTotalItems = IntOrDefault(reader.Item("SumOfTotalItems"), 0)
+                            End With
+                            reportInfo.Add(record)
+                        End While
+                        command.Dispose()
+                        reader.Close()
+                        connection.Close()
+                        connection.Dispose()
+                        Return reportInfo
+                    End Using
+                End Using
+            End Using
         Catch ex As Exception
             WriteErrorLog(ex, "DiscountSummaryReport")
         End Try
