@@ -33,12 +33,13 @@ Partial Public Class StandardReports
                                                   DeliveryChargesText As String,
                                                   SubtotalIncludingTaxText As String,
                                                   SubtotalWithoutTaxText As String) As Task(Of TaxSummaryTotalsInfo)
+        Dim cnSales As SqlConnection = Nothing
+        Dim dtrReader As SqlDataReader = Nothing
         Try
             Dim strSql As String = ""
             Dim objTaxSummaryTotals As New TaxSummaryTotalsInfo
             Dim mTaxSummaryTotals = objTaxSummaryTotals
             'Get the ticket totals.
-            Dim dtrReader As SqlDataReader
             ' An aggregate with no GROUP BY always returns one row, even when no tickets match.
             ' The sums then come back as DBNull, which the reads below turn into 0.
             strSql = "SELECT Sum(Tax1+Tax2+Tax3) AS TaxTotal, Sum(BarTaxInc1+BarTaxInc2+BarTaxInc3) AS BarTaxTotal, Sum(DeliveryCharge) As DeliveryChargesTotal, "
@@ -46,7 +47,7 @@ Partial Public Class StandardReports
             strSql &= "Min(Subtotal) As OrderMinimum, Count(TicketId) As OrderCount, Sum(Guests) as GuestCount, Sum(Discount) As DiscountTotal "
             strSql &= "From Tickets WHERE (Void =0) And (Tickets.TimeDateStamp Between @StartDate And @EndDate) "
             If VatTax Then strSql = strSql.Replace("Sum([Subtotal]+[Tax1]+[Tax2]+[Tax3]) AS TotalSales", "Sum([Subtotal]) AS TotalSales")
-            Dim cnSales As New SqlConnection(ConnectionString.ConnString(False))
+            cnSales = New SqlConnection(ConnectionString.ConnString(False))
             cnSales.Open()
             Dim cmdSales As New SqlCommand(strSql, cnSales)
             ' Both bounds pass through DateLiteralValue, so a quoted literal or a bare date string
@@ -188,6 +189,8 @@ Partial Public Class StandardReports
             Return objTaxSummaryTotals
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
+            If dtrReader IsNot Nothing Then dtrReader.Close()
+            If cnSales IsNot Nothing Then cnSales.Dispose()
             Return Nothing
         End Try
     End Function
