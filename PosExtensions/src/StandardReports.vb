@@ -7,18 +7,20 @@ Partial Public Class StandardReports
         Try
             Dim OutPutPath = SettingsHelpers.Folders.StandardReportsFolder & reportName & ".xml"
 
-            ' FileMode.Create replaces any existing file of that name.
-            Dim fs = New FileStream(OutPutPath, FileMode.Create)
             ' The resource must be embedded as "PosExtensions.<name>.xml". A missing one raises an
             ' exception that is only logged.
             Dim t = Reflection.Assembly.GetAssembly(Me.GetType()).GetManifestResourceStream("PosExtensions." & reportName & ".xml")
             Dim sr = New StreamReader(t)
-            For index As Long = 0 To t.Length - 1
-                fs.WriteByte(CType(t.ReadByte(), Byte))
-            Next
-
-            fs.Close()
-            fs.Dispose()
+            ' FileMode.Create replaces any existing file of that name.
+            Dim fs = New FileStream(OutPutPath, FileMode.Create)
+            Try
+                For index As Long = 0 To t.Length - 1
+                    fs.WriteByte(CType(t.ReadByte(), Byte))
+                Next
+            Finally
+                fs.Close()
+                fs.Dispose()
+            End Try
 
             t.Dispose()
             sr.Dispose()
