@@ -40,38 +40,40 @@ Partial Public Class SummaryLists
       cashDropsSummary.Sql = sql
 
       ' connect and read
-      Dim sqlConn As New SqlConnection(ConnString())
-      sqlConn.Open()
+      Using sqlConn As New SqlConnection(ConnString())
+        sqlConn.Open()
 
-      sqlCmd = New SqlCommand(sql, sqlConn)
-      Dim sqlDr As SqlDataReader = Await sqlCmd.ExecuteReaderAsync()
-      Dim i As Integer = 0
-      While Await sqlDr.ReadAsync()
-        Dim cashDropInfo As New CashDropInfo
-        i += 1
-        With cashDropInfo
-          .CashDrawerIdText = DbHelpers.IntOrDefault(sqlDr("CashDrawerId"))
-          .CashDropID = DbHelpers.IntOrDefault(sqlDr("CashDropId"))
-          .UserId = DbHelpers.IntOrDefault(sqlDr("UserId"))
-          .PosStationId = DbHelpers.IntOrDefault(sqlDr("TerminalId"))
-          .CashDrawerId = DbHelpers.IntOrDefault(sqlDr("CashDrawerId"))
-          .Amount = DbHelpers.DoubleOrDefault(sqlDr("Amount"))
-          .DrawerReset = DbHelpers.BoolOrDefault(sqlDr("DrawerReset"))
-          .Archived = DbHelpers.BoolOrDefault(sqlDr("Archived"))
-          .TimeDateStamp = DbHelpers.DateOrDefault(sqlDr("TimeDateStamp"), Now)
-          .DrawerResetId = DbHelpers.IntOrDefault(sqlDr("DrawerResetId"))
-        End With
+        sqlCmd = New SqlCommand(sql, sqlConn)
+        Using sqlDr As SqlDataReader = Await sqlCmd.ExecuteReaderAsync()
+          Dim i As Integer = 0
+          While Await sqlDr.ReadAsync()
+            Dim cashDropInfo As New CashDropInfo
+            i += 1
+            With cashDropInfo
+              .CashDrawerIdText = DbHelpers.IntOrDefault(sqlDr("CashDrawerId"))
+              .CashDropID = DbHelpers.IntOrDefault(sqlDr("CashDropId"))
+              .UserId = DbHelpers.IntOrDefault(sqlDr("UserId"))
+              .PosStationId = DbHelpers.IntOrDefault(sqlDr("TerminalId"))
+              .CashDrawerId = DbHelpers.IntOrDefault(sqlDr("CashDrawerId"))
+              .Amount = DbHelpers.DoubleOrDefault(sqlDr("Amount"))
+              .DrawerReset = DbHelpers.BoolOrDefault(sqlDr("DrawerReset"))
+              .Archived = DbHelpers.BoolOrDefault(sqlDr("Archived"))
+              .TimeDateStamp = DbHelpers.DateOrDefault(sqlDr("TimeDateStamp"), Now)
+              .DrawerResetId = DbHelpers.IntOrDefault(sqlDr("DrawerResetId"))
+            End With
 
-        cashDropsSummary.Data.Add(cashDropInfo)
-        If rowCount > 0 Then
-          If i >= rowCount Then Exit While
-        End If
-      End While
-      sqlCmd.Dispose()
-      sqlDr.Close()
-      sqlConn.Close()
-      sqlConn.Dispose()
-      Return cashDropsSummary
+            cashDropsSummary.Data.Add(cashDropInfo)
+            If rowCount > 0 Then
+              If i >= rowCount Then Exit While
+            End If
+          End While
+          sqlCmd.Dispose()
+          sqlDr.Close()
+          sqlConn.Close()
+          sqlConn.Dispose()
+          Return cashDropsSummary
+        End Using
+      End Using
     Catch ex As Exception
       WriteErrorLog(ex)
       Return Nothing
