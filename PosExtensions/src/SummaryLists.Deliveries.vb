@@ -45,58 +45,59 @@ Partial Public Class SummaryLists
 
       DeliveriesSummary.Sql = sql
 
-      Dim sqlConn As New SqlConnection(ConnString())
-      sqlConn.Open()
+      Using sqlConn As New SqlConnection(ConnString())
+        sqlConn.Open()
 
-      sqlCmd = New SqlCommand(sql, sqlConn)
-      Dim sqlDr As SqlDataReader = Await sqlCmd.ExecuteReaderAsync()
-      Dim i As Integer = 0
+        sqlCmd = New SqlCommand(sql, sqlConn)
+        Dim sqlDr As SqlDataReader = Await sqlCmd.ExecuteReaderAsync()
+        Dim i As Integer = 0
 
-      While Await sqlDr.ReadAsync()
-        Dim deliveryInfo As New DeliveryInfo
-        i += 1
+        While Await sqlDr.ReadAsync()
+          Dim deliveryInfo As New DeliveryInfo
+          i += 1
 
-        With deliveryInfo
-          .DeliveryID = DbHelpers.IntOrDefault(sqlDr("DeliveryID"))
-          .CustomerDetailsId = DbHelpers.IntOrDefault(sqlDr("CustomerDetailsId"))
-          .TicketId = DbHelpers.IntOrDefault(sqlDr("TicketId"))
-          .UserId = DbHelpers.IntOrDefault(sqlDr("UserId"))
-          .TimeDateStamp = DbHelpers.DateOrDefault(sqlDr("TimeDateStamp"), Now)
-          .TimeOut = DbHelpers.DateOrDefault(sqlDr("TimeOut"), Now)
-          .TimeIn = DbHelpers.DateOrDefault(sqlDr("TimeIn"), Now)
-          .Void = DbHelpers.BoolOrDefault(sqlDr("Void"))
-          .Archived = DbHelpers.BoolOrDefault(sqlDr("Archived"))
-          .Subtotal = DbHelpers.DoubleOrDefault(sqlDr("Subtotal"))
-          .Tax1 = DbHelpers.DoubleOrDefault(sqlDr("Tax1"))
-          .Tax2 = DbHelpers.DoubleOrDefault(sqlDr("Tax2"))
-          .Tax3 = DbHelpers.DoubleOrDefault(sqlDr("Tax3"))
-          .TaxTotal = .Tax1 + .Tax2 + .Tax3
-          .GratuityAmount = DbHelpers.DoubleOrDefault(sqlDr("GratuityAmount"))
-          .SurchargeAmount = DbHelpers.DoubleOrDefault(sqlDr("SurchargeAmount"))
-          .DeliveryCharge = DbHelpers.DoubleOrDefault(sqlDr("DeliveryCharge"))
-          .Discount = DbHelpers.DoubleOrDefault(sqlDr("Discount"))
+          With deliveryInfo
+            .DeliveryID = DbHelpers.IntOrDefault(sqlDr("DeliveryID"))
+            .CustomerDetailsId = DbHelpers.IntOrDefault(sqlDr("CustomerDetailsId"))
+            .TicketId = DbHelpers.IntOrDefault(sqlDr("TicketId"))
+            .UserId = DbHelpers.IntOrDefault(sqlDr("UserId"))
+            .TimeDateStamp = DbHelpers.DateOrDefault(sqlDr("TimeDateStamp"), Now)
+            .TimeOut = DbHelpers.DateOrDefault(sqlDr("TimeOut"), Now)
+            .TimeIn = DbHelpers.DateOrDefault(sqlDr("TimeIn"), Now)
+            .Void = DbHelpers.BoolOrDefault(sqlDr("Void"))
+            .Archived = DbHelpers.BoolOrDefault(sqlDr("Archived"))
+            .Subtotal = DbHelpers.DoubleOrDefault(sqlDr("Subtotal"))
+            .Tax1 = DbHelpers.DoubleOrDefault(sqlDr("Tax1"))
+            .Tax2 = DbHelpers.DoubleOrDefault(sqlDr("Tax2"))
+            .Tax3 = DbHelpers.DoubleOrDefault(sqlDr("Tax3"))
+            .TaxTotal = .Tax1 + .Tax2 + .Tax3
+            .GratuityAmount = DbHelpers.DoubleOrDefault(sqlDr("GratuityAmount"))
+            .SurchargeAmount = DbHelpers.DoubleOrDefault(sqlDr("SurchargeAmount"))
+            .DeliveryCharge = DbHelpers.DoubleOrDefault(sqlDr("DeliveryCharge"))
+            .Discount = DbHelpers.DoubleOrDefault(sqlDr("Discount"))
 
-          tmp = DbHelpers.StringOrDefault(DbHelpers.StringOrDefault(sqlDr("FirstName"), ""))
-          nameText = DbHelpers.StringOrDefault(DbHelpers.StringOrDefault(sqlDr("LastName"), ""))
-          .CustomerNameText = Trim(tmp & If(Len(tmp) > 0, " ", String.Empty) & nameText)
+            tmp = DbHelpers.StringOrDefault(DbHelpers.StringOrDefault(sqlDr("FirstName"), ""))
+            nameText = DbHelpers.StringOrDefault(DbHelpers.StringOrDefault(sqlDr("LastName"), ""))
+            .CustomerNameText = Trim(tmp & If(Len(tmp) > 0, " ", String.Empty) & nameText)
 
-          If vatTax Then
-            .OrderTotal = .Subtotal + .GratuityAmount + .SurchargeAmount + .DeliveryCharge - .Discount
-          Else
-            .OrderTotal = .Subtotal + .TaxTotal + .GratuityAmount + .SurchargeAmount + .DeliveryCharge - .Discount
+            If vatTax Then
+              .OrderTotal = .Subtotal + .GratuityAmount + .SurchargeAmount + .DeliveryCharge - .Discount
+            Else
+              .OrderTotal = .Subtotal + .TaxTotal + .GratuityAmount + .SurchargeAmount + .DeliveryCharge - .Discount
+            End If
+          End With
+
+          DeliveriesSummary.Data.Add(deliveryInfo)
+          If rowCount > 0 Then
+            If i >= rowCount Then Exit While
           End If
-        End With
+        End While
 
-        DeliveriesSummary.Data.Add(deliveryInfo)
-        If rowCount > 0 Then
-          If i >= rowCount Then Exit While
-        End If
-      End While
-
-      sqlCmd.Dispose()
-      sqlDr.Close()
-      sqlConn.Close()
-      sqlConn.Dispose()
+        sqlCmd.Dispose()
+        sqlDr.Close()
+        sqlConn.Close()
+        sqlConn.Dispose()
+      End Using
 
       Return DeliveriesSummary
     Catch ex As Exception
