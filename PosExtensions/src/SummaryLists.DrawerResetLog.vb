@@ -45,38 +45,40 @@ Partial Public Class SummaryLists
       drawerLogSummary.Sql = sql
 
       ' connect and read
-      Dim sqlConn As New SqlConnection(ConnString())
-      sqlConn.Open()
+      Using sqlConn As New SqlConnection(ConnString())
+        sqlConn.Open()
 
-      sqlCmd = New SqlCommand(sql, sqlConn)
-      Dim sqlDr As SqlDataReader = Await sqlCmd.ExecuteReaderAsync()
-      Dim i As Integer = 0
-      While Await sqlDr.ReadAsync()
-        Dim drawerLogInfo As New DrawerResetLogInfo
-        i += 1
-        With drawerLogInfo
-          .DrawerResetId = DbHelpers.IntOrDefault(sqlDr("DrawerResetId"))
-          .TimeDateStamp = DbHelpers.DateOrDefault(sqlDr("TimeDateStamp"), Now)
-          .TerminalId = DbHelpers.IntOrDefault(sqlDr("TerminalId"))
-          .CashDrawerId = DbHelpers.IntOrDefault(sqlDr("CashDrawerId"))
-          .CashInDrawer = DbHelpers.DoubleOrDefault(sqlDr("CashInDrawer"))
-          .TicketCount = DbHelpers.IntOrDefault(sqlDr("TicketCount"))
-          .UserId = DbHelpers.IntOrDefault(sqlDr("UserId"))
-          .OverShortAmount = DbHelpers.DoubleOrDefault(sqlDr("OverShortAmount"))
-          .TextReport = DbHelpers.StringOrDefault(sqlDr("TextReport"))
-        End With
+        sqlCmd = New SqlCommand(sql, sqlConn)
+        Using sqlDr As SqlDataReader = Await sqlCmd.ExecuteReaderAsync()
+          Dim i As Integer = 0
+          While Await sqlDr.ReadAsync()
+            Dim drawerLogInfo As New DrawerResetLogInfo
+            i += 1
+            With drawerLogInfo
+              .DrawerResetId = DbHelpers.IntOrDefault(sqlDr("DrawerResetId"))
+              .TimeDateStamp = DbHelpers.DateOrDefault(sqlDr("TimeDateStamp"), Now)
+              .TerminalId = DbHelpers.IntOrDefault(sqlDr("TerminalId"))
+              .CashDrawerId = DbHelpers.IntOrDefault(sqlDr("CashDrawerId"))
+              .CashInDrawer = DbHelpers.DoubleOrDefault(sqlDr("CashInDrawer"))
+              .TicketCount = DbHelpers.IntOrDefault(sqlDr("TicketCount"))
+              .UserId = DbHelpers.IntOrDefault(sqlDr("UserId"))
+              .OverShortAmount = DbHelpers.DoubleOrDefault(sqlDr("OverShortAmount"))
+              .TextReport = DbHelpers.StringOrDefault(sqlDr("TextReport"))
+            End With
 
-        drawerLogSummary.Data.Add(drawerLogInfo)
-        If rowCount > 0 Then
-          If i >= rowCount Then Exit While
-        End If
-      End While
+            drawerLogSummary.Data.Add(drawerLogInfo)
+            If rowCount > 0 Then
+              If i >= rowCount Then Exit While
+            End If
+          End While
 
-      ' done, clean up
-      sqlCmd.Dispose()
-      sqlDr.Close()
-      sqlConn.Close()
-      sqlConn.Dispose()
+          ' done, clean up
+          sqlCmd.Dispose()
+          sqlDr.Close()
+          sqlConn.Close()
+          sqlConn.Dispose()
+        End Using
+      End Using
 
       Return drawerLogSummary
     Catch ex As Exception
