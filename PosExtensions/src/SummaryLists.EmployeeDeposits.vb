@@ -42,46 +42,47 @@ Partial Public Class SummaryLists
       ' set SQL
       EmployeeDepositsSummary.Sql = sql
 
-      Dim sqlConn As New SqlConnection(ConnString())
-      sqlConn.Open()
+      Using sqlConn As New SqlConnection(ConnString())
+        sqlConn.Open()
 
-      sqlCmd = New SqlCommand(sql, sqlConn)
+        sqlCmd = New SqlCommand(sql, sqlConn)
 
-      Dim sqlDr As SqlDataReader = Await sqlCmd.ExecuteReaderAsync()
-      Dim i As Integer = 0
+        Dim sqlDr As SqlDataReader = Await sqlCmd.ExecuteReaderAsync()
+        Dim i As Integer = 0
 
-      While Await sqlDr.ReadAsync()
-        Dim employeeDepositInfo As New EmployeeBankDepositInfo
-        i += 1
-        With employeeDepositInfo
-          If isDriver Then
-            .ServerDepositId = DbHelpers.IntOrDefault(sqlDr("DriverDepositID"))
-          Else
-            .ServerDepositId = DbHelpers.IntOrDefault(sqlDr("ServerDepositId"))
+        While Await sqlDr.ReadAsync()
+          Dim employeeDepositInfo As New EmployeeBankDepositInfo
+          i += 1
+          With employeeDepositInfo
+            If isDriver Then
+              .ServerDepositId = DbHelpers.IntOrDefault(sqlDr("DriverDepositID"))
+            Else
+              .ServerDepositId = DbHelpers.IntOrDefault(sqlDr("ServerDepositId"))
+            End If
+
+            .UserId = DbHelpers.IntOrDefault(sqlDr("UserId"))
+            .PosStationId = DbHelpers.IntOrDefault(sqlDr("TerminalId"))
+            .CashDrawerId = DbHelpers.IntOrDefault(sqlDr("CashDrawerId"))
+            .Archived = DbHelpers.BoolOrDefault(sqlDr("Archived"))
+            .DrawerReset = DbHelpers.BoolOrDefault(sqlDr("DrawerReset"))
+            .Amount = DbHelpers.DoubleOrDefault(sqlDr("Amount"))
+            .Void = DbHelpers.BoolOrDefault(sqlDr("Void"))
+            .TimeDateStamp = DbHelpers.DateOrDefault(sqlDr("TimeDateStamp"), Now)
+            .EndShift = DbHelpers.BoolOrDefault(sqlDr("EndShift"))
+          End With
+
+          EmployeeDepositsSummary.Data.Add(employeeDepositInfo)
+          If rowCount > 0 Then
+            If i >= rowCount Then Exit While
           End If
+        End While
 
-          .UserId = DbHelpers.IntOrDefault(sqlDr("UserId"))
-          .PosStationId = DbHelpers.IntOrDefault(sqlDr("TerminalId"))
-          .CashDrawerId = DbHelpers.IntOrDefault(sqlDr("CashDrawerId"))
-          .Archived = DbHelpers.BoolOrDefault(sqlDr("Archived"))
-          .DrawerReset = DbHelpers.BoolOrDefault(sqlDr("DrawerReset"))
-          .Amount = DbHelpers.DoubleOrDefault(sqlDr("Amount"))
-          .Void = DbHelpers.BoolOrDefault(sqlDr("Void"))
-          .TimeDateStamp = DbHelpers.DateOrDefault(sqlDr("TimeDateStamp"), Now)
-          .EndShift = DbHelpers.BoolOrDefault(sqlDr("EndShift"))
-        End With
-
-        EmployeeDepositsSummary.Data.Add(employeeDepositInfo)
-        If rowCount > 0 Then
-          If i >= rowCount Then Exit While
-        End If
-      End While
-
-      sqlCmd.Dispose()
-      sqlDr.Close()
-      sqlConn.Close()
-      sqlConn.Dispose()
-      Return EmployeeDepositsSummary
+        sqlCmd.Dispose()
+        sqlDr.Close()
+        sqlConn.Close()
+        sqlConn.Dispose()
+        Return EmployeeDepositsSummary
+      End Using
     Catch ex As Exception
       WriteErrorLog(ex)
       Return Nothing
