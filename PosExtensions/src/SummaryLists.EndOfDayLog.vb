@@ -39,40 +39,42 @@ Partial Public Class SummaryLists
 
       endOfDaySummary.Sql = sql
 
-      Dim sqlConn As New SqlConnection(ConnString())
-      sqlConn.Open()
+      Using sqlConn As New SqlConnection(ConnString())
+        sqlConn.Open()
 
-      sqlCmd = New SqlCommand(sql, sqlConn)
-      Dim sqlDr As SqlDataReader = Await sqlCmd.ExecuteReaderAsync()
-      Dim i As Integer = 0
+        sqlCmd = New SqlCommand(sql, sqlConn)
+        Using sqlDr As SqlDataReader = Await sqlCmd.ExecuteReaderAsync()
+          Dim i As Integer = 0
 
-      While Await sqlDr.ReadAsync()
-        Dim endOfDaySummaryInfo As New EndOfDaySummaryInfo
-        i += 1
-        With endOfDaySummaryInfo
-          .LogId = DbHelpers.IntOrDefault(sqlDr("LogId"))
-          .UserId = DbHelpers.IntOrDefault(sqlDr("UserId"))
-          .TextReport = DbHelpers.StringOrDefault(sqlDr("TextReport"))
-          .HistoricalNotes = DbHelpers.StringOrDefault(sqlDr("HistoricalNotes"))
-          .HistoricalNotesText = .HistoricalNotes
-          .WeatherImageId = DbHelpers.IntOrDefault(sqlDr("WeatherImageId"))
-          .TemperatureID = DbHelpers.IntOrDefault(sqlDr("TemperatureID"))
-          .SpecialEventId = DbHelpers.IntOrDefault(sqlDr("SpecialEventId"))
-          .Void = DbHelpers.BoolOrDefault(sqlDr("Void"))
-          .TimeDateStamp = DbHelpers.DateOrDefault(sqlDr("TimeDateStamp"), Now)
-        End With
+          While Await sqlDr.ReadAsync()
+            Dim endOfDaySummaryInfo As New EndOfDaySummaryInfo
+            i += 1
+            With endOfDaySummaryInfo
+              .LogId = DbHelpers.IntOrDefault(sqlDr("LogId"))
+              .UserId = DbHelpers.IntOrDefault(sqlDr("UserId"))
+              .TextReport = DbHelpers.StringOrDefault(sqlDr("TextReport"))
+              .HistoricalNotes = DbHelpers.StringOrDefault(sqlDr("HistoricalNotes"))
+              .HistoricalNotesText = .HistoricalNotes
+              .WeatherImageId = DbHelpers.IntOrDefault(sqlDr("WeatherImageId"))
+              .TemperatureID = DbHelpers.IntOrDefault(sqlDr("TemperatureID"))
+              .SpecialEventId = DbHelpers.IntOrDefault(sqlDr("SpecialEventId"))
+              .Void = DbHelpers.BoolOrDefault(sqlDr("Void"))
+              .TimeDateStamp = DbHelpers.DateOrDefault(sqlDr("TimeDateStamp"), Now)
+            End With
 
-        endOfDaySummary.Data.Add(endOfDaySummaryInfo)
+            endOfDaySummary.Data.Add(endOfDaySummaryInfo)
 
-        If RowCount > 0 Then
-          If i >= RowCount Then Exit While
-        End If
-      End While
+            If RowCount > 0 Then
+              If i >= RowCount Then Exit While
+            End If
+          End While
 
-      sqlCmd.Dispose()
-      sqlDr.Close()
-      sqlConn.Close()
-      sqlConn.Dispose()
+          sqlCmd.Dispose()
+          sqlDr.Close()
+        End Using
+        sqlConn.Close()
+        sqlConn.Dispose()
+      End Using
 
       Return endOfDaySummary
     Catch ex As Exception
