@@ -35,39 +35,41 @@ Partial Public Class SummaryLists
 
       endShiftSummary.Sql = tmp
 
-      Dim sqlConn As New SqlConnection(ConnString())
-      sqlConn.Open()
+      Using sqlConn As New SqlConnection(ConnString())
+        sqlConn.Open()
 
-      sqlCmd = New SqlCommand(tmp, sqlConn)
-      Dim sqlDr As SqlDataReader = Await sqlCmd.ExecuteReaderAsync()
-      Dim i As Integer = 0
-      While Await sqlDr.ReadAsync()
-        Dim endShiftLogInfo As New EndShiftLogInfo
-        i += 1
-        With endShiftLogInfo
-          .EndShiftLogID = DbHelpers.IntOrDefault(sqlDr("EndShiftLogID"))
-          .TimeDateStamp = DbHelpers.DateOrDefault(sqlDr("TimeDateStamp"), Now)
-          .ManagerID = DbHelpers.IntOrDefault(sqlDr("ManagerID"))
-          .UserId = DbHelpers.IntOrDefault(sqlDr("UserId"))
-          .IsDriver = DbHelpers.BoolOrDefault(sqlDr("IsDriver"))
-          .TextReport = DbHelpers.StringOrDefault(sqlDr("TextReport"), String.Empty)
-          .Archived = DbHelpers.BoolOrDefault(sqlDr("Archived"))
-          .PosStationId = DbHelpers.IntOrDefault(sqlDr("TerminalId"), 1)
-          .CashDrawerId = DbHelpers.IntOrDefault(sqlDr("CashDrawerId"), 1)
-          .DepositsOffset = DbHelpers.DoubleOrDefault(sqlDr("DepositsOffset"))
-        End With
+        sqlCmd = New SqlCommand(tmp, sqlConn)
+        Using sqlDr As SqlDataReader = Await sqlCmd.ExecuteReaderAsync()
+          Dim i As Integer = 0
+          While Await sqlDr.ReadAsync()
+            Dim endShiftLogInfo As New EndShiftLogInfo
+            i += 1
+            With endShiftLogInfo
+              .EndShiftLogID = DbHelpers.IntOrDefault(sqlDr("EndShiftLogID"))
+              .TimeDateStamp = DbHelpers.DateOrDefault(sqlDr("TimeDateStamp"), Now)
+              .ManagerID = DbHelpers.IntOrDefault(sqlDr("ManagerID"))
+              .UserId = DbHelpers.IntOrDefault(sqlDr("UserId"))
+              .IsDriver = DbHelpers.BoolOrDefault(sqlDr("IsDriver"))
+              .TextReport = DbHelpers.StringOrDefault(sqlDr("TextReport"), String.Empty)
+              .Archived = DbHelpers.BoolOrDefault(sqlDr("Archived"))
+              .PosStationId = DbHelpers.IntOrDefault(sqlDr("TerminalId"), 1)
+              .CashDrawerId = DbHelpers.IntOrDefault(sqlDr("CashDrawerId"), 1)
+              .DepositsOffset = DbHelpers.DoubleOrDefault(sqlDr("DepositsOffset"))
+            End With
 
-        endShiftSummary.Data.Add(endShiftLogInfo)
+            endShiftSummary.Data.Add(endShiftLogInfo)
 
-        If RowCount > 0 Then
-          If i >= RowCount Then Exit While
-        End If
-      End While
+            If RowCount > 0 Then
+              If i >= RowCount Then Exit While
+            End If
+          End While
 
-      sqlCmd.Dispose()
-      sqlDr.Close()
-      sqlConn.Close()
-      sqlConn.Dispose()
+          sqlCmd.Dispose()
+          sqlDr.Close()
+        End Using
+        sqlConn.Close()
+        sqlConn.Dispose()
+      End Using
 
       Return endShiftSummary
     Catch ex As Exception
