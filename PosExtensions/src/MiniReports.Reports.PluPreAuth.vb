@@ -18,27 +18,29 @@ Partial Public Class MiniReports
             strSql = "Select ItemName, Price, PLU From regularMenu Where PLU > 0 Order By ItemName Asc"
             If sortByPLU Then strSql = strSql.Replace("ItemName Asc", "PLU Asc")
             myConnection = New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-            myConnection.Open()
+            Using myConnection
+                myConnection.Open()
 
-            myCommand = New SqlClient.SqlCommand(strSql, myConnection)
-            oReader = Await myCommand.ExecuteReaderAsync
+                myCommand = New SqlClient.SqlCommand(strSql, myConnection)
+                oReader = Await myCommand.ExecuteReaderAsync
 
-            If oReader.HasRows Then
-                Do While Await oReader.ReadAsync
-                    If sortByPLU Then
-                        strLine &= MiniReportFormat.ExpandLineRpt("   " & _miniReportHelpers.FiveDigitNumber(CInt(oReader("PLU"))) & ">  " & UCase(CStr(oReader("ItemName"))),
-                                                 FormatCurrency(oReader("Price"))) & vbCr
-                    Else
-                        strLine &= MiniReportFormat.ExpandLineRpt("   " & _miniReportHelpers.FifteenDigitItemName(CStr(oReader("ItemName"))) & ">  " & _miniReportHelpers.FiveDigitNumber(CInt(oReader("PLU"))),
-                                                 FormatCurrency(CDbl(oReader("Price")))) & vbCr
-                    End If
-                Loop
-                strLine &= vbCr & vbCr
-            End If
-            oReader.Close()
-            myCommand.Dispose()
-            myConnection.Close()
-            myConnection.Dispose()
+                If oReader.HasRows Then
+                    Do While Await oReader.ReadAsync
+                        If sortByPLU Then
+                            strLine &= MiniReportFormat.ExpandLineRpt("   " & _miniReportHelpers.FiveDigitNumber(CInt(oReader("PLU"))) & ">  " & UCase(CStr(oReader("ItemName"))),
+                                                     FormatCurrency(oReader("Price"))) & vbCr
+                        Else
+                            strLine &= MiniReportFormat.ExpandLineRpt("   " & _miniReportHelpers.FifteenDigitItemName(CStr(oReader("ItemName"))) & ">  " & _miniReportHelpers.FiveDigitNumber(CInt(oReader("PLU"))),
+                                                     FormatCurrency(CDbl(oReader("Price")))) & vbCr
+                        End If
+                    Loop
+                    strLine &= vbCr & vbCr
+                End If
+                oReader.Close()
+                myCommand.Dispose()
+                myConnection.Close()
+                myConnection.Dispose()
+            End Using
 
             reportInfo = New MiniReportInfo With {.Sql = strSql, .ReportText = strLine}
 
