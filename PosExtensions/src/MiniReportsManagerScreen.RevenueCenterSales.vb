@@ -89,34 +89,38 @@ Partial Public Class MiniReportsManagerScreen
 
       dblSubTotal = 0
       newSqlConnection = New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-      newSqlConnection.Open()
-      newSqlCommand = New SqlCommand(Sql, newSqlConnection)
-      dr = Await newSqlCommand.ExecuteReaderAsync
+      Try
+        newSqlConnection.Open()
+        newSqlCommand = New SqlCommand(Sql, newSqlConnection)
+        dr = Await newSqlCommand.ExecuteReaderAsync
 
-      If dr.HasRows = True Then
+        If dr.HasRows = True Then
 
-        UnassignedPrinted = True
+          UnassignedPrinted = True
 
-        Do While Await dr.ReadAsync
-          dblSubTotal = dblSubTotal + dr("SumOfPrice")
-        Loop
+          Do While Await dr.ReadAsync
+            dblSubTotal = dblSubTotal + dr("SumOfPrice")
+          Loop
 
-        dblSumSubTotal += dblSubTotal
+          dblSumSubTotal += dblSubTotal
 
-        ' The unassigned amount is already in the grand total, but it gets its own line only when
-        ' positive.
-        If dblSubTotal > 0 Then
+          ' The unassigned amount is already in the grand total, but it gets its own line only when
+          ' positive.
+          If dblSubTotal > 0 Then
 
-          RptText = RptText + MiniReportFormat.ExpandLineRpt("   " + Await _translations.TranStr(eScreenID.mcPOSScreen, "UNASSIGNED"), FormatCurrency(dblSubTotal)) + vbCrLf
+            RptText = RptText + MiniReportFormat.ExpandLineRpt("   " + Await _translations.TranStr(eScreenID.mcPOSScreen, "UNASSIGNED"), FormatCurrency(dblSubTotal)) + vbCrLf
+
+          End If
 
         End If
 
-      End If
-
-      newSqlCommand.Dispose()
-      dr.Close()
-      newSqlConnection.Close()
-      newSqlConnection.Dispose()
+        newSqlCommand.Dispose()
+        dr.Close()
+        newSqlConnection.Close()
+        newSqlConnection.Dispose()
+      Finally
+        newSqlConnection.Dispose()
+      End Try
 
       ' Set when any query returned rows, including the unassigned one. If none did, the whole
       ' report, header included, comes back empty.
