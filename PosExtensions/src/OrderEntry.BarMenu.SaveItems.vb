@@ -34,22 +34,23 @@ Partial Public Class OrderEntry
 
             'Get New AutokeyValue
             Sql = "Select Top 1 SpecialPriceID From BarMenuSpecials Where SpecialName = @SpecialName Order By SpecialPriceID Desc "
-            Dim cn As New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-            cn.Open()
-            Dim Cmd As New SqlClient.SqlCommand(Sql, cn)
-            Cmd.Parameters.AddWithValue("@SpecialName", If(BarMenuSpecial.SpecialName, ""))
+            Using cn As New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+                cn.Open()
+                Dim Cmd As New SqlClient.SqlCommand(Sql, cn)
+                Cmd.Parameters.AddWithValue("@SpecialName", If(BarMenuSpecial.SpecialName, ""))
 
-            Dim Dt As Data.SqlClient.SqlDataReader = Await Cmd.ExecuteReaderAsync()
-            While Await Dt.ReadAsync
-                ' If there is no row or the ID is null, the result stays 0, the same value
-                ' returned on failure.
-                SpecialPriceId = Common.DbHelpers.IntOrDefault(Dt.Item("SpecialPriceID"), 0)
-            End While
+                Dim Dt As Data.SqlClient.SqlDataReader = Await Cmd.ExecuteReaderAsync()
+                While Await Dt.ReadAsync
+                    ' If there is no row or the ID is null, the result stays 0, the same value
+                    ' returned on failure.
+                    SpecialPriceId = Common.DbHelpers.IntOrDefault(Dt.Item("SpecialPriceID"), 0)
+                End While
 
-            Cmd.Dispose()
-            Dt.Close()
-            cn.Close()
-            cn.Dispose()
+                Cmd.Dispose()
+                Dt.Close()
+                cn.Close()
+                cn.Dispose()
+            End Using
             Return SpecialPriceId
 
         Catch ex As Exception
