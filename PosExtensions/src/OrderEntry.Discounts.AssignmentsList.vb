@@ -69,19 +69,20 @@ Partial Public Class OrderEntry
         Try
             Dim RequiredChoices = 0
             Dim _Query = "Select RequiredChoices From Discounts " & "Where DiscountId = @DiscountId"
-            Dim conn As New SqlConnection(ConnString(False))
-            conn.Open()
-            Dim command As New SqlCommand(_Query, conn)
-            command.Parameters.Add("@DiscountId", SqlDbType.Int).Value = DiscountId
-            Dim dr = Await command.ExecuteReaderAsync
-            ' With no matching row the result stays 0. With several rows, the last one read wins.
-            While Await dr.ReadAsync
-                RequiredChoices = DbHelpers.IntOrDefault(dr("RequiredChoices"), 0)
-            End While
-            command.Dispose()
-            dr.Close()
-            conn.Close()
-            conn.Dispose()
+            Using conn As New SqlConnection(ConnString(False))
+                conn.Open()
+                Dim command As New SqlCommand(_Query, conn)
+                command.Parameters.Add("@DiscountId", SqlDbType.Int).Value = DiscountId
+                Dim dr = Await command.ExecuteReaderAsync
+                ' With no matching row the result stays 0. With several rows, the last one read wins.
+                While Await dr.ReadAsync
+                    RequiredChoices = DbHelpers.IntOrDefault(dr("RequiredChoices"), 0)
+                End While
+                command.Dispose()
+                dr.Close()
+                conn.Close()
+                conn.Dispose()
+            End Using
             Return RequiredChoices
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
