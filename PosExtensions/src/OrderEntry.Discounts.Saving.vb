@@ -92,16 +92,17 @@ Partial Public Class OrderEntry
             ' Orders by GuestId descending and takes one row, so this reads the highest guest
             ' number on the order. With no rows, GuestId keeps its default of 1.
             Dim SQL As String = "Select Top 1 GuestId From TicketDetails Where TicketId = " & orderId & " Order By GuestId Desc"
-            Dim cn As New SqlConnection(ConnectionString.ConnString(False))
-            cn.Open()
-            Dim dr As SqlDataReader = Await New SqlCommand(DatabaseRoutines.CleanSql(SQL), cn).ExecuteReaderAsync
-            While Await dr.ReadAsync
-                ' A null GuestId also counts as guest 1, the same value returned on error.
-                GuestId = DbHelpers.IntOrDefault(dr("GuestId"), 1)
-            End While
-            dr.Close()
-            cn.Close()
-            cn.Dispose()
+            Using cn As New SqlConnection(ConnectionString.ConnString(False))
+                cn.Open()
+                Dim dr As SqlDataReader = Await New SqlCommand(DatabaseRoutines.CleanSql(SQL), cn).ExecuteReaderAsync
+                While Await dr.ReadAsync
+                    ' A null GuestId also counts as guest 1, the same value returned on error.
+                    GuestId = DbHelpers.IntOrDefault(dr("GuestId"), 1)
+                End While
+                dr.Close()
+                cn.Close()
+                cn.Dispose()
+            End Using
             Return GuestId
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
