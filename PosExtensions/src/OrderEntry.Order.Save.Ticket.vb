@@ -135,7 +135,7 @@ Partial Public Class OrderEntry
                         Dim ani As Integer = record.ItemStatusID.GetValueOrDefault
                         If ani = 0 Then ani = 1
 
-                        If record.TicketDetailsId = 0 Then
+                        If record.TicketDetailsId = 0 OrElse record.ItemType = Enums.eItemTypeId.ComboDiscount Then
                             record.PreptextLanguage2 = record.PrepText
                             If Len(record.LabelPrinterString) <> 5 Then record.LabelPrinterString = "00000"
                             sql = "Insert Into TicketDetails (TicketId, TimeDateStamp, GuestId, Quantity, ItemName, ItemNameLanguage2, Price, TaxRateId, "
