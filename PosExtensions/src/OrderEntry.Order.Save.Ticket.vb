@@ -154,7 +154,7 @@ Partial Public Class OrderEntry
                             sql = "Update TicketDetails Set GuestId = " & record.GuestId.GetValueOrDefault & ", HoldDateTime = " & MiscUtilities.MakeUSDate(record.HoldDateTime.GetValueOrDefault) & ", RemovedItemReasonId = " & record.RemovedItemReasonId & ", ItemStatusId = " & CStr(ani) & ", Quantity = " & Str(record.Qty)
                             sql = sql & ", ItemName = N'" & EscapeSqlText(CStr(Strings.Left(record.ItemName, 100))) & "'"
                             sql = sql & ", IsSpecialPrice = " & CStr(If(record.IsSpecialPrice.HasValue, Math.Abs(CInt(record.IsSpecialPrice)), 0))
-                            sql = sql & ", Deposit = " & record.BottleDeposit & ", Price = " & Str(record.PriceEach)
+                            sql = sql & ", Deposit = " & Str(record.BottleDeposit) & ", Price = " & Str(record.PriceEach)
                             sql = sql & ", LineItemDiscountAmount = " & Str(record.LineItemDiscountAmount) & ", LineItemDiscountValue = " & Str(record.LineItemDiscountValue) & ", LineItemDiscountType = " & record.LineItemDiscountType & ", GuestName = N'" & EscapeSqlText(record.GuestName) & "', " &
                                   "ItemNotes = N'" & DatabaseRoutines.CleanSql(record.ItemNotes) & "', " &
                                   "UserId = " & record.UserId & "," &
