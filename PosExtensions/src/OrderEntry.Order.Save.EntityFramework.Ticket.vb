@@ -26,7 +26,7 @@ Partial Public Class OrderEntry
                     mSqlString &= "BarTaxInc3, OrderTypeId, SeatingChartId, Discount, TerminalId, SRMStatus, SplitUserId, DelayOrder, DelayOrderDateTime, "
                     mSqlString &= "OrderStarted, GratuityTypeID, GratuityAmount, DeliveryCharge, SurchargeAmount, LoyaltyCardId, LoyaltyCardBonus, WebOrderId, [Notes], LoyaltyCardTrack"
                     mSqlString &= If(StartupParameters.IsCallCenter, ")", ", CallCenterTicketId) ")
-                    mSqlString &= "VALUES(" & mOrder.UserId & "," & mOrder.CustomerDetailsId & ", '" & EscapeSqlLiteral(mOrder.CustomerName) & "', " & Str(mOrder.Subtotal) & "," & order.Guests & "," & Str(mOrder.Tax1) & "," & Str(mOrder.Tax2)
+                    mSqlString &= "VALUES(" & mOrder.UserId & "," & mOrder.CustomerDetailsId.GetValueOrDefault & ", '" & EscapeSqlLiteral(mOrder.CustomerName) & "', " & Str(mOrder.Subtotal) & "," & order.Guests & "," & Str(mOrder.Tax1) & "," & Str(mOrder.Tax2)
                     mSqlString &= "," & Str(mOrder.Tax3) & "," & Str(mOrder.BarTaxInc1) & "," & Str(mOrder.BarTaxInc2) & "," & Str(mOrder.BarTaxInc3) & "," & mOrder.OrderTypeId
                     mSqlString &= "," & mOrder.SeatingChartId & "," & Str(mOrder.Discount) & "," & mOrder.TerminalId & ", 0, " & DbHelpers.IntOrDefault(mOrder.SplitUserId, 0) & ","
                     mSqlString &= Math.Abs(CInt(mOrder.DelayOrder)) & ", " & MiscUtilities.MakeUSDate(mOrder.DelayOrderDateTime) & ", GetDate(), " & mOrder.GratuityTypeID
