@@ -179,7 +179,7 @@ Partial Public Class OrderEntry
                         Else
                             mSqlString = "Update TicketDetails Set GuestId = " & tdt.GuestId & ", HoldDateTime = " & MiscUtilities.MakeUSDate(tdt.HoldDateTime)
                             mSqlString &= ", RemovedItemReasonId = " & tdt.RemovedItemReasonId & ", ItemStatusId = " & itmStatus.ToString & ", Quantity = " & Str(tdt.Qty)
-                            mSqlString &= ", ItemName = N'" & EscapeSqlLiteral(Left(tdt.ItemName, 50).ToString) & "'"
+                            mSqlString &= ", ItemName = N'" & EscapeSqlLiteral(Left(tdt.ItemName, 100).ToString) & "'"
                             mSqlString &= ", IsSpecialPrice = " & If(tdt.IsSpecialPrice IsNot Nothing, Math.Abs(CInt(tdt.IsSpecialPrice)), 0)
                             mSqlString &= ", Deposit = " & Str(tdt.BottleDeposit)
                             mSqlString &= ", Price = " & Str(tdt.PriceEach)
