@@ -139,10 +139,10 @@ Partial Public Class OrderEntry
                                     & ", " & Str(tdt.InitialQty) & ", " & Str(tdt.BottleDeposit) & ", " & "'" & EscapeSqlLiteral(tdt.PrepPrinterString) & "', '" & EscapeSqlLiteral(tdt.LabelPrinterString) _
                                     & "', N'"
                             mSqlString &= EscapeSqlLiteral(If(Len(tdt.PrepText) > 0, tdt.PrepText, tdt.ItemName)) & "', N'" & EscapeSqlLiteral(If(Len(tdt.PrepText2) > 0, tdt.PrepText2, tdt.ItemName)) & "', " _
-                                            & Str(tdt.InventoryAdjust) & ", '" & EscapeSqlLiteral(Convert.ToString(tdt.OrderItemGuid)) & "', 0,"
+                                            & Str(If(tdt.InventoryAdjust IsNot Nothing, tdt.InventoryAdjust, 1)) & ", '" & EscapeSqlLiteral(Convert.ToString(tdt.OrderItemGuid)) & "', 0,"
                             mSqlString &= Str(tdt.LineItemDiscountAmount) & ", " & Str(tdt.LineItemDiscountValue) & ", " & CInt(tdt.LineItemDiscountType) & ", "
-                            mSqlString &= Str(tdt.OriginalPrice) & ", " & If(tdt.RevenueCenterId, 0) & ", N'" & EscapeSqlLiteral(tdt.GuestName) & "', N'" _
-                                        & DatabaseRoutines.CleanSql(tdt.ItemNotes) & "', " & Math.Abs(CInt(tdt.IsSpecialPrice)) & ", "
+                            mSqlString &= Str(If(tdt.OriginalPrice IsNot Nothing, tdt.OriginalPrice, tdt.PriceEach)) & ", " & If(tdt.RevenueCenterId, 0) & ", N'" & EscapeSqlLiteral(tdt.GuestName) & "', N'" _
+                                        & DatabaseRoutines.CleanSql(tdt.ItemNotes) & "', " & If(tdt.IsSpecialPrice IsNot Nothing, Math.Abs(CInt(tdt.IsSpecialPrice)), 0) & ", "
                             mSqlString &= tdt.UserId & ", " & tdt.CompUserId & ", " & tdt.LineDiscountUserId & ", " & tdt.PriceChangeUserId & ", " & tdt.VoidUserId & ", "
                             mSqlString &= Str(FormatNumber(tdt.PreTaxDiscountAmount, 2)) & ", " & tdt.PreTaxDiscountType & ", N'" & EscapeSqlLiteral(tdt.PreTaxDiscountName) & "', "
                             mSqlString &= tdt.PreTaxDiscountUserId & ", " & tdt.PreTaxDiscountId & ", " & tdt.PreTaxDiscountCount & ")"
