@@ -86,20 +86,21 @@ Public Module OrderFunctions
             ' whole sum NULL, the assignment below then throws, and 0 is returned.
             sSQL = "Select Tax1+Tax2+Tax3+BarTaxInc1+BarTaxInc2+BarTaxInc3 As TotalTax From Tickets Where TicketId = @TicketId"
 
-            Dim cn As New SqlConnection(SettingsHelpers.ConnectionString.ConnString)
-            cn.Open()
+            Using cn As New SqlConnection(SettingsHelpers.ConnectionString.ConnString)
+                cn.Open()
 
-            Dim cmd As New SqlCommand(sSQL, cn)
-            cmd.Parameters.AddWithValue("@TicketId", ticketId)
-            Dim dr As SqlDataReader = Await cmd.ExecuteReaderAsync()
-            While Await dr.ReadAsync
-                dTaxTotal = dr("TotalTax")
-            End While
+                Dim cmd As New SqlCommand(sSQL, cn)
+                cmd.Parameters.AddWithValue("@TicketId", ticketId)
+                Dim dr As SqlDataReader = Await cmd.ExecuteReaderAsync()
+                While Await dr.ReadAsync
+                    dTaxTotal = dr("TotalTax")
+                End While
 
-            cmd.Dispose()
-            dr.Close()
-            cn.Close()
-            cn.Dispose()
+                cmd.Dispose()
+                dr.Close()
+                cn.Close()
+                cn.Dispose()
+            End Using
 
             Return dTaxTotal
         Catch ex As Exception
@@ -122,25 +123,26 @@ Public Module OrderFunctions
             sSQL = "Select Subtotal, Tax1, Tax2, Tax3, Discount, GratuityAmount, SurchargeAmount, DeliveryCharge " _
                 & "From Tickets Where TicketId=@TicketId"
 
-            Dim cn As New SqlConnection(SettingsHelpers.ConnectionString.ConnString)
-            cn.Open()
+            Using cn As New SqlConnection(SettingsHelpers.ConnectionString.ConnString)
+                cn.Open()
 
-            Dim cmd As New SqlCommand(sSQL, cn)
-            cmd.Parameters.AddWithValue("@TicketId", orderId)
-            Dim dr As SqlDataReader = Await cmd.ExecuteReaderAsync()
-            While Await dr.ReadAsync
-                ' Each column is rounded to 2 decimals before summing, then the sum is rounded
-                ' again.
-                dTotal = FormatNumber(CDbl(FormatNumber(dr("Subtotal"), 2)) - CDbl(FormatNumber(dr("Discount"), 2)) + CDbl(FormatNumber(dr("GratuityAmount"), 2)) + CDbl(FormatNumber(dr("SurchargeAmount"), 2)) + CDbl(FormatNumber(dr("DeliveryCharge"), 2)), 2)
-                If vatTax = False Then dTotal += FormatNumber(CDbl(FormatNumber(dr("Tax1"), 2)) + CDbl(FormatNumber(dr("Tax2"), 2)) + CDbl(FormatNumber(dr("Tax3"), 2)), 2)
+                Dim cmd As New SqlCommand(sSQL, cn)
+                cmd.Parameters.AddWithValue("@TicketId", orderId)
+                Dim dr As SqlDataReader = Await cmd.ExecuteReaderAsync()
+                While Await dr.ReadAsync
+                    ' Each column is rounded to 2 decimals before summing, then the sum is rounded
+                    ' again.
+                    dTotal = FormatNumber(CDbl(FormatNumber(dr("Subtotal"), 2)) - CDbl(FormatNumber(dr("Discount"), 2)) + CDbl(FormatNumber(dr("GratuityAmount"), 2)) + CDbl(FormatNumber(dr("SurchargeAmount"), 2)) + CDbl(FormatNumber(dr("DeliveryCharge"), 2)), 2)
+                    If vatTax = False Then dTotal += FormatNumber(CDbl(FormatNumber(dr("Tax1"), 2)) + CDbl(FormatNumber(dr("Tax2"), 2)) + CDbl(FormatNumber(dr("Tax3"), 2)), 2)
 
-                dBillTotal = dTotal
-            End While
+                    dBillTotal = dTotal
+                End While
 
-            cmd.Dispose()
-            dr.Close()
-            cn.Close()
-            cn.Dispose()
+                cmd.Dispose()
+                dr.Close()
+                cn.Close()
+                cn.Dispose()
+            End Using
 
             Return dBillTotal
         Catch ex As Exception
@@ -157,19 +159,20 @@ Public Module OrderFunctions
 
             sSQL = "Select Top 1 TransactionId From CreditCardTransactions Where Void = 0 And TicketId = @TicketId"
 
-            Dim cn As New SqlConnection(SettingsHelpers.ConnectionString.ConnString)
-            cn.Open()
+            Using cn As New SqlConnection(SettingsHelpers.ConnectionString.ConnString)
+                cn.Open()
 
-            Dim cmd As New SqlCommand(sSQL, cn)
-            cmd.Parameters.AddWithValue("@TicketId", ticketId)
-            Dim dr As SqlDataReader = Await cmd.ExecuteReaderAsync()
-            ' True as soon as any non-void card row exists for the ticket. An error returns False.
-            bResult = dr.HasRows
+                Dim cmd As New SqlCommand(sSQL, cn)
+                cmd.Parameters.AddWithValue("@TicketId", ticketId)
+                Dim dr As SqlDataReader = Await cmd.ExecuteReaderAsync()
+                ' True as soon as any non-void card row exists for the ticket. An error returns False.
+                bResult = dr.HasRows
 
-            cmd.Dispose()
-            dr.Close()
-            cn.Close()
-            cn.Dispose()
+                cmd.Dispose()
+                dr.Close()
+                cn.Close()
+                cn.Dispose()
+            End Using
 
             Return bResult
         Catch ex As Exception
@@ -186,20 +189,21 @@ Public Module OrderFunctions
 
             sSQL = "Select Top 1 TransactionId From Transactions Where Void = 0 And TicketId = @TicketId"
 
-            Dim cn As New SqlConnection(SettingsHelpers.ConnectionString.ConnString)
-            cn.Open()
+            Using cn As New SqlConnection(SettingsHelpers.ConnectionString.ConnString)
+                cn.Open()
 
-            Dim cmd As New SqlCommand(sSQL, cn)
-            cmd.Parameters.AddWithValue("@TicketId", ticketId)
-            Dim dr As SqlDataReader = Await cmd.ExecuteReaderAsync()
-            ' True as soon as any non-void transaction exists, of any type. An error returns
-            ' False.
-            bResult = dr.HasRows
+                Dim cmd As New SqlCommand(sSQL, cn)
+                cmd.Parameters.AddWithValue("@TicketId", ticketId)
+                Dim dr As SqlDataReader = Await cmd.ExecuteReaderAsync()
+                ' True as soon as any non-void transaction exists, of any type. An error returns
+                ' False.
+                bResult = dr.HasRows
 
-            cmd.Dispose()
-            dr.Close()
-            cn.Close()
-            cn.Dispose()
+                cmd.Dispose()
+                dr.Close()
+                cn.Close()
+                cn.Dispose()
+            End Using
 
             Return bResult
         Catch ex As Exception
