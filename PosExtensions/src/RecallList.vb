@@ -236,46 +236,48 @@ Public Class RecallList
             sqlQuery = "SELECT Sum([Amount]+[CashDiscount]) AS SumOfTxAmount FROM Transactions WHERE (TicketId=@TicketId"
             sqlQuery &= ") AND (Void=0) AND (TransactionTypeId<=10 or TransactionTypeId=18 or TransactionTypeId=13 or TransactionTypeId=14)"
 
-            Dim sqlConnection1 As New System.Data.SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-            sqlConnection1.Open()
-            Dim reader As SqlDataReader
-            Dim command As SqlCommand = New SqlCommand(sqlQuery, sqlConnection1)
-            command.Parameters.AddWithValue("@TicketId", orderId)
-            reader = Await command.ExecuteReaderAsync
+            Using sqlConnection1 As New System.Data.SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+                sqlConnection1.Open()
+                Dim reader As SqlDataReader
+                Dim command As SqlCommand = New SqlCommand(sqlQuery, sqlConnection1)
+                command.Parameters.AddWithValue("@TicketId", orderId)
+                reader = Await command.ExecuteReaderAsync
 
-            Do While Await reader.ReadAsync
+                Do While Await reader.ReadAsync
 
-                ' SUM over no matching rows returns NULL, which counts as nothing paid.
-                If Not IsDBNull(reader("SumOfTxAmount")) Then
-                    paidAmount = CDbl(reader("SumOfTxAmount"))
-                Else
-                    paidAmount = 0
-                End If
+                    ' SUM over no matching rows returns NULL, which counts as nothing paid.
+                    If Not IsDBNull(reader("SumOfTxAmount")) Then
+                        paidAmount = CDbl(reader("SumOfTxAmount"))
+                    Else
+                        paidAmount = 0
+                    End If
 
-            Loop
+                Loop
 
-            command.Dispose()
-            reader.Close()
-            sqlConnection1.Close()
-            sqlConnection1.Dispose()
+                command.Dispose()
+                reader.Close()
+                sqlConnection1.Close()
+                sqlConnection1.Dispose()
+            End Using
 
             sqlQuery = "Select TransactionId, TxAmount From CreditCardTransactions Where TicketId = @TicketId And Void = 0 And TransactionTypeId = 4"
 
-            Dim sqlConnection2 As New System.Data.SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-            sqlConnection2.Open()
-            Dim reader2 As SqlDataReader
-            Dim command2 As SqlCommand = New SqlCommand(sqlQuery, sqlConnection2)
-            command2.Parameters.AddWithValue("@TicketId", orderId)
-            reader2 = Await command2.ExecuteReaderAsync
+            Using sqlConnection2 As New System.Data.SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+                sqlConnection2.Open()
+                Dim reader2 As SqlDataReader
+                Dim command2 As SqlCommand = New SqlCommand(sqlQuery, sqlConnection2)
+                command2.Parameters.AddWithValue("@TicketId", orderId)
+                reader2 = Await command2.ExecuteReaderAsync
 
-            Do While Await reader2.ReadAsync
+                Do While Await reader2.ReadAsync
 
-            Loop
+                Loop
 
-            command2.Dispose()
-            reader2.Close()
-            sqlConnection2.Close()
-            sqlConnection2.Dispose()
+                command2.Dispose()
+                reader2.Close()
+                sqlConnection2.Close()
+                sqlConnection2.Dispose()
+            End Using
 
 
             Dim orderTotal As Double = Await OrderFunctions.GetTicketTotal(orderId, vatTax)
@@ -300,19 +302,20 @@ Public Class RecallList
                 .TransactionTypeId = 0
             End With
             SqlQuery = "Select TransactionId, TransactionTypeId From CreditCardTransactions Where TicketId = @TicketId"
-            Dim sqlConnection As New System.Data.SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-            sqlConnection.Open()
-            Dim reader As SqlDataReader
-            Dim command As SqlCommand = New SqlCommand(SqlQuery, sqlConnection)
-            command.Parameters.AddWithValue("@TicketId", orderId)
-            reader = Await command.ExecuteReaderAsync
-            Do While Await reader.ReadAsync
+            Using sqlConnection As New System.Data.SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+                sqlConnection.Open()
+                Dim reader As SqlDataReader
+                Dim command As SqlCommand = New SqlCommand(SqlQuery, sqlConnection)
+                command.Parameters.AddWithValue("@TicketId", orderId)
+                reader = Await command.ExecuteReaderAsync
+                Do While Await reader.ReadAsync
 
-            Loop
-            command.Dispose()
-            reader.Close()
-            sqlConnection.Close()
-            sqlConnection.Dispose()
+                Loop
+                command.Dispose()
+                reader.Close()
+                sqlConnection.Close()
+                sqlConnection.Dispose()
+            End Using
             Return orderPreAuthStatus
         Catch ex As Exception
             SettingsHelpers.ErrorLog.WriteErrorLog(ex, "PreAuthStatus", "C:\Users\PosUser\Desktop\Amigo9\.Net Projects\PosExtensionsShared\Recall\RecallList.vb", 293)
@@ -343,17 +346,18 @@ Public Class RecallList
             ' Only existence matters. Top 1 with HasRows avoids reading rows, and voided card
             ' transactions do not count.
             SqlQuery = "Select Top 1 TransactionId From CreditCardTransactions Where Void = 0 And TicketId = @TicketId"
-            Dim sqlConnection As New System.Data.SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-            sqlConnection.Open()
-            Dim reader As SqlDataReader
-            Dim command As SqlCommand = New SqlCommand(SqlQuery, sqlConnection)
-            command.Parameters.AddWithValue("@TicketId", orderId)
-            reader = Await command.ExecuteReaderAsync
-            hasTransaction = reader.HasRows
-            command.Dispose()
-            reader.Close()
-            sqlConnection.Close()
-            sqlConnection.Dispose()
+            Using sqlConnection As New System.Data.SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+                sqlConnection.Open()
+                Dim reader As SqlDataReader
+                Dim command As SqlCommand = New SqlCommand(SqlQuery, sqlConnection)
+                command.Parameters.AddWithValue("@TicketId", orderId)
+                reader = Await command.ExecuteReaderAsync
+                hasTransaction = reader.HasRows
+                command.Dispose()
+                reader.Close()
+                sqlConnection.Close()
+                sqlConnection.Dispose()
+            End Using
             Return hasTransaction
         Catch ex As Exception
             SettingsHelpers.ErrorLog.WriteErrorLog(ex, "OrderHasCreditCardTransactions", "C:\Users\PosUser\Desktop\Amigo9\.Net Projects\PosExtensionsShared\Recall\RecallList.vb", 329)
