@@ -120,6 +120,7 @@ Public Class QuickBooksHelpers
     End Function
 
     Public Shared Async Function GetDiscountTotal(dtStartBusinessDay As Date, dtEndBusinessDay As Date, includeArchivedOrders As Boolean) As Task(Of Double)
+        Dim cn As SqlConnection = Nothing
         Try
             Dim dDiscountTotal As Double = 0.0
 
@@ -136,7 +137,7 @@ Public Class QuickBooksHelpers
             If includeArchivedOrders Then strSql = Replace(strSql, "Tickets.Archived <> 0 And ", "")
             strSql = DatabaseRoutines.CleanSql(strSql)
 
-            Dim cn As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+            cn = New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
             cn.Open()
 
             Dim cmd As New SqlCommand(strSql, cn)
@@ -157,12 +158,14 @@ Public Class QuickBooksHelpers
 
             Return dDiscountTotal
         Catch ex As Exception
+            If cn IsNot Nothing Then cn.Close()
             ErrorLog.WriteErrorLog(ex, "GetDiscountTotal")
             Return 0.0
         End Try
     End Function
 
     Public Shared Async Function GetPaidOutTotal(dtStartBusinessDay As Date, dtEndBusinessDay As Date, includeArchivedOrders As Boolean) As Task(Of Double)
+        Dim cn As SqlConnection = Nothing
         Try
             Dim dPaidOutTotal As Double = 0.0
 
@@ -180,7 +183,7 @@ Public Class QuickBooksHelpers
             If includeArchivedOrders Then strSql = Replace(strSql, "Archived <> 0 And ", "")
             strSql = DatabaseRoutines.CleanSql(strSql)
 
-            Dim cn As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+            cn = New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
             cn.Open()
 
             Dim cmd As New SqlCommand(strSql, cn)
@@ -201,11 +204,13 @@ Public Class QuickBooksHelpers
 
             Return dPaidOutTotal
         Catch ex As Exception
+            If cn IsNot Nothing Then cn.Close()
             ErrorLog.WriteErrorLog(ex, "GetPaidOutTotal")
             Return 0.0
         End Try
     End Function
     Public Shared Async Function GetMenuCategorySalesTotal(lItemTypeId As Integer) As Task(Of Double)
+        Dim cn As SqlConnection = Nothing
         Try
             Dim dSalesTotal As Double = 0.0
 
@@ -215,7 +220,7 @@ Public Class QuickBooksHelpers
             strSql = "Select Sum(Convert(Float,[Quantity])*Convert(Float,[Price])) As TotalSales from TicketDetails Where ItemTypeId = " & lItemTypeId
             strSql = DatabaseRoutines.CleanSql(strSql)
 
-            Dim cn As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+            cn = New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
             cn.Open()
 
             Dim cmd As New SqlCommand(strSql, cn)
@@ -236,12 +241,14 @@ Public Class QuickBooksHelpers
 
             Return dSalesTotal
         Catch ex As Exception
+            If cn IsNot Nothing Then cn.Close()
             ErrorLog.WriteErrorLog(ex, "GetMenuCategorySalesTotal")
             Return 0.0
         End Try
     End Function
 
     Public Shared Async Function GetBarCategorySalesTotal(lItemTypeId As Integer) As Task(Of Double)
+        Dim cn As SqlConnection = Nothing
         Try
             Dim dSalesTotal As Double = 0.0
 
@@ -250,7 +257,7 @@ Public Class QuickBooksHelpers
             strSql = "Select Sum(Convert(Float,[Quantity])*Convert(Float,[Price])) As TotalSales from TicketDetails Where ItemTypeId = " & lItemTypeId
             strSql = DatabaseRoutines.CleanSql(strSql)
 
-            Dim cn As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+            cn = New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
             cn.Open()
 
             Dim cmd As New SqlCommand(strSql, cn)
@@ -271,6 +278,7 @@ Public Class QuickBooksHelpers
 
             Return dSalesTotal
         Catch ex As Exception
+            If cn IsNot Nothing Then cn.Close()
             ErrorLog.WriteErrorLog(ex, "GetBarCategorySalesTotal")
             Return 0.0
         End Try
@@ -285,6 +293,7 @@ Public Class QuickBooksHelpers
     Public Shared Async Function GetPaymentTotals(lPaymentTypeId As Integer, dtStartBusinessDay As Date,
                                                   dtEndBusinessDay As Date, includeArchivedOrders As Boolean) As Task(Of Double)
 
+        Dim cn As SqlConnection = Nothing
         Try
             Dim dPaymentTotal As Double = 0.0
 
@@ -302,7 +311,7 @@ Public Class QuickBooksHelpers
             If includeArchivedOrders Then strSql = Replace(strSql, "Archived <> 0 And ", "")
             strSql = DatabaseRoutines.CleanSql(strSql)
 
-            Dim cn As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+            cn = New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
             cn.Open()
 
             Dim cmd As New SqlCommand(strSql, cn)
@@ -323,12 +332,14 @@ Public Class QuickBooksHelpers
 
             Return dPaymentTotal
         Catch ex As Exception
+            If cn IsNot Nothing Then cn.Close()
             ErrorLog.WriteErrorLog(ex, "GetPaymentTotals")
             Return 0.0
         End Try
     End Function
 
     Public Shared Async Function GetCreditCardPaymentTotals(ccTypeId As Integer, dtStartBusinessDay As Date, dtEndBusinessDay As Date, includeArchivedOrders As Boolean) As Task(Of Double)
+        Dim cn As SqlConnection = Nothing
         Try
             Dim dPaymentTotal As Double = 0.0
             Dim strSql As String       'holds the sql query
@@ -354,7 +365,7 @@ Public Class QuickBooksHelpers
             If includeArchivedOrders Then strSql = Replace(strSql, "Archived <> 0 And ", "")
             strSql = DatabaseRoutines.CleanSql(strSql)
 
-            Dim cn As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+            cn = New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
             cn.Open()
 
             Dim cmd As New SqlCommand(strSql, cn)
@@ -375,12 +386,14 @@ Public Class QuickBooksHelpers
             Return dPaymentTotal
 
         Catch ex As Exception
+            If cn IsNot Nothing Then cn.Close()
             ErrorLog.WriteErrorLog(ex, "GetCreditCardPaymentTotals")
             Return 0.0
         End Try
     End Function
 
     Public Shared Async Function QbMostRecentUpdateBusinessDay() As Task(Of Date)
+        Dim cn As SqlConnection = Nothing
         Try
             Dim dtMostRecentBusinessDay As Date = New DateTime(2025, 1, 1)
 
@@ -389,7 +402,7 @@ Public Class QuickBooksHelpers
             ' count. No row, a null value or any error gives the fixed default date.
             strSql = "SELECT Top 1 BusinessDayStart From QBUpdateLog Where StatusCode = 0 Order By QBUpdateLogId Desc"
 
-            Dim cn As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+            cn = New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
             cn.Open()
 
             Dim cmd As New SqlCommand(strSql, cn)
@@ -410,6 +423,7 @@ Public Class QuickBooksHelpers
 
             Return dtMostRecentBusinessDay
         Catch ex As Exception
+            If cn IsNot Nothing Then cn.Close()
             ErrorLog.WriteErrorLog(ex, "QbMostRecentUpdateBusinessDay")
             Return New Date(2025, 1, 1)
         End Try
@@ -465,8 +479,9 @@ Public Class QuickBooksHelpers
         strSql &= "Order By Permission, Users.LastName"
         strSql = DatabaseRoutines.CleanSql(strSql)
 
+        Dim cn As SqlConnection = Nothing
         Try
-            Dim cn As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+            cn = New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
             cn.Open()
 
             Dim cmd As New SqlCommand(strSql, cn)
@@ -509,6 +524,7 @@ Public Class QuickBooksHelpers
             cn = Nothing
             Return timeSheets
         Catch ex As Exception
+            If cn IsNot Nothing Then cn.Close()
             ErrorLog.WriteErrorLog(ex, "QbFillTimeSheet")
             Return New List(Of QbTimeSheet)
         End Try
