@@ -1,0 +1,65 @@
+Imports LormeTia
+Imports LormeTia.QuickBooksOdbc
+Imports LormeTia.QuickBooksOdbc.DTO
+Imports PosExtensions
+
+''' <summary>
+''' Orders, receipt templates and QuickBooks bill lines on the store database: a combined order
+''' saves its tip, a template made the default stays and is the only default, and a second bill
+''' line for a known item keeps the item's counted stock.
+''' </summary>
+Partial Public Class StoreDatabaseTests
+
+    <Fact>
+    Public Async Function ACombinedOrderSavesItsTipLineThatHasNoItemStatus() As Task
+        Dim order As New Ticket With {.UserId = 2, .TerminalId = 1, .OrderTypeId = 1, .Guests = 1, .Subtotal = 0, .CustomerName = "", .Notes = ""}
+        Dim tip As New TicketDetail With {.Qty = 1, .ItemName = "Tip", .PriceEach = 2.5, .TaxRateId = 1, .ItemType = Enums.eItemTypeId.Tip, .ItemId = 0, .GuestId = 1}
+        Dim orderId = Await OrderEntry.SaveOrder(order, New List(Of TicketDetail) From {tip}, False, 0, False, False, False, False, True)
+        Assert.True(orderId > 0)
+
+        Using db As New AppDBContext()
+            Dim saved = db.TicketDetails.Single(Function(x) x.TicketId = orderId)
+            Assert.Equal("Tip", saved.ItemName)
+            Assert.Equal(1, saved.ItemStatusID.GetValueOrDefault)
+        End Using
+    End Function
+
+    <Fact>
+    Public Async Function AReceiptTemplateMadeTheDefaultStaysAndIsTheOnlyDefault() As Task
+        Dim first As New LormeTia.ReceiptTemplate With {.Name = "Counter", .Template = "Thank you", .IsDefault = True}
+        Dim second As New LormeTia.ReceiptTemplate With {.Name = "Patio", .Template = "See you soon"}
+        first.Id = Await ReceiptTemplateHelpers.UpdateReceiptTemplate(first)
+        second.Id = Await ReceiptTemplateHelpers.UpdateReceiptTemplate(second)
+
+        Assert.True(Await ReceiptTemplateHelpers.SetDefaultReceiptTemplate(second))
+
+        Assert.True((Await ReceiptTemplateHelpers.GetReceiptTemplate(second.Id)).IsDefault)
+        Assert.False((Await ReceiptTemplateHelpers.GetReceiptTemplate(first.Id)).IsDefault)
+    End Function
+
+    <Fact>
+    Public Async Function ASecondBillLineForAKnownItemKeepsItsCountedStock() As Task
+        Dim item As New ItemInventory With {.Id = "QB-ITEM-1", .Name = "Flour", .ParentName = "Dry goods", .BarCode = "400100", .ReorderPoint = 5, .Max = 50}
+        Dim vendor As New Vendor With {.Id = "QB-VENDOR-1", .Name = "Mill"}
+        Dim line As New BillLineItem With {.Id = "QB-LINE-1", .BillId = "QB-BILL-1", .Quantity = 10, .Cost = 2, .Amount = 20, .UnitOfMeasure = "Bag", .InventorySiteName = "Store room"}
+        Assert.True(Await Global.PosExtensions.QuickBooksOdbc.SaveQuickBooksInventoryReceived(New SaveInventoryReceivedDTO With {.BillLineItem = line, .ItemInventory = item, .Vendor = vendor}))
+
+        Using db As New AppDBContext()
+            Dim stored = db.InventoryItems.Single(Function(x) x.ItemNotes = "QB-ITEM-1")
+            stored.CurrentQuantityActual = 12
+            stored.CaseCost = 18
+            Await db.SaveChangesAsync()
+        End Using
+
+        line.Id = "QB-LINE-2"
+        Assert.True(Await Global.PosExtensions.QuickBooksOdbc.SaveQuickBooksInventoryReceived(New SaveInventoryReceivedDTO With {.BillLineItem = line, .ItemInventory = item, .Vendor = vendor}))
+
+        Using db As New AppDBContext()
+            Dim stored = db.InventoryItems.Single(Function(x) x.ItemNotes = "QB-ITEM-1")
+            Assert.Equal(12.0, stored.CurrentQuantityActual.GetValueOrDefault)
+            Assert.Equal(18.0, stored.CaseCost.GetValueOrDefault)
+            Assert.Equal("Flour", stored.ItemName)
+        End Using
+    End Function
+
+End Class
