@@ -227,24 +227,26 @@ Public Class ScheduleCopy
                     " And UserId=@UserId"
 
             con = New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-            con.Open()
+            Using con
+                con.Open()
 
-            com = New SqlClient.SqlCommand(sql, con)
-            com.Parameters.AddWithValue("@PermissionId", PermissionId)
-            com.Parameters.AddWithValue("@UserId", UserId)
-            rs = Await com.ExecuteReaderAsync
+                com = New SqlClient.SqlCommand(sql, con)
+                com.Parameters.AddWithValue("@PermissionId", PermissionId)
+                com.Parameters.AddWithValue("@UserId", UserId)
+                rs = Await com.ExecuteReaderAsync
 
-            ' If several mapping rows match, the last non-null BasePay read wins. No row, or only
-            ' nulls, leaves 0.0.
-            Do While Await rs.ReadAsync
-                If Not Common.DbHelpers.IsDBNullStd(rs("BasePay")) Then
-                    BasePay = rs("BasePay")
-                End If
-            Loop
-            com.Dispose()
-            rs.Close()
-            con.Close()
-            con.Dispose()
+                ' If several mapping rows match, the last non-null BasePay read wins. No row, or only
+                ' nulls, leaves 0.0.
+                Do While Await rs.ReadAsync
+                    If Not Common.DbHelpers.IsDBNullStd(rs("BasePay")) Then
+                        BasePay = rs("BasePay")
+                    End If
+                Loop
+                com.Dispose()
+                rs.Close()
+                con.Close()
+                con.Dispose()
+            End Using
 
             Return BasePay
         Catch ex As Exception
