@@ -374,17 +374,18 @@ Public Class SeatingChartHelpers
             Dim result As Integer = 0
             ' This returns the highest existing SeatingChartId, or 0 when the table is empty.
             Dim SQL As String = "Select Top 1 SeatingChartId From SeatingChartDetails Order By SeatingChartId Desc"
-            Dim mDb As New System.Data.SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-            mDb.Open() 'Open Connection
-            Dim mCmd As New System.Data.SqlClient.SqlCommand(SQL, mDb)
-            Dim mDr As System.Data.SqlClient.SqlDataReader
-            mDr = Await mCmd.ExecuteReaderAsync()
-            ' Top 1 means this loop runs at most once.
-            While Await mDr.ReadAsync
-                result = mDr.Item("SeatingChartId")
-            End While
-            mCmd.Dispose()
-            mDr.Close() : mDb.Close() : mDb.Dispose() 'Reader & Connection Close
+            Using mDb As New System.Data.SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+                mDb.Open() 'Open Connection
+                Dim mCmd As New System.Data.SqlClient.SqlCommand(SQL, mDb)
+                Dim mDr As System.Data.SqlClient.SqlDataReader
+                mDr = Await mCmd.ExecuteReaderAsync()
+                ' Top 1 means this loop runs at most once.
+                While Await mDr.ReadAsync
+                    result = mDr.Item("SeatingChartId")
+                End While
+                mCmd.Dispose()
+                mDr.Close() : mDb.Close() : mDb.Dispose() 'Reader & Connection Close
+            End Using
             Return result
         Catch ex As Exception
             SettingsHelpers.ErrorLog.WriteErrorLog(ex)
