@@ -147,7 +147,7 @@ Partial Public Class OrdersListViewModel : Inherits BaseViewModel
     End Property
 
     ''' <summary>
-    ''' 0 lists the newest order (highest number) first, 1 the oldest first.
+    ''' 0 lists the oldest order (lowest number) first, 1 the newest first.
     ''' </summary>
     Public Property SortOrderButtonIndex As Integer
         Get

@@ -89,10 +89,10 @@ namespace AndroidHost.Tests
             var all = After(screen, "tap MY ORDERS");
             all = all.Substring(0, all.IndexOf("> tap SORT"));
             Assert.Contains("| Sam Server | TOTAL ", all);
-            Assert.True(all.IndexOf("Dine In ORDER 2 |") < all.IndexOf("Take Out ORDER 1 |"), "newest first");
+            Assert.True(all.IndexOf("Take Out ORDER 1 |") < all.IndexOf("Dine In ORDER 2 |"), "oldest first");
             var sorted = After(screen, "tap SORT");
             sorted = sorted.Substring(0, sorted.IndexOf("> type 6 dine in"));
-            Assert.True(sorted.IndexOf("Take Out ORDER 1 |") < sorted.IndexOf("Dine In ORDER 2 |"), "oldest first");
+            Assert.True(sorted.IndexOf("Dine In ORDER 2 |") < sorted.IndexOf("Take Out ORDER 1 |"), "newest first");
             var dineIn = After(screen, "type 6 dine in");
             dineIn = dineIn.Substring(0, dineIn.IndexOf("> type 6 alice"));
             Assert.Contains("Dine In ORDER 2 |", dineIn);

@@ -14,8 +14,8 @@ Partial Public Class StoreDatabaseTests
         Return Await OrderEntry.SaveOrder(order, New List(Of TicketDetail) From {wings}, False, 0, False, False, False, False, False)
     End Function
 
-    Private Shared Async Function ListedIds(myOrders As Integer, allowCrossEdit As Boolean, userId As Integer, orderType As Integer, newestFirst As Boolean, Optional orderId As Integer = 0) As Task(Of List(Of Integer))
-        Dim orders = Await RecallList.GetOrders(orderId, 0, 0, myOrders, allowCrossEdit, userId, orderType, newestFirst, False, False, False, False)
+    Private Shared Async Function ListedIds(myOrders As Integer, allowCrossEdit As Boolean, userId As Integer, orderType As Integer, orderAscending As Boolean, Optional orderId As Integer = 0) As Task(Of List(Of Integer))
+        Dim orders = Await RecallList.GetOrders(orderId, 0, 0, myOrders, allowCrossEdit, userId, orderType, orderAscending, False, False, False, False)
         Return orders.Select(Function(x) x.OrderId).ToList()
     End Function
 
@@ -30,9 +30,9 @@ Partial Public Class StoreDatabaseTests
         ' Without cross edit a user sees only his own orders, whatever he asks for.
         Assert.DoesNotContain(managersTakeOut, Await ListedIds(1, False, 2, 0, True))
 
-        Dim newestFirst = Await ListedIds(1, True, 1, 0, True)
+        Dim newestFirst = Await ListedIds(1, True, 1, 0, False)
         Assert.True(newestFirst.IndexOf(serversDineIn) < newestFirst.IndexOf(managersTakeOut))
-        Dim oldestFirst = Await ListedIds(1, True, 1, 0, False)
+        Dim oldestFirst = Await ListedIds(1, True, 1, 0, True)
         Assert.True(oldestFirst.IndexOf(managersTakeOut) < oldestFirst.IndexOf(serversDineIn))
 
         Dim dineIn = Await ListedIds(1, True, 1, 1, True)
