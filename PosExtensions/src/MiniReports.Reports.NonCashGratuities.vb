@@ -59,7 +59,7 @@ Partial Public Class MiniReports
                             sqlStr = "SELECT TransactionTypes.TransactionType, Tickets.UserId, Transactions.GratuityAmount, Transactions.TicketId "
                             sqlStr &= "FROM TransactionTypes INNER JOIN (Tickets INNER JOIN Transactions ON Tickets.TicketId = Transactions.TicketId) "
                             sqlStr &= "ON TransactionTypes.TransactionTypeId = Transactions.TransactionTypeId "
-                            sqlStr &= "WHERE (((Tickets.Archived)=0) And ((Tickets.Void)=0) And ((Transactions.Void)=0) "
+                            sqlStr &= "WHERE (((Tickets.Archived)=0) And ((Tickets.Void)=0) And ((Transactions.Archived)=0) And ((Transactions.Void)=0) "
                             sqlStr &= "And ((Tickets.UserId)= " & Convert.ToString(drCashierSales.Item("UserId")) & ") And ((Transactions.GratuityAmount)>0))"
                         End If
                         drCommand2 = New SqlCommand(sqlStr, conn2)
