@@ -885,9 +885,7 @@ namespace LanviVel.SeatingChart
         }
 
 		/// <summary>
-		/// The first path is a 63 by 128 rectangle with corners rounded at radius 5. The three
-		/// paths after it are separate shapes far outside that rectangle's bounds, so any bounds
-		/// worked out from all the paths together cover them too.
+		/// A 63 by 128 rectangle with corners rounded at radius 5.
 		/// </summary>
 		public static List<string> VerticalRectangleRounded()
 		{
@@ -896,9 +894,6 @@ namespace LanviVel.SeatingChart
             try
             {
                 newList.Add(@"M 759.5,34L 759.5,152C 759.5,154.761 757.261,157 754.5,157L 701.5,157C 698.739,157 696.5,154.761 696.5,152L 696.5,34C 696.5,31.2386 698.739,29 701.5,29L 754.5,29C 757.261,29 759.5,31.2386 759.5,34 Z ");
-                newList.Add(@"M 213.974,363.271L 168.323,454.625L 259.625,454.625L 213.974,363.271 Z ");
-                newList.Add(@"M 375,528.084L 329.349,619.438L 420.651,619.438L 375,528.084 Z ");
-                newList.Add(@"M 230,499.084L 184.349,590.438L 275.651,590.438L 230,499.084 Z ");
                 return newList;
             }
             catch (Exception e)
