@@ -36,7 +36,7 @@ Partial Public Class SummaryLists
       sql &= filters
 
       'number of rows returned
-      If rowCount > 0 Then sql.Replace("* ", "Top " & rowCount.ToString & " * ")
+      If rowCount > 0 Then sql = sql.Replace("Select RoomCharges.*", "Select Top " & rowCount.ToString & " RoomCharges.*")
 
       ' set SQL
       HotelPostingSummary.Sql = sql
