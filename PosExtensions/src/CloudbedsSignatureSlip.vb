@@ -189,7 +189,7 @@ Public Class CloudbedsSignatureSlip
             'Disclaimer1
             If Len(Trim(disclaimer1)) > 0 Then tmpSlip = tmpSlip & Chr(13) & Chr(10) & CenterRcptLine(disclaimer1)
             'Disclaimer2
-            If Len(Trim(disclaimer2)) > 0 Then tmpSlip = tmpSlip & CenterRcptLine(disclaimer2)
+            If Len(Trim(disclaimer2)) > 0 Then tmpSlip = tmpSlip & If(Len(Trim(disclaimer1)) > 0, "", Chr(13) & Chr(10)) & CenterRcptLine(disclaimer2)
 
             tmpSlip = tmpSlip & Chr(13) & Chr(10) & Chr(13) & Chr(10) & Await SignatureSlipFooter()
 
