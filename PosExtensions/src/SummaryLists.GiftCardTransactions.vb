@@ -36,38 +36,40 @@ Partial Public Class SummaryLists
 
       GiftCardSummary.Sql = tmp
 
-      Dim sqlConn As New SqlConnection(ConnString())
-      sqlConn.Open()
+      Using sqlConn As New SqlConnection(ConnString())
+        sqlConn.Open()
 
-      sqlCmd = New SqlCommand(tmp, sqlConn)
-      Dim sqlDr As SqlDataReader = Await sqlCmd.ExecuteReaderAsync()
-      Dim i As Integer = 0
-      While Await sqlDr.ReadAsync()
-        Dim giftCardInfo As New GiftCardTransaction
-        i += 1
-        With giftCardInfo
-          .TransactionId = DbHelpers.IntOrDefault(sqlDr("TransactionId"))
-          .GiftCardStripe = DbHelpers.StringOrDefault(sqlDr("GiftCardStripe"))
-          .UserId = DbHelpers.IntOrDefault(sqlDr("UserId"))
-          .TimeDateStamp = DbHelpers.DateOrDefault(sqlDr("TimeDateStamp"), Now)
-          .SaleAmount = DbHelpers.DoubleOrDefault(sqlDr("SaleAmount"))
-          .AddValueAmount = DbHelpers.DoubleOrDefault(sqlDr("AddValueAmount"))
-          .Void = DbHelpers.BoolOrDefault(sqlDr("Void"))
-          .VoidReason = DbHelpers.StringOrDefault(sqlDr("VoidReason"))
-          .OrderId = DbHelpers.IntOrDefault(sqlDr("TicketId"))
-        End With
+        sqlCmd = New SqlCommand(tmp, sqlConn)
+        Using sqlDr As SqlDataReader = Await sqlCmd.ExecuteReaderAsync()
+          Dim i As Integer = 0
+          While Await sqlDr.ReadAsync()
+            Dim giftCardInfo As New GiftCardTransaction
+            i += 1
+            With giftCardInfo
+              .TransactionId = DbHelpers.IntOrDefault(sqlDr("TransactionId"))
+              .GiftCardStripe = DbHelpers.StringOrDefault(sqlDr("GiftCardStripe"))
+              .UserId = DbHelpers.IntOrDefault(sqlDr("UserId"))
+              .TimeDateStamp = DbHelpers.DateOrDefault(sqlDr("TimeDateStamp"), Now)
+              .SaleAmount = DbHelpers.DoubleOrDefault(sqlDr("SaleAmount"))
+              .AddValueAmount = DbHelpers.DoubleOrDefault(sqlDr("AddValueAmount"))
+              .Void = DbHelpers.BoolOrDefault(sqlDr("Void"))
+              .VoidReason = DbHelpers.StringOrDefault(sqlDr("VoidReason"))
+              .OrderId = DbHelpers.IntOrDefault(sqlDr("TicketId"))
+            End With
 
-        GiftCardSummary.Data.Add(giftCardInfo)
+            GiftCardSummary.Data.Add(giftCardInfo)
 
-        If RowCount > 0 Then
-          If i >= RowCount Then Exit While
-        End If
-      End While
+            If RowCount > 0 Then
+              If i >= RowCount Then Exit While
+            End If
+          End While
 
-      sqlCmd.Dispose()
-      sqlDr.Close()
-      sqlConn.Close()
-      sqlConn.Dispose()
+          sqlCmd.Dispose()
+          sqlDr.Close()
+          sqlConn.Close()
+          sqlConn.Dispose()
+        End Using
+      End Using
       Return GiftCardSummary
     Catch ex As Exception
       WriteErrorLog(ex)
