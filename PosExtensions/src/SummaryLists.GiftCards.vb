@@ -35,39 +35,41 @@ Partial Public Class SummaryLists
 
       GiftCardSummary.Sql = tmp
 
-      Dim sqlConn As New SqlConnection(ConnString())
-      sqlConn.Open()
+      Using sqlConn As New SqlConnection(ConnString())
+        sqlConn.Open()
 
-      sqlCmd = New SqlCommand(tmp, sqlConn)
-      Dim sqlDr As SqlDataReader = Await sqlCmd.ExecuteReaderAsync()
-      Dim i As Integer = 0
-      While Await sqlDr.ReadAsync()
-        Dim giftCardInfo As New GiftCard
-        i += 1
-        With giftCardInfo
-          .GiftCardID = DbHelpers.IntOrDefault(sqlDr("GiftCardID"))
-          .GiftCardStripe = DbHelpers.StringOrDefault(sqlDr("GiftCardStripe"))
-          .UserId = DbHelpers.IntOrDefault(sqlDr("UserId"))
-          .Disable = DbHelpers.BoolOrDefault(sqlDr("Disable"))
-          .TimeDateStamp = DbHelpers.DateOrDefault(sqlDr("TimeDateStamp"), Now)
-          .Expires = DbHelpers.DateOrDefault(sqlDr("Expires"), Now)
-          .VoidBy = DbHelpers.IntOrDefault(sqlDr("VoidBy"))
-          .PinNumber = DbHelpers.IntOrDefault(sqlDr("PinNumber"))
-          .VoidReason = DbHelpers.StringOrDefault(sqlDr("VoidReason"))
-          .GiftCardTypeID = DbHelpers.IntOrDefault(sqlDr("GiftCardTypeID"))
-        End With
+        sqlCmd = New SqlCommand(tmp, sqlConn)
+        Using sqlDr As SqlDataReader = Await sqlCmd.ExecuteReaderAsync()
+          Dim i As Integer = 0
+          While Await sqlDr.ReadAsync()
+            Dim giftCardInfo As New GiftCard
+            i += 1
+            With giftCardInfo
+              .GiftCardID = DbHelpers.IntOrDefault(sqlDr("GiftCardID"))
+              .GiftCardStripe = DbHelpers.StringOrDefault(sqlDr("GiftCardStripe"))
+              .UserId = DbHelpers.IntOrDefault(sqlDr("UserId"))
+              .Disable = DbHelpers.BoolOrDefault(sqlDr("Disable"))
+              .TimeDateStamp = DbHelpers.DateOrDefault(sqlDr("TimeDateStamp"), Now)
+              .Expires = DbHelpers.DateOrDefault(sqlDr("Expires"), Now)
+              .VoidBy = DbHelpers.IntOrDefault(sqlDr("VoidBy"))
+              .PinNumber = DbHelpers.IntOrDefault(sqlDr("PinNumber"))
+              .VoidReason = DbHelpers.StringOrDefault(sqlDr("VoidReason"))
+              .GiftCardTypeID = DbHelpers.IntOrDefault(sqlDr("GiftCardTypeID"))
+            End With
 
-        GiftCardSummary.Data.Add(giftCardInfo)
+            GiftCardSummary.Data.Add(giftCardInfo)
 
-        If RowCount > 0 Then
-          If i >= RowCount Then Exit While
-        End If
-      End While
+            If RowCount > 0 Then
+              If i >= RowCount Then Exit While
+            End If
+          End While
 
-      sqlCmd.Dispose()
-      sqlDr.Close()
-      sqlConn.Close()
-      sqlConn.Dispose()
+          sqlCmd.Dispose()
+          sqlDr.Close()
+        End Using
+        sqlConn.Close()
+        sqlConn.Dispose()
+      End Using
       Return GiftCardSummary
     Catch ex As Exception
       WriteErrorLog(ex)
