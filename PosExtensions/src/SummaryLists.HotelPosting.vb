@@ -42,62 +42,66 @@ Partial Public Class SummaryLists
       HotelPostingSummary.Sql = sql
 
       ' connect and read
-      Dim sqlConn As New SqlConnection(ConnString())
-      sqlConn.Open()
+      Using sqlConn As New SqlConnection(ConnString())
+        sqlConn.Open()
 
-      sqlCmd = New SqlCommand(sql, sqlConn)
+        sqlCmd = New SqlCommand(sql, sqlConn)
+        Using sqlCmd
 
-      Dim sqlDr As SqlDataReader = Await sqlCmd.ExecuteReaderAsync()
-      Dim i As Integer = 0
+          Using sqlDr As SqlDataReader = Await sqlCmd.ExecuteReaderAsync()
+            Dim i As Integer = 0
 
-      While Await sqlDr.ReadAsync()
+            While Await sqlDr.ReadAsync()
 
-        Dim hotelPostingInfo As New RoomCharge
-        i += 1
-        With hotelPostingInfo
-          .RoomChargeId = DbHelpers.IntOrDefault(sqlDr("RoomChargeId"))
-          .TicketId = DbHelpers.IntOrDefault(sqlDr("TicketId"))
-          .RoomNum = DbHelpers.StringOrDefault(sqlDr("RoomNum"), String.Empty)
-          .Folio = DbHelpers.StringOrDefault(sqlDr("Folio"), String.Empty)
-          .FolioNumber = DbHelpers.IntOrDefault(sqlDr("FolioNumber"))
-          .TxAmount = DbHelpers.DoubleOrDefault(sqlDr("TxAmount"))
-          .GratuityAmount = DbHelpers.DoubleOrDefault(sqlDr("GratuityAmount"))
-          .TimeDateStamp = DbHelpers.DateOrDefault(sqlDr("TimeDateStamp"), Now)
-          .PMSSent = DbHelpers.StringOrDefault(sqlDr("PMSSent"))
-          .PMSResponse = DbHelpers.StringOrDefault(sqlDr("PMSResponse"))
-          .TerminalId = DbHelpers.IntOrDefault(sqlDr("TerminalId"))
-          .UserId = DbHelpers.IntOrDefault(sqlDr("UserId"))
-          .Archived = DbHelpers.BoolOrDefault(sqlDr("Archived"))
-          .Void = DbHelpers.BoolOrDefault(sqlDr("Void"))
-          .Subtotal = DbHelpers.DoubleOrDefault(sqlDr("Subtotal"))
-          .Tax1 = DbHelpers.DoubleOrDefault(sqlDr("Tax1"))
-          .Tax2 = DbHelpers.DoubleOrDefault(sqlDr("Tax2"))
-          .Tax3 = DbHelpers.DoubleOrDefault(sqlDr("Tax3"))
-          .TaxTotal = .Tax1 + .Tax2 + .Tax3
-          .OrderGratuityAmount = DbHelpers.DoubleOrDefault(sqlDr("OrderGratuityAmount"))
-          .SurchargeAmount = DbHelpers.DoubleOrDefault(sqlDr("SurchargeAmount"))
-          .DeliveryCharge = DbHelpers.DoubleOrDefault(sqlDr("DeliveryCharge"))
-          .Discount = DbHelpers.DoubleOrDefault(sqlDr("Discount"))
-          .OrderTypeId = DbHelpers.IntOrDefault(sqlDr("OrderTypeId"))
-          If vatTax Then
-            .OrderTotal = .Subtotal + .OrderGratuityAmount + .SurchargeAmount + .DeliveryCharge - .Discount
-          Else
-            .OrderTotal = .Subtotal + .TaxTotal + .OrderGratuityAmount + .SurchargeAmount + .DeliveryCharge - .Discount
-          End If
-        End With
+              Dim hotelPostingInfo As New RoomCharge
+              i += 1
+              With hotelPostingInfo
+                .RoomChargeId = DbHelpers.IntOrDefault(sqlDr("RoomChargeId"))
+                .TicketId = DbHelpers.IntOrDefault(sqlDr("TicketId"))
+                .RoomNum = DbHelpers.StringOrDefault(sqlDr("RoomNum"), String.Empty)
+                .Folio = DbHelpers.StringOrDefault(sqlDr("Folio"), String.Empty)
+                .FolioNumber = DbHelpers.IntOrDefault(sqlDr("FolioNumber"))
+                .TxAmount = DbHelpers.DoubleOrDefault(sqlDr("TxAmount"))
+                .GratuityAmount = DbHelpers.DoubleOrDefault(sqlDr("GratuityAmount"))
+                .TimeDateStamp = DbHelpers.DateOrDefault(sqlDr("TimeDateStamp"), Now)
+                .PMSSent = DbHelpers.StringOrDefault(sqlDr("PMSSent"))
+                .PMSResponse = DbHelpers.StringOrDefault(sqlDr("PMSResponse"))
+                .TerminalId = DbHelpers.IntOrDefault(sqlDr("TerminalId"))
+                .UserId = DbHelpers.IntOrDefault(sqlDr("UserId"))
+                .Archived = DbHelpers.BoolOrDefault(sqlDr("Archived"))
+                .Void = DbHelpers.BoolOrDefault(sqlDr("Void"))
+                .Subtotal = DbHelpers.DoubleOrDefault(sqlDr("Subtotal"))
+                .Tax1 = DbHelpers.DoubleOrDefault(sqlDr("Tax1"))
+                .Tax2 = DbHelpers.DoubleOrDefault(sqlDr("Tax2"))
+                .Tax3 = DbHelpers.DoubleOrDefault(sqlDr("Tax3"))
+                .TaxTotal = .Tax1 + .Tax2 + .Tax3
+                .OrderGratuityAmount = DbHelpers.DoubleOrDefault(sqlDr("OrderGratuityAmount"))
+                .SurchargeAmount = DbHelpers.DoubleOrDefault(sqlDr("SurchargeAmount"))
+                .DeliveryCharge = DbHelpers.DoubleOrDefault(sqlDr("DeliveryCharge"))
+                .Discount = DbHelpers.DoubleOrDefault(sqlDr("Discount"))
+                .OrderTypeId = DbHelpers.IntOrDefault(sqlDr("OrderTypeId"))
+                If vatTax Then
+                  .OrderTotal = .Subtotal + .OrderGratuityAmount + .SurchargeAmount + .DeliveryCharge - .Discount
+                Else
+                  .OrderTotal = .Subtotal + .TaxTotal + .OrderGratuityAmount + .SurchargeAmount + .DeliveryCharge - .Discount
+                End If
+              End With
 
 
-        HotelPostingSummary.Data.Add(hotelPostingInfo)
-        If rowCount > 0 Then
-          If i >= rowCount Then Exit While
-        End If
-      End While
+              HotelPostingSummary.Data.Add(hotelPostingInfo)
+              If rowCount > 0 Then
+                If i >= rowCount Then Exit While
+              End If
+            End While
 
-      ' done, clean up
-      sqlCmd.Dispose()
-      sqlDr.Close()
-      sqlConn.Close()
-      sqlConn.Dispose()
+            ' done, clean up
+            sqlCmd.Dispose()
+            sqlDr.Close()
+            sqlConn.Close()
+            sqlConn.Dispose()
+          End Using
+        End Using
+      End Using
 
       ' return the complete day schedule
       Return HotelPostingSummary
