@@ -42,78 +42,80 @@ Partial Public Class SummaryLists
       End If
 
 
-      Dim sqlConn As New SqlConnection(ConnString())
-      sqlConn.Open()
+      Using sqlConn As New SqlConnection(ConnString())
+        sqlConn.Open()
 
-      sqlCmd = New SqlCommand(sql, sqlConn)
-      Dim sqlDr As SqlDataReader = Await sqlCmd.ExecuteReaderAsync()
-      Dim i As Integer = 0
+        sqlCmd = New SqlCommand(sql, sqlConn)
+        Using sqlDr As SqlDataReader = Await sqlCmd.ExecuteReaderAsync()
+          Dim i As Integer = 0
 
-      While Await sqlDr.ReadAsync()
-        Dim ticket As New Ticket()
-        i += 1
+          While Await sqlDr.ReadAsync()
+            Dim ticket As New Ticket()
+            i += 1
 
-        With ticket
-          .OrderId = DbHelpers.IntOrDefault(sqlDr("TicketId"))
-          .OrderIdText = DbHelpers.StringOrDefault(sqlDr("TicketId"), 0)
-          .UserId = DbHelpers.IntOrDefault(sqlDr("UserId"))
-          .LoyaltyCard.LoyaltyCardId = DbHelpers.IntOrDefault(sqlDr("LoyaltyCardId"))
-          .DrawerResetId = DbHelpers.IntOrDefault(sqlDr("DrawerResetId"))
-          .CustomerDetailsId = DbHelpers.IntOrDefault(sqlDr("CustomerDetailsId"))
-          .DeliveryCharge = DbHelpers.DoubleOrDefault(sqlDr("DeliveryCharge"))
-          .OrderTypeId = DbHelpers.IntOrDefault(sqlDr("OrderTypeId"), 1)
-          .TerminalId = DbHelpers.IntOrDefault(sqlDr("TerminalId"), 1)
-          .Guests = DbHelpers.IntOrDefault(sqlDr("Guests"), 1)
-          .Subtotal = DbHelpers.DoubleOrDefault(sqlDr("Subtotal"))
-          .Tax1 = DbHelpers.DoubleOrDefault(sqlDr("Tax1"))
-          .Tax2 = DbHelpers.DoubleOrDefault(sqlDr("Tax2"))
-          .Tax3 = DbHelpers.DoubleOrDefault(sqlDr("Tax3"))
-          .TaxTotal = .Tax1 + .Tax2 + .Tax3
-          .TaxExempt = DbHelpers.BoolOrDefault(sqlDr("TaxExempt"))
-          .Split = DbHelpers.IntOrDefault(sqlDr("Split"))
-          .Combined = DbHelpers.BoolOrDefault(sqlDr("Combined"))
-          .OrderDetailsButtonEnabled = Not .Combined
-          .NewTicketId = DbHelpers.IntOrDefault(sqlDr("NewTicketId"))
-          .SurchargeAmount = DbHelpers.DoubleOrDefault(sqlDr("SurchargeAmount"))
-          .GratuityAmount = DbHelpers.DoubleOrDefault(sqlDr("GratuityAmount"))
-          .Bank = DbHelpers.BoolOrDefault(sqlDr("Bank"))
-          .BarTabId = DbHelpers.IntOrDefault(sqlDr("BarTabId"))
-          .Settled = DbHelpers.BoolOrDefault(sqlDr("Settled"))
-          .Void = DbHelpers.BoolOrDefault(sqlDr("Void"))
-          .VoidUserId = DbHelpers.IntOrDefault(sqlDr("VoidUserId"))
-          .VoidReasonId = DbHelpers.IntOrDefault(sqlDr("VoidReasonId"))
-          .TimeDateStamp = DbHelpers.DateOrDefault(sqlDr("TimeDateStamp"), Now)
-          .DeliveryStatus = DbHelpers.IntOrDefault(sqlDr("DeliveryStatus"))
-          .DrawerId = DbHelpers.IntOrDefault(sqlDr("DrawerId"))
-          .DrawerReset = DbHelpers.BoolOrDefault(sqlDr("DrawerReset"))
-          .Archived = DbHelpers.BoolOrDefault(sqlDr("Archived"))
-          .CheckIn = DbHelpers.BoolOrDefault(sqlDr("CheckIn"))
-          .RefundId = DbHelpers.IntOrDefault(sqlDr("RefundId"))
-          .BarTaxInc1 = DbHelpers.DoubleOrDefault(sqlDr("BarTaxInc1"))
-          .BarTaxInc2 = DbHelpers.DoubleOrDefault(sqlDr("BarTaxInc2"))
-          .BarTaxInc3 = DbHelpers.DoubleOrDefault(sqlDr("BarTaxInc3"))
-          .SRMStatus = DbHelpers.IntOrDefault(sqlDr("SRMStatus"))
-          .OrderStarted = DbHelpers.DateOrDefault(sqlDr("OrderStarted"), Now)
-          .DelayOrder = DbHelpers.BoolOrDefault(sqlDr("DelayOrder"))
-          .DelayOrderDateTime = DbHelpers.DateOrDefault(sqlDr("DelayOrderDateTime"), Now)
-          .SeatingChartId = DbHelpers.IntOrDefault(sqlDr("SeatingChartID"))
-          .Discount = DbHelpers.DoubleOrDefault(sqlDr("Discount"))
-          .OrderTotal = If(.Subtotal, 0) + If(.GratuityAmount, 0) + If(.SurchargeAmount, 0) + If(.DeliveryCharge, 0) - If(.Discount, 0)
-          If Not vatTax Then .OrderTotal += If(.TaxTotal, 0)
-        End With
+            With ticket
+              .OrderId = DbHelpers.IntOrDefault(sqlDr("TicketId"))
+              .OrderIdText = DbHelpers.StringOrDefault(sqlDr("TicketId"), 0)
+              .UserId = DbHelpers.IntOrDefault(sqlDr("UserId"))
+              .LoyaltyCard.LoyaltyCardId = DbHelpers.IntOrDefault(sqlDr("LoyaltyCardId"))
+              .DrawerResetId = DbHelpers.IntOrDefault(sqlDr("DrawerResetId"))
+              .CustomerDetailsId = DbHelpers.IntOrDefault(sqlDr("CustomerDetailsId"))
+              .DeliveryCharge = DbHelpers.DoubleOrDefault(sqlDr("DeliveryCharge"))
+              .OrderTypeId = DbHelpers.IntOrDefault(sqlDr("OrderTypeId"), 1)
+              .TerminalId = DbHelpers.IntOrDefault(sqlDr("TerminalId"), 1)
+              .Guests = DbHelpers.IntOrDefault(sqlDr("Guests"), 1)
+              .Subtotal = DbHelpers.DoubleOrDefault(sqlDr("Subtotal"))
+              .Tax1 = DbHelpers.DoubleOrDefault(sqlDr("Tax1"))
+              .Tax2 = DbHelpers.DoubleOrDefault(sqlDr("Tax2"))
+              .Tax3 = DbHelpers.DoubleOrDefault(sqlDr("Tax3"))
+              .TaxTotal = .Tax1 + .Tax2 + .Tax3
+              .TaxExempt = DbHelpers.BoolOrDefault(sqlDr("TaxExempt"))
+              .Split = DbHelpers.IntOrDefault(sqlDr("Split"))
+              .Combined = DbHelpers.BoolOrDefault(sqlDr("Combined"))
+              .OrderDetailsButtonEnabled = Not .Combined
+              .NewTicketId = DbHelpers.IntOrDefault(sqlDr("NewTicketId"))
+              .SurchargeAmount = DbHelpers.DoubleOrDefault(sqlDr("SurchargeAmount"))
+              .GratuityAmount = DbHelpers.DoubleOrDefault(sqlDr("GratuityAmount"))
+              .Bank = DbHelpers.BoolOrDefault(sqlDr("Bank"))
+              .BarTabId = DbHelpers.IntOrDefault(sqlDr("BarTabId"))
+              .Settled = DbHelpers.BoolOrDefault(sqlDr("Settled"))
+              .Void = DbHelpers.BoolOrDefault(sqlDr("Void"))
+              .VoidUserId = DbHelpers.IntOrDefault(sqlDr("VoidUserId"))
+              .VoidReasonId = DbHelpers.IntOrDefault(sqlDr("VoidReasonId"))
+              .TimeDateStamp = DbHelpers.DateOrDefault(sqlDr("TimeDateStamp"), Now)
+              .DeliveryStatus = DbHelpers.IntOrDefault(sqlDr("DeliveryStatus"))
+              .DrawerId = DbHelpers.IntOrDefault(sqlDr("DrawerId"))
+              .DrawerReset = DbHelpers.BoolOrDefault(sqlDr("DrawerReset"))
+              .Archived = DbHelpers.BoolOrDefault(sqlDr("Archived"))
+              .CheckIn = DbHelpers.BoolOrDefault(sqlDr("CheckIn"))
+              .RefundId = DbHelpers.IntOrDefault(sqlDr("RefundId"))
+              .BarTaxInc1 = DbHelpers.DoubleOrDefault(sqlDr("BarTaxInc1"))
+              .BarTaxInc2 = DbHelpers.DoubleOrDefault(sqlDr("BarTaxInc2"))
+              .BarTaxInc3 = DbHelpers.DoubleOrDefault(sqlDr("BarTaxInc3"))
+              .SRMStatus = DbHelpers.IntOrDefault(sqlDr("SRMStatus"))
+              .OrderStarted = DbHelpers.DateOrDefault(sqlDr("OrderStarted"), Now)
+              .DelayOrder = DbHelpers.BoolOrDefault(sqlDr("DelayOrder"))
+              .DelayOrderDateTime = DbHelpers.DateOrDefault(sqlDr("DelayOrderDateTime"), Now)
+              .SeatingChartId = DbHelpers.IntOrDefault(sqlDr("SeatingChartID"))
+              .Discount = DbHelpers.DoubleOrDefault(sqlDr("Discount"))
+              .OrderTotal = If(.Subtotal, 0) + If(.GratuityAmount, 0) + If(.SurchargeAmount, 0) + If(.DeliveryCharge, 0) - If(.Discount, 0)
+              If Not vatTax Then .OrderTotal += If(.TaxTotal, 0)
+            End With
 
-        tickets.Add(ticket)
-        If rowCount > 0 Then
-          If i >= rowCount Then Exit While
-        End If
-      End While
+            tickets.Add(ticket)
+            If rowCount > 0 Then
+              If i >= rowCount Then Exit While
+            End If
+          End While
 
-      sqlCmd.Dispose()
-      sqlDr.Close()
-      sqlConn.Close()
-      sqlConn.Dispose()
+          sqlCmd.Dispose()
+          sqlDr.Close()
+          sqlConn.Close()
+          sqlConn.Dispose()
 
-      Return New OrdersSummaryData With {.Data = tickets, .Sql = sql}
+          Return New OrdersSummaryData With {.Data = tickets, .Sql = sql}
+        End Using
+      End Using
     Catch ex As Exception
       WriteErrorLog(ex)
       Return Nothing
