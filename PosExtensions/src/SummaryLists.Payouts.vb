@@ -42,44 +42,48 @@ Partial Public Class SummaryLists
       PayoutsSummary.Sql = sql
 
       ' connect and read
-      Dim sqlConn As New SqlConnection(ConnString())
-      sqlConn.Open()
+      Using sqlConn As New SqlConnection(ConnString())
+        sqlConn.Open()
 
-      sqlCmd = New SqlCommand(sql, sqlConn)
-      Dim sqlDr As SqlDataReader = Await sqlCmd.ExecuteReaderAsync()
-      Dim i As Integer = 0
+        sqlCmd = New SqlCommand(sql, sqlConn)
+        Using sqlCmd
+          Using sqlDr As SqlDataReader = Await sqlCmd.ExecuteReaderAsync()
+            Dim i As Integer = 0
 
-      While Await sqlDr.ReadAsync()
+            While Await sqlDr.ReadAsync()
 
-        Dim paidOutInfo As New PaidOutTransaction
-        i += 1
+              Dim paidOutInfo As New PaidOutTransaction
+              i += 1
 
-        With paidOutInfo
-          .Notes = DbHelpers.StringOrDefault(sqlDr("Notes"))
-          .PaidOutVendorId = DbHelpers.IntOrDefault(sqlDr("PaidOutVendorId"))
-          .PaidOutReasonId = DbHelpers.IntOrDefault(sqlDr("PaidOutReasonId"))
-          .PaidOutId = DbHelpers.IntOrDefault(sqlDr("PaidOutID"))
-          .PaidOutAmount = DbHelpers.DoubleOrDefault(sqlDr("PaidOutAmount"))
-          .TimeDateStamp = DbHelpers.DateOrDefault(sqlDr("TimeDateStamp"), Now)
-          .TerminalId = DbHelpers.IntOrDefault(sqlDr("TerminalId"), 1)
-          .CashDrawerId = DbHelpers.IntOrDefault(sqlDr("CashDrawerId"), 1)
-          .Void = DbHelpers.BoolOrDefault(sqlDr("Void"))
-          .UserId = DbHelpers.IntOrDefault(sqlDr("UserId"))
-          .DrawerReset = DbHelpers.BoolOrDefault(sqlDr("DrawerReset"))
-          .Archived = DbHelpers.BoolOrDefault(sqlDr("Archived"))
-        End With
+              With paidOutInfo
+                .Notes = DbHelpers.StringOrDefault(sqlDr("Notes"))
+                .PaidOutVendorId = DbHelpers.IntOrDefault(sqlDr("PaidOutVendorId"))
+                .PaidOutReasonId = DbHelpers.IntOrDefault(sqlDr("PaidOutReasonId"))
+                .PaidOutId = DbHelpers.IntOrDefault(sqlDr("PaidOutID"))
+                .PaidOutAmount = DbHelpers.DoubleOrDefault(sqlDr("PaidOutAmount"))
+                .TimeDateStamp = DbHelpers.DateOrDefault(sqlDr("TimeDateStamp"), Now)
+                .TerminalId = DbHelpers.IntOrDefault(sqlDr("TerminalId"), 1)
+                .CashDrawerId = DbHelpers.IntOrDefault(sqlDr("CashDrawerId"), 1)
+                .Void = DbHelpers.BoolOrDefault(sqlDr("Void"))
+                .UserId = DbHelpers.IntOrDefault(sqlDr("UserId"))
+                .DrawerReset = DbHelpers.BoolOrDefault(sqlDr("DrawerReset"))
+                .Archived = DbHelpers.BoolOrDefault(sqlDr("Archived"))
+              End With
 
-        PayoutsSummary.Data.Add(paidOutInfo)
-        If RowCount > 0 Then
-          If i >= RowCount Then Exit While
-        End If
-      End While
+              PayoutsSummary.Data.Add(paidOutInfo)
+              If RowCount > 0 Then
+                If i >= RowCount Then Exit While
+              End If
+            End While
 
-      ' done, clean up
-      sqlCmd.Dispose()
-      sqlDr.Close()
-      sqlConn.Close()
-      sqlConn.Dispose()
+            ' done, clean up
+            sqlCmd.Dispose()
+            sqlDr.Close()
+            sqlConn.Close()
+            sqlConn.Dispose()
+          End Using
+        End Using
+      End Using
 
       ' return the complete day schedule
       Return PayoutsSummary
