@@ -46,59 +46,61 @@ Partial Public Class SummaryLists
       TransactionsSummary.Sql = sql
 
       ' connect and read
-      Dim sqlConn As New SqlConnection(ConnString())
-      sqlConn.Open()
+      Using sqlConn As New SqlConnection(ConnString())
+        sqlConn.Open()
 
-      sqlCmd = New SqlCommand(sql, sqlConn)
-      Dim sqlDr As SqlDataReader = Await sqlCmd.ExecuteReaderAsync()
-      Dim i As Integer = 0
+        sqlCmd = New SqlCommand(sql, sqlConn)
+        Dim sqlDr As SqlDataReader = Await sqlCmd.ExecuteReaderAsync()
+        Dim i As Integer = 0
 
-      While Await sqlDr.ReadAsync()
+        While Await sqlDr.ReadAsync()
 
-        Dim transactionInfo As New Transaction
-        i += 1
+          Dim transactionInfo As New Transaction
+          i += 1
 
-        With transactionInfo
-          Try
-            .TransactionId = DbHelpers.IntOrDefault(sqlDr("TransactionId"))
-            .TransactionTypeId = DbHelpers.IntOrDefault(sqlDr("TransactionTypeId"))
-            .TicketId = DbHelpers.IntOrDefault(sqlDr("TicketId"))
-            .UserId = DbHelpers.IntOrDefault(sqlDr("UserId"))
-            .TerminalId = DbHelpers.IntOrDefault(sqlDr("TerminalId"))
-            .CashDrawerId = DbHelpers.IntOrDefault(sqlDr("CashDrawerId"))
-            .Amount = DbHelpers.DoubleOrDefault(sqlDr("Amount"))
-            .GratuityAmount = DbHelpers.DoubleOrDefault(sqlDr("GratuityAmount"))
-            .AmountTendered = DbHelpers.DoubleOrDefault(sqlDr("AmountTendered"))
-            .Void = DbHelpers.BoolOrDefault(sqlDr("Void"))
-            .TimeDateStamp = DbHelpers.DateOrDefault(sqlDr("TimeDateStamp"), Now)
-            .BankCheckNumber = DbHelpers.IntOrDefault(sqlDr("BankCheckNumber"))
-            .Archived = DbHelpers.BoolOrDefault(sqlDr("Archived"))
-            .DrawerReset = DbHelpers.BoolOrDefault(sqlDr("DrawerReset"))
-            .ExtAuthCode = DbHelpers.IntOrDefault(sqlDr("ExtAuthCode"))
-            .ExtendedInfo = DbHelpers.StringOrDefault(sqlDr("ExtendedInfo"), 0)
-            .DrawerResetId = DbHelpers.IntOrDefault(sqlDr("DrawerResetId"))
+          With transactionInfo
+            Try
+              .TransactionId = DbHelpers.IntOrDefault(sqlDr("TransactionId"))
+              .TransactionTypeId = DbHelpers.IntOrDefault(sqlDr("TransactionTypeId"))
+              .TicketId = DbHelpers.IntOrDefault(sqlDr("TicketId"))
+              .UserId = DbHelpers.IntOrDefault(sqlDr("UserId"))
+              .TerminalId = DbHelpers.IntOrDefault(sqlDr("TerminalId"))
+              .CashDrawerId = DbHelpers.IntOrDefault(sqlDr("CashDrawerId"))
+              .Amount = DbHelpers.DoubleOrDefault(sqlDr("Amount"))
+              .GratuityAmount = DbHelpers.DoubleOrDefault(sqlDr("GratuityAmount"))
+              .AmountTendered = DbHelpers.DoubleOrDefault(sqlDr("AmountTendered"))
+              .Void = DbHelpers.BoolOrDefault(sqlDr("Void"))
+              .TimeDateStamp = DbHelpers.DateOrDefault(sqlDr("TimeDateStamp"), Now)
+              .BankCheckNumber = DbHelpers.IntOrDefault(sqlDr("BankCheckNumber"))
+              .Archived = DbHelpers.BoolOrDefault(sqlDr("Archived"))
+              .DrawerReset = DbHelpers.BoolOrDefault(sqlDr("DrawerReset"))
+              .ExtAuthCode = DbHelpers.IntOrDefault(sqlDr("ExtAuthCode"))
+              .ExtendedInfo = DbHelpers.StringOrDefault(sqlDr("ExtendedInfo"), 0)
+              .DrawerResetId = DbHelpers.IntOrDefault(sqlDr("DrawerResetId"))
 
-          Catch ex As Exception
+            Catch ex As Exception
+              WriteErrorLog(ex)
+              Continue While
+            End Try
 
-          End Try
 
+          End With
 
-        End With
+          TransactionsSummary.Data.Add(transactionInfo)
+          If rowCount > 0 Then
+            If i >= rowCount Then Exit While
+          End If
+        End While
 
-        TransactionsSummary.Data.Add(transactionInfo)
-        If rowCount > 0 Then
-          If i >= rowCount Then Exit While
-        End If
-      End While
+        ' done, clean up
+        sqlCmd.Dispose()
+        sqlDr.Close()
+        sqlConn.Close()
+        sqlConn.Dispose()
 
-      ' done, clean up
-      sqlCmd.Dispose()
-      sqlDr.Close()
-      sqlConn.Close()
-      sqlConn.Dispose()
-
-      ' return the complete day schedule
-      Return TransactionsSummary
+        ' return the complete day schedule
+        Return TransactionsSummary
+      End Using
     Catch ex As Exception
       WriteErrorLog(ex)
       Return Nothing
