@@ -45,36 +45,38 @@ Partial Public Class SummaryLists
       userAccessSummary.Sql = sql
 
       ' connect and read
-      Dim sqlConn As New SqlConnection(ConnString())
-      sqlConn.Open()
+      Using sqlConn As New SqlConnection(ConnString())
+        sqlConn.Open()
 
-      sqlCmd = New SqlCommand(sql, sqlConn)
-      Dim sqlDr As SqlDataReader = Await sqlCmd.ExecuteReaderAsync()
-      Dim i As Integer = 0
+        sqlCmd = New SqlCommand(sql, sqlConn)
+        Using sqlDr As SqlDataReader = Await sqlCmd.ExecuteReaderAsync()
+          Dim i As Integer = 0
 
-      While Await sqlDr.ReadAsync()
-        Dim userAccessLogInfo As New UserAccessLogInfo
-        i += 1
-        With userAccessLogInfo
-          .EmployeeActionsLogID = DbHelpers.IntOrDefault(sqlDr("EmployeeActionsLogID"))
-          .UserId = DbHelpers.IntOrDefault(sqlDr("UserId"))
-          .ActionID = DbHelpers.IntOrDefault(sqlDr("ActionID"))
-          .TicketId = DbHelpers.IntOrDefault(sqlDr("TicketId"))
-          .PosStationId = DbHelpers.IntOrDefault(sqlDr("PosStationId"))
-          .TimeDateStamp = DbHelpers.DateOrDefault(sqlDr("TimeDateStamp"), Now)
-        End With
+          While Await sqlDr.ReadAsync()
+            Dim userAccessLogInfo As New UserAccessLogInfo
+            i += 1
+            With userAccessLogInfo
+              .EmployeeActionsLogID = DbHelpers.IntOrDefault(sqlDr("EmployeeActionsLogID"))
+              .UserId = DbHelpers.IntOrDefault(sqlDr("UserId"))
+              .ActionID = DbHelpers.IntOrDefault(sqlDr("ActionID"))
+              .TicketId = DbHelpers.IntOrDefault(sqlDr("TicketId"))
+              .PosStationId = DbHelpers.IntOrDefault(sqlDr("PosStationId"))
+              .TimeDateStamp = DbHelpers.DateOrDefault(sqlDr("TimeDateStamp"), Now)
+            End With
 
-        userAccessSummary.Data.Add(userAccessLogInfo)
-        If rowCount > 0 Then
-          If i >= rowCount Then Exit While
-        End If
-      End While
+            userAccessSummary.Data.Add(userAccessLogInfo)
+            If rowCount > 0 Then
+              If i >= rowCount Then Exit While
+            End If
+          End While
 
-      ' done, clean up
-      sqlCmd.Dispose()
-      sqlDr.Close()
-      sqlConn.Close()
-      sqlConn.Dispose()
+          ' done, clean up
+          sqlCmd.Dispose()
+          sqlDr.Close()
+          sqlConn.Close()
+          sqlConn.Dispose()
+        End Using
+      End Using
 
       Return userAccessSummary
     Catch ex As Exception
