@@ -11,30 +11,34 @@ Public Class TabletServer
         Try
             Dim receipts As New List(Of TabletServerCustomerReceipt)
             Dim sql As String = "Select TabletServerCustomerReceiptId, TicketId, PrinterId From TabletServerCustomerReceipts"
-            Dim cn As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-            cn.Open()
-            Dim cmd As SqlCommand = New SqlCommand(DatabaseRoutines.CleanSql(sql), cn)
-            Dim dr As SqlDataReader = Await cmd.ExecuteReaderAsync
-            While Await dr.ReadAsync
-                Dim rec As New TabletServerCustomerReceipt
+            Using cn As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+                cn.Open()
+                Dim cmd As SqlCommand = New SqlCommand(DatabaseRoutines.CleanSql(sql), cn)
+                Using dr As SqlDataReader = Await cmd.ExecuteReaderAsync
+                    While Await dr.ReadAsync
+                        Dim rec As New TabletServerCustomerReceipt
 
-                rec.TabletServerCustomerReceiptId = Common.DbHelpers.IntOrDefault(dr("TabletServerCustomerReceiptId"), 0)
-                rec.TicketId = Common.DbHelpers.IntOrDefault(dr("TicketId"), 0)
-                ' A null PrinterId falls back to printer 1, while the ids fall back to 0.
-                rec.PrinterId = Common.DbHelpers.IntOrDefault(dr("PrinterId"), 1)
-                receipts.Add(rec)
-            End While
-            ' Every row is cleared once read, so each request is returned only once; an empty read
-            ' skips the truncate.
-            If receipts.Count > 0 Then
-                sql = "Truncate Table TabletServerCustomerReceipts"
-                Await mAdo.SqlExecuteAsync(sql)
-            End If
-            cmd.Dispose()
-            dr.Close()
-            cn.Close()
-            cn.Dispose()
-            Return receipts
+                        rec.TabletServerCustomerReceiptId = Common.DbHelpers.IntOrDefault(dr("TabletServerCustomerReceiptId"), 0)
+                        rec.TicketId = Common.DbHelpers.IntOrDefault(dr("TicketId"), 0)
+                        ' A null PrinterId falls back to printer 1, while the ids fall back to 0.
+                        rec.PrinterId = Common.DbHelpers.IntOrDefault(dr("PrinterId"), 1)
+                        receipts.Add(rec)
+                    End While
+                    ' Every row read is then deleted, so each request is returned only once; an empty read
+                    ' skips the delete.
+                    If receipts.Count > 0 Then
+                        sql = "Delete From TabletServerCustomerReceipts Where TabletServerCustomerReceiptId In (" & String.Join(",", receipts.Select(Function(r, k) "{" & k & "}")) & ")"
+                        Using db As New AppDBContext
+                            Await db.Database.ExecuteSqlCommandAsync(sql, receipts.Select(Function(r) CObj(r.TabletServerCustomerReceiptId)).ToArray())
+                        End Using
+                    End If
+                    cmd.Dispose()
+                    dr.Close()
+                    cn.Close()
+                    cn.Dispose()
+                    Return receipts
+                End Using
+            End Using
         Catch ex As Exception
             SettingsHelpers.ErrorLog.WriteErrorLog(ex, "PrintTabletServerCustomerReceipts", "C:\Users\devuser\Desktop\Welsanex9\.Net Projects\PosExtensionsShared\Devices\Printers\Receipt\TabletServer.vb", 45)
             ' On failure the caller gets Nothing, not an empty list, so it must check for null.
