@@ -26,22 +26,23 @@ Public Module TempRoutinesNeedToUpdate
             Dim sql As String = "SELECT SeatingChartId From Tickets Where TicketId = @TicketId"
             Dim sd As SqlDataReader
             Dim cmd As SqlCommand
-            Dim sqlConn As New SqlConnection(ConnectionString.ConnString)
-            Dim seatingChartId As Integer = 0
-            sqlConn.Open()
-            cmd = New SqlCommand(sql, sqlConn)
-            ' orderId is matched against Tickets.TicketId.
-            cmd.Parameters.AddWithValue("@TicketId", orderId)
-            sd = Await cmd.ExecuteReaderAsync
-            ' If several rows match, the last non-NULL value read wins.
-            While Await sd.ReadAsync
-                If DbHelpers.IsDBNullStd(sd("SeatingChartId")) = False Then seatingChartId = CInt(sd("SeatingChartId"))
-            End While
-            cmd.Dispose()
-            sd.Close()
-            sqlConn.Close()
-            sqlConn.Dispose()
-            Return seatingChartId
+            Using sqlConn As New SqlConnection(ConnectionString.ConnString)
+                Dim seatingChartId As Integer = 0
+                sqlConn.Open()
+                cmd = New SqlCommand(sql, sqlConn)
+                ' orderId is matched against Tickets.TicketId.
+                cmd.Parameters.AddWithValue("@TicketId", orderId)
+                sd = Await cmd.ExecuteReaderAsync
+                ' If several rows match, the last non-NULL value read wins.
+                While Await sd.ReadAsync
+                    If DbHelpers.IsDBNullStd(sd("SeatingChartId")) = False Then seatingChartId = CInt(sd("SeatingChartId"))
+                End While
+                cmd.Dispose()
+                sd.Close()
+                sqlConn.Close()
+                sqlConn.Dispose()
+                Return seatingChartId
+            End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
             Return 0
