@@ -73,25 +73,28 @@ Partial Public Class TimeClock
             ' The new row's id is taken as the user's highest TimeSheetId, read after the insert.
             sqlStr = "Select Top 1 TimeSheetID From TimeSheet Where UserId = " & userId & " Order By TimeSheetId Desc"
 
-            Dim sqlConn As New SqlConnection(ConnectionString.ConnString(False))
-            sqlConn.Open()
-            Dim sqlComm = New SqlCommand(sqlStr, sqlConn)
+            Using sqlConn As New SqlConnection(ConnectionString.ConnString(False))
+                sqlConn.Open()
+                Using sqlComm = New SqlCommand(sqlStr, sqlConn)
 
-            Dim sheetRd = Await sqlComm.ExecuteReaderAsync()
+                    Using sheetRd = Await sqlComm.ExecuteReaderAsync()
 
-            ' Top 1 gives at most one row; with none, 0 is returned, the same value that signals
-            ' an error.
-            While Await sheetRd.ReadAsync()
+                        ' Top 1 gives at most one row; with none, 0 is returned, the same value that signals
+                        ' an error.
+                        While Await sheetRd.ReadAsync()
 
-                newTimeSheetId = Convert.ToInt32(sheetRd("TimeSheetId"))
+                            newTimeSheetId = Convert.ToInt32(sheetRd("TimeSheetId"))
 
-            End While
+                        End While
 
-            sqlComm.Dispose()
-            sheetRd.Close()
+                        sqlComm.Dispose()
+                        sheetRd.Close()
 
-            sqlConn.Close()
-            sqlConn.Dispose()
+                        sqlConn.Close()
+                        sqlConn.Dispose()
+                    End Using
+                End Using
+            End Using
 
             Return newTimeSheetId
         Catch ex As Exception
@@ -114,23 +117,26 @@ Partial Public Class TimeClock
             ' Returns the user's latest timesheet even if the update matched no row.
             sqlStr = "Select Top 1 TimeSheetId From TimeSheet Where UserId = " & userId & " Order By TimeSheetId Desc"
 
-            Dim sqlConn As New SqlConnection(ConnectionString.ConnString(False))
-            sqlConn.Open()
-            Dim sqlComm = New SqlCommand(sqlStr, sqlConn)
+            Using sqlConn As New SqlConnection(ConnectionString.ConnString(False))
+                sqlConn.Open()
+                Using sqlComm = New SqlCommand(sqlStr, sqlConn)
 
-            Dim sheetRd = Await sqlComm.ExecuteReaderAsync()
+                    Using sheetRd = Await sqlComm.ExecuteReaderAsync()
 
-            While Await sheetRd.ReadAsync()
+                        While Await sheetRd.ReadAsync()
 
-                newTimeSheetId = Convert.ToInt32(sheetRd("TimeSheetId"))
+                            newTimeSheetId = Convert.ToInt32(sheetRd("TimeSheetId"))
 
-            End While
+                        End While
 
-            sqlComm.Dispose()
-            sheetRd.Close()
+                        sqlComm.Dispose()
+                        sheetRd.Close()
 
-            sqlConn.Close()
-            sqlConn.Dispose()
+                        sqlConn.Close()
+                        sqlConn.Dispose()
+                    End Using
+                End Using
+            End Using
 
             Return newTimeSheetId
 
