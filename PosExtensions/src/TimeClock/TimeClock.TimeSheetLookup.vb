@@ -15,43 +15,45 @@ Partial Public Class TimeClock
             Dim tm As New TimeSheet
             Dim strSql As String
             strSql = "Select * From TimeSheet Where TimeSheetID = @TimeSheetID"
-            Dim sqlCon As New SqlConnection(ConnectionString.ConnString(False))
-            sqlCon.Open()
-            Dim sqlComm As New SqlCommand(strSql, sqlCon)
-            sqlComm.Parameters.AddWithValue("@TimeSheetID", timeSheetId)
-            Dim rst As SqlDataReader = Await sqlComm.ExecuteReaderAsync()
-            ' If no row matches, the loop never runs and the returned TimeSheet keeps its default
-            ' values.
-            While Await rst.ReadAsync
-                With tm
-                    .TimeSheetID = DbHelpers.IntOrDefault(rst("TimeSheetID"), 0)
-                    .UserId = DbHelpers.IntOrDefault(rst("UserId"), 0)
-                    .PermissionId = DbHelpers.IntOrDefault(rst("PermissionId"), 0)
-                    ' A null ShiftStart or ShiftEnd becomes the current local time, so a shift
-                    ' with no end reads as ending now.
-                    .ShiftStart = DbHelpers.DateOrDefault(rst("ShiftStart"), DateAndTime.Now)
-                    .ShiftEnd = DbHelpers.DateOrDefault(rst("ShiftEnd"), DateAndTime.Now)
-                    ' A null cash drawer falls back to drawer 1, not 0.
-                    .CashDrawerId = DbHelpers.IntOrDefault(rst("CashDrawerId"), 1)
-                    .GratuitiesCash = DbHelpers.DoubleOrDefault(rst("GratuitiesCash"), 0)
-                    .GratuitiesNonCash = DbHelpers.DoubleOrDefault(rst("GratuitiesNonCash"), 0)
-                    .UseBank = DbHelpers.BoolOrDefault(rst("UseBank"), False)
-                    .StartBank = DbHelpers.DoubleOrDefault(rst("StartBank"), 0)
-                    .EndBank = DbHelpers.DoubleOrDefault(rst("EndBank"), 0)
-                    .HouseBank = DbHelpers.BoolOrDefault(rst("HouseBank"), False)
-                    .PayType = DbHelpers.IntOrDefault(rst("PayType"), 0)
-                    .HourlyPay = DbHelpers.DoubleOrDefault(rst("HourlyPay"), 0)
-                    .OTHours1 = DbHelpers.DoubleOrDefault(rst("OTHours1"), 0)
-                    .OTHours2 = DbHelpers.DoubleOrDefault(rst("OTHours2"), 0)
-                    .LaborCost = DbHelpers.DoubleOrDefault(rst("LaborCost"), 0)
-                    .IsClockedOut = DbHelpers.BoolOrDefault(rst("IsClockedOut"), False)
-                End With
-            End While
-            sqlComm.Dispose()
-            rst.Close()
-            sqlCon.Close()
-            sqlCon.Dispose()
-            Return tm
+            Using sqlCon As New SqlConnection(ConnectionString.ConnString(False))
+                sqlCon.Open()
+                Dim sqlComm As New SqlCommand(strSql, sqlCon)
+                sqlComm.Parameters.AddWithValue("@TimeSheetID", timeSheetId)
+                Using rst As SqlDataReader = Await sqlComm.ExecuteReaderAsync()
+                    ' If no row matches, the loop never runs and the returned TimeSheet keeps its default
+                    ' values.
+                    While Await rst.ReadAsync
+                        With tm
+                            .TimeSheetID = DbHelpers.IntOrDefault(rst("TimeSheetID"), 0)
+                            .UserId = DbHelpers.IntOrDefault(rst("UserId"), 0)
+                            .PermissionId = DbHelpers.IntOrDefault(rst("PermissionId"), 0)
+                            ' A null ShiftStart or ShiftEnd becomes the current local time, so a shift
+                            ' with no end reads as ending now.
+                            .ShiftStart = DbHelpers.DateOrDefault(rst("ShiftStart"), DateAndTime.Now)
+                            .ShiftEnd = DbHelpers.DateOrDefault(rst("ShiftEnd"), DateAndTime.Now)
+                            ' A null cash drawer falls back to drawer 1, not 0.
+                            .CashDrawerId = DbHelpers.IntOrDefault(rst("CashDrawerId"), 1)
+                            .GratuitiesCash = DbHelpers.DoubleOrDefault(rst("GratuitiesCash"), 0)
+                            .GratuitiesNonCash = DbHelpers.DoubleOrDefault(rst("GratuitiesNonCash"), 0)
+                            .UseBank = DbHelpers.BoolOrDefault(rst("UseBank"), False)
+                            .StartBank = DbHelpers.DoubleOrDefault(rst("StartBank"), 0)
+                            .EndBank = DbHelpers.DoubleOrDefault(rst("EndBank"), 0)
+                            .HouseBank = DbHelpers.BoolOrDefault(rst("HouseBank"), False)
+                            .PayType = DbHelpers.IntOrDefault(rst("PayType"), 0)
+                            .HourlyPay = DbHelpers.DoubleOrDefault(rst("HourlyPay"), 0)
+                            .OTHours1 = DbHelpers.DoubleOrDefault(rst("OTHours1"), 0)
+                            .OTHours2 = DbHelpers.DoubleOrDefault(rst("OTHours2"), 0)
+                            .LaborCost = DbHelpers.DoubleOrDefault(rst("LaborCost"), 0)
+                            .IsClockedOut = DbHelpers.BoolOrDefault(rst("IsClockedOut"), False)
+                        End With
+                    End While
+                    sqlComm.Dispose()
+                    rst.Close()
+                End Using
+                sqlCon.Close()
+                sqlCon.Dispose()
+                Return tm
+            End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
             ' Failures also return an empty TimeSheet, so callers cannot tell an error from a
@@ -72,20 +74,21 @@ Partial Public Class TimeClock
             ' Delayed orders count only once their DelayOrderDateTime has passed, judged by the
             ' database server clock rather than this machine's.
             strSql &= "(Tickets.DelayOrder = 0 Or (Tickets.DelayOrder<>0 And Tickets.DelayOrderDateTime<=GetDate())) And UserId = @UserId"
-            Dim sqlCon As New SqlConnection(ConnectionString.ConnString(False))
-            sqlCon.Open()
-            Dim sqlComm As New SqlCommand(strSql, sqlCon)
-            sqlComm.Parameters.AddWithValue("@UserId", userId)
-            Dim rst As SqlDataReader = Await sqlComm.ExecuteReaderAsync()
-            While Await rst.ReadAsync
-                ' COUNT always yields one row, so this runs once.
-                count = Convert.ToInt32(rst("CountOfTicketId"))
-            End While
-            sqlComm.Dispose()
-            rst.Close()
-            sqlCon.Close()
-            sqlCon.Dispose()
-            Return count
+            Using sqlCon As New SqlConnection(ConnectionString.ConnString(False))
+                sqlCon.Open()
+                Dim sqlComm As New SqlCommand(strSql, sqlCon)
+                sqlComm.Parameters.AddWithValue("@UserId", userId)
+                Dim rst As SqlDataReader = Await sqlComm.ExecuteReaderAsync()
+                While Await rst.ReadAsync
+                    ' COUNT always yields one row, so this runs once.
+                    count = Convert.ToInt32(rst("CountOfTicketId"))
+                End While
+                sqlComm.Dispose()
+                rst.Close()
+                sqlCon.Close()
+                sqlCon.Dispose()
+                Return count
+            End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
             ' Errors return 0, the same as having no open orders.
