@@ -28,37 +28,40 @@ Namespace TimeClock
                 sqlString += " Order By ScheduleId"
                 Dim strTemp As String
                 rptStr = MiniReportFormat.MiniReportHeader(miniReportHeaderText, "SCHEDULE WEEK START " & weekStart) & vbCr
-                Dim thisConnection As New SqlConnection(ConnectionString.ConnString(False))
-                thisConnection.Open()
-                Dim thisCommand As New SqlCommand(sqlString, thisConnection)
-                thisCommand.Parameters.AddWithValue("@UserId", userId)
-                thisCommand.Parameters.AddWithValue("@WeekStart", weekStart)
-                ' A shift is listed only if it both starts and ends inside the window from
-                ' weekStart to weekStart plus 6 days.
-                thisCommand.Parameters.AddWithValue("@WeekEnd", weekStart.AddDays(6))
-                Dim thisReader = Await thisCommand.ExecuteReaderAsync
-                If (thisReader.HasRows) Then
-                    Do While (Await thisReader.ReadAsync)
-                        Dim shiftDate = FormatDateTime(thisReader("StartTime"), DateFormat.ShortDate)
-                        strTemp = "  " & shiftDate & "  " & Convert.ToString(thisReader("Permission")) & vbCr
-                        strTemp += "  " & Format(thisReader("StartTime"), "h:mm tt") & " - " & Format(thisReader("EndTime"), "h:mm tt")
-                        ' DATEDIFF returns whole minutes, so the hours shown are minutes / 60. For
-                        ' example, 450 minutes prints as 7.50 Hrs.
-                        strTemp += "   " & FormatNumber(CDbl(thisReader("duration")) / 60, 2) & " Hrs" & vbCr & vbCr
-                        rptStr += strTemp
-                        ' The total is kept in minutes and converted to hours once, at the end.
-                        ' This stops per-shift rounding from adding up.
-                        sngTotHours += Convert.ToDouble(thisReader("duration"))
-                    Loop
-                Else
-                    ' With no rows, the report still prints the dashed line and TOTAL HOURS 0.00
-                    ' below this message.
-                    rptStr += vbCr & "               " & Await _translations.TranStr(Enums.eScreenID.None, "NOT SCHEDULED") & vbCr
-                End If
-                thisCommand.Dispose()
-                thisReader.Close()
-                thisConnection.Close()
-                thisConnection.Dispose()
+                Using thisConnection As New SqlConnection(ConnectionString.ConnString(False))
+                    thisConnection.Open()
+                    Using thisCommand As New SqlCommand(sqlString, thisConnection)
+                        thisCommand.Parameters.AddWithValue("@UserId", userId)
+                        thisCommand.Parameters.AddWithValue("@WeekStart", weekStart)
+                        ' A shift is listed only if it both starts and ends inside the window from
+                        ' weekStart to weekStart plus 7 days.
+                        thisCommand.Parameters.AddWithValue("@WeekEnd", weekStart.AddDays(7))
+                        Using thisReader = Await thisCommand.ExecuteReaderAsync
+                            If (thisReader.HasRows) Then
+                                Do While (Await thisReader.ReadAsync)
+                                    Dim shiftDate = FormatDateTime(thisReader("StartTime"), DateFormat.ShortDate)
+                                    strTemp = "  " & shiftDate & "  " & Convert.ToString(thisReader("Permission")) & vbCr
+                                    strTemp += "  " & Format(thisReader("StartTime"), "h:mm tt") & " - " & Format(thisReader("EndTime"), "h:mm tt")
+                                    ' DATEDIFF returns whole minutes, so the hours shown are minutes / 60. For
+                                    ' example, 450 minutes prints as 7.50 Hrs.
+                                    strTemp += "   " & FormatNumber(CDbl(thisReader("duration")) / 60, 2) & " Hrs" & vbCr & vbCr
+                                    rptStr += strTemp
+                                    ' The total is kept in minutes and converted to hours once, at the end.
+                                    ' This stops per-shift rounding from adding up.
+                                    sngTotHours += Convert.ToDouble(thisReader("duration"))
+                                Loop
+                            Else
+                                ' With no rows, the report still prints the dashed line and TOTAL HOURS 0.00
+                                ' below this message.
+                                rptStr += vbCr & "               " & Await _translations.TranStr(Enums.eScreenID.None, "NOT SCHEDULED") & vbCr
+                            End If
+                            thisCommand.Dispose()
+                            thisReader.Close()
+                            thisConnection.Close()
+                            thisConnection.Dispose()
+                        End Using
+                    End Using
+                End Using
                 rptStr += MiniReportFormat.DashedLineRpt() & vbCr
                 rptStr += MiniReportFormat.CenterLineRpt("TOTAL HOURS " & FormatNumber(sngTotHours / 60, 2), 40)
                 rptStr += vbCr & vbCr
