@@ -57,13 +57,20 @@ Namespace TimeClock
                         dayOfWeek = 1
                     End If
                     Dim strSql As String = "Select * From TimeSheet Where ShiftStart >= @StartDate And UserId = @UserId And datepart(weekDay,ShiftStart) = "
-                    strSql &= " @DayOfWeek Order By TimeSheetId Asc"
+                    strSql &= " @DayOfWeek"
+                    If endDate <> Nothing Then
+                        strSql &= " And ShiftStart < @EndDate"
+                    End If
+                    strSql &= " Order By TimeSheetId Asc"
                     Dim Cn As New SqlConnection(ConnString(False))
                     Cn.Open()
                     Dim Cm As New SqlCommand(strSql, Cn)
                     Cm.Parameters.AddWithValue("@StartDate", weekStartDate)
                     Cm.Parameters.AddWithValue("@UserId", userId)
                     Cm.Parameters.AddWithValue("@DayOfWeek", dayOfWeek)
+                    If endDate <> Nothing Then
+                        Cm.Parameters.AddWithValue("@EndDate", endDate.Date.AddDays(1))
+                    End If
                     Dr = Await Cm.ExecuteReaderAsync()
                     While Await Dr.ReadAsync
                         Dim breaks As List(Of TimeSheetBreak) = Await GetTimeSheetBreaks(DbHelpers.IntOrDefault(Dr("TimeSheetId"), 0))
