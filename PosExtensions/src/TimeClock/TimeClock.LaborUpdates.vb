@@ -133,7 +133,8 @@ Partial Public Class TimeClock
             ' Breaks are summed only when the TimeClockDeductBreaks setting is non-zero.
             If Not deductBreaks = 0 Then
                 For Each recCashRegListManual In clsBreaksManual
-                    lTotalMinutesBreaks = lTotalMinutesBreaks + DateDiff("n", recCashRegListManual.BreakStart, recCashRegListManual.BreakEnd)
+                    lTotalMinutesBreaks = lTotalMinutesBreaks + DateDiff("n", recCashRegListManual.BreakStart,
+                        If(recCashRegListManual.BreakEnd, Now))
                 Next
             End If
 
@@ -168,7 +169,7 @@ Partial Public Class TimeClock
                         dblOverTimeHours1 = dblHours - dblRegHours
                     End If
 
-                    If dblOverTimeHours1 > dblOverTimeHours2Total Then
+                    If dblOverTimeHours2Total > 0.0 AndAlso dblOverTimeHours1 > dblOverTimeHours2Total Then
                         dblOverTimeHours1 = dblOverTimeHours2Total
                         ' Example with thresholds 8 and 12 and a 14-hour shift: 8 regular hours,
                         ' tier 1 capped at 4, tier 2 is 14 - 8 - 4 = 2. Cost is pay*8 +
