@@ -27,22 +27,25 @@ Namespace TimeClock
             Try
                 Dim now As Date = Microsoft.VisualBasic.DateAndTime.Now
                 Dim str As String = "Select ShiftStart From TimeSheet Where ShiftEnd Is Null And UserId = @UserId"
-                Dim myConn As SqlConnection = New SqlConnection(ConnectionString.ConnString(False))
-                myConn.Open()
-                Dim myComm As SqlCommand = New SqlCommand(str, myConn)
-                myComm.Parameters.AddWithValue("@UserId", userId)
-                Dim dr As SqlDataReader = Await myComm.ExecuteReaderAsync
-                ' Without an open shift (ShiftEnd Null) the loop never runs and the current time
-                ' is returned. If several open shifts exist, the last row read wins, and with no
-                ' ORDER BY that row is not fixed.
-                Do While Await dr.ReadAsync
-                    now = Convert.ToDateTime(dr("ShiftStart"))
-                Loop
-                myComm.Dispose()
-                dr.Close()
-                myConn.Close()
-                myConn.Dispose()
-                Return now
+                Using myConn As SqlConnection = New SqlConnection(ConnectionString.ConnString(False))
+                    myConn.Open()
+                    Using myComm As SqlCommand = New SqlCommand(str, myConn)
+                        myComm.Parameters.AddWithValue("@UserId", userId)
+                        Using dr As SqlDataReader = Await myComm.ExecuteReaderAsync
+                            ' Without an open shift (ShiftEnd Null) the loop never runs and the current time
+                            ' is returned. If several open shifts exist, the last row read wins, and with no
+                            ' ORDER BY that row is not fixed.
+                            Do While Await dr.ReadAsync
+                                now = Convert.ToDateTime(dr("ShiftStart"))
+                            Loop
+                            myComm.Dispose()
+                            dr.Close()
+                            myConn.Close()
+                            myConn.Dispose()
+                            Return now
+                        End Using
+                    End Using
+                End Using
             Catch ex As Exception
                 ErrorLog.WriteErrorLog(ex)
                 ' The current time doubles as the fallback on error.
