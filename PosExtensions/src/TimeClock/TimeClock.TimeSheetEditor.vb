@@ -49,51 +49,53 @@ Partial Public Class TimeClock
             selectSql = selectSql.Replace("'n'", """n""")
             selectSql = selectSql.Replace("DateValue", "")
 
-            Dim conn1 As New SqlConnection(ConnectionString.ConnString(False))
-            conn1.Open()
-            Dim cmd As New SqlCommand(selectSql, conn1)
-            cmd.Parameters.AddWithValue("@StartDate", newStartDate)
-            cmd.Parameters.AddWithValue("@EndDate", newEndDate)
-            Dim reader As SqlDataReader = Await cmd.ExecuteReaderAsync()
+            Using conn1 As New SqlConnection(ConnectionString.ConnString(False))
+                conn1.Open()
+                Dim cmd As New SqlCommand(selectSql, conn1)
+                cmd.Parameters.AddWithValue("@StartDate", newStartDate)
+                cmd.Parameters.AddWithValue("@EndDate", newEndDate)
+                Using reader As SqlDataReader = Await cmd.ExecuteReaderAsync()
 
-            While Await reader.ReadAsync()
-                Dim timeSheet As New TimeSheet
-                timeSheet.UserId = Convert.ToInt32(reader("UserId"))
-                timeSheet.TimeSheetID = Convert.ToInt32(reader("TimeSheetID"))
-                timeSheet.PermissionId = Convert.ToInt32(reader("PermissionId"))
-                timeSheet.ShiftStart = Convert.ToDateTime(reader("ShiftStart"))
-                timeSheet.GratuitiesCash = Convert.ToDouble(reader("GratuitiesCash"))
-                timeSheet.GratuitiesNonCash = Convert.ToDouble(reader("GratuitiesNonCash"))
-                timeSheet.UseBank = Convert.ToBoolean(reader("UseBank"))
-                timeSheet.StartBank = Convert.ToDouble(reader("StartBank"))
-                timeSheet.EndBank = Convert.ToDouble(reader("EndBank"))
-                timeSheet.HouseBank = Convert.ToBoolean(reader("HouseBank"))
-                timeSheet.LaborCost = Convert.ToDouble(reader("LaborCost"))
-                timeSheet.ThirdPartyId = DbHelpers.StringOrDefault(reader("ThirdPartyId"))
-                timeSheet.OTHours1 = Convert.ToDouble(reader("OTHours1"))
-                timeSheet.OTHours2 = Convert.ToDouble(reader("OTHours2"))
-                ' An open shift is measured up to Now, so its duration grows on each load. A shift
-                ' of 2 hours 30 minutes shows as 2.50.
-                timeSheet.DurationText = FormatNumber(DateDiff("n", Convert.ToDateTime(reader("ShiftStart")), If(Not DbHelpers.IsDBNullStd(reader("ShiftEnd")), Convert.ToDateTime(reader("ShiftEnd")), Now)) / 60, 2) & " " & hoursText
-                timeSheet.ClockInText = clockInText & ":   " & Convert.ToDateTime(timeSheet.ShiftStart).ToShortDateString & " " & Convert.ToDateTime(timeSheet.ShiftStart).ToShortTimeString
-                timeSheet.ClockOutText = If(DbHelpers.IsDBNullStd(reader("ShiftEnd")), stillClockedInText, clockOutText & ": " & Convert.ToDateTime(reader("ShiftEnd")).ToShortDateString & " " & Convert.ToDateTime(reader("ShiftEnd")).ToShortTimeString)
-                ' A missing ShiftEnd is stored as ShiftStart, so ClockOutText, not ShiftEnd, is
-                ' what marks an open shift.
-                timeSheet.ShiftEnd = DbHelpers.DateOrDefault(reader("ShiftEnd"), CDate(timeSheet.ShiftStart))
-                ' FirstOrDefault yields Nothing when the permission id is not in the list, leaving
-                ' only the duration text.
-                timeSheet.PermissionText = permissionsList.Where(Function(x) x.PermissionId = timeSheet.PermissionId).Select(Function(x) x.Permission1).FirstOrDefault & " " & timeSheet.DurationText
-                timeSheet.LaborCostText = laborCostText & ": " & FormatCurrency(timeSheet.LaborCost)
-                timeSheet.CashTipsText = cashTipsText & ": " & FormatCurrency(timeSheet.GratuitiesCash)
-                ' UserNameText is Nothing when the user id is not in usersList.
-                timeSheet.UserNameText = usersList.Where(Function(xx) xx.UserId = timeSheet.UserId).Select(Function(xx) xx.FullNameLastFirst).FirstOrDefault
-                timeSheetList.Add(timeSheet)
-            End While
+                    While Await reader.ReadAsync()
+                        Dim timeSheet As New TimeSheet
+                        timeSheet.UserId = Convert.ToInt32(reader("UserId"))
+                        timeSheet.TimeSheetID = Convert.ToInt32(reader("TimeSheetID"))
+                        timeSheet.PermissionId = Convert.ToInt32(reader("PermissionId"))
+                        timeSheet.ShiftStart = Convert.ToDateTime(reader("ShiftStart"))
+                        timeSheet.GratuitiesCash = Convert.ToDouble(reader("GratuitiesCash"))
+                        timeSheet.GratuitiesNonCash = Convert.ToDouble(reader("GratuitiesNonCash"))
+                        timeSheet.UseBank = Convert.ToBoolean(reader("UseBank"))
+                        timeSheet.StartBank = Convert.ToDouble(reader("StartBank"))
+                        timeSheet.EndBank = Convert.ToDouble(reader("EndBank"))
+                        timeSheet.HouseBank = Convert.ToBoolean(reader("HouseBank"))
+                        timeSheet.LaborCost = Convert.ToDouble(reader("LaborCost"))
+                        timeSheet.ThirdPartyId = DbHelpers.StringOrDefault(reader("ThirdPartyId"))
+                        timeSheet.OTHours1 = Convert.ToDouble(reader("OTHours1"))
+                        timeSheet.OTHours2 = Convert.ToDouble(reader("OTHours2"))
+                        ' An open shift is measured up to Now, so its duration grows on each load. A shift
+                        ' of 2 hours 30 minutes shows as 2.50.
+                        timeSheet.DurationText = FormatNumber(DateDiff("n", Convert.ToDateTime(reader("ShiftStart")), If(Not DbHelpers.IsDBNullStd(reader("ShiftEnd")), Convert.ToDateTime(reader("ShiftEnd")), Now)) / 60, 2) & " " & hoursText
+                        timeSheet.ClockInText = clockInText & ":   " & Convert.ToDateTime(timeSheet.ShiftStart).ToShortDateString & " " & Convert.ToDateTime(timeSheet.ShiftStart).ToShortTimeString
+                        timeSheet.ClockOutText = If(DbHelpers.IsDBNullStd(reader("ShiftEnd")), stillClockedInText, clockOutText & ": " & Convert.ToDateTime(reader("ShiftEnd")).ToShortDateString & " " & Convert.ToDateTime(reader("ShiftEnd")).ToShortTimeString)
+                        ' A missing ShiftEnd is stored as ShiftStart, so ClockOutText, not ShiftEnd, is
+                        ' what marks an open shift.
+                        timeSheet.ShiftEnd = DbHelpers.DateOrDefault(reader("ShiftEnd"), CDate(timeSheet.ShiftStart))
+                        ' FirstOrDefault yields Nothing when the permission id is not in the list, leaving
+                        ' only the duration text.
+                        timeSheet.PermissionText = permissionsList.Where(Function(x) x.PermissionId = timeSheet.PermissionId).Select(Function(x) x.Permission1).FirstOrDefault & " " & timeSheet.DurationText
+                        timeSheet.LaborCostText = laborCostText & ": " & FormatCurrency(timeSheet.LaborCost)
+                        timeSheet.CashTipsText = cashTipsText & ": " & FormatCurrency(timeSheet.GratuitiesCash)
+                        ' UserNameText is Nothing when the user id is not in usersList.
+                        timeSheet.UserNameText = usersList.Where(Function(xx) xx.UserId = timeSheet.UserId).Select(Function(xx) xx.FullNameLastFirst).FirstOrDefault
+                        timeSheetList.Add(timeSheet)
+                    End While
 
-            cmd.Dispose()
-            reader.Close()
-            conn1.Close()
-            conn1.Dispose()
+                    cmd.Dispose()
+                    reader.Close()
+                    conn1.Close()
+                    conn1.Dispose()
+                End Using
+            End Using
 
             Return timeSheetList
 
