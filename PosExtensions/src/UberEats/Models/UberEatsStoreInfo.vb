@@ -44,7 +44,7 @@ Public Class UberEatsStoreInfo
         Public Property street_address_line_two As String
         Public Property city As String
         Public Property country As String
-        Public Property postal_code As Integer
+        Public Property postal_code As String
         Public Property unit_number As Integer
         Public Property business_name As String
     End Class
