@@ -65,11 +65,11 @@ Public Class UdpBroadcaster
 
     ''' <summary>
     ''' With the two-argument constructor, BroadcastMessage must be set before this call. A bad
-    ''' NetIPAddress makes Parse throw to the caller, outside the Try.
+    ''' NetIPAddress makes Parse throw to the caller; it is not caught here.
     ''' </summary>
     Public Sub SendMessage()
         'Set up socket
-        myClient.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.IpTimeToLive, True)
+        myClient.SetSocketOption(SocketOptionLevel.IP, SocketOptionName.IpTimeToLive, True)
         ' Without the Broadcast option the socket refuses to send to a broadcast address such as
         ' 255.255.255.255.
         myClient.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.Broadcast, True)
@@ -77,23 +77,26 @@ Public Class UdpBroadcaster
         Dim ipep As IPEndPoint
         ' Port 0 lets the system pick any free local port for the outgoing datagram.
         ipep = New IPEndPoint(Net.IPAddress.Any, 0)
-        myClient.Bind(ipep)
-
-        'Set message
-        _Info = Encoding.UTF8.GetBytes(BroadcastMessage)
-
-        'Broadcast the message
-        Dim remoteEP As New IPEndPoint(Net.IPAddress.Parse(NetIPAddress), Port)
-        Dim senderEP As New IPEndPoint(Net.IPAddress.Parse("255.255.255.255"), 0)
         Try
-            ' Only a SocketException raises MessageFailed; other errors propagate.
-            myClient.SendTo(_Info, _Info.Length, SocketFlags.None, remoteEP)
-            RaiseEvent MessageSent()
-        Catch ex As SocketException
-            RaiseEvent MessageFailed()
-        End Try
+            myClient.Bind(ipep)
 
-        'Close the socket
-        myClient.Close()
+            'Set message
+            _Info = Encoding.UTF8.GetBytes(BroadcastMessage)
+
+            'Broadcast the message
+            Dim remoteEP As New IPEndPoint(Net.IPAddress.Parse(NetIPAddress), Port)
+            Dim senderEP As New IPEndPoint(Net.IPAddress.Parse("255.255.255.255"), 0)
+            Try
+                ' Only a SocketException raises MessageFailed; other errors propagate.
+                myClient.SendTo(_Info, _Info.Length, SocketFlags.None, remoteEP)
+                RaiseEvent MessageSent()
+            Catch ex As SocketException
+                RaiseEvent MessageFailed()
+            End Try
+
+        Finally
+            'Close the socket
+            myClient.Close()
+        End Try
     End Sub
 End Class
