@@ -50,6 +50,7 @@ Public Class UdpReceiver
                 s.Bind(iep)
             Catch ex As Exception
                 ErrorLog.WriteErrorLog(ex)
+                s.Close()
                 Exit Sub
             End Try
 
@@ -92,7 +93,7 @@ Public Class UdpReceiver
                     ' Updated for every packet, good or bad, so only the immediate predecessor is
                     ' compared.
                     _lastPacket = ReceivedMessage
-                    ReceivedMessage.Trim()
+                    ReceivedMessage = ReceivedMessage.Trim()
 
 
                     If blnGoodPacket Then
@@ -100,7 +101,8 @@ Public Class UdpReceiver
                         ' overwrites it.
                         RaiseEvent DataReceived()
                     End If
-                Catch
+                Catch ex As Exception
+                    ErrorLog.WriteErrorLog(ex)
                 End Try
 
                 If size > 24 Then
@@ -108,6 +110,7 @@ Public Class UdpReceiver
 
             End While
         Catch ex As Exception
+            ErrorLog.WriteErrorLog(ex)
         End Try
 
     End Sub
