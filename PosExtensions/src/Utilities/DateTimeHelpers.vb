@@ -118,25 +118,27 @@ Namespace Utilities
             Dim startTime As Date = #8:00:00 AM#
             Try
                 Dim commandString As String = "Select SettingValue From LocationSettingsTime Where SettingKey = 'BusinessDayStart'"
-                Dim sqlconn As New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-                sqlconn.Open()
+                Using sqlconn As New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+                    sqlconn.Open()
 
-                Dim sqlComm As New SqlClient.SqlCommand(commandString, sqlconn)
+                    Dim sqlComm As New SqlClient.SqlCommand(commandString, sqlconn)
 
-                Dim myReader As SqlClient.SqlDataReader = Await sqlComm.ExecuteReaderAsync
-                While Await myReader.ReadAsync
+                    Using myReader As SqlClient.SqlDataReader = Await sqlComm.ExecuteReaderAsync
+                        While Await myReader.ReadAsync
 
-                    If Not IsDBNull(myReader("SettingValue")) AndAlso IsDate(myReader("SettingValue")) Then
-                        ' If several rows match, the last valid one wins. The ShortTime round trip
-                        ' drops the seconds, and callers use only the hour and minute.
-                        startTime = Convert.ToDateTime(FormatDateTime(Convert.ToDateTime(myReader("SettingValue")), DateFormat.ShortTime))
-                    End If
+                            If Not IsDBNull(myReader("SettingValue")) AndAlso IsDate(myReader("SettingValue")) Then
+                                ' If several rows match, the last valid one wins. The ShortTime round trip
+                                ' drops the seconds, and callers use only the hour and minute.
+                                startTime = Convert.ToDateTime(FormatDateTime(Convert.ToDateTime(myReader("SettingValue")), DateFormat.ShortTime))
+                            End If
 
-                End While
-                myReader.Close()
-                sqlComm.Dispose()
-                sqlconn.Close()
-                sqlconn.Dispose()
+                        End While
+                        myReader.Close()
+                    End Using
+                    sqlComm.Dispose()
+                    sqlconn.Close()
+                    sqlconn.Dispose()
+                End Using
 
                 Return startTime
 
