@@ -38,17 +38,19 @@ Public Class ImageResize
                 Dim newWidth = CInt(sourceImage.Width * scaleFactor)
                 Dim newHeight = CInt(sourceImage.Height * scaleFactor)
 
-                Dim thumbnail As New Bitmap(newWidth, newHeight)
-                Dim graphic = Graphics.FromImage(thumbnail)
+                Using thumbnail As New Bitmap(newWidth, newHeight)
+                    Using graphic = Graphics.FromImage(thumbnail)
 
-                graphic.CompositingQuality = CompositingQuality.HighQuality
-                graphic.SmoothingMode = SmoothingMode.HighQuality
-                graphic.InterpolationMode = InterpolationMode.HighQualityBicubic
+                        graphic.CompositingQuality = CompositingQuality.HighQuality
+                        graphic.SmoothingMode = SmoothingMode.HighQuality
+                        graphic.InterpolationMode = InterpolationMode.HighQualityBicubic
 
-                Dim destRect As New Rectangle(0, 0, newWidth, newHeight)
-                graphic.DrawImage(sourceImage, destRect)
-                Dim conv As New System.Drawing.ImageConverter
-                thumb = conv.ConvertTo(thumbnail, GetType(Byte()))
+                        Dim destRect As New Rectangle(0, 0, newWidth, newHeight)
+                        graphic.DrawImage(sourceImage, destRect)
+                        Dim conv As New System.Drawing.ImageConverter
+                        thumb = conv.ConvertTo(thumbnail, GetType(Byte()))
+                    End Using
+                End Using
             End Using
             Return thumb
         Catch ex As Exception
@@ -109,32 +111,36 @@ Public Class ImageResize
 
             End Select
 
-            Dim connection = New SqlConnection(ConnectionString.ConnString(False))
+            Using connection = New SqlConnection(ConnectionString.ConnString(False))
 
-            connection.Open()
+                connection.Open()
 
-            Dim command = New SqlCommand(sqlQuery, connection)
+                Using command = New SqlCommand(sqlQuery, connection)
 
-            sqlDr = Await command.ExecuteReaderAsync
+                    sqlDr = Await command.ExecuteReaderAsync
+                    Using sqlDr
 
-            Do While Await sqlDr.ReadAsync
+                        Do While Await sqlDr.ReadAsync
 
-                Dim x As DescriptionStringValuePair = New DescriptionStringValuePair
-                ' DataLength reports the stored byte count, so ImageSize is the size in the
-                ' database, not a decoded size.
-                x.Description = sqlDr("ItemName")
-                Dim imageBytes As Byte() = sqlDr("Image")
-                ' Each ToStream call builds a fresh stream positioned at 0, so reading the height
-                ' does not depend on where reading the width stopped.
-                x.Value = "W=" & GetWidth(ToStream(imageBytes)) & "px" & "   " & "H=" & GetHeight(ToStream(imageBytes)) & "   " & "(" & sqlDr("ImageSize") & " bytes)"
-                outList.Add(x)
+                            Dim x As DescriptionStringValuePair = New DescriptionStringValuePair
+                            ' DataLength reports the stored byte count, so ImageSize is the size in the
+                            ' database, not a decoded size.
+                            x.Description = sqlDr("ItemName")
+                            Dim imageBytes As Byte() = sqlDr("Image")
+                            ' Each ToStream call builds a fresh stream positioned at 0, so reading the height
+                            ' does not depend on where reading the width stopped.
+                            x.Value = "W=" & GetWidth(ToStream(imageBytes)) & "px" & "   " & "H=" & GetHeight(ToStream(imageBytes)) & "   " & "(" & sqlDr("ImageSize") & " bytes)"
+                            outList.Add(x)
 
-            Loop
-            command.Dispose()
-            sqlDr.Close()
+                        Loop
+                        command.Dispose()
+                        sqlDr.Close()
 
-            connection.Close()
-            connection.Dispose()
+                        connection.Close()
+                        connection.Dispose()
+                    End Using
+                End Using
+            End Using
 
             Return outList
 
@@ -166,7 +172,7 @@ Public Class ImageResize
                     ' Only pictures wider than targetWidth are replaced. Smaller ones keep their
                     ' original bytes.
                     If scaleFactor > 0 Then
-                        dbItem.BitmapImage = GenerateThumbnail(scaleFactor, ToStream(dbItem.BitmapImage))
+                        dbItem.BitmapImage = If(GenerateThumbnail(scaleFactor, ToStream(dbItem.BitmapImage)), dbItem.BitmapImage)
                     End If
 
                 Next
@@ -203,7 +209,7 @@ Public Class ImageResize
                 For Each dbItem In outList
                     scaleFactor = GetScaleFactor(GetWidth(ToStream(dbItem.BitmapImage)), targetWidth)
                     If scaleFactor > 0 Then
-                        dbItem.BitmapImage = GenerateThumbnail(scaleFactor, ToStream(dbItem.BitmapImage))
+                        dbItem.BitmapImage = If(GenerateThumbnail(scaleFactor, ToStream(dbItem.BitmapImage)), dbItem.BitmapImage)
                     End If
 
                 Next
@@ -240,7 +246,7 @@ Public Class ImageResize
 
                     scaleFactor = GetScaleFactor(GetWidth(ToStream(dbItem.BitmapImage)), targetWidth)
                     If scaleFactor > 0 Then
-                        dbItem.BitmapImage = GenerateThumbnail(scaleFactor, ToStream(dbItem.BitmapImage))
+                        dbItem.BitmapImage = If(GenerateThumbnail(scaleFactor, ToStream(dbItem.BitmapImage)), dbItem.BitmapImage)
                     End If
 
                 Next
@@ -276,7 +282,7 @@ Public Class ImageResize
 
                     scaleFactor = GetScaleFactor(GetWidth(ToStream(dbItem.BitmapImage)), targetWidth)
                     If scaleFactor > 0 Then
-                        dbItem.BitmapImage = GenerateThumbnail(scaleFactor, ToStream(dbItem.BitmapImage))
+                        dbItem.BitmapImage = If(GenerateThumbnail(scaleFactor, ToStream(dbItem.BitmapImage)), dbItem.BitmapImage)
                     End If
 
                 Next
@@ -309,7 +315,7 @@ Public Class ImageResize
                 For Each dbItem In outList
                     scaleFactor = GetScaleFactor(GetWidth(ToStream(dbItem.WebImage)), targetWidth)
                     If scaleFactor > 0 Then
-                        dbItem.WebImage = GenerateThumbnail(scaleFactor, ToStream(dbItem.WebImage))
+                        dbItem.WebImage = If(GenerateThumbnail(scaleFactor, ToStream(dbItem.WebImage)), dbItem.WebImage)
                     End If
 
                 Next
