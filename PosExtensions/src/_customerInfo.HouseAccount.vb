@@ -35,25 +35,28 @@ Partial Public Class _customerInfo
             Dim cmd As New SqlClient.SqlCommand(sqlString, connect)
             cmd.Parameters.AddWithValue("@customerAccountId", customerAccountId)
             customerAccountDatareader = Await cmd.ExecuteReaderAsync
-            ' If no account row matches, the details block is skipped but the report still goes on
-            ' to transactions and balance.
-            While Await customerAccountDatareader.ReadAsync
-                mReportText &= vbLf
-                ' The name is cut to 20 characters so it fits the receipt line beside its label.
-                mReportText &= ExpandLineRpt("NAME: ", Left(Await FormatCustomerNameFromCustomerId(Convert.ToInt32(customerAccountDatareader("CustomerId")), False), 20)) & vbLf
-                mReportText &= ExpandLineRpt("PHONE: ", customerAccountDatareader("PhoneNumber")) & vbLf
-                mReportText &= ExpandLineRpt("ACCOUNT ID: ", Convert.ToString(customerAccountId)) & vbLf
-                mReportText &= ExpandLineRpt("CUSTOMER ID: ", Convert.ToString(customerAccountDatareader("CustomerId"))) & vbLf
-                mReportText &= ExpandLineRpt("START DATE: ", Convert.ToDateTime(customerAccountDatareader("DateCreated")).ToShortDateString) & vbLf
-                mReportText &= ExpandLineRpt("VALID THROUGH: ", Convert.ToDateTime(customerAccountDatareader("DateExpires")).ToShortDateString) & vbLf
-                mReportText &= ExpandLineRpt("ACCOUNT LIMIT: ", FormatCurrency(customerAccountDatareader("MaximumValue"))) & vbLf
-                mReportText &= vbLf
-                mReportText &= vbLf
-            End While
-            cmd.Dispose()
-            customerAccountDatareader.Close()
-            connect.Close()
-            connect.Dispose()
+            Try
+                ' If no account row matches, the details block is skipped but the report still goes on
+                ' to transactions and balance.
+                While Await customerAccountDatareader.ReadAsync
+                    mReportText &= vbLf
+                    ' The name is cut to 20 characters so it fits the receipt line beside its label.
+                    mReportText &= ExpandLineRpt("NAME: ", Left(Await FormatCustomerNameFromCustomerId(Convert.ToInt32(customerAccountDatareader("CustomerId")), False), 20)) & vbLf
+                    mReportText &= ExpandLineRpt("PHONE: ", customerAccountDatareader("PhoneNumber")) & vbLf
+                    mReportText &= ExpandLineRpt("ACCOUNT ID: ", Convert.ToString(customerAccountId)) & vbLf
+                    mReportText &= ExpandLineRpt("CUSTOMER ID: ", Convert.ToString(customerAccountDatareader("CustomerId"))) & vbLf
+                    mReportText &= ExpandLineRpt("START DATE: ", Convert.ToDateTime(customerAccountDatareader("DateCreated")).ToShortDateString) & vbLf
+                    mReportText &= ExpandLineRpt("VALID THROUGH: ", Convert.ToDateTime(customerAccountDatareader("DateExpires")).ToShortDateString) & vbLf
+                    mReportText &= ExpandLineRpt("ACCOUNT LIMIT: ", FormatCurrency(customerAccountDatareader("MaximumValue"))) & vbLf
+                    mReportText &= vbLf
+                    mReportText &= vbLf
+                End While
+            Finally
+                cmd.Dispose()
+                customerAccountDatareader.Close()
+                connect.Close()
+                connect.Dispose()
+            End Try
             '
             If previous60DaysOnly Then
                 ' This counts back from the current date and time, so the heading and the query
@@ -72,45 +75,48 @@ Partial Public Class _customerInfo
             cmd = New SqlClient.SqlCommand(sqlString, connect)
             cmd.Parameters.AddWithValue("@customerAccountId", customerAccountId)
             Dim dr = Await cmd.ExecuteReaderAsync
-            If dr.HasRows Then
-                mReportText &= CenterLineRpt("TRANSACTIONS SINCE " & startDate.ToShortDateString, 40) & vbCrLf
-                '
-                While Await dr.ReadAsync
-                    ' Only a positive SaleAmount counts as a sale. A zero or negative row is shown
-                    ' as a payment using DepositAmount instead.
-                    If Convert.ToDouble(dr("SaleAmount")) > 0 Then
-                        mReportText &= ExpandLineRpt("ORDER " & dr("TicketId").ToString & " SALE", "  -" & FormatCurrency(dr("SaleAmount")))
-                    Else
-                        mReportText &= ExpandLineRpt("ORDER " & dr("TicketId").ToString & " PAYMENT", "  +" & FormatCurrency(dr("DepositAmount")))
-                    End If
+            Try
+                If dr.HasRows Then
+                    mReportText &= CenterLineRpt("TRANSACTIONS SINCE " & startDate.ToShortDateString, 40) & vbCrLf
+                    '
+                    While Await dr.ReadAsync
+                        ' Only a positive SaleAmount counts as a sale. A zero or negative row is shown
+                        ' as a payment using DepositAmount instead.
+                        If Convert.ToDouble(dr("SaleAmount")) > 0 Then
+                            mReportText &= ExpandLineRpt("ORDER " & dr("TicketId").ToString & " SALE", "  -" & FormatCurrency(dr("SaleAmount")))
+                        Else
+                            mReportText &= ExpandLineRpt("ORDER " & dr("TicketId").ToString & " PAYMENT", "  +" & FormatCurrency(dr("DepositAmount")))
+                        End If
+                        mReportText &= vbLf
+                    End While
+                    'show this one last
                     mReportText &= vbLf
-                End While
-                'show this one last
-                mReportText &= vbLf
-                mReportText &= SingleUnderline()
-                mReportText &= vbLf
-                ' A positive balance is owed by the customer. A negative one is printed with its
-                ' sign flipped, so -12.50 shows as an over-payment of 12.50.
-                If accountBalance > 0 Then
-                    mReportText &= PrintStoreInfo(" CURRENT BALANCE DUE: " & FormatCurrency(accountBalance))
-                ElseIf accountBalance < 0 Then
-                    mReportText &= PrintStoreInfo(" OVER-PAYED: " & FormatCurrency(-1 * accountBalance).ToString)
+                    mReportText &= SingleUnderline()
+                    mReportText &= vbLf
+                    ' A positive balance is owed by the customer. A negative one is printed with its
+                    ' sign flipped, so -12.50 shows as an over-payment of 12.50.
+                    If accountBalance > 0 Then
+                        mReportText &= PrintStoreInfo(" CURRENT BALANCE DUE: " & FormatCurrency(accountBalance))
+                    ElseIf accountBalance < 0 Then
+                        mReportText &= PrintStoreInfo(" OVER-PAYED: " & FormatCurrency(-1 * accountBalance).ToString)
+                    Else
+                        mReportText &= PrintStoreInfo("NO BALANCE DUE")
+                    End If
+                    mReportText &= SingleUnderline()
+                    mReportText &= vbLf
+                    '
                 Else
-                    mReportText &= PrintStoreInfo("NO BALANCE DUE")
+                    ' With no transactions in the range, the balance section is not printed at all.
+                    mReportText &= vbLf
+                    mReportText &= PrintStoreInfo("NO TRANSACTIONS SINCE " & startDate.ToShortDateString)
+                    mReportText &= vbLf
                 End If
-                mReportText &= SingleUnderline()
-                mReportText &= vbLf
-                '
+            Finally
                 cmd.Dispose()
                 dr.Close()
                 connect.Close()
                 connect.Dispose()
-            Else
-                ' With no transactions in the range, the balance section is not printed at all.
-                mReportText &= vbLf
-                mReportText &= PrintStoreInfo("NO TRANSACTIONS SINCE " & startDate.ToShortDateString)
-                mReportText &= vbLf
-            End If
+            End Try
             '
             mReportText &= vbLf
             mReportText &= PrintStoreInfo("CURRENT AS OF " & Now.ToShortDateString & " " & Now.ToShortTimeString)
