@@ -130,7 +130,7 @@ Partial Public Class _customerInfo
                 Await SqlExecuteAsync(sql)
             End With
 
-            Await MiscUtilities.LogUserAction(6, customerAccountTransactionInfo.OrderId, LormeTia.Enums.eUserAction.AcctTransaction, posStationId)
+            Await MiscUtilities.LogUserAction(customerAccountTransactionInfo.UserId.GetValueOrDefault, customerAccountTransactionInfo.OrderId, LormeTia.Enums.eUserAction.AcctTransaction, posStationId)
 
             Return True
 
