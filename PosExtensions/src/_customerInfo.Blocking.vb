@@ -142,40 +142,42 @@ Partial Public Class _customerInfo
 
             Dim dr As SqlDataReader
 
-            Dim cn As New SqlConnection(ConnString(False))
-            cn.Open()
-            Dim cmd As New SqlCommand(s, cn)
-            cmd.Parameters.AddWithValue("@CustomerId", customerId)
+            Using cn As New SqlConnection(ConnString(False))
+                cn.Open()
+                Using cmd As New SqlCommand(s, cn)
+                    cmd.Parameters.AddWithValue("@CustomerId", customerId)
 
-            dr = Await cmd.ExecuteReaderAsync
+                    dr = Await cmd.ExecuteReaderAsync
 
-            Do While Await dr.ReadAsync
+                    Do While Await dr.ReadAsync
 
-                firstName = PosExtensions.Common.DbHelpers.StringOrDefault(dr("FirstName"), String.Empty)
-                lastName = PosExtensions.Common.DbHelpers.StringOrDefault(dr("LastName"), String.Empty)
+                        firstName = PosExtensions.Common.DbHelpers.StringOrDefault(dr("FirstName"), String.Empty)
+                        lastName = PosExtensions.Common.DbHelpers.StringOrDefault(dr("LastName"), String.Empty)
 
-                ' The last name is preferred and the first name is used only when it is empty.
-                ' Either is trimmed and cut to 10 characters, so "Montgomery-Smith" becomes
-                ' "Montgomery ".
-                If Len(lastName) > 0 Then
-                    retStr += Left(Trim(lastName), 10) & " "
-                Else
-                    retStr += Left(Trim(firstName), 10) & " "
-                End If
+                        ' The last name is preferred and the first name is used only when it is empty.
+                        ' Either is trimmed and cut to 10 characters, so "Montgomery-Smith" becomes
+                        ' "Montgomery ".
+                        If Len(lastName) > 0 Then
+                            retStr += Left(Trim(lastName), 10) & " "
+                        Else
+                            retStr += Left(Trim(firstName), 10) & " "
+                        End If
 
-                Dim phoneNum As String = PosExtensions.Common.DbHelpers.StringOrDefault(dr("PhoneNumber"), String.Empty)
-                If phoneNum.Length > 0 Then
+                        Dim phoneNum As String = PosExtensions.Common.DbHelpers.StringOrDefault(dr("PhoneNumber"), String.Empty)
+                        If phoneNum.Length > 0 Then
 
-                    retStr += FormatPhoneCallerId(phoneNum, phoneFormatSettings) & " "
+                            retStr += FormatPhoneCallerId(phoneNum, phoneFormatSettings) & " "
 
-                End If
+                        End If
 
-            Loop
+                    Loop
 
-            cmd.Dispose()
-            dr.Close()
-            cn.Close()
-            cn.Dispose()
+                    cmd.Dispose()
+                    dr.Close()
+                    cn.Close()
+                    cn.Dispose()
+                End Using
+            End Using
 
             Return retStr
 
