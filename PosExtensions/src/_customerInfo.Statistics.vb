@@ -75,7 +75,7 @@ Partial Public Class _customerInfo
       Next
       ' Drops the trailing "Or " so the clause ends in a condition. For ids 4 and 9 this gives "
       ' CustomerDetailsId = 4 Or  CustomerDetailsId = 9 ".
-      whereClause = Left(whereClause, Len(whereClause) - 3)
+      whereClause = If(Len(whereClause) > 3, Left(whereClause, Len(whereClause) - 3), " 1 = 0 ")
 
       strSQL = "SELECT SUM(Tickets.Subtotal + Tickets.Tax1 + Tickets.Tax2 + Tickets.Tax3 - Tickets.Discount) AS TotalSpent, COUNT(Tickets.TicketId) AS OrderCount, "
       strSQL &= "MAX(Tickets.TimeDateStamp) AS LastOrder, MIN(Tickets.TimeDateStamp) As CustomerSince, "
