@@ -103,31 +103,33 @@ Partial Public Class _customerInfo
             sQry = "Select CustomerId, LastName, FirstName, Email " &
                     "From Customers Where (Email Is Not Null) And (len(Email)>0) " &
                     "Order By Email"
-            Dim Cn As New SqlConnection(SettingsHelpers.ConnectionString.ConnString())
-            Cn.Open()
-            Dim cmd As New SqlCommand(sQry, Cn)
+            Using Cn As New SqlConnection(SettingsHelpers.ConnectionString.ConnString())
+                Cn.Open()
+                Using cmd As New SqlCommand(sQry, Cn)
 
-            dRow = Await cmd.ExecuteReaderAsync
+                    dRow = Await cmd.ExecuteReaderAsync
 
-            While Await dRow.ReadAsync
-                Dim ci = New CustomerNameEmailInfo
-                ci.CustomerId = DbHelpers.IntOrDefault(dRow("CustomerId"), 0)
-                ci.CustomerName = DbHelpers.StringOrDefault(dRow("LastName"), "")
-                ' The name reads "Last First"; Trim drops the joining space when either part is
-                ' empty.
-                ci.CustomerName = Trim(ci.CustomerName + " " +
-                                       DbHelpers.StringOrDefault(dRow("FirstName"), ""))
-                ci.Email = DbHelpers.StringOrDefault(dRow("Email"), "").ToString()
-                ci.IsChecked = True
-                ci.IsOneTimeUse = False
-                ' The query already excludes null or empty emails; only addresses passing
-                ' IsValidEmail are kept, and duplicates remain.
-                If IsValidEmail(ci.Email) Then tmpCustomerInfos.Add(ci)
-            End While
-            cmd.Dispose()
-            dRow.Close()
-            Cn.Close()
-            Cn.Dispose()
+                    While Await dRow.ReadAsync
+                        Dim ci = New CustomerNameEmailInfo
+                        ci.CustomerId = DbHelpers.IntOrDefault(dRow("CustomerId"), 0)
+                        ci.CustomerName = DbHelpers.StringOrDefault(dRow("LastName"), "")
+                        ' The name reads "Last First"; Trim drops the joining space when either part is
+                        ' empty.
+                        ci.CustomerName = Trim(ci.CustomerName + " " +
+                                               DbHelpers.StringOrDefault(dRow("FirstName"), ""))
+                        ci.Email = DbHelpers.StringOrDefault(dRow("Email"), "").ToString()
+                        ci.IsChecked = True
+                        ci.IsOneTimeUse = False
+                        ' The query already excludes null or empty emails; only addresses passing
+                        ' IsValidEmail are kept, and duplicates remain.
+                        If IsValidEmail(ci.Email) Then tmpCustomerInfos.Add(ci)
+                    End While
+                    cmd.Dispose()
+                    dRow.Close()
+                    Cn.Close()
+                    Cn.Dispose()
+                End Using
+            End Using
             '###############################################################################
 
             tmpCustomerInfos.Sort(
