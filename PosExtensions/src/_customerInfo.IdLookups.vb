@@ -72,21 +72,27 @@ Partial Public Class _customerInfo
             Dim cmd As SqlClient.SqlCommand
             Dim conn As SqlClient.SqlConnection
             conn = New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-            conn.Open()
-            cmd = New SqlClient.SqlCommand(qry, conn)
-            ' The number is cleaned before comparing, so it only matches stored numbers that are
-            ' in the same cleaned form.
-            cmd.Parameters.AddWithValue("@phoneNumber", CleanPhoneNumber(phoneNumber))
-            dr = Await cmd.ExecuteReaderAsync
-            ' If several customers share the number, the last row read wins. With no match the
-            ' result stays 0.
-            Do While Await dr.ReadAsync
-                customerId = IntOrDefault(dr.Item("CustomerId"), 0)
-            Loop
-            cmd.Dispose()
-            dr.Close()
-            conn.Close()
-            conn.Dispose()
+            Using conn
+                conn.Open()
+                cmd = New SqlClient.SqlCommand(qry, conn)
+                Using cmd
+                    ' The number is cleaned before comparing, so it only matches stored numbers that are
+                    ' in the same cleaned form.
+                    cmd.Parameters.AddWithValue("@phoneNumber", CleanPhoneNumber(phoneNumber))
+                    dr = Await cmd.ExecuteReaderAsync
+                    Using dr
+                        ' If several customers share the number, the last row read wins. With no match the
+                        ' result stays 0.
+                        Do While Await dr.ReadAsync
+                            customerId = IntOrDefault(dr.Item("CustomerId"), 0)
+                        Loop
+                        cmd.Dispose()
+                        dr.Close()
+                        conn.Close()
+                        conn.Dispose()
+                    End Using
+                End Using
+            End Using
             Return customerId
         Catch ex As Exception
             WriteErrorLog(ex)
