@@ -43,19 +43,20 @@ Partial Public Class _customerInfo
         Try
             Dim deliveryZoneId As Integer = 0
             Dim sql As String = "Select DeliveryZoneId From Customers Where CustomerId = @CustomerId"
-            Dim conn As New SqlConnection(ConnectionString.ConnString(False))
-            conn.Open()
-            Dim cmd As New SqlCommand(sql, conn)
-            cmd.Parameters.AddWithValue("@CustomerId", customerId)
-            Dim reader As SqlDataReader = Await cmd.ExecuteReaderAsync()
-            ' If more than one row matches, the last row read wins.
-            While Await reader.ReadAsync()
-                deliveryZoneId = DbHelpers.IntOrDefault(reader("DeliveryZoneId"), 0)
-            End While
-            cmd.Dispose()
-            reader.Close()
-            conn.Close()
-            conn.Dispose()
+            Using conn As New SqlConnection(ConnectionString.ConnString(False))
+                conn.Open()
+                Dim cmd As New SqlCommand(sql, conn)
+                cmd.Parameters.AddWithValue("@CustomerId", customerId)
+                Dim reader As SqlDataReader = Await cmd.ExecuteReaderAsync()
+                ' If more than one row matches, the last row read wins.
+                While Await reader.ReadAsync()
+                    deliveryZoneId = DbHelpers.IntOrDefault(reader("DeliveryZoneId"), 0)
+                End While
+                cmd.Dispose()
+                reader.Close()
+                conn.Close()
+                conn.Dispose()
+            End Using
             Return deliveryZoneId
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex, "DeliveryZoneIdFromCustomerId", "C:\Users\PosUser\Desktop\Amigo9\.Net Projects\PosExtensionsShared\Customers\_customerInfo.vb", 248)
