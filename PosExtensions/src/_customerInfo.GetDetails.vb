@@ -16,10 +16,14 @@ Partial Public Class _customerInfo
             Dim customerId As Integer
             Using dbCustomers As New AppDBContext
                 ' With no matching phone, DefaultIfEmpty makes customerId 0 instead of throwing,
-                ' and 0 is passed on. If several customers share the number, an unordered first
+                ' and the lookup returns Nothing. If several customers share the number, an unordered first
                 ' match is used.
                 customerId = Await dbCustomers.Customers.Where(Function(x) x.PhoneNumber = phone).Select(Function(x) x.CustomerId).DefaultIfEmpty(0).FirstOrDefaultAsync
             End Using
+
+            If customerId = 0 Then
+                Return Nothing
+            End If
 
             Dim customerDetail = Await DefaultCustomerDetail(customerId)
 
