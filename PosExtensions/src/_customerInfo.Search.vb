@@ -32,35 +32,38 @@ Partial Public Class _customerInfo
             ' The leading space is required because neither Where clause ends with one.
             sql &= " Order By LastName"
 
-            Dim conn As New SqlConnection(ConnectionString.ConnString(False))
-            conn.Open()
-            Dim cmd As New SqlCommand(sql, conn)
-            ' A null query is sent as an empty string. The pattern then becomes '%', which
-            ' matches every non-null value, so the first ten customers by last name come back.
-            cmd.Parameters.AddWithValue("@searchQuery", If(searchQuery, String.Empty))
-            Dim reader As SqlDataReader = Await cmd.ExecuteReaderAsync()
-            Do While Await reader.ReadAsync()
-                Dim result As New CustomerSearchResult
-                With result
-                    .CustomerDetailsId = DbHelpers.IntOrDefault(reader("CustomerDetailsId"), 0)
-                    .FirstName = DbHelpers.StringOrDefault(reader("FirstName"), String.Empty)
-                    .LastName = DbHelpers.StringOrDefault(reader("LastName"), String.Empty)
-                    ' Trim removes the joining space when one part is empty, e.g. "" and
-                    ' "Smith" give "Smith".
-                    .FullNameText = Trim(.FirstName & " " & .LastName)
-                    .Street = DbHelpers.StringOrDefault(reader("Street"), String.Empty)
-                    Dim phoneNumber As String = DbHelpers.StringOrDefault(reader("PhoneNumber"), String.Empty)
-                    .PhoneNumberClean = CleanPhoneNumber(phoneNumber)
-                    Dim alternatePhone As String = DbHelpers.StringOrDefault(reader("AlternatePhone"), String.Empty)
-                    .AlternatePhoneNumberClean = CleanPhoneNumber(alternatePhone)
-                End With
-                customers.Add(result)
-            Loop
+            Using conn As New SqlConnection(ConnectionString.ConnString(False))
+                conn.Open()
+                Using cmd As New SqlCommand(sql, conn)
+                    ' A null query is sent as an empty string. The pattern then becomes '%', which
+                    ' matches every non-null value, so the first ten customers by last name come back.
+                    cmd.Parameters.AddWithValue("@searchQuery", If(searchQuery, String.Empty))
+                    Using reader As SqlDataReader = Await cmd.ExecuteReaderAsync()
+                        Do While Await reader.ReadAsync()
+                            Dim result As New CustomerSearchResult
+                            With result
+                                .CustomerDetailsId = DbHelpers.IntOrDefault(reader("CustomerDetailsId"), 0)
+                                .FirstName = DbHelpers.StringOrDefault(reader("FirstName"), String.Empty)
+                                .LastName = DbHelpers.StringOrDefault(reader("LastName"), String.Empty)
+                                ' Trim removes the joining space when one part is empty, e.g. "" and
+                                ' "Smith" give "Smith".
+                                .FullNameText = Trim(.FirstName & " " & .LastName)
+                                .Street = DbHelpers.StringOrDefault(reader("Street"), String.Empty)
+                                Dim phoneNumber As String = DbHelpers.StringOrDefault(reader("PhoneNumber"), String.Empty)
+                                .PhoneNumberClean = CleanPhoneNumber(phoneNumber)
+                                Dim alternatePhone As String = DbHelpers.StringOrDefault(reader("AlternatePhone"), String.Empty)
+                                .AlternatePhoneNumberClean = CleanPhoneNumber(alternatePhone)
+                            End With
+                            customers.Add(result)
+                        Loop
 
-            cmd.Dispose()
-            reader.Close()
-            conn.Close()
-            conn.Dispose()
+                        cmd.Dispose()
+                        reader.Close()
+                        conn.Close()
+                        conn.Dispose()
+                    End Using
+                End Using
+            End Using
 
             Return customers
         Catch ex As Exception
@@ -82,31 +85,34 @@ Partial Public Class _customerInfo
             sql = sql & "Or FirstName LIKE '%' + @searchQuery + '%' Or LastName LIKE '%' + @searchQuery + '%' "
             sql &= "Order By LastName"
 
-            Dim conn As New SqlConnection(ConnectionString.ConnString(False))
-            conn.Open()
-            Dim cmd As New SqlCommand(sql, conn)
-            cmd.Parameters.AddWithValue("@searchQuery", If(searchQuery, String.Empty))
-            Dim reader As SqlDataReader = Await cmd.ExecuteReaderAsync()
-            Do While Await reader.ReadAsync()
-                Dim result As New CustomerSearchResult
-                With result
-                    .CustomerDetailsId = DbHelpers.IntOrDefault(reader("CustomerDetailsId"), 0)
-                    .FirstName = DbHelpers.StringOrDefault(reader("FirstName"), String.Empty)
-                    .LastName = DbHelpers.StringOrDefault(reader("LastName"), String.Empty)
-                    .FullNameText = Trim(.FirstName & " " & .LastName)
-                    .Street = DbHelpers.StringOrDefault(reader("Street"), String.Empty)
-                    Dim phoneNumber As String = DbHelpers.StringOrDefault(reader("PhoneNumber"), String.Empty)
-                    .PhoneNumberClean = CleanPhoneNumber(phoneNumber)
-                    Dim alternatePhone As String = DbHelpers.StringOrDefault(reader("AlternatePhone"), String.Empty)
-                    .AlternatePhoneNumberClean = CleanPhoneNumber(alternatePhone)
-                End With
-                customers.Add(result)
-            Loop
+            Using conn As New SqlConnection(ConnectionString.ConnString(False))
+                conn.Open()
+                Using cmd As New SqlCommand(sql, conn)
+                    cmd.Parameters.AddWithValue("@searchQuery", If(searchQuery, String.Empty))
+                    Using reader As SqlDataReader = Await cmd.ExecuteReaderAsync()
+                        Do While Await reader.ReadAsync()
+                            Dim result As New CustomerSearchResult
+                            With result
+                                .CustomerDetailsId = DbHelpers.IntOrDefault(reader("CustomerDetailsId"), 0)
+                                .FirstName = DbHelpers.StringOrDefault(reader("FirstName"), String.Empty)
+                                .LastName = DbHelpers.StringOrDefault(reader("LastName"), String.Empty)
+                                .FullNameText = Trim(.FirstName & " " & .LastName)
+                                .Street = DbHelpers.StringOrDefault(reader("Street"), String.Empty)
+                                Dim phoneNumber As String = DbHelpers.StringOrDefault(reader("PhoneNumber"), String.Empty)
+                                .PhoneNumberClean = CleanPhoneNumber(phoneNumber)
+                                Dim alternatePhone As String = DbHelpers.StringOrDefault(reader("AlternatePhone"), String.Empty)
+                                .AlternatePhoneNumberClean = CleanPhoneNumber(alternatePhone)
+                            End With
+                            customers.Add(result)
+                        Loop
 
-            cmd.Dispose()
-            reader.Close()
-            conn.Close()
-            conn.Dispose()
+                        cmd.Dispose()
+                        reader.Close()
+                        conn.Close()
+                        conn.Dispose()
+                    End Using
+                End Using
+            End Using
 
             Return customers
         Catch ex As Exception
@@ -129,49 +135,52 @@ Partial Public Class _customerInfo
             sql &= "CustomerDetails.StreetNumber, CustomerDetails.Street, CustomerDetails.CustomerDetailsId FROM Customers INNER JOIN "
             sql &= "CustomerDetails ON Customers.CustomerId = CustomerDetails.CustomerId"
 
-            Dim conn As New SqlConnection(ConnectionString.ConnString(False))
-            conn.Open()
-            Dim cmd As New SqlCommand(sql, conn)
-            Dim reader As SqlDataReader = Await cmd.ExecuteReaderAsync()
-            Do While Await reader.ReadAsync()
-                Dim result As New CustomerSearchResult
-                With result
-                    .CustomerDetailsId = DbHelpers.IntOrDefault(reader("CustomerDetailsId"), 0)
-                    .FirstName = DbHelpers.StringOrDefault(reader("FirstName"), String.Empty)
-                    .LastName = DbHelpers.StringOrDefault(reader("LastName"), String.Empty)
-                    .FullNameText = Trim(.LastName & " " & .FirstName)
-                    ' Street number and street are joined with a space, e.g. "12" and "Main
-                    ' St" give "12 Main St". Trim drops the space when the number is empty.
-                    .Street = DbHelpers.StringOrDefault(reader("StreetNumber"), String.Empty)
-                    .Street = Trim(.Street & " " & DbHelpers.StringOrDefault(reader("Street"), String.Empty))
-                    Dim phoneNumber As String = DbHelpers.StringOrDefault(reader("PhoneNumber"), String.Empty)
-                    ' Only a non-empty number is formatted. The cleaned number is then taken
-                    ' from the formatted text.
-                    .PhoneNumberText = If(phoneNumber.Length > 0, FormatPhoneCallerId(Convert.ToString(reader("PhoneNumber")), phoneFormatSettings), String.Empty)
-                    .PhoneNumberClean = CleanPhoneNumber(.PhoneNumberText)
+            Using conn As New SqlConnection(ConnectionString.ConnString(False))
+                conn.Open()
+                Using cmd As New SqlCommand(sql, conn)
+                    Using reader As SqlDataReader = Await cmd.ExecuteReaderAsync()
+                        Do While Await reader.ReadAsync()
+                            Dim result As New CustomerSearchResult
+                            With result
+                                .CustomerDetailsId = DbHelpers.IntOrDefault(reader("CustomerDetailsId"), 0)
+                                .FirstName = DbHelpers.StringOrDefault(reader("FirstName"), String.Empty)
+                                .LastName = DbHelpers.StringOrDefault(reader("LastName"), String.Empty)
+                                .FullNameText = Trim(.LastName & " " & .FirstName)
+                                ' Street number and street are joined with a space, e.g. "12" and "Main
+                                ' St" give "12 Main St". Trim drops the space when the number is empty.
+                                .Street = DbHelpers.StringOrDefault(reader("StreetNumber"), String.Empty)
+                                .Street = Trim(.Street & " " & DbHelpers.StringOrDefault(reader("Street"), String.Empty))
+                                Dim phoneNumber As String = DbHelpers.StringOrDefault(reader("PhoneNumber"), String.Empty)
+                                ' Only a non-empty number is formatted. The cleaned number is then taken
+                                ' from the formatted text.
+                                .PhoneNumberText = If(phoneNumber.Length > 0, FormatPhoneCallerId(Convert.ToString(reader("PhoneNumber")), phoneFormatSettings), String.Empty)
+                                .PhoneNumberClean = CleanPhoneNumber(.PhoneNumberText)
 
-                    Dim nameText As String = .LastName & " " & .FirstName
-                    ' The placeholder is used only when both names are blank. Otherwise the
-                    ' untrimmed text, including any stray space, is shown.
-                    If Len(Trim(nameText)) = 0 Then
-                        nameText = noNameEnteredText
-                    End If
-                    Dim addressText As String = .Street
-                    If Len(Trim(addressText)) = 0 Then
-                        addressText = noAddressEnteredText
-                    End If
-                    Dim phoneText As String = FormatPhoneCallerId(.PhoneNumberClean, phoneFormatSettings)
-                    ' PadSpaces is given widths 30, 15 and 40, with two spaces between the
-                    ' columns.
-                    .CustomersListDisplay = PadSpaces(nameText, 30) & "  " & PadSpaces(phoneText, 15) & "  " & PadSpaces(addressText, 40)
-                End With
-                customers.Add(result)
-            Loop
+                                Dim nameText As String = .LastName & " " & .FirstName
+                                ' The placeholder is used only when both names are blank. Otherwise the
+                                ' untrimmed text, including any stray space, is shown.
+                                If Len(Trim(nameText)) = 0 Then
+                                    nameText = noNameEnteredText
+                                End If
+                                Dim addressText As String = .Street
+                                If Len(Trim(addressText)) = 0 Then
+                                    addressText = noAddressEnteredText
+                                End If
+                                Dim phoneText As String = FormatPhoneCallerId(.PhoneNumberClean, phoneFormatSettings)
+                                ' PadSpaces is given widths 30, 15 and 40, with two spaces between the
+                                ' columns.
+                                .CustomersListDisplay = PadSpaces(nameText, 30) & "  " & PadSpaces(phoneText, 15) & "  " & PadSpaces(addressText, 40)
+                            End With
+                            customers.Add(result)
+                        Loop
 
-            cmd.Dispose()
-            reader.Close()
-            conn.Close()
-            conn.Dispose()
+                        cmd.Dispose()
+                        reader.Close()
+                        conn.Close()
+                        conn.Dispose()
+                    End Using
+                End Using
+            End Using
 
             Return customers
         Catch ex As Exception
