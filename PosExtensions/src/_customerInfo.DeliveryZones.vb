@@ -35,50 +35,51 @@ Partial Public Class _customerInfo
                 strSQL = strSQL.Replace("Where Disable = 0 ", String.Empty)
             End If
 
-            Dim cn As SqlConnection = New SqlConnection(ConnectionString.ConnString)
-            cn.Open()
-            Dim cmd As SqlCommand = New SqlCommand(strSQL, cn)
-            drZones = Await cmd.ExecuteReaderAsync
+            Using cn As SqlConnection = New SqlConnection(ConnectionString.ConnString)
+                cn.Open()
+                Dim cmd As SqlCommand = New SqlCommand(strSQL, cn)
+                drZones = Await cmd.ExecuteReaderAsync
 
-            While Await drZones.ReadAsync
+                While Await drZones.ReadAsync
 
-                Dim curZone As DeliveryZone = New DeliveryZone
+                    Dim curZone As DeliveryZone = New DeliveryZone
 
-                curZone.DeliveryZoneId = IntOrDefault(drZones("DeliveryZoneId"), 0)
-                curZone.ButtonPosition = IntOrDefault(drZones("ButtonPosition"), 0)
-                ' A blank name falls back to the id, so zone 7 shows as "ZONE 7".
-                curZone.ZoneName = StringOrDefault(drZones("ZoneName"), "ZONE " & curZone.DeliveryZoneId.ToString)
-                curZone.ZoneDescription = StringOrDefault(drZones("ZoneDescription"), String.Empty)
-                curZone.ZoneCharge = DoubleOrDefault(drZones("ZoneCharge"), 0)
-                curZone.TaxRateId = ShortOrDefault(drZones("TaxRateId"), 5)
-                curZone.Disable = BoolOrDefault(drZones("Disable"), False)
-                curZone.FreeLimit = DoubleOrDefault(drZones("FreeLimit"), 0)
+                    curZone.DeliveryZoneId = IntOrDefault(drZones("DeliveryZoneId"), 0)
+                    curZone.ButtonPosition = IntOrDefault(drZones("ButtonPosition"), 0)
+                    ' A blank name falls back to the id, so zone 7 shows as "ZONE 7".
+                    curZone.ZoneName = StringOrDefault(drZones("ZoneName"), "ZONE " & curZone.DeliveryZoneId.ToString)
+                    curZone.ZoneDescription = StringOrDefault(drZones("ZoneDescription"), String.Empty)
+                    curZone.ZoneCharge = DoubleOrDefault(drZones("ZoneCharge"), 0)
+                    curZone.TaxRateId = ShortOrDefault(drZones("TaxRateId"), 5)
+                    curZone.Disable = BoolOrDefault(drZones("Disable"), False)
+                    curZone.FreeLimit = DoubleOrDefault(drZones("FreeLimit"), 0)
 
-                ' The display text is built from the culture's currency format, for example "North
-                ' $3.00 ($25.00 FREE)" for a 3.00 charge and a 25.00 limit.
-                strDisplay = curZone.ZoneName & " " & FormatCurrency(curZone.ZoneCharge)
+                    ' The display text is built from the culture's currency format, for example "North
+                    ' $3.00 ($25.00 FREE)" for a 3.00 charge and a 25.00 limit.
+                    strDisplay = curZone.ZoneName & " " & FormatCurrency(curZone.ZoneCharge)
 
-                ' A FreeLimit of zero or less means there is no free-delivery threshold, so no
-                ' suffix is added.
-                If curZone.FreeLimit > 0 Then
-                    strDisplay = strDisplay & " (" & FormatCurrency(curZone.FreeLimit) & " FREE)"
-                End If
+                    ' A FreeLimit of zero or less means there is no free-delivery threshold, so no
+                    ' suffix is added.
+                    If curZone.FreeLimit > 0 Then
+                        strDisplay = strDisplay & " (" & FormatCurrency(curZone.FreeLimit) & " FREE)"
+                    End If
 
-                curZone.ZoneNameDisplay = strDisplay
+                    curZone.ZoneNameDisplay = strDisplay
 
-                If StartupParameters.IsCallCenter() = True Then
-                    ' StoreId is read only in call-center mode; otherwise it keeps its default.
-                    curZone.StoreId = StringOrDefault(drZones("StoreId"), "0")
-                End If
+                    If StartupParameters.IsCallCenter() = True Then
+                        ' StoreId is read only in call-center mode; otherwise it keeps its default.
+                        curZone.StoreId = StringOrDefault(drZones("StoreId"), "0")
+                    End If
 
-                lstZones.Add(curZone)
+                    lstZones.Add(curZone)
 
-            End While
+                End While
 
-            cmd.Dispose()
-            drZones.Close()
-            cn.Close()
-            cn.Dispose()
+                cmd.Dispose()
+                drZones.Close()
+                cn.Close()
+                cn.Dispose()
+            End Using
 
             Return lstZones
 
@@ -109,27 +110,28 @@ Partial Public Class _customerInfo
             Dim dblSaleTot As Double = 0
             Dim dblDepTot As Double = 0
 
-            Dim frSaleAmt As SqlConnection = New SqlConnection(ConnectionString.ConnString)
-            frSaleAmt.Open()
+            Using frSaleAmt As SqlConnection = New SqlConnection(ConnectionString.ConnString)
+                frSaleAmt.Open()
 
-            Dim cmdSaleAmt As SqlCommand = New SqlCommand(strSQL, frSaleAmt)
-            cmdSaleAmt.Parameters.AddWithValue("@CustomerAccountId", customerAccountId)
-            drSaleAmt = Await cmdSaleAmt.ExecuteReaderAsync
+                Dim cmdSaleAmt As SqlCommand = New SqlCommand(strSQL, frSaleAmt)
+                cmdSaleAmt.Parameters.AddWithValue("@CustomerAccountId", customerAccountId)
+                drSaleAmt = Await cmdSaleAmt.ExecuteReaderAsync
 
-            While Await drSaleAmt.ReadAsync
+                While Await drSaleAmt.ReadAsync
 
-                ' SUM with no matching rows still returns one row of NULLs, which become 0 here.
-                dblSaleTot = DoubleOrDefault(drSaleAmt.Item("SumOfSaleAmount"), 0)
-                dblDepTot = DoubleOrDefault(drSaleAmt.Item("SumOfDepositAmount"), 0)
+                    ' SUM with no matching rows still returns one row of NULLs, which become 0 here.
+                    dblSaleTot = DoubleOrDefault(drSaleAmt.Item("SumOfSaleAmount"), 0)
+                    dblDepTot = DoubleOrDefault(drSaleAmt.Item("SumOfDepositAmount"), 0)
 
-                dblSaleAmount = dblSaleTot - dblDepTot
+                    dblSaleAmount = dblSaleTot - dblDepTot
 
-            End While
+                End While
 
-            cmdSaleAmt.Dispose()
-            drSaleAmt.Close()
-            frSaleAmt.Close()
-            frSaleAmt.Dispose()
+                cmdSaleAmt.Dispose()
+                drSaleAmt.Close()
+                frSaleAmt.Close()
+                frSaleAmt.Dispose()
+            End Using
 
             Return dblSaleAmount
 
@@ -156,25 +158,26 @@ Partial Public Class _customerInfo
 
             Dim drTickId As SqlDataReader
 
-            Dim cnTickId As SqlConnection = New SqlConnection(ConnectionString.ConnString)
-            cnTickId.Open()
+            Using cnTickId As SqlConnection = New SqlConnection(ConnectionString.ConnString)
+                cnTickId.Open()
 
-            Dim cmdTickId As SqlCommand = New SqlCommand(strSQL, cnTickId)
-            cmdTickId.Parameters.AddWithValue("@TerminalId", posStationId)
-            cmdTickId.Parameters.AddWithValue("@UserId", userId)
+                Dim cmdTickId As SqlCommand = New SqlCommand(strSQL, cnTickId)
+                cmdTickId.Parameters.AddWithValue("@TerminalId", posStationId)
+                cmdTickId.Parameters.AddWithValue("@UserId", userId)
 
-            drTickId = Await cmdTickId.ExecuteReaderAsync
+                drTickId = Await cmdTickId.ExecuteReaderAsync
 
-            While Await drTickId.ReadAsync
+                While Await drTickId.ReadAsync
 
-                intTicketId = IntOrDefault(drTickId.Item("TicketId"), 0)
+                    intTicketId = IntOrDefault(drTickId.Item("TicketId"), 0)
 
-            End While
+                End While
 
-            cmdTickId.Dispose()
-            drTickId.Close()
-            cnTickId.Close()
-            cnTickId.Dispose()
+                cmdTickId.Dispose()
+                drTickId.Close()
+                cnTickId.Close()
+                cnTickId.Dispose()
+            End Using
 
             Return intTicketId
 
