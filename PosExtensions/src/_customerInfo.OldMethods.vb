@@ -75,23 +75,26 @@ Partial Public Class _customerInfo
 
             ' Takes the highest id with this name, which is the row just inserted if ids increase.
             strSql = "Select Top 1 DeliveryZoneId From DeliveryZones Where ZoneName = @ZoneName Order By DeliveryZoneId Desc "
-            Dim connection = New SqlConnection(ConnString(False))
-            ' Open the connection. 
-            connection.Open()
-            ' Create the command. 
-            Dim command = New SqlCommand(strSql, connection)
-            ' Unlike the insert, a null ZoneName is not replaced here. ToString throws, and 0 is
-            ' returned though the row exists.
-            command.Parameters.AddWithValue("@ZoneName", deliveryZone.ZoneName.ToString)
-            Dim myReader As SqlDataReader = Await command.ExecuteReaderAsync()
-            While Await myReader.ReadAsync
-                ' With Top 1 there is at most one row. With none, 0 stays.
-                deliveryZoneId = IntOrDefault(myReader("DeliveryZoneId"), 0)
-            End While
-            command.Dispose()
-            myReader.Close()
-            connection.Close()
-            connection.Dispose()
+            Using connection As New SqlConnection(ConnString(False))
+                ' Open the connection. 
+                connection.Open()
+                ' Create the command. 
+                Using command As New SqlCommand(strSql, connection)
+                    ' Unlike the insert, a null ZoneName is not replaced here. ToString throws, and 0 is
+                    ' returned though the row exists.
+                    command.Parameters.AddWithValue("@ZoneName", deliveryZone.ZoneName.ToString)
+                    Using myReader As SqlDataReader = Await command.ExecuteReaderAsync()
+                        While Await myReader.ReadAsync
+                            ' With Top 1 there is at most one row. With none, 0 stays.
+                            deliveryZoneId = IntOrDefault(myReader("DeliveryZoneId"), 0)
+                        End While
+                        command.Dispose()
+                        myReader.Close()
+                        connection.Close()
+                        connection.Dispose()
+                    End Using
+                End Using
+            End Using
             Return deliveryZoneId
         Catch ex As Exception
             WriteErrorLog(ex)
