@@ -188,22 +188,28 @@ Partial Public Class _customerInfo
 
             sSQL = "Select FirstName, LastName From Customers Where CustomerId = @CustomerId"
             cnSQL = New SqlConnection(ConnString(False))
-            cnSQL.Open()
+            Using cnSQL
+                cnSQL.Open()
 
-            cmdSQL = New SqlCommand(sSQL, cnSQL)
-            cmdSQL.Parameters.AddWithValue("@CustomerId", customerId)
-            rdr = Await cmdSQL.ExecuteReaderAsync()
-            ' If several rows match, the last row read wins. If none match, both names stay empty
-            ' and the result is a single space.
-            Do While Await rdr.ReadAsync()
-                strLastName = DbHelpers.StringOrDefault(rdr.Item("LastName"), String.Empty)
-                strFirstName = DbHelpers.StringOrDefault(rdr.Item("FirstName"), String.Empty)
-            Loop
+                cmdSQL = New SqlCommand(sSQL, cnSQL)
+                Using cmdSQL
+                    cmdSQL.Parameters.AddWithValue("@CustomerId", customerId)
+                    rdr = Await cmdSQL.ExecuteReaderAsync()
+                    Using rdr
+                        ' If several rows match, the last row read wins. If none match, both names stay empty
+                        ' and the result is a single space.
+                        Do While Await rdr.ReadAsync()
+                            strLastName = DbHelpers.StringOrDefault(rdr.Item("LastName"), String.Empty)
+                            strFirstName = DbHelpers.StringOrDefault(rdr.Item("FirstName"), String.Empty)
+                        Loop
 
-            cmdSQL.Dispose()
-            rdr.Close()
-            cnSQL.Close()
-            cnSQL.Dispose()
+                        cmdSQL.Dispose()
+                        rdr.Close()
+                        cnSQL.Close()
+                        cnSQL.Dispose()
+                    End Using
+                End Using
+            End Using
 
             'now format and output
             If lastNameFirst Then
@@ -235,38 +241,44 @@ Partial Public Class _customerInfo
             ' method then returns Nothing.
             sSQL = "Select Top (@RecordsToReturn) * From CallerIdEntries Order By LogId Desc"
             cnSQL = New SqlConnection(ConnString(False))
-            cnSQL.Open()
+            Using cnSQL
+                cnSQL.Open()
 
-            cmdSQL = New SqlCommand(sSQL, cnSQL)
-            cmdSQL.Parameters.AddWithValue("@RecordsToReturn", recordsToReturn)
-            rdr = Await cmdSQL.ExecuteReaderAsync()
-            ' A missing name, string or phone becomes "-", and a missing line number becomes 1.
-            Do While Await rdr.ReadAsync()
-                iCounter += 1
+                cmdSQL = New SqlCommand(sSQL, cnSQL)
+                Using cmdSQL
+                    cmdSQL.Parameters.AddWithValue("@RecordsToReturn", recordsToReturn)
+                    rdr = Await cmdSQL.ExecuteReaderAsync()
+                    Using rdr
+                        ' A missing name, string or phone becomes "-", and a missing line number becomes 1.
+                        Do While Await rdr.ReadAsync()
+                            iCounter += 1
 
-                'push to class, then list
-                callerObj = New CallerIDLogInfo With
-                    {.CallerIDLogID = DbHelpers.IntOrDefault(rdr.Item("LogId"), 0),
-                        .CallerIdName = DbHelpers.StringOrDefault(rdr.Item("CallerIdName"), "-"),
-                        .CallerIDLine = DbHelpers.IntOrDefault(rdr.Item("CallerIDLine"), 1),
-                        .CallerIdPhone = If(DbHelpers.StringOrDefault(rdr.Item("CallerIdPhone"), "").Length > 0, FormatPhoneCallerId(DbHelpers.StringOrDefault(rdr.Item("CallerIdPhone"), ""), phoneFormatSettings), "-")}
-                ' A missing timestamp shows as the current time, written as the culture's short
-                ' date plus a 12-hour time.
-                dTime = DbHelpers.DateOrDefault(rdr.Item("TimeDateStamp"), Now)
-                With callerObj
-                    .CallerIDString = DbHelpers.StringOrDefault(rdr.Item("CallerIDString"), "-")
-                    .CallerIDDateTime = dTime.ToString("d") & " " & dTime.ToString("h:mm tt")
-                End With
-                listCallerId.Add(callerObj)
+                            'push to class, then list
+                            callerObj = New CallerIDLogInfo With
+                                {.CallerIDLogID = DbHelpers.IntOrDefault(rdr.Item("LogId"), 0),
+                                    .CallerIdName = DbHelpers.StringOrDefault(rdr.Item("CallerIdName"), "-"),
+                                    .CallerIDLine = DbHelpers.IntOrDefault(rdr.Item("CallerIDLine"), 1),
+                                    .CallerIdPhone = If(DbHelpers.StringOrDefault(rdr.Item("CallerIdPhone"), "").Length > 0, FormatPhoneCallerId(DbHelpers.StringOrDefault(rdr.Item("CallerIdPhone"), ""), phoneFormatSettings), "-")}
+                            ' A missing timestamp shows as the current time, written as the culture's short
+                            ' date plus a 12-hour time.
+                            dTime = DbHelpers.DateOrDefault(rdr.Item("TimeDateStamp"), Now)
+                            With callerObj
+                                .CallerIDString = DbHelpers.StringOrDefault(rdr.Item("CallerIDString"), "-")
+                                .CallerIDDateTime = dTime.ToString("d") & " " & dTime.ToString("h:mm tt")
+                            End With
+                            listCallerId.Add(callerObj)
 
-                ' Stops at recordsToReturn rows even if more are read.
-                If iCounter >= recordsToReturn Then Exit Do
-            Loop
+                            ' Stops at recordsToReturn rows even if more are read.
+                            If iCounter >= recordsToReturn Then Exit Do
+                        Loop
 
-            cmdSQL.Dispose()
-            rdr.Close()
-            cnSQL.Close()
-            cnSQL.Dispose()
+                        cmdSQL.Dispose()
+                        rdr.Close()
+                        cnSQL.Close()
+                        cnSQL.Dispose()
+                    End Using
+                End Using
+            End Using
 
             Return listCallerId
         Catch ex As Exception
