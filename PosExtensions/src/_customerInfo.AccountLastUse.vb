@@ -18,20 +18,22 @@ Partial Public Class _customerInfo
             ' Latest means highest TransactionId, not latest TimeDateStamp, so a back-dated row
             ' can still be reported as the last use.
             sqlString = "Select Top 1 TimeDateStamp From CustomerAccountTransactions Where (Void=0) And CustomerAccountId = @customerAccountId Order By TransactionId Desc"
-            Dim connect As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
-            connect.Open()
-            Dim cmd As New SqlClient.SqlCommand(sqlString, connect)
-            cmd.Parameters.AddWithValue("@customerAccountId", customerAccountId)
-            Dim dataReader As SqlClient.SqlDataReader
-            dataReader = Await cmd.ExecuteReaderAsync
-            While Await dataReader.ReadAsync
-                Dim timeDateStamp As Date = Common.DbHelpers.DateOrDefault(dataReader("TimeDateStamp"), Now)
-                lastUse = FormatDateTime(timeDateStamp, DateFormat.ShortDate) & " " & CDate(dataReader("TimeDateStamp")).ToShortTimeString
-            End While
-            cmd.Dispose()
-            dataReader.Close()
-            connect.Close()
-            connect.Dispose()
+            Using connect As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
+                connect.Open()
+                Using cmd As New SqlClient.SqlCommand(sqlString, connect)
+                    cmd.Parameters.AddWithValue("@customerAccountId", customerAccountId)
+                    Using dataReader As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync
+                        While Await dataReader.ReadAsync
+                            Dim timeDateStamp As Date = Common.DbHelpers.DateOrDefault(dataReader("TimeDateStamp"), Now)
+                            lastUse = FormatDateTime(timeDateStamp, DateFormat.ShortDate) & " " & CDate(dataReader("TimeDateStamp")).ToShortTimeString
+                        End While
+                        cmd.Dispose()
+                        dataReader.Close()
+                        connect.Close()
+                        connect.Dispose()
+                    End Using
+                End Using
+            End Using
             '
             Return lastUse
         Catch ex As Exception
