@@ -25,44 +25,48 @@ Public Class _employeeMessages
             If UserId > 0 Then strSql &= "Where RecipientId = " & UserId.ToString
             strSql += "Order By MessageId Desc"
             Dim CurrentReader As SqlClient.SqlDataReader
-            Dim connection As New SqlConnection(ConnectionString.ConnString(False))
-            connection.Open()
-            Dim cmd As New SqlCommand(strSql, connection)
-            CurrentReader = Await cmd.ExecuteReaderAsync
-            Dim msg As EmployeeMessage
-            Do While Await CurrentReader.ReadAsync
-                msg = New EmployeeMessage
-                With msg
-                    .MessageID = IntOrDefault(CurrentReader("MessageId"))
-                    .TimeDateStamp = DateOrDefault(CurrentReader("TimeDateStamp"), Now)
-                    .TimeDateStampText = .TimeDateStamp.ToShortDateString & " " & .TimeDateStamp.ToShortTimeString
-                    ' Weekday and WeekdayName both default to Sunday as day 1, so the name matches
-                    ' the date, e.g. "Tuesday 3:05 PM".
-                    .TimeDateStampTextNoBreak = WeekdayName(Weekday(.TimeDateStamp)) & " " & Format(.TimeDateStamp, "h:mm tt")
-                    .SenderID = IntOrDefault(CurrentReader("SenderId"))
-                    .RecipientID = IntOrDefault(CurrentReader("RecipientId"))
-                    .MessageSubject = StringOrDefault(CurrentReader("MessageSubject"), "NO SUBJECT")
-                    .MessageText = StringOrDefault(CurrentReader("MessageText"), "NO TEXT ENTERED")
-                    .MessageRead = BoolOrDefault(CurrentReader("MessageRead"))
-                    ' This is one extra awaited lookup per row, up to 20 per call.
-                    .SenderName = Await UserFirstLastInitial(.SenderID)
+            Using connection As New SqlConnection(ConnectionString.ConnString(False))
+                connection.Open()
+                Using cmd As New SqlCommand(strSql, connection)
+                    CurrentReader = Await cmd.ExecuteReaderAsync
+                    Using CurrentReader
+                        Dim msg As EmployeeMessage
+                        Do While Await CurrentReader.ReadAsync
+                            msg = New EmployeeMessage
+                            With msg
+                                .MessageID = IntOrDefault(CurrentReader("MessageId"))
+                                .TimeDateStamp = DateOrDefault(CurrentReader("TimeDateStamp"), Now)
+                                .TimeDateStampText = .TimeDateStamp.ToShortDateString & " " & .TimeDateStamp.ToShortTimeString
+                                ' Weekday and WeekdayName both use Sunday as day 1, so the name matches
+                                ' the date, e.g. "Tuesday 3:05 PM".
+                                .TimeDateStampTextNoBreak = WeekdayName(Weekday(.TimeDateStamp), False, FirstDayOfWeek.Sunday) & " " & Format(.TimeDateStamp, "h:mm tt")
+                                .SenderID = IntOrDefault(CurrentReader("SenderId"))
+                                .RecipientID = IntOrDefault(CurrentReader("RecipientId"))
+                                .MessageSubject = StringOrDefault(CurrentReader("MessageSubject"), "NO SUBJECT")
+                                .MessageText = StringOrDefault(CurrentReader("MessageText"), "NO TEXT ENTERED")
+                                .MessageRead = BoolOrDefault(CurrentReader("MessageRead"))
+                                ' This is one extra awaited lookup per row, up to 20 per call.
+                                .SenderName = Await UserFirstLastInitial(.SenderID)
 
-                    'assign the path icon data according to message read status
-                    If .MessageRead = False Then
-                        ' Unread messages get the closed envelope and read ones the open envelope.
-                        .IconPathData = XamlPathMessageClosedIcon
-                    Else
-                        .IconPathData = XamlPathMessageOpenIcon
-                    End If
-                End With
-                'if an unread flag was passed only add to list if msg unread
-                If Not UnreadOnly Or msg.MessageRead = False Then list.Add(msg)
-            Loop
-            cmd.Dispose()
-            CurrentReader.Close()
-            connection.Close()
-            connection.Dispose()
-            Return list
+                                'assign the path icon data according to message read status
+                                If .MessageRead = False Then
+                                    ' Unread messages get the closed envelope and read ones the open envelope.
+                                    .IconPathData = XamlPathMessageClosedIcon
+                                Else
+                                    .IconPathData = XamlPathMessageOpenIcon
+                                End If
+                            End With
+                            'if an unread flag was passed only add to list if msg unread
+                            If Not UnreadOnly Or msg.MessageRead = False Then list.Add(msg)
+                        Loop
+                        cmd.Dispose()
+                        CurrentReader.Close()
+                        connection.Close()
+                        connection.Dispose()
+                        Return list
+                    End Using
+                End Using
+            End Using
 
         Catch ex As Exception
             WriteErrorLog(ex)
