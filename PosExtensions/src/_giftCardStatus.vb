@@ -143,7 +143,7 @@ Public Class _giftCardStatus
             dStartAmount = 0
 
             sSql = "Select GiftCardTransactions.TransactionId, GiftCardTransactions.AddValueAmount From GiftCardTransactions Where (AddValueAmount>0) " & _
-                   "And (Void = 0) And (GiftCardStripe = @GiftCardStripe) Order By GiftCardTransactions.TransactionId Asc"
+                   "And (Void = 0) And (GiftCardStripe = @GiftCardStripe) Order By GiftCardTransactions.TransactionId Desc"
 
             Using mySqlConnection As New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
                 mySqlConnection.Open()

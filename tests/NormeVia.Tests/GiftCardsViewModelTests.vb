@@ -41,8 +41,8 @@ Public Class GiftCardsViewModelTests
         Press(cards, "giftcardaddvalue", "giftcardnumber", "7", "7", "0", "1", "100", "giftcardamount", "1", "0", "0", "0", "100", "continue")
         Await Until(Function() cards.SettleButtonVisible AndAlso cards.ActiveGiftCardInfo.SettleOrderId <> soldOn)
         Assert.Equal(35, cards.ActiveGiftCardInfo.RemainingAmount.Value, 2)
-        ' PosExtensions' start amount is the card's latest add-value.
-        Assert.Equal(10, cards.ActiveGiftCardInfo.StartAmount.Value, 2)
+        ' PosExtensions' start amount is the card's first load.
+        Assert.Equal(25, cards.ActiveGiftCardInfo.StartAmount.Value, 2)
         Assert.Equal(10, (Await Service.Client.LoadOrderToSettle(cards.ActiveGiftCardInfo.SettleOrderId.Value, False)).OrderTotal.Value, 2)
 
         ' Settle opens the order that sells the value on the settle screen.
