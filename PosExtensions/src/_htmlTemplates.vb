@@ -32,12 +32,13 @@ Public Class _HtmlTemplates
     ''' </summary>
     Public Shared Async Function HtmlTemplatesList() As Task(Of IEnumerable(Of HTMLTemplateInfo))
 
+        Dim reader As SqlDataReader = Nothing
+        Dim command As SqlCommand = Nothing
+        Dim connection As SqlConnection = Nothing
+
         Try
             Dim sqlString As String = String.Empty
             Dim templates As New List(Of HTMLTemplateInfo)
-            Dim reader As SqlDataReader
-            Dim command As SqlCommand
-            Dim connection As SqlConnection = Nothing
 
             sqlString = "Select * From HtmlTemplates Order By TemplateName"
 
@@ -72,6 +73,10 @@ Public Class _HtmlTemplates
             ex.WriteErrorLog()
 
             Return Nothing
+        Finally
+            If reader IsNot Nothing Then reader.Close()
+            If command IsNot Nothing Then command.Dispose()
+            If connection IsNot Nothing Then connection.Dispose()
         End Try
     End Function
 
@@ -81,13 +86,13 @@ Public Class _HtmlTemplates
     ''' </summary>
     Public Shared Async Function SaveTemplate(template As String, Optional templateID As Integer = Nothing, Optional templateName As String = "") As Task(Of Boolean)
 
+        Dim connection As New SqlConnection
+
         Try
             Dim sqlString As String = String.Empty
 
             Dim command As SqlCommand
             Dim command2 As SqlCommand
-
-            Dim connection As New SqlConnection
 
             If templateID = 0 Then
                 connection = New SqlConnection(ConnString(False))
@@ -124,6 +129,8 @@ Public Class _HtmlTemplates
             ex.WriteErrorLog()
 
             Return False
+        Finally
+            connection.Dispose()
         End Try
     End Function
 End Class
