@@ -301,19 +301,20 @@ Public Class _locationSettings
             Sql &= "LocationSettingsStrings.LocationSettingsTypeId Where (((LocationSettingsTypes.ParentCategoryId) = " & categoryId & ")) "
             ' Sorting by type id and then key keeps entries grouped by their setting type.
             Sql &= "ORDER BY LocationSettingsStrings.LocationSettingsTypeId, LocationSettingsStrings.SettingKey "
-            Dim cn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
-            cn.Open()
-            Dim cmd = New SqlClient.SqlCommand(Sql, cn)
-            Dim rs = Await cmd.ExecuteReaderAsync()
-            While Await rs.ReadAsync
-                ' Only SettingValue has a null fallback here, and it becomes String.Empty.
-                Dim xItem As New StringSettingEditorInfo With {.SettingTypeDesc = rs.Item("SettingTypeDesc"), .SettingKey = rs.Item("SettingKey"), .SettingValue = If(Not DbHelpers.IsDBNullStd(rs.Item("SettingValue")), rs.Item("SettingValue"), String.Empty), .SettingId = rs.Item("SettingId"), .Description = rs.Item("Description")}
-                thisStringSettingsList.Add(xItem)
-            End While
-            cmd.Dispose()
-            rs.Close()
-            cn.Close()
-            cn.Dispose()
+            Using cn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
+                cn.Open()
+                Dim cmd = New SqlClient.SqlCommand(Sql, cn)
+                Dim rs = Await cmd.ExecuteReaderAsync()
+                While Await rs.ReadAsync
+                    ' Only SettingValue has a null fallback here, and it becomes String.Empty.
+                    Dim xItem As New StringSettingEditorInfo With {.SettingTypeDesc = rs.Item("SettingTypeDesc"), .SettingKey = rs.Item("SettingKey"), .SettingValue = If(Not DbHelpers.IsDBNullStd(rs.Item("SettingValue")), rs.Item("SettingValue"), String.Empty), .SettingId = rs.Item("SettingId"), .Description = rs.Item("Description")}
+                    thisStringSettingsList.Add(xItem)
+                End While
+                cmd.Dispose()
+                rs.Close()
+                cn.Close()
+                cn.Dispose()
+            End Using
             Return thisStringSettingsList
         Catch ex As Exception
             LocationSettingsUpdate.DoLocationSettingsCheck()
@@ -332,18 +333,19 @@ Public Class _locationSettings
             Sql &= "FROM LocationSettingsTypes INNER JOIN LocationSettingsBoolean On LocationSettingsTypes.LocationSettingsTypeId = "
             Sql &= "LocationSettingsBoolean.LocationSettingsTypeId Where (((LocationSettingsTypes.ParentCategoryId) = " & categoryId & ")) "
             Sql &= "ORDER BY LocationSettingsBoolean.LocationSettingsTypeId, LocationSettingsBoolean.SettingKey "
-            Dim cn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
-            cn.Open()
-            Dim cmd = New SqlClient.SqlCommand(Sql, cn)
-            Dim rs = Await cmd.ExecuteReaderAsync()
-            While Await rs.ReadAsync
-                Dim xItem As New BooleanSettingEditorInfo With {.SettingTypeDesc = rs.Item("SettingTypeDesc"), .SettingKey = rs.Item("SettingKey"), .SettingValue = rs.Item("SettingValue"), .SettingId = rs.Item("SettingId"), .Description = rs.Item("Description")}
-                thisBooleanSettingsList.Add(xItem)
-            End While
-            cmd.Dispose()
-            rs.Close()
-            cn.Close()
-            cn.Dispose()
+            Using cn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
+                cn.Open()
+                Dim cmd = New SqlClient.SqlCommand(Sql, cn)
+                Dim rs = Await cmd.ExecuteReaderAsync()
+                While Await rs.ReadAsync
+                    Dim xItem As New BooleanSettingEditorInfo With {.SettingTypeDesc = rs.Item("SettingTypeDesc"), .SettingKey = rs.Item("SettingKey"), .SettingValue = rs.Item("SettingValue"), .SettingId = rs.Item("SettingId"), .Description = rs.Item("Description")}
+                    thisBooleanSettingsList.Add(xItem)
+                End While
+                cmd.Dispose()
+                rs.Close()
+                cn.Close()
+                cn.Dispose()
+            End Using
             Return thisBooleanSettingsList
         Catch ex As Exception
             LocationSettingsUpdate.DoLocationSettingsCheck()
@@ -362,18 +364,19 @@ Public Class _locationSettings
             Sql &= "FROM LocationSettingsTypes INNER JOIN LocationSettingsNumeric ON LocationSettingsTypes.LocationSettingsTypeId = "
             Sql &= "LocationSettingsNumeric.LocationSettingsTypeId Where (((LocationSettingsTypes.ParentCategoryId) = " & categoryId & ")) "
             Sql &= "ORDER BY LocationSettingsNumeric.LocationSettingsTypeId, LocationSettingsNumeric.SettingKey "
-            Dim cn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
-            cn.Open()
-            Dim cmd = New SqlClient.SqlCommand(Sql, cn)
-            Dim rs = Await cmd.ExecuteReaderAsync()
-            While Await rs.ReadAsync
-                Dim xItem As New NumericSettingEditorInfo With {.SettingTypeDesc = rs.Item("SettingTypeDesc"), .SettingKey = rs.Item("SettingKey"), .SettingValue = rs.Item("SettingValue"), .SettingId = rs.Item("SettingId"), .Description = rs.Item("Description")}
-                thisNumericSettingsList.Add(xItem)
-            End While
-            cmd.Dispose()
-            rs.Close()
-            cn.Close()
-            cn.Dispose()
+            Using cn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
+                cn.Open()
+                Dim cmd = New SqlClient.SqlCommand(Sql, cn)
+                Dim rs = Await cmd.ExecuteReaderAsync()
+                While Await rs.ReadAsync
+                    Dim xItem As New NumericSettingEditorInfo With {.SettingTypeDesc = rs.Item("SettingTypeDesc"), .SettingKey = rs.Item("SettingKey"), .SettingValue = rs.Item("SettingValue"), .SettingId = rs.Item("SettingId"), .Description = rs.Item("Description")}
+                    thisNumericSettingsList.Add(xItem)
+                End While
+                cmd.Dispose()
+                rs.Close()
+                cn.Close()
+                cn.Dispose()
+            End Using
             Return thisNumericSettingsList
         Catch ex As Exception
             LocationSettingsUpdate.DoLocationSettingsCheck()
@@ -393,18 +396,19 @@ Public Class _locationSettings
             Sql &= "FROM LocationSettingsTypes INNER JOIN LocationSettingsTime On LocationSettingsTypes.LocationSettingsTypeId = "
             Sql &= "LocationSettingsTime.LocationSettingsTypeId Where (((LocationSettingsTypes.ParentCategoryId) = " & categoryId & ")) "
             Sql &= "ORDER BY LocationSettingsTime.LocationSettingsTypeId, LocationSettingsTime.SettingKey "
-            Dim cn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
-            cn.Open()
-            Dim cmd = New SqlClient.SqlCommand(Sql, cn)
-            Dim rs = Await cmd.ExecuteReaderAsync()
-            While Await rs.ReadAsync
-                Dim xItem As New TimeSettingEditorInfo With {.SettingTypeDesc = rs.Item("SettingTypeDesc"), .SettingKey = rs.Item("SettingKey"), .SettingValue = rs.Item("SettingValue"), .SettingId = rs.Item("SettingId"), .Description = rs.Item("Description")}
-                thisTimeSettingsList.Add(xItem)
-            End While
-            cmd.Dispose()
-            rs.Close()
-            cn.Close()
-            cn.Dispose()
+            Using cn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
+                cn.Open()
+                Dim cmd = New SqlClient.SqlCommand(Sql, cn)
+                Dim rs = Await cmd.ExecuteReaderAsync()
+                While Await rs.ReadAsync
+                    Dim xItem As New TimeSettingEditorInfo With {.SettingTypeDesc = rs.Item("SettingTypeDesc"), .SettingKey = rs.Item("SettingKey"), .SettingValue = rs.Item("SettingValue"), .SettingId = rs.Item("SettingId"), .Description = rs.Item("Description")}
+                    thisTimeSettingsList.Add(xItem)
+                End While
+                cmd.Dispose()
+                rs.Close()
+                cn.Close()
+                cn.Dispose()
+            End Using
             Return thisTimeSettingsList
         Catch ex As Exception
             LocationSettingsUpdate.DoLocationSettingsCheck()
