@@ -18,6 +18,8 @@ Public Class _loyalty
     ''' </summary>
     Public Shared Async Function LoyaltyCardStatus(loyaltyCardMethod As eLoyaltyCardMethod, loyaltyCardAmountBonus As Double,
                                                    loyaltyCardId As Int32, vatTax As Boolean) As Task(Of LoyaltyCard)
+        Dim sqlCon As SqlConnection = Nothing
+        Dim reader As SqlDataReader = Nothing
         Try
             Dim loyaltyCard As New LoyaltyCard
             Dim cmdText As String = String.Empty
@@ -45,10 +47,10 @@ Public Class _loyalty
             ' "Subtotal+Tax1+Tax2+Tax3-Discount" becomes "Subtotal+-Discount", which SQL still
             ' reads as a subtraction.
             cmdText = If(vatTax, cmdText.Replace("Tax1+Tax2+Tax3", String.Empty), cmdText)
-            Dim sqlCon As SqlConnection = New SqlConnection(ConnectionString.ConnString(False))
+            sqlCon = New SqlConnection(ConnectionString.ConnString(False))
             sqlCon.Open()
             Dim sqlCom As SqlCommand = New SqlCommand(cmdText, sqlCon)
-            Dim reader As SqlDataReader = Await sqlCom.ExecuteReaderAsync()
+            reader = Await sqlCom.ExecuteReaderAsync()
             ' An aggregate without GROUP BY always returns exactly one row. When no ticket
             ' matches, both sums are NULL and fall back to 0.
             While Await reader.ReadAsync
@@ -138,6 +140,9 @@ Public Class _loyalty
             ErrorLog.WriteErrorLog(ex)
             ' Any failure is logged and returns Nothing, so callers must check for it.
             Return Nothing
+        Finally
+            If reader IsNot Nothing Then reader.Close()
+            If sqlCon IsNot Nothing Then sqlCon.Dispose()
         End Try
     End Function
 
@@ -145,6 +150,8 @@ Public Class _loyalty
     ''' prints the loyalty card summary
     ''' </summary>
     Public Shared Async Function PrintLoyaltyCardSummary(loyaltyCardId As Int32, loyaltyCardStripe As String) As Task(Of String)
+        Dim sqlCon As SqlConnection = Nothing
+        Dim reader As SqlDataReader = Nothing
         Try
             Dim printMessageInfo As String = ""
             Dim i As Int32
@@ -172,10 +179,10 @@ Public Class _loyalty
             sql =
                 "Select Sum(LoyaltyCardBonus) As TotalAmount From Tickets Where (Void = 0) And (Settled <> 0) And LoyaltyCardId = " &
                         loyaltyCardId
-            Dim sqlCon As SqlConnection = New SqlConnection(ConnectionString.ConnString(False))
+            sqlCon = New SqlConnection(ConnectionString.ConnString(False))
             sqlCon.Open()
             Dim sqlCom As SqlCommand = New SqlCommand(sql, sqlCon)
-            Dim reader As SqlDataReader = Await sqlCom.ExecuteReaderAsync()
+            reader = Await sqlCom.ExecuteReaderAsync()
             While Await reader.ReadAsync
                 cost = DbHelpers.DoubleOrDefault(reader.Item("TotalAmount"))
             End While
@@ -207,12 +214,21 @@ Public Class _loyalty
                     Now.ToShortDateString.ToString + " " + Format(Now, "h:mm tt"),
                     40) &
                         vbLf
+            printMessageInfo +=
+                MiniReportFormat.CenterLineRpt((Await _translations.TranStr(eScreenID.mainWindow, "ACCRUED")) + " " + FormatCurrency(cost), 40) & vbLf
+            printMessageInfo +=
+                MiniReportFormat.CenterLineRpt((Await _translations.TranStr(eScreenID.mainWindow, "REDEEMED")) + " " + FormatCurrency(paid), 40) & vbLf
+            printMessageInfo +=
+                MiniReportFormat.CenterLineRpt((Await _translations.TranStr(eScreenID.mainWindow, "REMAINING")) + " " + FormatCurrency(cost - paid), 40) & vbLf
             Return printMessageInfo
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
             ' On error a fixed text is returned instead of Nothing, so the caller always has
             ' something to print.
             Return "loyalty summary error"
+        Finally
+            If reader IsNot Nothing Then reader.Close()
+            If sqlCon IsNot Nothing Then sqlCon.Dispose()
         End Try
     End Function
 
@@ -223,6 +239,8 @@ Public Class _loyalty
         ' Unlike LoyaltyCardStatus, the redeemed total here sums every non-void redemption with no
         ' row limit. The two methods can therefore report different redeemed amounts for the same
         ' card.
+        Dim sqlCon As SqlConnection = Nothing
+        Dim reader As SqlDataReader = Nothing
         Try
             Dim receiptInfo As New LoyaltyCardReceiptInfo
             receiptInfo.LoyaltyCardId = loyaltyCardId
@@ -230,10 +248,10 @@ Public Class _loyalty
             'accrued and total
             cmdText =
                 $"Select Sum(LoyaltyCardBonus) As TotalAmount From Tickets Where (Void = 0) And (Settled <> 0) And LoyaltyCardId = {loyaltyCardId}"
-            Dim sqlCon As SqlConnection = New SqlConnection(ConnectionString.ConnString(False))
+            sqlCon = New SqlConnection(ConnectionString.ConnString(False))
             sqlCon.Open()
             Dim sqlCom As SqlCommand = New SqlCommand(cmdText, sqlCon)
-            Dim reader As SqlDataReader = Await sqlCom.ExecuteReaderAsync()
+            reader = Await sqlCom.ExecuteReaderAsync()
             While Await reader.ReadAsync
                 ' The sum is NULL when no settled ticket matches, and the helper's default is used
                 ' in that case.
@@ -280,6 +298,9 @@ Public Class _loyalty
             ErrorLog.WriteErrorLog(ex)
             ' Any failure is logged and returns Nothing.
             Return Nothing
+        Finally
+            If reader IsNot Nothing Then reader.Close()
+            If sqlCon IsNot Nothing Then sqlCon.Dispose()
         End Try
     End Function
 
