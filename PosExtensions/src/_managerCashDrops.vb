@@ -10,35 +10,38 @@ Public Class _managerCashDrops
 
             ' Archived drops are left out. With no ORDER BY, the row order is up to the server.
             cmdText = "Select TimeDateStamp, Amount, UserId, CashDrawerId, TerminalId, CashDropId, DrawerReset From CashDrops Where Archived = 0"
-            Dim cn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
-            cn.Open()
-            Dim cmd As New SqlClient.SqlCommand(cmdText, cn)
-            Dim rdr As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync
-            Do While Await rdr.ReadAsync
-                Dim cd As New CashDropInfo
-                With cd
-                    .Amount = rdr("Amount")
-                    .CashDrawerID = rdr("CashDrawerId")
-                    .CashDropID = rdr("CashDropId")
-                    .PosStationID = rdr("TerminalId")
-                    .TimeDateStamp = CDate(rdr("TimeDateStamp"))
-                    .UserId = rdr("UserId")
-                    .PosStationIdText = "POS STATION " & .PosStationID.ToString
-                    .CashDrawerIDText = "CASH DRAWER " & .CashDrawerID.ToString
-                    ' One awaited name lookup runs per row while the reader stays open.
-                    .UserNameText = Await MiscUtilities.UserFullName(.UserId)
-                    .DrawerReset = CBool(rdr("DrawerReset"))
-                    ' Drops whose drawer was reset cannot be deleted.
-                    .AllowDelete = Not .DrawerReset
-                    ' The time uses a 12-hour clock with AM/PM, e.g. 02:05 PM.
-                    .TimeDateStampText = CDate(rdr("TimeDateStamp")).ToShortDateString & " " & Format(rdr("TimeDateStamp"), "hh:mm tt")
-                End With
-                rtnList.Add(cd)
-            Loop
-            cmd.Dispose()
-            rdr.Close()
-            cn.Close()
-            cn.Dispose()
+            Using cn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
+                cn.Open()
+                Using cmd As New SqlClient.SqlCommand(cmdText, cn)
+                    Using rdr As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync
+                        Do While Await rdr.ReadAsync
+                            Dim cd As New CashDropInfo
+                            With cd
+                                .Amount = rdr("Amount")
+                                .CashDrawerID = rdr("CashDrawerId")
+                                .CashDropID = rdr("CashDropId")
+                                .PosStationID = rdr("TerminalId")
+                                .TimeDateStamp = CDate(rdr("TimeDateStamp"))
+                                .UserId = rdr("UserId")
+                                .PosStationIdText = "POS STATION " & .PosStationID.ToString
+                                .CashDrawerIDText = "CASH DRAWER " & .CashDrawerID.ToString
+                                ' One awaited name lookup runs per row while the reader stays open.
+                                .UserNameText = Await MiscUtilities.UserFullName(.UserId)
+                                .DrawerReset = CBool(rdr("DrawerReset"))
+                                ' Drops whose drawer was reset cannot be deleted.
+                                .AllowDelete = Not .DrawerReset
+                                ' The time uses a 12-hour clock with AM/PM, e.g. 02:05 PM.
+                                .TimeDateStampText = CDate(rdr("TimeDateStamp")).ToShortDateString & " " & Format(rdr("TimeDateStamp"), "hh:mm tt")
+                            End With
+                            rtnList.Add(cd)
+                        Loop
+                        cmd.Dispose()
+                        rdr.Close()
+                        cn.Close()
+                        cn.Dispose()
+                    End Using
+                End Using
+            End Using
 
             Return rtnList
         Catch ex As Exception
