@@ -43,35 +43,38 @@ Public Class _managerReports
                 sqlStr = sqlStr.Replace("(Disable = 0) And", "")
             End If
 
-            Dim connL As New SqlConnection(ConnectionString.ConnString(False))
-            connL.Open()
-            Dim comL As New SqlCommand(sqlStr, connL)
-            Dim dr As SqlDataReader = Await comL.ExecuteReaderAsync()
+            Using connL As New SqlConnection(ConnectionString.ConnString(False))
+                connL.Open()
+                Using comL As New SqlCommand(sqlStr, connL)
+                    Using dr As SqlDataReader = Await comL.ExecuteReaderAsync()
 
-            Do While Await dr.ReadAsync()
+                        Do While Await dr.ReadAsync()
 
-                Dim tmpReport As New EndOfDayReport()
-
-
-                ' Null or empty columns fall back to 0 or False, so a row is never skipped for
-                ' missing values.
-                tmpReport.MiniReportId = DbHelpers.IntOrDefault(dr("MiniReportId"), 0)
-                tmpReport.ReportId = DbHelpers.IntOrDefault(dr("ReportId"), 0)
-                tmpReport.ButtonPosition = DbHelpers.IntOrDefault(dr("ButtonPosition"), 0)
-                tmpReport.ReportName = DbHelpers.StringOrDefault(dr("ReportName"), "REPORT NAME ERROR")
-                ' The stored name stays unchanged. Only the displayed name is replaced.
-                tmpReport.ReportName = tmpReport.ReportName.Replace("Low Inventory (Estimate)", "Inventory Low Stock")
-                tmpReport.AutoPrintEndOfDay = DbHelpers.BoolOrDefault(dr("AutoPrintEndOfDay"), False)
-                tmpReport.Disable = DbHelpers.BoolOrDefault(dr("Disable"), False)
+                            Dim tmpReport As New EndOfDayReport()
 
 
-                endOfDayReportList.Add(tmpReport)
+                            ' Null or empty columns fall back to 0 or False, so a row is never skipped for
+                            ' missing values.
+                            tmpReport.MiniReportId = DbHelpers.IntOrDefault(dr("MiniReportId"), 0)
+                            tmpReport.ReportId = DbHelpers.IntOrDefault(dr("ReportId"), 0)
+                            tmpReport.ButtonPosition = DbHelpers.IntOrDefault(dr("ButtonPosition"), 0)
+                            tmpReport.ReportName = DbHelpers.StringOrDefault(dr("ReportName"), "REPORT NAME ERROR")
+                            ' The stored name stays unchanged. Only the displayed name is replaced.
+                            tmpReport.ReportName = tmpReport.ReportName.Replace("Low Inventory (Estimate)", "Inventory Low Stock")
+                            tmpReport.AutoPrintEndOfDay = DbHelpers.BoolOrDefault(dr("AutoPrintEndOfDay"), False)
+                            tmpReport.Disable = DbHelpers.BoolOrDefault(dr("Disable"), False)
 
-            Loop
-            comL.Dispose()
-            dr.Close()
-            connL.Close()
-            connL.Dispose()
+
+                            endOfDayReportList.Add(tmpReport)
+
+                        Loop
+                        comL.Dispose()
+                        dr.Close()
+                        connL.Close()
+                        connL.Dispose()
+                    End Using
+                End Using
+            End Using
             Return endOfDayReportList
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex, NameOf(GetEndOfDayReportsList))
