@@ -165,32 +165,34 @@ Public Class _miniReportHelpers
             sTemp = String.Empty
             strSelect = "Select * From ItemTypes Where ItemTypeId = @ItemTypeId"
             Connection = New SqlConnection(ConnectionString.ConnString(False))
-            Connection.Open()
-            clsCommand = New SqlCommand(strSelect, Connection)
-            clsCommand.Parameters.Add("@ItemTypeId", SqlDbType.Int).Value = ItemType
-            clsData = Await clsCommand.ExecuteReaderAsync
-            While Await clsData.ReadAsync
+            Using Connection
+                Connection.Open()
+                clsCommand = New SqlCommand(strSelect, Connection)
+                clsCommand.Parameters.Add("@ItemTypeId", SqlDbType.Int).Value = ItemType
+                clsData = Await clsCommand.ExecuteReaderAsync
+                While Await clsData.ReadAsync
 
-                ' OrElse stops at a null description, so the parent column is never read for it;
-                ' Convert.ToString of DBNull then gives an empty name to translate. A null
-                ' ItemTypeParentCategoryId with a non-null description makes Convert.ToInt32
-                ' throw, and the method returns empty.
-                If Common.DbHelpers.IsDBNullStd(clsData("ItemTypeDescription")) OrElse Convert.ToInt32(clsData("ItemTypeParentCategoryId")) = 0 Then
-                    sTemp = Await _translations.TranStr(eScreenID.MiniReports, Convert.ToString(clsData("ItemTypeDescription")))
-                Else
-                    ' Only one parent level is prefixed, because FormatItemTypeParentDescription
-                    ' does not look further up. Example: parent "DRINKS", child "SODA" gives
-                    ' "DRINKS SODA", each part translated. An unknown parent id yields a leading
-                    ' space, " SODA". This call opens a second connection while this reader is
-                    ' still open.
-                    sTemp = Await _miniReportHelpers.FormatItemTypeParentDescription(Convert.ToInt32(clsData("ItemTypeParentCategoryId"))) & " " & Await _translations.TranStr(eScreenID.MiniReports, Convert.ToString(clsData("ItemTypeDescription")))
-                End If
+                    ' OrElse stops at a null description, so the parent column is never read for it;
+                    ' Convert.ToString of DBNull then gives an empty name to translate. A null
+                    ' ItemTypeParentCategoryId with a non-null description makes Convert.ToInt32
+                    ' throw, and the method returns empty.
+                    If Common.DbHelpers.IsDBNullStd(clsData("ItemTypeDescription")) OrElse Convert.ToInt32(clsData("ItemTypeParentCategoryId")) = 0 Then
+                        sTemp = Await _translations.TranStr(eScreenID.MiniReports, Convert.ToString(clsData("ItemTypeDescription")))
+                    Else
+                        ' Only one parent level is prefixed, because FormatItemTypeParentDescription
+                        ' does not look further up. Example: parent "DRINKS", child "SODA" gives
+                        ' "DRINKS SODA", each part translated. An unknown parent id yields a leading
+                        ' space, " SODA". This call opens a second connection while this reader is
+                        ' still open.
+                        sTemp = Await _miniReportHelpers.FormatItemTypeParentDescription(Convert.ToInt32(clsData("ItemTypeParentCategoryId"))) & " " & Await _translations.TranStr(eScreenID.MiniReports, Convert.ToString(clsData("ItemTypeDescription")))
+                    End If
 
-            End While
-            clsData.Close()
-            clsCommand.Dispose()
-            Connection.Close()
-            Connection.Dispose()
+                End While
+                clsData.Close()
+                clsCommand.Dispose()
+                Connection.Close()
+                Connection.Dispose()
+            End Using
 
             Return sTemp
         Catch ex As Exception
