@@ -55,9 +55,9 @@ Public Class _pmsLog
 
     'write out to pms log file
     Public Shared Sub WritePMSLog(ByVal Action As PmsAction, ByVal IsResponse As Boolean, ByVal LogEntry As String)
+        Dim LogFileSW As System.IO.StreamWriter = Nothing
+        Dim LogFileFS As System.IO.FileStream = Nothing
         Try
-            Dim LogFileSW As System.IO.StreamWriter
-            Dim LogFileFS As System.IO.FileStream
 
             Dim LogFileName As String = pmsLogFileName()
             If System.IO.File.Exists(LogFileName) Then
@@ -112,6 +112,9 @@ Public Class _pmsLog
             LogFileFS.Close()
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
+        Finally
+            If LogFileSW IsNot Nothing Then LogFileSW.Close()
+            If LogFileFS IsNot Nothing Then LogFileFS.Close()
         End Try
     End Sub
 
