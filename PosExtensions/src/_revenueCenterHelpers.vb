@@ -19,19 +19,22 @@ Public Class _revenueCenterHelpers
                     ' Other item types have no centre table, so the caller stores -1 for them.
                     Return 0
             End Select
-            Dim SqlConn = New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-            SqlConn.Open()
-            Dim SqlCmd = New SqlCommand(strSQL, SqlConn)
-            Dim SqlDR As SqlDataReader = Await SqlCmd.ExecuteReaderAsync
-            ' If several rows match, the last row read wins; with no match the result stays 0.
-            Do While Await SqlDR.ReadAsync
-                intRevenueCenterId = CInt(SqlDR("RevenueCenterId"))
-            Loop
-            SqlCmd.Dispose()
-            SqlDR.Close()
-            SqlConn.Close()
-            SqlConn.Dispose()
-            Return intRevenueCenterId
+            Using SqlConn = New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+                SqlConn.Open()
+                Using SqlCmd = New SqlCommand(strSQL, SqlConn)
+                    Using SqlDR As SqlDataReader = Await SqlCmd.ExecuteReaderAsync
+                        ' If several rows match, the last row read wins; with no match the result stays 0.
+                        Do While Await SqlDR.ReadAsync
+                            intRevenueCenterId = CInt(SqlDR("RevenueCenterId"))
+                        Loop
+                        SqlCmd.Dispose()
+                        SqlDR.Close()
+                        SqlConn.Close()
+                        SqlConn.Dispose()
+                        Return intRevenueCenterId
+                    End Using
+                End Using
+            End Using
         Catch ex As Exception
             Call SettingsHelpers.ErrorLog.WriteErrorLog(ex)
             Return 0
@@ -55,34 +58,37 @@ Public Class _revenueCenterHelpers
                 strSQL = strSQL.Replace("Select", "Select Top 500")
                 strSQL = strSQL.Replace("(Tickets.Archived = 0)", "(Tickets.TimeDateStamp >= @StartDate And Tickets.TimeDateStamp <= @EndDate) ")
             End If
-            Dim SqlConn = New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-            SqlConn.Open()
-            Dim SqlCmd = New SqlCommand(strSQL, SqlConn)
-            If IncludeArchived Then
-                ' Quotes are trimmed so dates already wrapped for inline SQL still work as
-                ' parameter values; Nothing becomes an empty string.
-                SqlCmd.Parameters.AddWithValue("@StartDate", If(strStartDateUS, "").Trim("'"c))
-                SqlCmd.Parameters.AddWithValue("@EndDate", If(strEndDateUS, "").Trim("'"c))
-            End If
-            Dim SqlDR As SqlDataReader = Await SqlCmd.ExecuteReaderAsync
-            Do While Await SqlDR.ReadAsync
-                lngRevenueCenterId = Await GetRevenueCenterId(CType(CInt(SqlDR("ItemTypeId")), Enums.eItemTypeId), CInt(SqlDR("ItemId")))
+            Using SqlConn = New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+                SqlConn.Open()
+                Using SqlCmd = New SqlCommand(strSQL, SqlConn)
+                    If IncludeArchived Then
+                        ' Quotes are trimmed so dates already wrapped for inline SQL still work as
+                        ' parameter values; Nothing becomes an empty string.
+                        SqlCmd.Parameters.AddWithValue("@StartDate", If(strStartDateUS, "").Trim("'"c))
+                        SqlCmd.Parameters.AddWithValue("@EndDate", If(strEndDateUS, "").Trim("'"c))
+                    End If
+                    Using SqlDR As SqlDataReader = Await SqlCmd.ExecuteReaderAsync
+                        Do While Await SqlDR.ReadAsync
+                            lngRevenueCenterId = Await GetRevenueCenterId(CType(CInt(SqlDR("ItemTypeId")), Enums.eItemTypeId), CInt(SqlDR("ItemId")))
 
-                If lngRevenueCenterId > 0 Then
-                    strSQL = "Update TicketDetails Set RevenueCenterId = " & lngRevenueCenterId.ToString & " Where TicketDetailsID = " & SqlDR("TicketDetailsID").ToString
-                Else
-                    ' The -1 marks a line as checked with no centre found. The query selects
-                    ' only RevenueCenterId = 0, so these lines are not picked up again.
-                    ' Unhandled item types and lookup errors return 0 and end up here too.
-                    strSQL = "Update TicketDetails Set RevenueCenterId = -1 Where TicketDetailsID = " & SqlDR("TicketDetailsID").ToString
-                End If
-                Await mAdo.SqlExecuteAsync(strSQL)
+                            If lngRevenueCenterId > 0 Then
+                                strSQL = "Update TicketDetails Set RevenueCenterId = " & lngRevenueCenterId.ToString & " Where TicketDetailsID = " & SqlDR("TicketDetailsID").ToString
+                            Else
+                                ' The -1 marks a line as checked with no centre found. The query selects
+                                ' only RevenueCenterId = 0, so these lines are not picked up again.
+                                ' Unhandled item types and lookup errors return 0 and end up here too.
+                                strSQL = "Update TicketDetails Set RevenueCenterId = -1 Where TicketDetailsID = " & SqlDR("TicketDetailsID").ToString
+                            End If
+                            Await mAdo.SqlExecuteAsync(strSQL)
 
-            Loop
-            SqlCmd.Dispose()
-            SqlDR.Close()
-            SqlConn.Close()
-            SqlConn.Dispose()
+                        Loop
+                        SqlCmd.Dispose()
+                        SqlDR.Close()
+                        SqlConn.Close()
+                        SqlConn.Dispose()
+                    End Using
+                End Using
+            End Using
         Catch ex As Exception
             Call SettingsHelpers.ErrorLog.WriteErrorLog(ex)
         End Try
