@@ -52,38 +52,41 @@ Public Class _revenueCenters
             SqlStr &= "Order By TicketDetails.TicketDetailsId Desc"
 
             sqlCon = New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-            sqlCon.Open()
-            sqlCmd = New SqlCommand(SqlStr, sqlCon)
-            r = Await sqlCmd.ExecuteReaderAsync
-            If r.HasRows = True Then
+            Try
+                sqlCon.Open()
+                sqlCmd = New SqlCommand(SqlStr, sqlCon)
+                r = Await sqlCmd.ExecuteReaderAsync
+                If r.HasRows = True Then
 
-                Do While Await r.ReadAsync
+                    Do While Await r.ReadAsync
 
-                    RevenueCenterId = Await _revenueCenterHelpers.GetRevenueCenterId(CType(r("ItemTypeId"), eItemTypeId), r("ItemId"))
-                    If RevenueCenterId > 0 Then
-                        SqlStr = "Update TicketDetails Set RevenueCenterId = " & RevenueCenterId.ToString & " Where TicketDetailsID = " & r("TicketDetailsID").ToString
-                    Else
-                        ' Lines whose item has no revenue center get -1 instead of staying 0, so
-                        ' the RevenueCenterId = 0 filter skips them on later runs.
-                        SqlStr = "Update TicketDetails Set RevenueCenterId = -1 Where TicketDetailsID = " & r("TicketDetailsID").ToString
-                    End If
-                    Await mAdo.SqlExecuteAsync(SqlStr)
-                    rv += 1
-                    ' During the loop the third argument is the line's id; afterwards it carries
-                    ' the translated status text.
-                    RaiseEvent DisplayUpdate(rv, TicketDetailsId, r("TicketDetailsID"))
-                    ' Each update is already saved before this check, so cancelling keeps earlier
-                    ' lines updated and still reports Update Complete.
-                    If CancellationPending Then Exit Do
-                Loop
+                        RevenueCenterId = Await _revenueCenterHelpers.GetRevenueCenterId(CType(r("ItemTypeId"), eItemTypeId), r("ItemId"))
+                        If RevenueCenterId > 0 Then
+                            SqlStr = "Update TicketDetails Set RevenueCenterId = " & RevenueCenterId.ToString & " Where TicketDetailsID = " & r("TicketDetailsID").ToString
+                        Else
+                            ' Lines whose item has no revenue center get -1 instead of staying 0, so
+                            ' the RevenueCenterId = 0 filter skips them on later runs.
+                            SqlStr = "Update TicketDetails Set RevenueCenterId = -1 Where TicketDetailsID = " & r("TicketDetailsID").ToString
+                        End If
+                        Await mAdo.SqlExecuteAsync(SqlStr)
+                        rv += 1
+                        ' During the loop the third argument is the line's id; afterwards it carries
+                        ' the translated status text.
+                        RaiseEvent DisplayUpdate(rv, TicketDetailsId, r("TicketDetailsID"))
+                        ' Each update is already saved before this check, so cancelling keeps earlier
+                        ' lines updated and still reports Update Complete.
+                        If CancellationPending Then Exit Do
+                    Loop
 
-                RaiseEvent DisplayUpdate(rv, TicketDetailsId, Await _translations.TranStr(eScreenId.OrderEntry, "Update Complete"))
-            Else
-                RaiseEvent DisplayUpdate(rv, TicketDetailsId, Await _translations.TranStr(eScreenId.OrderEntry, "Update Not Required"))
-            End If
-            sqlCmd.Dispose()
-            r.Close()
-            sqlCon.Close() : sqlCon.Dispose()
+                    RaiseEvent DisplayUpdate(rv, TicketDetailsId, Await _translations.TranStr(eScreenId.OrderEntry, "Update Complete"))
+                Else
+                    RaiseEvent DisplayUpdate(rv, TicketDetailsId, Await _translations.TranStr(eScreenId.OrderEntry, "Update Not Required"))
+                End If
+            Finally
+                If sqlCmd IsNot Nothing Then sqlCmd.Dispose()
+                If r IsNot Nothing Then r.Close()
+                sqlCon.Close() : sqlCon.Dispose()
+            End Try
         Catch ex As Exception
             ' Any failure is logged and not rethrown; lines updated before it keep their new
             ' value.
