@@ -20,19 +20,20 @@ Public Class _taxRates
             ' TaxPart chooses the column, so TaxPart 2 reads Tax2Value. It must be 1, 2 or 3, or
             ' the query fails and 0 is returned.
             Dim selectString As String = "Select Tax" & TaxPart & "Value From Taxes Where TaxRateId = " & TaxID
-            Dim taxRateConnection As New SqlConnection(ConnectionString.ConnString(False))
-            taxRateConnection.Open()
-            Dim taxRateCommand As New SqlCommand(selectString, taxRateConnection)
-            Dim rdr As SqlDataReader = Await taxRateCommand.ExecuteReaderAsync
-            ' If no row matches, the result stays 0. If several rows match, the last one read
-            ' wins.
-            Do While Await rdr.ReadAsync
-                AmountValue = rdr("Tax" & TaxPart & "Value")
-            Loop
-            rdr.Close()
-            taxRateCommand.Dispose()
-            taxRateConnection.Close()
-            taxRateConnection.Dispose()
+            Using taxRateConnection As New SqlConnection(ConnectionString.ConnString(False))
+                taxRateConnection.Open()
+                Dim taxRateCommand As New SqlCommand(selectString, taxRateConnection)
+                Dim rdr As SqlDataReader = Await taxRateCommand.ExecuteReaderAsync
+                ' If no row matches, the result stays 0. If several rows match, the last one read
+                ' wins.
+                Do While Await rdr.ReadAsync
+                    AmountValue = rdr("Tax" & TaxPart & "Value")
+                Loop
+                rdr.Close()
+                taxRateCommand.Dispose()
+                taxRateConnection.Close()
+                taxRateConnection.Dispose()
+            End Using
 
             Return AmountValue
         Catch ex As Exception
@@ -125,17 +126,18 @@ Public Class _taxRates
             Dim selectString As String = "Select Tax" & TaxPart & "Minimum From Taxes Where TaxRateId = " & TaxRateId
 
 
-            Dim taxRateConnection As New SqlConnection(ConnectionString.ConnString(False))
-            taxRateConnection.Open()
-            Dim taxRateCommand As New SqlCommand(selectString, taxRateConnection)
-            Dim rdr As SqlDataReader = Await taxRateCommand.ExecuteReaderAsync
-            Do While Await rdr.ReadAsync
-                AmountValue = rdr("Tax" & TaxPart & "Minimum")
-            Loop
-            rdr.Close()
-            taxRateCommand.Dispose()
-            taxRateConnection.Close()
-            taxRateConnection.Dispose()
+            Using taxRateConnection As New SqlConnection(ConnectionString.ConnString(False))
+                taxRateConnection.Open()
+                Dim taxRateCommand As New SqlCommand(selectString, taxRateConnection)
+                Dim rdr As SqlDataReader = Await taxRateCommand.ExecuteReaderAsync
+                Do While Await rdr.ReadAsync
+                    AmountValue = rdr("Tax" & TaxPart & "Minimum")
+                Loop
+                rdr.Close()
+                taxRateCommand.Dispose()
+                taxRateConnection.Close()
+                taxRateConnection.Dispose()
+            End Using
 
             Return AmountValue
         Catch ex As Exception
