@@ -323,30 +323,31 @@ Public Class _translations
             Dim result As String = String.Empty
             convPgm = (Right(englishText, 1) = ":")
             result = englishText.Replace(":", String.Empty)
-            result = englishText.Replace("'", "''")
+            result = result.Replace("'", "''")
             If langID = 0 Or Len(Trim(englishText)) = 0 Then Return englishText
             fld += "Language" & CStr(langID)
             sq1 = "Select " & fld & " From ForeignLanguages Where Upper(EnglishText) = '" & result.ToUpper & "' And ScreenId=" & screenID
-            Dim conn As New SqlConnection(ConnectionString.ConnString(False))
-            conn.Open()
-            Dim cmd As SqlCommand = New SqlCommand(sq1, conn)
-            Dim rdr As SqlDataReader
-            rdr = Await cmd.ExecuteReaderAsync()
-            If rdr.HasRows Then
-                While Await rdr.ReadAsync
-                    result = Common.DbHelpers.StringOrDefault(rdr.Item(fld), englishText)
-                    If Len(result) = 0 Then
-                        result = englishText
-                    End If
-                End While
-            Else
-                Await InsertMissingTranslation(CInt(screenID), englishText)
-                result = englishText
-            End If
-            cmd.Dispose()
-            rdr.Close()
-            conn.Close()
-            conn.Dispose()
+            Using conn As New SqlConnection(ConnectionString.ConnString(False))
+                conn.Open()
+                Dim cmd As SqlCommand = New SqlCommand(sq1, conn)
+                Dim rdr As SqlDataReader
+                rdr = Await cmd.ExecuteReaderAsync()
+                If rdr.HasRows Then
+                    While Await rdr.ReadAsync
+                        result = Common.DbHelpers.StringOrDefault(rdr.Item(fld), englishText)
+                        If Len(result) = 0 Then
+                            result = englishText
+                        End If
+                    End While
+                Else
+                    Await InsertMissingTranslation(CInt(screenID), englishText.Replace(":", String.Empty))
+                    result = englishText
+                End If
+                cmd.Dispose()
+                rdr.Close()
+                conn.Close()
+                conn.Dispose()
+            End Using
             If convPgm AndAlso Not Right(result, 1) = ":" Then result = result & ":"
             Return result
         Catch ex As Exception
@@ -381,25 +382,26 @@ Public Class _translations
             Dim sql As String = String.Empty
             Dim lang As String = "Language"
             lang += languageID.ToString
-            sql = "Select Top 1 EnglishText, " & lang & " From ForeignLanguages Where ((Not " & lang & " Is Null) Or (Len(" & lang & ") > 0)) And (Upper(EnglishText) LIKE'" & englishText.Replace("'", "''").ToUpper & "')"
-            Dim conn As New SqlConnection(ConnectionString.ConnString(False))
-            conn.Open()
-            Dim cmd As New SqlCommand(sql, conn)
-            Dim rdr As SqlDataReader
-            rdr = Await cmd.ExecuteReaderAsync()
-            If rdr.HasRows Then
-                While Await rdr.ReadAsync
-                    sql = "Update ForeignLanguages Set " & lang & " = '" & rdr.Item(lang).Replace("'", "''") & "' Where ForeignLanguageID = " & foreignLanguageID
+            sql = "Select Top 1 EnglishText, " & lang & " From ForeignLanguages Where ((Not " & lang & " Is Null) And (Len(" & lang & ") > 0)) And (Upper(EnglishText) ='" & englishText.Replace("'", "''").ToUpper & "')"
+            Using conn As New SqlConnection(ConnectionString.ConnString(False))
+                conn.Open()
+                Dim cmd As New SqlCommand(sql, conn)
+                Dim rdr As SqlDataReader
+                rdr = Await cmd.ExecuteReaderAsync()
+                If rdr.HasRows Then
+                    While Await rdr.ReadAsync
+                        sql = "Update ForeignLanguages Set " & lang & " = '" & rdr.Item(lang).Replace("'", "''") & "' Where ForeignLanguageID = " & foreignLanguageID
+                        Await mAdo.SqlExecuteAsync(sql)
+                    End While
+                Else
+                    sql = "Update ForeignLanguages Set " & lang & " = '" & englishText.Replace("'", "''") & "' Where ForeignLanguageID = " & foreignLanguageID
                     Await mAdo.SqlExecuteAsync(sql)
-                End While
-            Else
-                sql = "Update ForeignLanguages Set " & lang & " = '" & englishText.Replace("'", "''") & "' Where ForeignLanguageID = " & foreignLanguageID
-                Await mAdo.SqlExecuteAsync(sql)
-            End If
-            cmd.Dispose()
-            rdr.Close()
-            conn.Close()
-            conn.Dispose()
+                End If
+                cmd.Dispose()
+                rdr.Close()
+                conn.Close()
+                conn.Dispose()
+            End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex, "CheckForExistingTranslation")
         End Try
@@ -447,8 +449,8 @@ Public Class _translations
                     .LanguageName = Common.DbHelpers.StringOrDefault(rdr("LanguageName"), String.Empty)
                     .CharacterSetId = Common.DbHelpers.IntOrDefault(rdr("CharacterSetId"), 0)
                     .PrintCodePage = Common.DbHelpers.IntOrDefault(rdr("PrintCodePage"), 0)
-                    Dim langID As Double = CDbl(SettingsHelpers.RegistryHelpers.RegRead("GeneralSettings", "LanguageId"))
-                    .IsDefault = langID = .LanguageId
+                    Dim regLangID As String = SettingsHelpers.RegistryHelpers.RegRead("GeneralSettings", "LanguageId")
+                    .IsDefault = IsNumeric(regLangID) AndAlso CDbl(regLangID) = .LanguageId
                 End With
             End While
             cmd.Dispose()
@@ -540,11 +542,12 @@ Public Class _translations
         End Try
     End Function
     Public Shared Async Function InsertMissingTranslation(screenId As Integer, englishText As String) As Task(Of Boolean)
+        Dim conn As SqlConnection = Nothing
         Try
             If englishText Is Nothing Then Return False
             Dim sql As String = String.Empty
             sql = "Select Top 1 * From ForeignLanguages Where Upper(EnglishText) = @englishText And ScreenID = " & CStr(screenId)
-            Dim conn As New SqlConnection(ConnectionString.ConnString(False))
+            conn = New SqlConnection(ConnectionString.ConnString(False))
             conn.Open()
             Dim cmd As New SqlCommand(sql, conn)
             cmd.Parameters.AddWithValue("@englishText", englishText.ToUpper)
@@ -600,6 +603,8 @@ Public Class _translations
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex, "InsertMissingTranslation")
             Return False
+        Finally
+            If conn IsNot Nothing Then conn.Dispose()
         End Try
     End Function
     Public Shared Async Function LanguagesInUse() As Task(Of IEnumerable(Of Integer))
