@@ -43,59 +43,62 @@ Partial Public Class _userAndPermissionsClasses
             SelString = SelString.Replace("'n'", """n""")
             SelString = SelString.Replace("DateValue", "")
 
-            Dim tsconn As New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-            tsconn.Open()
+            Using tsconn As New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+                tsconn.Open()
 
-            Dim tscmd As New SqlClient.SqlCommand(SelString, tsconn)
-            tscmd.Parameters.AddWithValue("@userId", User.UserId)
-            tscmd.Parameters.AddWithValue("@shiftStart", saccs)
-            tscmd.Parameters.AddWithValue("@shiftEnd", eaccs)
-            Dim TimeSheetDr As SqlClient.SqlDataReader = Await tscmd.ExecuteReaderAsync
+                Using tscmd As New SqlClient.SqlCommand(SelString, tsconn)
+                    tscmd.Parameters.AddWithValue("@userId", User.UserId)
+                    tscmd.Parameters.AddWithValue("@shiftStart", saccs)
+                    tscmd.Parameters.AddWithValue("@shiftEnd", eaccs)
+                    Using TimeSheetDr As SqlClient.SqlDataReader = Await tscmd.ExecuteReaderAsync
 
-            While Await TimeSheetDr.ReadAsync()
-                ' The SQL difference is null while ShiftEnd is null, so an open shift reads as 0
-                ' hours here.
-                Dim SumHours As Double = DoubleOrDefault(TimeSheetDr("ShiftHours"), 0)
-                Dim _clockOutTime As String = StringOrDefault(TimeSheetDr("ShiftEnd"), "")
+                        While Await TimeSheetDr.ReadAsync()
+                            ' The SQL difference is null while ShiftEnd is null, so an open shift reads as 0
+                            ' hours here.
+                            Dim SumHours As Double = DoubleOrDefault(TimeSheetDr("ShiftHours"), 0)
+                            Dim _clockOutTime As String = StringOrDefault(TimeSheetDr("ShiftEnd"), "")
 
-                Dim tsg As New TimeSheet
-                With tsg
-                    .UserId = User.UserId
-                    .TimeSheetID = IntOrDefault(TimeSheetDr("TimeSheetID"), 0)
-                    .PermissionId = IntOrDefault(TimeSheetDr("PermissionId"), 0)
-                    ' A null ShiftStart falls back to the current time.
-                    .ShiftStart = DateOrDefault(TimeSheetDr("ShiftStart"), Now)
-                    .GratuitiesCash = DoubleOrDefault(TimeSheetDr("GratuitiesCash"), 0)
-                    .GratuitiesNonCash = DoubleOrDefault(TimeSheetDr("GratuitiesNonCash"), 0)
-                    .UseBank = BoolOrDefault(TimeSheetDr("UseBank"), False)
-                    .StartBank = DoubleOrDefault(TimeSheetDr("StartBank"), 0)
-                    .EndBank = DoubleOrDefault(TimeSheetDr("EndBank"), 0)
-                    .HouseBank = BoolOrDefault(TimeSheetDr("HouseBank"), False)
-                    .LaborCost = DoubleOrDefault(TimeSheetDr("LaborCost"), 0)
-                    .OTHours1 = DoubleOrDefault(TimeSheetDr("OTHours1"), 0)
-                    .OTHours2 = DoubleOrDefault(TimeSheetDr("OTHours2"), 0)
-                    .IsClockedOut = BoolOrDefault(TimeSheetDr("IsClockedOut"), False)
-                    ' An open shift is measured up to now. DateDiff counts minute boundaries, so
-                    ' 8:00 to 12:30 gives 270 minutes, shown as "4.50" followed by the hours text.
-                    .DurationText = FormatNumber((DateDiff("n", TimeSheetDr("ShiftStart"), DateOrDefault(TimeSheetDr("ShiftEnd"), Now)) / 60), 2) & " " & _hoursText
-                    .ClockInText = _clockInText & ": " & CDate(.ShiftStart).ToShortDateString & " " & Format(.ShiftStart, "h:mm tt")
-                    ' The clock-out time is shown only when IsClockedOut is set. Otherwise the
-                    ' still-clocked-in text is used, even if ShiftEnd holds a value.
-                    .ClockOutText = If(.IsClockedOut, _clockOutText & ": " & CDate(TimeSheetDr("ShiftEnd")).ToShortDateString & " " & Format(TimeSheetDr("ShiftEnd"), "h:mm tt"), _stillClockedInText)
+                            Dim tsg As New TimeSheet
+                            With tsg
+                                .UserId = User.UserId
+                                .TimeSheetID = IntOrDefault(TimeSheetDr("TimeSheetID"), 0)
+                                .PermissionId = IntOrDefault(TimeSheetDr("PermissionId"), 0)
+                                ' A null ShiftStart falls back to the current time.
+                                .ShiftStart = DateOrDefault(TimeSheetDr("ShiftStart"), Now)
+                                .GratuitiesCash = DoubleOrDefault(TimeSheetDr("GratuitiesCash"), 0)
+                                .GratuitiesNonCash = DoubleOrDefault(TimeSheetDr("GratuitiesNonCash"), 0)
+                                .UseBank = BoolOrDefault(TimeSheetDr("UseBank"), False)
+                                .StartBank = DoubleOrDefault(TimeSheetDr("StartBank"), 0)
+                                .EndBank = DoubleOrDefault(TimeSheetDr("EndBank"), 0)
+                                .HouseBank = BoolOrDefault(TimeSheetDr("HouseBank"), False)
+                                .LaborCost = DoubleOrDefault(TimeSheetDr("LaborCost"), 0)
+                                .OTHours1 = DoubleOrDefault(TimeSheetDr("OTHours1"), 0)
+                                .OTHours2 = DoubleOrDefault(TimeSheetDr("OTHours2"), 0)
+                                .IsClockedOut = BoolOrDefault(TimeSheetDr("IsClockedOut"), False)
+                                ' An open shift is measured up to now. DateDiff counts minute boundaries, so
+                                ' 8:00 to 12:30 gives 270 minutes, shown as "4.50" followed by the hours text.
+                                .DurationText = FormatNumber((DateDiff("n", TimeSheetDr("ShiftStart"), DateOrDefault(TimeSheetDr("ShiftEnd"), Now)) / 60), 2) & " " & _hoursText
+                                .ClockInText = _clockInText & ": " & CDate(.ShiftStart).ToShortDateString & " " & Format(.ShiftStart, "h:mm tt")
+                                ' The clock-out time is shown only when IsClockedOut is set. Otherwise the
+                                ' still-clocked-in text is used, even if ShiftEnd holds a value.
+                                .ClockOutText = If(.IsClockedOut, _clockOutText & ": " & CDate(TimeSheetDr("ShiftEnd")).ToShortDateString & " " & Format(TimeSheetDr("ShiftEnd"), "h:mm tt"), _stillClockedInText)
 
-                    Dim permissionId As Integer = If(.PermissionId, 0)
-                    ' If no permission in the list matches, PermissionText is Nothing.
-                    .PermissionText = PermissionsList.Where(Function(x) x.PermissionId = permissionId).Select(Function(x) x.Permission1).FirstOrDefault
-                    .LaborCostText = _laborCostText & ": " & FormatCurrency(.LaborCost, , , , )
-                    .CashTipsText = _cashTipsText & ": " & FormatCurrency(.GratuitiesCash, , , , )
-                End With
-                tstmlst.Add(tsg)
+                                Dim permissionId As Integer = If(.PermissionId, 0)
+                                ' If no permission in the list matches, PermissionText is Nothing.
+                                .PermissionText = PermissionsList.Where(Function(x) x.PermissionId = permissionId).Select(Function(x) x.Permission1).FirstOrDefault
+                                .LaborCostText = _laborCostText & ": " & FormatCurrency(.LaborCost, , , , )
+                                .CashTipsText = _cashTipsText & ": " & FormatCurrency(.GratuitiesCash, , , , )
+                            End With
+                            tstmlst.Add(tsg)
 
-            End While
-            tscmd.Dispose()
-            TimeSheetDr.Close()
-            tsconn.Close()
-            tsconn.Dispose()
+                        End While
+                        tscmd.Dispose()
+                        TimeSheetDr.Close()
+                        tsconn.Close()
+                        tsconn.Dispose()
+                    End Using
+                End Using
+            End Using
 
             Return tstmlst
 
@@ -129,45 +132,48 @@ Partial Public Class _userAndPermissionsClasses
 
             SelString += " And Schedule.UserId = @userId Order By SchDate, ScheduleId"
 
-            Dim sconn As New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+            Using sconn As New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
 
-            sconn.Open()
+                sconn.Open()
 
-            Dim scmd As New SqlClient.SqlCommand(SelString, sconn)
-            scmd.Parameters.AddWithValue("@schStart", scstr)
-            scmd.Parameters.AddWithValue("@schEnd", ecstr)
-            scmd.Parameters.AddWithValue("@userId", User.UserId)
-            Dim sched As SqlClient.SqlDataReader = Await scmd.ExecuteReaderAsync
-            While Await sched.ReadAsync()
-                Dim schItem As New Schedule
-                schItem.ScheduleId = IntOrDefault(sched("ScheduleId"), 0)
-                schItem.UserId = IntOrDefault(sched("UserId"), 0)
-                schItem.SchDate = DateOrDefault(sched("SchDate"), Now)
-                schItem.ShiftId = IntOrDefault(sched("ShiftId"), 0)
-                schItem.PermissionId = IntOrDefault(sched("PermissionId"), 0)
+                Using scmd As New SqlClient.SqlCommand(SelString, sconn)
+                    scmd.Parameters.AddWithValue("@schStart", scstr)
+                    scmd.Parameters.AddWithValue("@schEnd", ecstr)
+                    scmd.Parameters.AddWithValue("@userId", User.UserId)
+                    Using sched As SqlClient.SqlDataReader = Await scmd.ExecuteReaderAsync
+                        While Await sched.ReadAsync()
+                            Dim schItem As New Schedule
+                            schItem.ScheduleId = IntOrDefault(sched("ScheduleId"), 0)
+                            schItem.UserId = IntOrDefault(sched("UserId"), 0)
+                            schItem.SchDate = DateOrDefault(sched("SchDate"), Now)
+                            schItem.ShiftId = IntOrDefault(sched("ShiftId"), 0)
+                            schItem.PermissionId = IntOrDefault(sched("PermissionId"), 0)
 
-                schItem.Notes = StringOrDefault(sched("Notes"), "")
-                ' Empty or null notes show the no-notes text instead of an empty label.
-                schItem.NotesText = If(Len(schItem.Notes) > 0, _notesText & ": " & schItem.Notes, _noNotesText)
-                schItem.HourlyPay = DoubleOrDefault(sched("HourlyPay"), 0)
-                schItem.PermissionText = PermissionsList.Where(Function(x) x.PermissionId = schItem.PermissionId).Select(Function(x) x.Permission1).FirstOrDefault
-                Dim schshiftid As Integer = If(schItem.ShiftId, 0)
+                            schItem.Notes = StringOrDefault(sched("Notes"), "")
+                            ' Empty or null notes show the no-notes text instead of an empty label.
+                            schItem.NotesText = If(Len(schItem.Notes) > 0, _notesText & ": " & schItem.Notes, _noNotesText)
+                            schItem.HourlyPay = DoubleOrDefault(sched("HourlyPay"), 0)
+                            schItem.PermissionText = PermissionsList.Where(Function(x) x.PermissionId = schItem.PermissionId).Select(Function(x) x.Permission1).FirstOrDefault
+                            Dim schshiftid As Integer = If(schItem.ShiftId, 0)
 
-                tsng = CDbl(sched("HourlyPay")) * tshrs
+                            tsng = DoubleOrDefault(sched("HourlyPay"), 0) * tshrs
 
-                schItem.LaborCostText = _laborCostText & ": " & FormatCurrency(tsng)
-                schItem.HoursText = ""
-                ' These are running totals over every row read. They are copied into sinf only
-                ' after the loop ends.
-                tslbr = tslbr + tsng
-                tothrs = tothrs + tshrs
-                sinf.Schedule.Add(schItem)
-            End While
-            scmd.Dispose()
-            sched.Close()
+                            schItem.LaborCostText = _laborCostText & ": " & FormatCurrency(tsng)
+                            schItem.HoursText = ""
+                            ' These are running totals over every row read. They are copied into sinf only
+                            ' after the loop ends.
+                            tslbr = tslbr + tsng
+                            tothrs = tothrs + tshrs
+                            sinf.Schedule.Add(schItem)
+                        End While
+                        scmd.Dispose()
+                        sched.Close()
 
-            sconn.Close()
-            sconn.Dispose()
+                        sconn.Close()
+                        sconn.Dispose()
+                    End Using
+                End Using
+            End Using
             sinf.TotalHours = tothrs
             sinf.LaborCost = tslbr
             Return sinf
