@@ -44,25 +44,27 @@ Partial Public Class _userAndPermissionsClasses
 
             SqlStatement = "Select " + "DefaultPermission, PermissionId" _
                             + " From PermissionMapping Where UserId = @UserId"
-            Dim Conn As New SqlConnection(ConnectionString.ConnString)
-            Conn.Open()
-            Dim Command As New SqlCommand(SqlStatement, Conn)
-            Command.Parameters.AddWithValue("@UserId", currentUserId)
-            Reader = Await Command.ExecuteReaderAsync
-            Do While Await Reader.ReadAsync
-                ' The first row's id is kept as a fallback, so a user with mappings but none
-                ' flagged default still gets a permission. A row flagged default replaces it and
-                ' ends the loop.
-                If PermissionId = Nothing Then PermissionId = DbHelpers.IntOrDefault(Reader.Item("PermissionId"), 0)
-                If DbHelpers.BoolOrDefault(Reader.Item("DefaultPermission"), True) = True Then
-                    PermissionId = DbHelpers.IntOrDefault(Reader.Item("PermissionId"), 0)
-                    Exit Do
-                End If
-            Loop
-            Command.Dispose()
-            Reader.Close()
-            Conn.Close()
-            Conn.Dispose()
+            Using Conn As New SqlConnection(ConnectionString.ConnString)
+                Conn.Open()
+                Using Command As New SqlCommand(SqlStatement, Conn)
+                    Command.Parameters.AddWithValue("@UserId", currentUserId)
+                    Reader = Await Command.ExecuteReaderAsync
+                    Do While Await Reader.ReadAsync
+                        ' The first row's id is kept as a fallback, so a user with mappings but none
+                        ' flagged default still gets a permission. A row flagged default replaces it and
+                        ' ends the loop.
+                        If PermissionId = Nothing Then PermissionId = DbHelpers.IntOrDefault(Reader.Item("PermissionId"), 0)
+                        If DbHelpers.BoolOrDefault(Reader.Item("DefaultPermission"), True) = True Then
+                            PermissionId = DbHelpers.IntOrDefault(Reader.Item("PermissionId"), 0)
+                            Exit Do
+                        End If
+                    Loop
+                    Command.Dispose()
+                    Reader.Close()
+                End Using
+                Conn.Close()
+                Conn.Dispose()
+            End Using
 
 
             Return PermissionId
