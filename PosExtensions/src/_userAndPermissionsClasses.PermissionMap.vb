@@ -14,17 +14,18 @@ Partial Public Class _userAndPermissionsClasses
 
         Try
             Dim strSql As String = "Select CashDrawerId From TimeSheet Where UserId = @UserId And ShiftEnd IS NULL"
-            Dim cnn As SqlConnection = New SqlConnection(ConnectionString.ConnString(False))
-            cnn.Open()
-            Dim cmd As SqlCommand = New SqlCommand(strSql, cnn)
-            cmd.Parameters.Add("@UserId", SqlDbType.Int).Value = userId
-            Dim r As SqlDataReader = Await cmd.ExecuteReaderAsync
-            ' If several shifts for the user have no ShiftEnd, each row overwrites the last, so
-            ' the last row read wins.
-            Do While Await r.ReadAsync
-                output = DbHelpers.IntOrDefault(r("CashDrawerId"), 1)
-            Loop
-            cmd.Dispose() : r.Close() : cnn.Close() : cnn.Dispose()
+            Using cnn As SqlConnection = New SqlConnection(ConnectionString.ConnString(False))
+                cnn.Open()
+                Dim cmd As SqlCommand = New SqlCommand(strSql, cnn)
+                cmd.Parameters.Add("@UserId", SqlDbType.Int).Value = userId
+                Dim r As SqlDataReader = Await cmd.ExecuteReaderAsync
+                ' If several shifts for the user have no ShiftEnd, each row overwrites the last, so
+                ' the last row read wins.
+                Do While Await r.ReadAsync
+                    output = DbHelpers.IntOrDefault(r("CashDrawerId"), 1)
+                Loop
+                cmd.Dispose() : r.Close() : cnn.Close() : cnn.Dispose()
+            End Using
 
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
@@ -42,15 +43,16 @@ Partial Public Class _userAndPermissionsClasses
 
         Try
             Dim strSql As String = "Select TimeClockMandatory From Users Where UserId = @UserId"
-            Dim cnn As SqlConnection = New SqlConnection(ConnectionString.ConnString(False))
-            cnn.Open()
-            Dim cmd As SqlCommand = New SqlCommand(strSql, cnn)
-            cmd.Parameters.Add("@UserId", SqlDbType.Int).Value = UserId
-            Dim r As SqlDataReader = Await cmd.ExecuteReaderAsync
-            Do While Await r.ReadAsync
-                output = DbHelpers.BoolOrDefault(r("TimeClockMandatory"), False)
-            Loop
-            cmd.Dispose() : r.Close() : cnn.Close() : cnn.Dispose()
+            Using cnn As SqlConnection = New SqlConnection(ConnectionString.ConnString(False))
+                cnn.Open()
+                Dim cmd As SqlCommand = New SqlCommand(strSql, cnn)
+                cmd.Parameters.Add("@UserId", SqlDbType.Int).Value = UserId
+                Dim r As SqlDataReader = Await cmd.ExecuteReaderAsync
+                Do While Await r.ReadAsync
+                    output = DbHelpers.BoolOrDefault(r("TimeClockMandatory"), False)
+                Loop
+                cmd.Dispose() : r.Close() : cnn.Close() : cnn.Dispose()
+            End Using
 
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
@@ -85,32 +87,33 @@ Partial Public Class _userAndPermissionsClasses
             Dim strSql As String = "Select * From PermissionMapping"
             ' A userId of zero or less lists mappings for every user.
             If userId > 0 Then strSql = strSql & " Where UserId = @UserId"
-            Dim cnn As SqlConnection = New SqlConnection(ConnectionString.ConnString(False))
-            cnn.Open()
-            Dim cmd As SqlCommand = New SqlCommand(strSql, cnn)
-            ' This must use the same test as the Where clause above, so the parameter exists
-            ' exactly when the query names it.
-            If userId > 0 Then cmd.Parameters.Add("@UserId", SqlDbType.Int).Value = userId
-            Dim rdr As SqlDataReader = Await cmd.ExecuteReaderAsync
-            Do While Await rdr.ReadAsync
-                tmpItem = New PermissionMapping
-                With tmpItem
-                    .PermissionMapId = DbHelpers.IntOrDefault(rdr("PermissionMapId"), 0)
-                    .UserId = DbHelpers.IntOrDefault(rdr("UserId"), 0)
-                    .PermissionId = DbHelpers.IntOrDefault(rdr("PermissionId"), 0)
-                    ' A null DefaultPermission counts as True, unlike the other fields, which fall
-                    ' back to 0.
-                    .DefaultPermission = DbHelpers.BoolOrDefault(rdr("DefaultPermission"), True)
-                    .BasePay = DbHelpers.DoubleOrDefault(rdr("BasePay"), 0)
-                    .PayType = DbHelpers.IntOrDefault(rdr("PayType"), 0)
-                    .Salary = DbHelpers.DoubleOrDefault(rdr("Salary"), 0)
-                    ' This is one extra database query per mapping row.
-                    .PermissionName = Await PermissionName(.PermissionId)
-                End With
-                list.Add(tmpItem)
-            Loop
-            cmd.Dispose() : rdr.Close() : cnn.Close() : cnn.Dispose()
-            Return list
+            Using cnn As SqlConnection = New SqlConnection(ConnectionString.ConnString(False))
+                cnn.Open()
+                Dim cmd As SqlCommand = New SqlCommand(strSql, cnn)
+                ' This must use the same test as the Where clause above, so the parameter exists
+                ' exactly when the query names it.
+                If userId > 0 Then cmd.Parameters.Add("@UserId", SqlDbType.Int).Value = userId
+                Dim rdr As SqlDataReader = Await cmd.ExecuteReaderAsync
+                Do While Await rdr.ReadAsync
+                    tmpItem = New PermissionMapping
+                    With tmpItem
+                        .PermissionMapId = DbHelpers.IntOrDefault(rdr("PermissionMapId"), 0)
+                        .UserId = DbHelpers.IntOrDefault(rdr("UserId"), 0)
+                        .PermissionId = DbHelpers.IntOrDefault(rdr("PermissionId"), 0)
+                        ' A null DefaultPermission counts as True, unlike the other fields, which fall
+                        ' back to 0.
+                        .DefaultPermission = DbHelpers.BoolOrDefault(rdr("DefaultPermission"), True)
+                        .BasePay = DbHelpers.DoubleOrDefault(rdr("BasePay"), 0)
+                        .PayType = DbHelpers.IntOrDefault(rdr("PayType"), 0)
+                        .Salary = DbHelpers.DoubleOrDefault(rdr("Salary"), 0)
+                        ' This is one extra database query per mapping row.
+                        .PermissionName = Await PermissionName(.PermissionId)
+                    End With
+                    list.Add(tmpItem)
+                Loop
+                cmd.Dispose() : rdr.Close() : cnn.Close() : cnn.Dispose()
+                Return list
+            End Using
 
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
