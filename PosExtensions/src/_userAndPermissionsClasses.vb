@@ -49,20 +49,23 @@ Partial Public Class _userAndPermissionsClasses
     Public Shared Async Function LoginIdInUse(userId As Integer, loginId As Integer) As Task(Of Boolean)
         Try
             Dim cmdString As String = "Select UserId From Users Where (Disable = 0) And (UserId <> @userId) And (LoginID = @loginId)"
-            Dim conn As New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-            conn.Open()
-            Dim cmd As New SqlClient.SqlCommand(cmdString, conn)
-            cmd.Parameters.AddWithValue("@userId", userId)
-            cmd.Parameters.AddWithValue("@loginId", loginId)
-            Dim rdr As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync()
-            ' Any active user other than userId holding this login counts as a clash, so a user
-            ' keeps their own login when edited. HasRows is read before the reader is closed.
-            Dim hasRows As Boolean = rdr.HasRows
-            cmd.Dispose()
-            rdr.Close()
-            conn.Close()
-            conn.Dispose()
-            Return hasRows
+            Using conn As New SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
+                conn.Open()
+                Using cmd As New SqlClient.SqlCommand(cmdString, conn)
+                    cmd.Parameters.AddWithValue("@userId", userId)
+                    cmd.Parameters.AddWithValue("@loginId", loginId)
+                    Using rdr As SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync()
+                        ' Any active user other than userId holding this login counts as a clash, so a user
+                        ' keeps their own login when edited. HasRows is read before the reader is closed.
+                        Dim hasRows As Boolean = rdr.HasRows
+                        cmd.Dispose()
+                        rdr.Close()
+                        conn.Close()
+                        conn.Dispose()
+                        Return hasRows
+                    End Using
+                End Using
+            End Using
 
         Catch ex As Exception
             SettingsHelpers.ErrorLog.WriteErrorLog(ex, "LoginIdInUse", "C:\Users\Developer\Desktop\Welsanex9\.Net Projects\PosExtensionsShared\Users\_userAndPermissionsClasses.vb", 259)
