@@ -14,9 +14,10 @@ Public Class mAdo
                 Using myCmd
                     ' ConnStringCallCenter returns "Error" on failure; that text is not a valid
                     ' connection string, so the failure is logged here and False returned.
-                    myConn = New SqlClient.SqlConnection(ConnStringCallCenter())
+                    myConn.ConnectionString = ConnStringCallCenter()
                     myConn.Open()
-                    myCmd = New SqlClient.SqlCommand(sql, myConn)
+                    myCmd.CommandText = sql
+                    myCmd.Connection = myConn
                     myCmd.ExecuteNonQuery()
                 End Using
             End Using
@@ -39,12 +40,14 @@ Public Class mAdo
             Dim myCmd As SqlClient.SqlCommand
 
             myConn = New SqlClient.SqlConnection(ConnectionString.ConnString(False))
-            myConn.Open()
-            myCmd = New SqlClient.SqlCommand(sql, myConn)
-            myCmd.ExecuteNonQuery()
-            myCmd.Dispose()
-            myConn.Close()
-            myConn.Dispose()
+            Using myConn
+                myConn.Open()
+                myCmd = New SqlClient.SqlCommand(sql, myConn)
+                myCmd.ExecuteNonQuery()
+                myCmd.Dispose()
+                myConn.Close()
+                myConn.Dispose()
+            End Using
 
             DoSqlForeignLanguages = True
 
