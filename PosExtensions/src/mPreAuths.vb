@@ -22,18 +22,23 @@ Public Module mPreAuths
 
             SELECTSQL = "Select Gratuity From CreditCardTransactions Where Void = 0 And TicketId = " & TicketId & " And Card4 = @Card4 And TransactionTypeId = " & lTransType & " Order By TransactionId Desc"
 
-            Dim dbConn As SqlConnection = New SqlConnection(ConnString(False))
-            dbConn.Open()
-            Dim dbCmd As SqlCommand = New SqlCommand(SELECTSQL, dbConn)
-            dbCmd.Parameters.AddWithValue("@Card4", Card4)
-            dr = Await dbCmd.ExecuteReaderAsync
-            Do While Await dr.ReadAsync
-                dCurGrat = CDbl(dr.Item("Gratuity"))
-            Loop
-            dbCmd.Dispose()
-            dr.Close()
-            dbConn.Close()
-            dbConn.Dispose()
+            Using dbConn As SqlConnection = New SqlConnection(ConnString(False))
+                dbConn.Open()
+                Using dbCmd As SqlCommand = New SqlCommand(SELECTSQL, dbConn)
+                    dbCmd.Parameters.AddWithValue("@Card4", Card4)
+                    dr = Await dbCmd.ExecuteReaderAsync
+                    Using dr
+                        Do While Await dr.ReadAsync
+                            dCurGrat = CDbl(dr.Item("Gratuity"))
+                            Exit Do
+                        Loop
+                        dbCmd.Dispose()
+                        dr.Close()
+                        dbConn.Close()
+                        dbConn.Dispose()
+                    End Using
+                End Using
+            End Using
 
             Return dCurGrat
 
@@ -57,15 +62,19 @@ Public Module mPreAuths
 
             SELECTSQL = "Select Captured From CreditCardTransactions Where TransactionId = " & lTransactionId & " And Captured <> 0"
 
-            Dim dbConn As SqlConnection = New SqlConnection(ConnString(False))
-            dbConn.Open()
-            Dim dbCmd As SqlCommand = New SqlCommand(SELECTSQL, dbConn)
-            dr = Await dbCmd.ExecuteReaderAsync
-            sResult = dr.HasRows
-            dbCmd.Dispose()
-            dr.Close()
-            dbConn.Close()
-            dbConn.Dispose()
+            Using dbConn As SqlConnection = New SqlConnection(ConnString(False))
+                dbConn.Open()
+                Using dbCmd As SqlCommand = New SqlCommand(SELECTSQL, dbConn)
+                    dr = Await dbCmd.ExecuteReaderAsync
+                    Using dr
+                        sResult = dr.HasRows
+                        dbCmd.Dispose()
+                        dr.Close()
+                        dbConn.Close()
+                        dbConn.Dispose()
+                    End Using
+                End Using
+            End Using
 
             Return sResult
 
@@ -89,17 +98,22 @@ Public Module mPreAuths
 
             SELECTSQL = "Select TransactionId From CreditCardTransactions Where TicketId = " & TicketId & " And Card4 = " & Card4 & " And TransactionTypeId = 5 And Void = 0 Order By TransactionId Desc"
 
-            Dim dbConn As SqlConnection = New SqlConnection(ConnString(False))
-            dbConn.Open()
-            Dim dbCmd As SqlCommand = New SqlCommand(SELECTSQL, dbConn)
-            dr = Await dbCmd.ExecuteReaderAsync
-            Do While Await dr.ReadAsync
-                lTransactionId = CInt(dr.Item("TransactionId"))
-            Loop
-            dbCmd.Dispose()
-            dr.Close()
-            dbConn.Close()
-            dbConn.Dispose()
+            Using dbConn As SqlConnection = New SqlConnection(ConnString(False))
+                dbConn.Open()
+                Using dbCmd As SqlCommand = New SqlCommand(SELECTSQL, dbConn)
+                    dr = Await dbCmd.ExecuteReaderAsync
+                    Using dr
+                        Do While Await dr.ReadAsync
+                            lTransactionId = CInt(dr.Item("TransactionId"))
+                            Exit Do
+                        Loop
+                        dbCmd.Dispose()
+                        dr.Close()
+                        dbConn.Close()
+                        dbConn.Dispose()
+                    End Using
+                End Using
+            End Using
 
             Return lTransactionId
 
@@ -123,15 +137,19 @@ Public Module mPreAuths
 
             SELECTSQL = "Select TransactionId From CreditCardTransactions Where TransactionId = " & lTransactionId & " And Captured = 0 and Void = 0"
 
-            Dim dbConn As SqlConnection = New SqlConnection(ConnString(False))
-            dbConn.Open()
-            Dim dbCmd As SqlCommand = New SqlCommand(SELECTSQL, dbConn)
-            dr = Await dbCmd.ExecuteReaderAsync
-            sResult = Not dr.HasRows
-            dbCmd.Dispose()
-            dr.Close()
-            dbConn.Close()
-            dbConn.Dispose()
+            Using dbConn As SqlConnection = New SqlConnection(ConnString(False))
+                dbConn.Open()
+                Using dbCmd As SqlCommand = New SqlCommand(SELECTSQL, dbConn)
+                    dr = Await dbCmd.ExecuteReaderAsync
+                    Using dr
+                        sResult = Not dr.HasRows
+                        dbCmd.Dispose()
+                        dr.Close()
+                        dbConn.Close()
+                        dbConn.Dispose()
+                    End Using
+                End Using
+            End Using
 
             Return sResult
 
