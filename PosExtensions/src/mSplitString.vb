@@ -15,12 +15,13 @@ Public Module mSplitString
                 Exit Function
             End If
             SplitString = String.Empty
-            tCaption = tCaption.Replace("Id", String.Empty)
+            If tCaption.EndsWith("Id") Then tCaption = Left(tCaption, Len(tCaption) - 2)
             If InStr(tCaption, "TimeDateStamp") > 0 Then
                 tCaption = tCaption.Replace("TimeDateStamp", "Date/Time")
             End If
             For i = 1 To Len(tCaption)
                 Const ASCII_ZERO As Integer = 48 'ASCII code of '0': numbers and capital letters run from here up to Z - included at top of loop to allow us to split up a number
+                Const ASCII_Capital_A As Integer = 65
                 Const ASCII_Capital_Z As Integer = 90
                 If (i < Len(tCaption)) Then
                     nextChar = Mid(tCaption, i + 1, 1)
@@ -32,7 +33,7 @@ Public Module mSplitString
                     currentChar = currentChar.ToUpper 'no need to have a space before the first letter
                 ElseIf (Asc(currentChar) >= ASCII_ZERO And Asc(currentChar) <= ASCII_Capital_Z) Or IsNumeric(nextChar) Then
                     If IsNumeric(nextChar) And Not (IsNumeric(currentChar)) Then
-                        If Not IsNumeric(nextChar) Then
+                        If Asc(currentChar) >= ASCII_Capital_A And Asc(currentChar) <= ASCII_Capital_Z Then
                             SplitString = SplitString & " "
                         End If
                     Else
@@ -61,7 +62,7 @@ Public Module mSplitString
             SplitString = SplitString.Replace("V A T", "VAT")
             'SQL Loader cleanup code for any columns ending in ID (addressbookid is an example)
             If Right(SplitString, 3) = "I D" Then
-                SplitString = SplitString.Replace("I D", " ID")
+                SplitString = SplitString.Replace("I D", "ID")
             End If
         Catch ex As Exception
             WriteErrorLog(ex)
