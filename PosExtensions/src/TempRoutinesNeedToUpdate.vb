@@ -59,18 +59,19 @@ Public Module TempRoutinesNeedToUpdate
             Dim sql As String = "Select VoidReason From VoidReasons Where VoidReasonId = @VoidReasonId"
             Dim sd As SqlDataReader
             Dim cmd As SqlCommand
-            Dim sqlConn As New SqlConnection(ConnectionString.ConnString)
-            sqlConn.Open()
-            cmd = New SqlCommand(sql, sqlConn)
-            cmd.Parameters.AddWithValue("@VoidReasonId", voidReasonId)
-            sd = Await cmd.ExecuteReaderAsync
-            While Await sd.ReadAsync
-                If DbHelpers.IsDBNullStd(sd("VoidReason")) = False Then reason = CStr(sd("VoidReason"))
-            End While
-            cmd.Dispose()
-            sd.Close()
-            sqlConn.Close()
-            sqlConn.Dispose()
+            Using sqlConn As New SqlConnection(ConnectionString.ConnString)
+                sqlConn.Open()
+                cmd = New SqlCommand(sql, sqlConn)
+                cmd.Parameters.AddWithValue("@VoidReasonId", voidReasonId)
+                sd = Await cmd.ExecuteReaderAsync
+                While Await sd.ReadAsync
+                    If DbHelpers.IsDBNullStd(sd("VoidReason")) = False Then reason = CStr(sd("VoidReason"))
+                End While
+                cmd.Dispose()
+                sd.Close()
+                sqlConn.Close()
+                sqlConn.Dispose()
+            End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
             Return String.Empty
@@ -90,18 +91,19 @@ Public Module TempRoutinesNeedToUpdate
         Try
             Dim sd As SqlDataReader
             Dim cmd As SqlCommand
-            Dim sqlConn As New SqlConnection(ConnectionString.ConnString)
-            sqlConn.Open()
-            cmd = New SqlCommand(sql, sqlConn)
-            cmd.Parameters.AddWithValue("@RefundId", refundId)
-            sd = Await cmd.ExecuteReaderAsync
-            While Await sd.ReadAsync
-                If DbHelpers.IsDBNullStd(sd("RefundReason")) = False Then refundReason = CStr(sd("RefundReason"))
-            End While
-            cmd.Dispose()
-            sd.Close()
-            sqlConn.Close()
-            sqlConn.Dispose()
+            Using sqlConn As New SqlConnection(ConnectionString.ConnString)
+                sqlConn.Open()
+                cmd = New SqlCommand(sql, sqlConn)
+                cmd.Parameters.AddWithValue("@RefundId", refundId)
+                sd = Await cmd.ExecuteReaderAsync
+                While Await sd.ReadAsync
+                    If DbHelpers.IsDBNullStd(sd("RefundReason")) = False Then refundReason = CStr(sd("RefundReason"))
+                End While
+                cmd.Dispose()
+                sd.Close()
+                sqlConn.Close()
+                sqlConn.Dispose()
+            End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
             Return String.Empty
