@@ -131,22 +131,23 @@ Namespace TimeClock
                 sqlString &= "; Select CAST(SCOPE_IDENTITY() AS int) AS TimeSheetID"
                 Dim sqlDr As SqlDataReader
                 Dim sqlCmd As SqlCommand
-                Dim myConnection = New SqlConnection(ConnectionString.ConnString)
-                myConnection.Open()
-                sqlCmd = New SqlCommand(sqlString, myConnection)
-                sqlDr = Await sqlCmd.ExecuteReaderAsync
+                Using myConnection = New SqlConnection(ConnectionString.ConnString)
+                    myConnection.Open()
+                    sqlCmd = New SqlCommand(sqlString, myConnection)
+                    sqlDr = Await sqlCmd.ExecuteReaderAsync
 
-                While Await sqlDr.ReadAsync
-                    ' The batch returns one row, so this loop runs at most once. The id stays 0 if
-                    ' the value is null.
-                    timeSheetId = DbHelpers.IntOrDefault(sqlDr.Item("TimeSheetID"), 0)
-                End While
+                    While Await sqlDr.ReadAsync
+                        ' The batch returns one row, so this loop runs at most once. The id stays 0 if
+                        ' the value is null.
+                        timeSheetId = DbHelpers.IntOrDefault(sqlDr.Item("TimeSheetID"), 0)
+                    End While
 
-                'Close Connections
-                sqlCmd.Dispose()
-                sqlDr.Close()
-                myConnection.Close()
-                myConnection.Dispose()
+                    'Close Connections
+                    sqlCmd.Dispose()
+                    sqlDr.Close()
+                    myConnection.Close()
+                    myConnection.Dispose()
+                End Using
 
                 Return timeSheetId
             Catch ex As Exception
