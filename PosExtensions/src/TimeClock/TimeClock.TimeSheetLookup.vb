@@ -111,21 +111,22 @@ Partial Public Class TimeClock
             strSql = "Insert Into PermissionMapping (UserId, PermissionId) Values (" & strVal & ", " & Await MiscUtilities.GetNumeric("ServerPermissionId", 0) & ")"
             strVal = Nothing
             Await mAdo.SqlExecuteAsync(strSql)
-            Dim sqlCon As New SqlConnection(ConnectionString.ConnString(False))
-            sqlCon.Open()
-            ' The highest PermissionMapId for this user is taken as the row just inserted.
-            strSql = "Select Top 1 PermissionMapId From PermissionMapping Where UserId = @UserId Order By PermissionMapId Desc"
-            Dim sqlComm As New SqlCommand(strSql, sqlCon)
-            sqlComm.Parameters.AddWithValue("@UserId", userId)
-            Dim rst As SqlDataReader = Await sqlComm.ExecuteReaderAsync()
-            While Await rst.ReadAsync
-                userPermId = Convert.ToInt32(rst("PermissionMapId"))
-            End While
-            sqlComm.Dispose()
-            rst.Close()
-            sqlCon.Close()
-            sqlCon.Dispose()
-            Return userPermId
+            Using sqlCon As New SqlConnection(ConnectionString.ConnString(False))
+                sqlCon.Open()
+                ' The highest PermissionMapId for this user is taken as the row just inserted.
+                strSql = "Select Top 1 PermissionMapId From PermissionMapping Where UserId = @UserId Order By PermissionMapId Desc"
+                Dim sqlComm As New SqlCommand(strSql, sqlCon)
+                sqlComm.Parameters.AddWithValue("@UserId", userId)
+                Dim rst As SqlDataReader = Await sqlComm.ExecuteReaderAsync()
+                While Await rst.ReadAsync
+                    userPermId = Convert.ToInt32(rst("PermissionMapId"))
+                End While
+                sqlComm.Dispose()
+                rst.Close()
+                sqlCon.Close()
+                sqlCon.Dispose()
+                Return userPermId
+            End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
             Return 0
