@@ -151,7 +151,7 @@ Partial Public Class StandardReports
 
                                 ' The break length is counted in whole minutes and later converted to
                                 ' hours.
-                                Dim breakTime As Integer = DateDiff("n", Convert.ToDateTime(tsb.BreakStart), Convert.ToDateTime(tsb.BreakEnd))
+                                Dim breakTime As Integer = DateDiff("n", Convert.ToDateTime(tsb.BreakStart), If(tsb.BreakEnd, Now))
 
                                 breaksTotal = breaksTotal + breakTime
 
