@@ -132,19 +132,21 @@ Public Class _miniReportHelpers
             Dim strSelect As String = "Select TransactionType From TransactionTypes Where TransactionTypeId = @TransactionTypeId"
 
             Connection = New SqlConnection(ConnectionString.ConnString(False))
-            Connection.Open()
-            clsCommand = New SqlCommand(strSelect, Connection)
-            clsCommand.Parameters.Add("@TransactionTypeId", SqlDbType.Int).Value = lTransactionTypeId
-            clsData = Await clsCommand.ExecuteReaderAsync
-            ' If several rows match, the last one read wins; with no row the result stays empty.
-            While Await clsData.ReadAsync
-                sReturn = Common.DbHelpers.StringOrDefault(clsData("TransactionType"), String.Empty)
-            End While
+            Using Connection
+                Connection.Open()
+                clsCommand = New SqlCommand(strSelect, Connection)
+                clsCommand.Parameters.Add("@TransactionTypeId", SqlDbType.Int).Value = lTransactionTypeId
+                clsData = Await clsCommand.ExecuteReaderAsync
+                ' If several rows match, the last one read wins; with no row the result stays empty.
+                While Await clsData.ReadAsync
+                    sReturn = Common.DbHelpers.StringOrDefault(clsData("TransactionType"), String.Empty)
+                End While
 
-            clsData.Close()
-            clsCommand.Dispose()
-            Connection.Close()
-            Connection.Dispose()
+                clsData.Close()
+                clsCommand.Dispose()
+                Connection.Close()
+                Connection.Dispose()
+            End Using
 
             ' Shortens the name wherever "CREDIT CARD" occurs in it, to fit the narrow report
             ' column.
@@ -211,17 +213,19 @@ Public Class _miniReportHelpers
             sTemp = String.Empty
             strSelect = "Select * From ItemTypes Where ItemTypeId = @ItemTypeId"
             Connection = New SqlConnection(ConnectionString.ConnString(False))
-            Connection.Open()
-            clsCommand = New SqlCommand(strSelect, Connection)
-            clsCommand.Parameters.Add("@ItemTypeId", SqlDbType.Int).Value = ItemType
-            clsData = Await clsCommand.ExecuteReaderAsync
-            While Await clsData.ReadAsync
-                sTemp = Await _translations.TranStr(eScreenID.MiniReports, Convert.ToString(clsData("ItemTypeDescription")))
-            End While
-            clsData.Close()
-            clsCommand.Dispose()
-            Connection.Close()
-            Connection.Dispose()
+            Using Connection
+                Connection.Open()
+                clsCommand = New SqlCommand(strSelect, Connection)
+                clsCommand.Parameters.Add("@ItemTypeId", SqlDbType.Int).Value = ItemType
+                clsData = Await clsCommand.ExecuteReaderAsync
+                While Await clsData.ReadAsync
+                    sTemp = Await _translations.TranStr(eScreenID.MiniReports, Convert.ToString(clsData("ItemTypeDescription")))
+                End While
+                clsData.Close()
+                clsCommand.Dispose()
+                Connection.Close()
+                Connection.Dispose()
+            End Using
 
             Return sTemp
         Catch ex As Exception
@@ -243,23 +247,25 @@ Public Class _miniReportHelpers
             strSelect = "SELECT InventoryUnits.InventoryUnitAbbreviation FROM InventoryUnits INNER JOIN Inventory ON InventoryUnits.InventoryUnitId = "
             strSelect = strSelect & "Inventory.InventoryUnitId WHERE Inventory.InventoryId = @InventoryId"
             Connection = New SqlConnection(ConnectionString.ConnString(False))
-            Connection.Open()
-            clsCommand = New SqlCommand(strSelect, Connection)
-            clsCommand.Parameters.Add("@InventoryId", SqlDbType.Int).Value = lInventoryId
-            clsData = Await clsCommand.ExecuteReaderAsync
-            While Await clsData.ReadAsync
+            Using Connection
+                Connection.Open()
+                clsCommand = New SqlCommand(strSelect, Connection)
+                clsCommand.Parameters.Add("@InventoryId", SqlDbType.Int).Value = lInventoryId
+                clsData = Await clsCommand.ExecuteReaderAsync
+                While Await clsData.ReadAsync
 
-                If Not Common.DbHelpers.IsDBNullStd(clsData("InventoryUnitAbbreviation")) Then
-                    sReturn = Convert.ToString(clsData("InventoryUnitAbbreviation"))
-                Else
-                    sReturn = String.Empty
-                End If
+                    If Not Common.DbHelpers.IsDBNullStd(clsData("InventoryUnitAbbreviation")) Then
+                        sReturn = Convert.ToString(clsData("InventoryUnitAbbreviation"))
+                    Else
+                        sReturn = String.Empty
+                    End If
 
-            End While
-            clsData.Close()
-            clsCommand.Dispose()
-            Connection.Close()
-            Connection.Dispose()
+                End While
+                clsData.Close()
+                clsCommand.Dispose()
+                Connection.Close()
+                Connection.Dispose()
+            End Using
             Return sReturn
         Catch ex As Exception
             Call SettingsHelpers.ErrorLog.WriteErrorLog(ex)
@@ -276,18 +282,20 @@ Public Class _miniReportHelpers
             Dim strSelect As String = "Select OrderType From OrderTypes Where OrderTypeId = @OrderTypeId"
 
             Connection = New SqlConnection(ConnectionString.ConnString(False))
-            Connection.Open()
-            clsCommand = New SqlCommand(strSelect, Connection)
-            clsCommand.Parameters.Add("@OrderTypeId", SqlDbType.Int).Value = OrderTypeId
-            clsData = Await clsCommand.ExecuteReaderAsync
-            ' The last matching row wins; no match returns an empty string.
-            While Await clsData.ReadAsync
-                sReturn = Common.DbHelpers.StringOrDefault(clsData("OrderType"), String.Empty)
-            End While
-            clsData.Close()
-            clsCommand.Dispose()
-            Connection.Close()
-            Connection.Dispose()
+            Using Connection
+                Connection.Open()
+                clsCommand = New SqlCommand(strSelect, Connection)
+                clsCommand.Parameters.Add("@OrderTypeId", SqlDbType.Int).Value = OrderTypeId
+                clsData = Await clsCommand.ExecuteReaderAsync
+                ' The last matching row wins; no match returns an empty string.
+                While Await clsData.ReadAsync
+                    sReturn = Common.DbHelpers.StringOrDefault(clsData("OrderType"), String.Empty)
+                End While
+                clsData.Close()
+                clsCommand.Dispose()
+                Connection.Close()
+                Connection.Dispose()
+            End Using
             Return sReturn
         Catch ex As Exception
             Call SettingsHelpers.ErrorLog.WriteErrorLog(ex)
