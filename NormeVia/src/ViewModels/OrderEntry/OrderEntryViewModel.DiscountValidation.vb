@@ -83,7 +83,7 @@ Partial Public Class OrderEntryViewModel
                 ' Weekday with Sunday as the first day returns 1 to 7, so Day1 is Sunday and Day7
                 ' is Saturday.
                 If Not discount.Day1 Then
-                    DiscountErrorDescription = TT_NOTVALIDON & " " & WeekdayName(Weekday(Now, FirstDayOfWeek.Sunday)).ToUpper
+                    DiscountErrorDescription = TT_NOTVALIDON & " " & WeekdayName(Weekday(Now, FirstDayOfWeek.Sunday), False, FirstDayOfWeek.Sunday).ToUpper
                     If isSkuScan Then WeakReferenceMessenger.Default.Send(New NotificationMessageInfo() With {.Message = DiscountErrorDescription, .MessageType = NotificationMessageType.Error, .Title = "Discount Error"})
                     Return False
                 End If
@@ -91,7 +91,7 @@ Partial Public Class OrderEntryViewModel
                 'Monday
             ElseIf Weekday(Now, FirstDayOfWeek.Sunday) = 2 Then
                 If Not discount.Day2 Then
-                    DiscountErrorDescription = TT_NOTVALIDON & " " & WeekdayName(Weekday(Now, FirstDayOfWeek.Sunday)).ToUpper
+                    DiscountErrorDescription = TT_NOTVALIDON & " " & WeekdayName(Weekday(Now, FirstDayOfWeek.Sunday), False, FirstDayOfWeek.Sunday).ToUpper
                     If isSkuScan Then WeakReferenceMessenger.Default.Send(New NotificationMessageInfo() With {.Message = DiscountErrorDescription, .MessageType = NotificationMessageType.Error, .Title = "Discount Error"})
                     Return False
                 End If
@@ -99,7 +99,7 @@ Partial Public Class OrderEntryViewModel
                 'Tuesday
             ElseIf Weekday(Now, FirstDayOfWeek.Sunday) = 3 Then
                 If Not discount.Day3 Then
-                    DiscountErrorDescription = TT_NOTVALIDON & " " & WeekdayName(Weekday(Now, FirstDayOfWeek.Sunday)).ToUpper
+                    DiscountErrorDescription = TT_NOTVALIDON & " " & WeekdayName(Weekday(Now, FirstDayOfWeek.Sunday), False, FirstDayOfWeek.Sunday).ToUpper
                     If isSkuScan Then WeakReferenceMessenger.Default.Send(New NotificationMessageInfo() With {.Message = DiscountErrorDescription, .MessageType = NotificationMessageType.Error, .Title = "Discount Error"})
                     Return False
                 End If
@@ -107,7 +107,7 @@ Partial Public Class OrderEntryViewModel
                 'Wednesday
             ElseIf Weekday(Now, FirstDayOfWeek.Sunday) = 4 Then
                 If Not discount.Day4 Then
-                    DiscountErrorDescription = TT_NOTVALIDON & " " & WeekdayName(Weekday(Now, FirstDayOfWeek.Sunday)).ToUpper
+                    DiscountErrorDescription = TT_NOTVALIDON & " " & WeekdayName(Weekday(Now, FirstDayOfWeek.Sunday), False, FirstDayOfWeek.Sunday).ToUpper
                     If isSkuScan Then WeakReferenceMessenger.Default.Send(New NotificationMessageInfo() With {.Message = DiscountErrorDescription, .MessageType = NotificationMessageType.Error, .Title = "Discount Error"})
                     Return False
                 End If
@@ -115,7 +115,7 @@ Partial Public Class OrderEntryViewModel
                 'Thursday
             ElseIf Weekday(Now, FirstDayOfWeek.Sunday) = 5 Then
                 If Not discount.Day5 Then
-                    DiscountErrorDescription = TT_NOTVALIDON & " " & WeekdayName(Weekday(Now, FirstDayOfWeek.Sunday)).ToUpper
+                    DiscountErrorDescription = TT_NOTVALIDON & " " & WeekdayName(Weekday(Now, FirstDayOfWeek.Sunday), False, FirstDayOfWeek.Sunday).ToUpper
                     If isSkuScan Then WeakReferenceMessenger.Default.Send(New NotificationMessageInfo() With {.Message = DiscountErrorDescription, .MessageType = NotificationMessageType.Error, .Title = "Discount Error"})
                     Return False
                 End If
@@ -123,7 +123,7 @@ Partial Public Class OrderEntryViewModel
                 'Friday
             ElseIf Weekday(Now, FirstDayOfWeek.Sunday) = 6 Then
                 If Not discount.Day6 Then
-                    DiscountErrorDescription = TT_NOTVALIDON & " " & WeekdayName(Weekday(Now, FirstDayOfWeek.Sunday)).ToUpper
+                    DiscountErrorDescription = TT_NOTVALIDON & " " & WeekdayName(Weekday(Now, FirstDayOfWeek.Sunday), False, FirstDayOfWeek.Sunday).ToUpper
                     If isSkuScan Then WeakReferenceMessenger.Default.Send(New NotificationMessageInfo() With {.Message = DiscountErrorDescription, .MessageType = NotificationMessageType.Error, .Title = "Discount Error"})
                     Return False
                 End If
@@ -131,7 +131,7 @@ Partial Public Class OrderEntryViewModel
                 'Saturday
             ElseIf Weekday(Now, FirstDayOfWeek.Sunday) = 7 Then
                 If Not discount.Day7 Then
-                    DiscountErrorDescription = TT_NOTVALIDON & " " & WeekdayName(Weekday(Now, FirstDayOfWeek.Sunday)).ToUpper
+                    DiscountErrorDescription = TT_NOTVALIDON & " " & WeekdayName(Weekday(Now, FirstDayOfWeek.Sunday), False, FirstDayOfWeek.Sunday).ToUpper
                     If isSkuScan Then WeakReferenceMessenger.Default.Send(New NotificationMessageInfo() With {.Message = DiscountErrorDescription, .MessageType = NotificationMessageType.Error, .Title = "Discount Error"})
                     Return False
                 End If

@@ -80,37 +80,37 @@ Partial Public Class OrderEntryViewModel
             ' and is checked against Day4.
             If Weekday(Now, FirstDayOfWeek.Sunday) = 1 Then
                 If lDiscount.Day1 = False Then
-                    DiscountErrorDescription = TT_NOTVALIDON + " " + WeekdayName(Weekday(Now, FirstDayOfWeek.Sunday)).ToUpper
+                    DiscountErrorDescription = TT_NOTVALIDON + " " + WeekdayName(Weekday(Now, FirstDayOfWeek.Sunday), False, FirstDayOfWeek.Sunday).ToUpper
                     Return False
                 End If
             ElseIf Weekday(Now, FirstDayOfWeek.Sunday) = 2 Then
                 If lDiscount.Day2 = False Then
-                    DiscountErrorDescription = TT_NOTVALIDON + " " + WeekdayName(Weekday(Now, FirstDayOfWeek.Sunday)).ToUpper
+                    DiscountErrorDescription = TT_NOTVALIDON + " " + WeekdayName(Weekday(Now, FirstDayOfWeek.Sunday), False, FirstDayOfWeek.Sunday).ToUpper
                     Return False
                 End If
             ElseIf Weekday(Now, FirstDayOfWeek.Sunday) = 3 Then
                 If lDiscount.Day3 = False Then
-                    DiscountErrorDescription = TT_NOTVALIDON + " " + WeekdayName(Weekday(Now, FirstDayOfWeek.Sunday)).ToUpper
+                    DiscountErrorDescription = TT_NOTVALIDON + " " + WeekdayName(Weekday(Now, FirstDayOfWeek.Sunday), False, FirstDayOfWeek.Sunday).ToUpper
                     Return False
                 End If
             ElseIf Weekday(Now, FirstDayOfWeek.Sunday) = 4 Then
                 If lDiscount.Day4 = False Then
-                    DiscountErrorDescription = TT_NOTVALIDON + " " + WeekdayName(Weekday(Now, FirstDayOfWeek.Sunday)).ToUpper
+                    DiscountErrorDescription = TT_NOTVALIDON + " " + WeekdayName(Weekday(Now, FirstDayOfWeek.Sunday), False, FirstDayOfWeek.Sunday).ToUpper
                     Return False
                 End If
             ElseIf Weekday(Now, FirstDayOfWeek.Sunday) = 5 Then
                 If lDiscount.Day5 = False Then
-                    DiscountErrorDescription = TT_NOTVALIDON + " " + WeekdayName(Weekday(Now, FirstDayOfWeek.Sunday)).ToUpper
+                    DiscountErrorDescription = TT_NOTVALIDON + " " + WeekdayName(Weekday(Now, FirstDayOfWeek.Sunday), False, FirstDayOfWeek.Sunday).ToUpper
                     Return False
                 End If
             ElseIf Weekday(Now, FirstDayOfWeek.Sunday) = 6 Then
                 If lDiscount.Day6 = False Then
-                    DiscountErrorDescription = TT_NOTVALIDON + " " + WeekdayName(Weekday(Now, FirstDayOfWeek.Sunday)).ToUpper
+                    DiscountErrorDescription = TT_NOTVALIDON + " " + WeekdayName(Weekday(Now, FirstDayOfWeek.Sunday), False, FirstDayOfWeek.Sunday).ToUpper
                     Return False
                 End If
             ElseIf Weekday(Now, FirstDayOfWeek.Sunday) = 7 Then
                 If lDiscount.Day7 = False Then
-                    DiscountErrorDescription = TT_NOTVALIDON + " " + WeekdayName(Weekday(Now, FirstDayOfWeek.Sunday)).ToUpper
+                    DiscountErrorDescription = TT_NOTVALIDON + " " + WeekdayName(Weekday(Now, FirstDayOfWeek.Sunday), False, FirstDayOfWeek.Sunday).ToUpper
                     Return False
                 End If
             End If
