@@ -43,10 +43,10 @@ Namespace TimeClock
             Try
                 Dim dayNum As String = CStr(DateAndTime.Day([date]))
                 If Len(dayNum) = 1 Then dayNum = "0" & dayNum
-                ' The weekday number is read against the system's first day of the week. The
+                ' The weekday number counts from Sunday as day 1, as datepart gives it. The
                 ' result has the form weekday, month, two-digit day, each name cut to three
                 ' letters.
-                Return (Left(WeekdayName(weekday, False, FirstDayOfWeek.System), 3)) & " " & (IntToMonth(Month([date]))) & " " & dayNum.ToString
+                Return (Left(WeekdayName(weekday, False, FirstDayOfWeek.Sunday), 3)) & " " & (IntToMonth(Month([date]))) & " " & dayNum.ToString
             Catch ex As Exception
                 Call SettingsHelpers.ErrorLog.WriteErrorLog(ex, "IntToWeekDay")
                 Return String.Empty
