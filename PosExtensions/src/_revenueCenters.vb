@@ -34,17 +34,20 @@ Public Class _revenueCenters
             SqlStr &= "And (TicketDetails.Price > 0) "
 
             sqlCon = New SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
-            sqlCon.Open()
-            sqlCmd = New SqlCommand(SqlStr, sqlCon)
-            r = Await sqlCmd.ExecuteReaderAsync
-            Do While Await r.ReadAsync
-                ' TicketDetailsId holds the matching line count here, not an id, and is passed as
-                ' TotalCount to DisplayUpdate.
-                If DBNull.Value.Equals(r("TotalCount")) = False Then TicketDetailsId = r("TotalCount")
-            Loop
-            sqlCmd.Dispose()
-            r.Close()
-            sqlCon.Close() : sqlCon.Dispose()
+            Try
+                sqlCon.Open()
+                sqlCmd = New SqlCommand(SqlStr, sqlCon)
+                r = Await sqlCmd.ExecuteReaderAsync
+                Do While Await r.ReadAsync
+                    ' TicketDetailsId holds the matching line count here, not an id, and is passed as
+                    ' TotalCount to DisplayUpdate.
+                    If DBNull.Value.Equals(r("TotalCount")) = False Then TicketDetailsId = r("TotalCount")
+                Loop
+            Finally
+                If sqlCmd IsNot Nothing Then sqlCmd.Dispose()
+                If r IsNot Nothing Then r.Close()
+                sqlCon.Close() : sqlCon.Dispose()
+            End Try
 
             SqlStr = "Select TicketDetails.TicketDetailsId, TicketDetails.ItemTypeId, TicketDetails.ItemId From Tickets Inner Join "
             SqlStr &= "TicketDetails On Tickets.TicketId = TicketDetails.TicketId Where (TicketDetails.RevenueCenterId = 0) "
