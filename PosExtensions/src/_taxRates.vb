@@ -52,36 +52,37 @@ Public Class _taxRates
             Dim NewTax As New Tax
 
             Dim selectString As String = "Select * From Taxes Where TaxRateID=" & TaxRateID.ToString
-            Dim TaxRateConnection As New SqlConnection(ConnectionString.ConnString(False))
-            TaxRateConnection.Open()
-            Dim TaxRateCommand As New SqlCommand(selectString, TaxRateConnection)
-            Dim rdr As SqlDataReader = Await TaxRateCommand.ExecuteReaderAsync
-            Do While Await rdr.ReadAsync
-                With NewTax
-                    .TaxRateId = DbHelpers.IntOrDefault(rdr("TaxRateId"), 0)
+            Using TaxRateConnection As New SqlConnection(ConnectionString.ConnString(False))
+                TaxRateConnection.Open()
+                Dim TaxRateCommand As New SqlCommand(selectString, TaxRateConnection)
+                Dim rdr As SqlDataReader = Await TaxRateCommand.ExecuteReaderAsync
+                Do While Await rdr.ReadAsync
+                    With NewTax
+                        .TaxRateId = DbHelpers.IntOrDefault(rdr("TaxRateId"), 0)
 
-                    .Enabled = DbHelpers.BoolOrDefault(rdr("Enabled"), False)
-                    .TaxName = DbHelpers.StringOrDefault(rdr("TaxName"), String.Empty)
-                    .ShortName = DbHelpers.StringOrDefault(rdr("ShortName"), String.Empty)
-                    .Tax1Alias = DbHelpers.StringOrDefault(rdr("Tax1Alias"), String.Empty)
-                    .Tax1Abb = DbHelpers.StringOrDefault(rdr("Tax1Abb"), String.Empty)
-                    .Tax1Value = DbHelpers.DoubleOrDefault(rdr("Tax1Value"), 0)
-                    .Tax1Minimum = DbHelpers.DoubleOrDefault(rdr("Tax1Minimum"), 0)
-                    .Tax2Alias = DbHelpers.StringOrDefault(rdr("Tax2Alias"), String.Empty)
-                    .Tax2Abb = DbHelpers.StringOrDefault(rdr("Tax2Abb"), String.Empty)
-                    .Tax2Value = DbHelpers.DoubleOrDefault(rdr("Tax2Value"), 0)
-                    .Tax2Minimum = DbHelpers.DoubleOrDefault(rdr("Tax2Minimum"), 0)
-                    .Tax3Alias = DbHelpers.StringOrDefault(rdr("Tax3Alias"), String.Empty)
-                    .Tax3Abb = DbHelpers.StringOrDefault(rdr("Tax3Abb"), String.Empty)
-                    .Tax3Value = DbHelpers.DoubleOrDefault(rdr("Tax3Value"), 0)
-                    .Tax3Minimum = DbHelpers.DoubleOrDefault(rdr("Tax3Minimum"), 0)
+                        .Enabled = DbHelpers.BoolOrDefault(rdr("Enabled"), False)
+                        .TaxName = DbHelpers.StringOrDefault(rdr("TaxName"), String.Empty)
+                        .ShortName = DbHelpers.StringOrDefault(rdr("ShortName"), String.Empty)
+                        .Tax1Alias = DbHelpers.StringOrDefault(rdr("Tax1Alias"), String.Empty)
+                        .Tax1Abb = DbHelpers.StringOrDefault(rdr("Tax1Abb"), String.Empty)
+                        .Tax1Value = DbHelpers.DoubleOrDefault(rdr("Tax1Value"), 0)
+                        .Tax1Minimum = DbHelpers.DoubleOrDefault(rdr("Tax1Minimum"), 0)
+                        .Tax2Alias = DbHelpers.StringOrDefault(rdr("Tax2Alias"), String.Empty)
+                        .Tax2Abb = DbHelpers.StringOrDefault(rdr("Tax2Abb"), String.Empty)
+                        .Tax2Value = DbHelpers.DoubleOrDefault(rdr("Tax2Value"), 0)
+                        .Tax2Minimum = DbHelpers.DoubleOrDefault(rdr("Tax2Minimum"), 0)
+                        .Tax3Alias = DbHelpers.StringOrDefault(rdr("Tax3Alias"), String.Empty)
+                        .Tax3Abb = DbHelpers.StringOrDefault(rdr("Tax3Abb"), String.Empty)
+                        .Tax3Value = DbHelpers.DoubleOrDefault(rdr("Tax3Value"), 0)
+                        .Tax3Minimum = DbHelpers.DoubleOrDefault(rdr("Tax3Minimum"), 0)
 
-                End With
-            Loop
-            rdr.Close()
-            TaxRateCommand.Dispose()
-            TaxRateConnection.Close()
-            TaxRateConnection.Dispose()
+                    End With
+                Loop
+                rdr.Close()
+                TaxRateCommand.Dispose()
+                TaxRateConnection.Close()
+                TaxRateConnection.Dispose()
+            End Using
 
             Return NewTax
         Catch ex As Exception
@@ -96,17 +97,18 @@ Public Class _taxRates
 
             ' The row is always TaxRateId 1, whatever tax the caller is working with.
             Dim selectString As String = "Select Tax" & TaxPart & "Alias From Taxes Where TaxRateId = 1"
-            Dim taxRateConnection As New SqlConnection(ConnectionString.ConnString(False))
-            taxRateConnection.Open()
-            Dim taxRateCommand As New SqlCommand(selectString, taxRateConnection)
-            Dim rdr As SqlDataReader = Await taxRateCommand.ExecuteReaderAsync
-            Do While Await rdr.ReadAsync
-                AliasValue = rdr("Tax" & TaxPart & "Alias")
-            Loop
-            rdr.Close()
-            taxRateCommand.Dispose()
-            taxRateConnection.Close()
-            taxRateConnection.Dispose()
+            Using taxRateConnection As New SqlConnection(ConnectionString.ConnString(False))
+                taxRateConnection.Open()
+                Dim taxRateCommand As New SqlCommand(selectString, taxRateConnection)
+                Dim rdr As SqlDataReader = Await taxRateCommand.ExecuteReaderAsync
+                Do While Await rdr.ReadAsync
+                    AliasValue = rdr("Tax" & TaxPart & "Alias")
+                Loop
+                rdr.Close()
+                taxRateCommand.Dispose()
+                taxRateConnection.Close()
+                taxRateConnection.Dispose()
+            End Using
 
             Return AliasValue
         Catch ex As Exception
@@ -155,44 +157,45 @@ Public Class _taxRates
             Dim taxList As New List(Of Tax)
 
             Dim selectString As String = "Select * From Taxes"
-            Dim taxRateConnection As New SqlConnection(ConnectionString.ConnString(False))
-            taxRateConnection.Open()
-            Dim taxRateCommand As New SqlCommand(selectString, taxRateConnection)
-            Dim rdr As SqlDataReader = Await taxRateCommand.ExecuteReaderAsync
-            Do While Await rdr.ReadAsync
-                Dim taxItem As New Tax
-                With taxItem
-                    .TaxRateId = DbHelpers.IntOrDefault(rdr("TaxRateId"), 0)
-                    .Enabled = DbHelpers.BoolOrDefault(rdr("Enabled"), False)
-                    .TaxName = DbHelpers.StringOrDefault(rdr("TaxName"), String.Empty)
-                    .ShortName = DbHelpers.StringOrDefault(rdr("ShortName"), String.Empty)
-                    .Tax1Alias = DbHelpers.StringOrDefault(rdr("Tax1Alias"), String.Empty)
-                    .Tax1Abb = DbHelpers.StringOrDefault(rdr("Tax1Abb"), String.Empty)
-                    .Tax1Value = DbHelpers.DoubleOrDefault(rdr("Tax1Value"), 0)
-                    .Tax1Minimum = DbHelpers.DoubleOrDefault(rdr("Tax1Minimum"), 0)
-                    .Tax2Alias = DbHelpers.StringOrDefault(rdr("Tax2Alias"), String.Empty)
-                    .Tax2Abb = DbHelpers.StringOrDefault(rdr("Tax2Abb"), String.Empty)
-                    .Tax2Value = DbHelpers.DoubleOrDefault(rdr("Tax2Value"), 0)
-                    .Tax2Minimum = DbHelpers.DoubleOrDefault(rdr("Tax2Minimum"), 0)
-                    .Tax3Alias = DbHelpers.StringOrDefault(rdr("Tax3Alias"), String.Empty)
-                    .Tax3Abb = DbHelpers.StringOrDefault(rdr("Tax3Abb"), String.Empty)
-                    .Tax3Value = DbHelpers.DoubleOrDefault(rdr("Tax3Value"), 0)
-                    .Tax3Minimum = DbHelpers.DoubleOrDefault(rdr("Tax3Minimum"), 0)
-                    ' The parts are summed as stored. For example, values 6, 2 and 0 give a
-                    ' TotalTax of 8.
-                    .TotalTax = .Tax1Value + .Tax2Value + .Tax3Value
-                    ' With TaxName "Sales" and TotalTax 8, the description is "Sales (8)". The
-                    ' number is formatted with the current culture.
-                    .Description = .TaxName.ToString & " (" & .TotalTax & ")"
-                End With
-                taxList.Add(taxItem)
-            Loop
+            Using taxRateConnection As New SqlConnection(ConnectionString.ConnString(False))
+                taxRateConnection.Open()
+                Dim taxRateCommand As New SqlCommand(selectString, taxRateConnection)
+                Dim rdr As SqlDataReader = Await taxRateCommand.ExecuteReaderAsync
+                Do While Await rdr.ReadAsync
+                    Dim taxItem As New Tax
+                    With taxItem
+                        .TaxRateId = DbHelpers.IntOrDefault(rdr("TaxRateId"), 0)
+                        .Enabled = DbHelpers.BoolOrDefault(rdr("Enabled"), False)
+                        .TaxName = DbHelpers.StringOrDefault(rdr("TaxName"), String.Empty)
+                        .ShortName = DbHelpers.StringOrDefault(rdr("ShortName"), String.Empty)
+                        .Tax1Alias = DbHelpers.StringOrDefault(rdr("Tax1Alias"), String.Empty)
+                        .Tax1Abb = DbHelpers.StringOrDefault(rdr("Tax1Abb"), String.Empty)
+                        .Tax1Value = DbHelpers.DoubleOrDefault(rdr("Tax1Value"), 0)
+                        .Tax1Minimum = DbHelpers.DoubleOrDefault(rdr("Tax1Minimum"), 0)
+                        .Tax2Alias = DbHelpers.StringOrDefault(rdr("Tax2Alias"), String.Empty)
+                        .Tax2Abb = DbHelpers.StringOrDefault(rdr("Tax2Abb"), String.Empty)
+                        .Tax2Value = DbHelpers.DoubleOrDefault(rdr("Tax2Value"), 0)
+                        .Tax2Minimum = DbHelpers.DoubleOrDefault(rdr("Tax2Minimum"), 0)
+                        .Tax3Alias = DbHelpers.StringOrDefault(rdr("Tax3Alias"), String.Empty)
+                        .Tax3Abb = DbHelpers.StringOrDefault(rdr("Tax3Abb"), String.Empty)
+                        .Tax3Value = DbHelpers.DoubleOrDefault(rdr("Tax3Value"), 0)
+                        .Tax3Minimum = DbHelpers.DoubleOrDefault(rdr("Tax3Minimum"), 0)
+                        ' The parts are summed as stored. For example, values 6, 2 and 0 give a
+                        ' TotalTax of 8.
+                        .TotalTax = .Tax1Value + .Tax2Value + .Tax3Value
+                        ' With TaxName "Sales" and TotalTax 8, the description is "Sales (8)". The
+                        ' number is formatted with the current culture.
+                        .Description = .TaxName.ToString & " (" & .TotalTax & ")"
+                    End With
+                    taxList.Add(taxItem)
+                Loop
 
-            ' The reader is closed before the command and the connection are released.
-            rdr.Close()
-            taxRateCommand.Dispose()
-            taxRateConnection.Close()
-            taxRateConnection.Dispose()
+                ' The reader is closed before the command and the connection are released.
+                rdr.Close()
+                taxRateCommand.Dispose()
+                taxRateConnection.Close()
+                taxRateConnection.Dispose()
+            End Using
 
             Return taxList
         Catch ex As Exception
