@@ -412,20 +412,21 @@ Public Class _translations
             Dim lang As String = "Language"
             lang += languageID.ToString
             sql = "Select * From ForeignLanguages Where " & lang.ToString & " Is Null Or Len(" & lang.ToString & ") = 0"
-            Dim conn As New SqlConnection(ConnectionString.ConnString(False))
-            conn.Open()
-            Dim cmd As New SqlCommand(sql, conn)
-            Dim rdr As SqlDataReader
-            rdr = Await cmd.ExecuteReaderAsync()
-            If rdr.HasRows Then
-                While Await rdr.ReadAsync
-                    Await CheckForExistingTranslation(CStr(rdr("EnglishText")), languageID, CInt(rdr("ForeignLanguageID")))
-                End While
-            End If
-            cmd.Dispose()
-            rdr.Close()
-            conn.Close()
-            conn.Dispose()
+            Using conn As New SqlConnection(ConnectionString.ConnString(False))
+                conn.Open()
+                Dim cmd As New SqlCommand(sql, conn)
+                Dim rdr As SqlDataReader
+                rdr = Await cmd.ExecuteReaderAsync()
+                If rdr.HasRows Then
+                    While Await rdr.ReadAsync
+                        Await CheckForExistingTranslation(CStr(rdr("EnglishText")), languageID, CInt(rdr("ForeignLanguageID")))
+                    End While
+                End If
+                cmd.Dispose()
+                rdr.Close()
+                conn.Close()
+                conn.Dispose()
+            End Using
             Return True
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex, "AutoFillTranslations")
@@ -437,26 +438,27 @@ Public Class _translations
             Dim sql As String = String.Empty
             Dim lang As New Language
             sql = "Select * From Languages Where LanguageId = " & languageID.ToString
-            Dim conn As New SqlConnection(ConnectionString.ConnString(False))
-            conn.Open()
-            Dim cmd As New SqlCommand(sql, conn)
-            Dim rdr As SqlDataReader
-            rdr = Await cmd.ExecuteReaderAsync()
-            While Await rdr.ReadAsync
-                With lang
-                    .ID = CInt(rdr("ID"))
-                    .LanguageId = Common.DbHelpers.IntOrDefault(rdr("LanguageId"), 0)
-                    .LanguageName = Common.DbHelpers.StringOrDefault(rdr("LanguageName"), String.Empty)
-                    .CharacterSetId = Common.DbHelpers.IntOrDefault(rdr("CharacterSetId"), 0)
-                    .PrintCodePage = Common.DbHelpers.IntOrDefault(rdr("PrintCodePage"), 0)
-                    Dim regLangID As String = SettingsHelpers.RegistryHelpers.RegRead("GeneralSettings", "LanguageId")
-                    .IsDefault = IsNumeric(regLangID) AndAlso CDbl(regLangID) = .LanguageId
-                End With
-            End While
-            cmd.Dispose()
-            rdr.Close()
-            conn.Close()
-            conn.Dispose()
+            Using conn As New SqlConnection(ConnectionString.ConnString(False))
+                conn.Open()
+                Dim cmd As New SqlCommand(sql, conn)
+                Dim rdr As SqlDataReader
+                rdr = Await cmd.ExecuteReaderAsync()
+                While Await rdr.ReadAsync
+                    With lang
+                        .ID = CInt(rdr("ID"))
+                        .LanguageId = Common.DbHelpers.IntOrDefault(rdr("LanguageId"), 0)
+                        .LanguageName = Common.DbHelpers.StringOrDefault(rdr("LanguageName"), String.Empty)
+                        .CharacterSetId = Common.DbHelpers.IntOrDefault(rdr("CharacterSetId"), 0)
+                        .PrintCodePage = Common.DbHelpers.IntOrDefault(rdr("PrintCodePage"), 0)
+                        Dim regLangID As String = SettingsHelpers.RegistryHelpers.RegRead("GeneralSettings", "LanguageId")
+                        .IsDefault = IsNumeric(regLangID) AndAlso CDbl(regLangID) = .LanguageId
+                    End With
+                End While
+                cmd.Dispose()
+                rdr.Close()
+                conn.Close()
+                conn.Dispose()
+            End Using
             Return lang
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex, "GetLanguageByID")
@@ -473,30 +475,31 @@ Public Class _translations
             Else
                 sql = "Select * From Languages Order By LanguageName"
             End If
-            Dim conn As New SqlConnection(ConnectionString.ConnString(False))
-            conn.Open()
-            Dim cmd As New SqlCommand(sql, conn)
-            Dim rdr As SqlDataReader
-            rdr = Await cmd.ExecuteReaderAsync()
-            While Await rdr.ReadAsync
-                Dim xlang As New Language
-                With xlang
-                    .ID = Common.DbHelpers.IntOrDefault(rdr("ID"), 0)
-                    .CharacterSetId = Common.DbHelpers.IntOrDefault(rdr("CharacterSetID"), 0)
-                    .LanguageId = Common.DbHelpers.IntOrDefault(rdr("LanguageID"), 0)
-                    .LanguageName = Common.DbHelpers.StringOrDefault(rdr("LanguageName"), CStr(0))
-                    .PrintCodePage = Common.DbHelpers.IntOrDefault(rdr("PrintCodePage"), 0)
-                    defLang = SettingsHelpers.RegistryHelpers.RegRead("GeneralSettings", "LanguageId")
-                    If Not IsNumeric(defLang) Or defLang = CStr(0) Then defLang = CStr(1)
-                    .IsDefault = .LanguageId = CInt(defLang)
-                    .IsRightToLeft = Common.DbHelpers.BoolOrDefault(rdr("IsRightToLeft"), False)
-                End With
-                list.Add(xlang)
-            End While
-            cmd.Dispose()
-            rdr.Close()
-            conn.Close()
-            conn.Dispose()
+            Using conn As New SqlConnection(ConnectionString.ConnString(False))
+                conn.Open()
+                Dim cmd As New SqlCommand(sql, conn)
+                Dim rdr As SqlDataReader
+                rdr = Await cmd.ExecuteReaderAsync()
+                While Await rdr.ReadAsync
+                    Dim xlang As New Language
+                    With xlang
+                        .ID = Common.DbHelpers.IntOrDefault(rdr("ID"), 0)
+                        .CharacterSetId = Common.DbHelpers.IntOrDefault(rdr("CharacterSetID"), 0)
+                        .LanguageId = Common.DbHelpers.IntOrDefault(rdr("LanguageID"), 0)
+                        .LanguageName = Common.DbHelpers.StringOrDefault(rdr("LanguageName"), CStr(0))
+                        .PrintCodePage = Common.DbHelpers.IntOrDefault(rdr("PrintCodePage"), 0)
+                        defLang = SettingsHelpers.RegistryHelpers.RegRead("GeneralSettings", "LanguageId")
+                        If Not IsNumeric(defLang) Or defLang = CStr(0) Then defLang = CStr(1)
+                        .IsDefault = .LanguageId = CInt(defLang)
+                        .IsRightToLeft = Common.DbHelpers.BoolOrDefault(rdr("IsRightToLeft"), False)
+                    End With
+                    list.Add(xlang)
+                End While
+                cmd.Dispose()
+                rdr.Close()
+                conn.Close()
+                conn.Dispose()
+            End Using
             Return list
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex, "GetLanguageList")
@@ -508,33 +511,34 @@ Public Class _translations
             Dim sql As String = String.Empty
             Dim list As New List(Of Translation)
             sql = "Select ForeignLanguageId, EnglishText, ScreenID, Language" & languageId.ToString & " From ForeignLanguages Order By EnglishText"
-            Dim conn As New SqlConnection(ConnectionString.ConnString(False))
-            conn.Open()
-            Dim cmd As New SqlCommand(sql, conn)
-            Dim rdr As SqlDataReader
-            rdr = Await cmd.ExecuteReaderAsync()
-            While Await rdr.ReadAsync
-                Dim translation As New Translation
-                With translation
-                    .EnglishText = CStr(rdr("EnglishText"))
-                    .LanguageID = languageId
-                    .TranslatedText = Common.DbHelpers.StringOrDefault(rdr.Item(3), String.Empty)
-                    .TranslationID = CInt(rdr("ForeignLanguageId"))
-                    .ScreenID = CInt(rdr("ScreenID"))
-                    .ScreenIDText = mSplitString.SplitString(.ScreenID.ToString)
-                End With
-                If emptyStringsOnly Then
-                    If Len(translation.TranslatedText) = 0 Then
+            Using conn As New SqlConnection(ConnectionString.ConnString(False))
+                conn.Open()
+                Dim cmd As New SqlCommand(sql, conn)
+                Dim rdr As SqlDataReader
+                rdr = Await cmd.ExecuteReaderAsync()
+                While Await rdr.ReadAsync
+                    Dim translation As New Translation
+                    With translation
+                        .EnglishText = CStr(rdr("EnglishText"))
+                        .LanguageID = languageId
+                        .TranslatedText = Common.DbHelpers.StringOrDefault(rdr.Item(3), String.Empty)
+                        .TranslationID = CInt(rdr("ForeignLanguageId"))
+                        .ScreenID = CInt(rdr("ScreenID"))
+                        .ScreenIDText = mSplitString.SplitString(.ScreenID.ToString)
+                    End With
+                    If emptyStringsOnly Then
+                        If Len(translation.TranslatedText) = 0 Then
+                            list.Add(translation)
+                        End If
+                    Else
                         list.Add(translation)
                     End If
-                Else
-                    list.Add(translation)
-                End If
-            End While
-            cmd.Dispose()
-            rdr.Close()
-            conn.Close()
-            conn.Dispose()
+                End While
+                cmd.Dispose()
+                rdr.Close()
+                conn.Close()
+                conn.Dispose()
+            End Using
             Return list
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex, "GetLanguageListByID")
@@ -613,17 +617,18 @@ Public Class _translations
             Dim list As New List(Of Integer)
             sql = "Select Distinct LanguageID From Users"
             list.Add(0)
-            Dim conn As New SqlConnection(ConnectionString.ConnString(False))
-            conn.Open()
-            Dim cmd As New SqlCommand(sql, conn)
-            Dim rdr As SqlDataReader = Await cmd.ExecuteReaderAsync()
-            While Await rdr.ReadAsync
-                list.Add(CInt(rdr("LanguageId")))
-            End While
-            cmd.Dispose()
-            rdr.Close()
-            conn.Close()
-            conn.Dispose()
+            Using conn As New SqlConnection(ConnectionString.ConnString(False))
+                conn.Open()
+                Dim cmd As New SqlCommand(sql, conn)
+                Dim rdr As SqlDataReader = Await cmd.ExecuteReaderAsync()
+                While Await rdr.ReadAsync
+                    list.Add(CInt(rdr("LanguageId")))
+                End While
+                cmd.Dispose()
+                rdr.Close()
+                conn.Close()
+                conn.Dispose()
+            End Using
             Return list
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex, "LanguagesInUse")
