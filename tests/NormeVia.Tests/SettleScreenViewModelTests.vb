@@ -110,6 +110,7 @@ Public Class SettleScreenViewModelTests
 
         Await Until(Function() Settled(orderId) AndAlso settle.PaymentDetailsRow4DetailsText = FormatCurrency(due))
         Assert.Equal(due, CDbl(Scalar("Select SaleAmount From CustomerAccountTransactions Where CustomerAccountId = @p0 And TicketId = @p1", accountId, orderId)), 2)
+        Assert.Equal(settle.CurrentOrder.CashierUserId.Value, CInt(Scalar("Select UserId From CustomerAccountTransactions Where CustomerAccountId = @p0 And TicketId = @p1", accountId, orderId)))
         Assert.Equal(FormatCurrency(500 - due), settle.PaymentDetailsRow5DetailsText)
 
         ' The statement reads up to the current minute (its dates have no seconds): the sale is moved two minutes back.

@@ -65,6 +65,7 @@ Namespace ViewModels.Settle
                 customerAccountTransactionNew.CustomerAccountId = SelectedCustomerAccount.CustomerAccountId
                 customerAccountTransactionNew.CustomerId = SelectedCustomerAccount.CustomerId
                 customerAccountTransactionNew.UserId = CurrentOrder.CashierUserId
+                customerAccountTransactionNew.CashierId = CurrentOrder.CashierUserId.GetValueOrDefault
                 customerAccountTransactionNew.SaleAmount = saleAmount
                 customerAccountTransactionNew.DepositAmount = 0  'FOR CHANGE IF MORE DEALS WITH ACCOUNT IS PAID 'needed???
                 customerAccountTransactionNew.OrderId = CurrentOrder.OrderId.GetValueOrDefault
