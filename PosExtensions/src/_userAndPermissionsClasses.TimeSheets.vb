@@ -20,11 +20,11 @@ Partial Public Class _userAndPermissionsClasses
                                            ByVal _cashTipsText As String) _
                                            As Task(Of IEnumerable(Of TimeSheet))
         Try
-            Dim tstmlst As New List(Of TimeSheet)
+            Dim timeSheets As New List(Of TimeSheet)
             ' The requested dates are shifted by the business day start time, so a shift started
             ' after midnight but before that time stays in the prior business day.
-            Dim saccs As String = PosExtensions.Utilities.DateTimeHelpers.CalculateStartTime(TimeShiftStart, _businessDayStartTime)
-            Dim eaccs As String = PosExtensions.Utilities.DateTimeHelpers.CalculateEndTime(TimeShiftEnd, _businessDayStartTime)
+            Dim shiftStart As String = PosExtensions.Utilities.DateTimeHelpers.CalculateStartTime(TimeShiftStart, _businessDayStartTime)
+            Dim shiftEnd As String = PosExtensions.Utilities.DateTimeHelpers.CalculateEndTime(TimeShiftEnd, _businessDayStartTime)
 
             ' Runs before the query, so any change it makes to the rows is seen by the read below.
             Await PosExtensions.TimeClock.TimeClock.UpdateTimeSheetLabor(
@@ -48,8 +48,8 @@ Partial Public Class _userAndPermissionsClasses
 
                 Using tscmd As New SqlClient.SqlCommand(SelString, tsconn)
                     tscmd.Parameters.AddWithValue("@userId", User.UserId)
-                    tscmd.Parameters.AddWithValue("@shiftStart", saccs)
-                    tscmd.Parameters.AddWithValue("@shiftEnd", eaccs)
+                    tscmd.Parameters.AddWithValue("@shiftStart", shiftStart)
+                    tscmd.Parameters.AddWithValue("@shiftEnd", shiftEnd)
                     Using TimeSheetDr As SqlClient.SqlDataReader = Await tscmd.ExecuteReaderAsync
 
                         While Await TimeSheetDr.ReadAsync()
@@ -58,8 +58,8 @@ Partial Public Class _userAndPermissionsClasses
                             Dim SumHours As Double = DoubleOrDefault(TimeSheetDr("ShiftHours"), 0)
                             Dim _clockOutTime As String = StringOrDefault(TimeSheetDr("ShiftEnd"), "")
 
-                            Dim tsg As New TimeSheet
-                            With tsg
+                            Dim sheet As New TimeSheet
+                            With sheet
                                 .UserId = User.UserId
                                 .TimeSheetID = IntOrDefault(TimeSheetDr("TimeSheetID"), 0)
                                 .PermissionId = IntOrDefault(TimeSheetDr("PermissionId"), 0)
@@ -89,7 +89,7 @@ Partial Public Class _userAndPermissionsClasses
                                 .LaborCostText = _laborCostText & ": " & FormatCurrency(.LaborCost, , , , )
                                 .CashTipsText = _cashTipsText & ": " & FormatCurrency(.GratuitiesCash, , , , )
                             End With
-                            tstmlst.Add(tsg)
+                            timeSheets.Add(sheet)
 
                         End While
                         tscmd.Dispose()
@@ -100,7 +100,7 @@ Partial Public Class _userAndPermissionsClasses
                 End Using
             End Using
 
-            Return tstmlst
+            Return timeSheets
 
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
@@ -120,12 +120,12 @@ Partial Public Class _userAndPermissionsClasses
                                           ByVal _noNotesText As String, ByVal _laborCostText As String) _
                                           As Task(Of ScheduleInfo)
         Try
-            Dim tsng, tshrs, tslbr, tothrs As Double
-            tshrs = 0 : tsng = 0 : tothrs = 0 : tslbr = 0
-            Dim sinf As New ScheduleInfo
+            Dim laborCost, tshrs, tslbr, tothrs As Double
+            tshrs = 0 : laborCost = 0 : tothrs = 0 : tslbr = 0
+            Dim result As New ScheduleInfo
             Dim SelString As String = ""
-            Dim scstr As String = PosExtensions.Utilities.DateTimeHelpers.CalculateStartTime(ScheduleStart, _businessDayStartTime)
-            Dim ecstr As String = PosExtensions.Utilities.DateTimeHelpers.CalculateEndTime(ScheduleEnd, _businessDayStartTime)
+            Dim schStart As String = PosExtensions.Utilities.DateTimeHelpers.CalculateStartTime(ScheduleStart, _businessDayStartTime)
+            Dim schEnd As String = PosExtensions.Utilities.DateTimeHelpers.CalculateEndTime(ScheduleEnd, _businessDayStartTime)
 
             ' The reader below reads columns by name, so the column order from * does not matter.
             SelString = "Select * From Schedule Where SchDate between @schStart And @schEnd"
@@ -137,8 +137,8 @@ Partial Public Class _userAndPermissionsClasses
                 sconn.Open()
 
                 Using scmd As New SqlClient.SqlCommand(SelString, sconn)
-                    scmd.Parameters.AddWithValue("@schStart", scstr)
-                    scmd.Parameters.AddWithValue("@schEnd", ecstr)
+                    scmd.Parameters.AddWithValue("@schStart", schStart)
+                    scmd.Parameters.AddWithValue("@schEnd", schEnd)
                     scmd.Parameters.AddWithValue("@userId", User.UserId)
                     Using sched As SqlClient.SqlDataReader = Await scmd.ExecuteReaderAsync
                         While Await sched.ReadAsync()
@@ -156,15 +156,15 @@ Partial Public Class _userAndPermissionsClasses
                             schItem.PermissionText = PermissionsList.Where(Function(x) x.PermissionId = schItem.PermissionId).Select(Function(x) x.Permission1).FirstOrDefault
                             Dim schshiftid As Integer = If(schItem.ShiftId, 0)
 
-                            tsng = DoubleOrDefault(sched("HourlyPay"), 0) * tshrs
+                            laborCost = DoubleOrDefault(sched("HourlyPay"), 0) * tshrs
 
-                            schItem.LaborCostText = _laborCostText & ": " & FormatCurrency(tsng)
+                            schItem.LaborCostText = _laborCostText & ": " & FormatCurrency(laborCost)
                             schItem.HoursText = ""
-                            ' These are running totals over every row read. They are copied into sinf only
+                            ' These are running totals over every row read. They are copied into result only
                             ' after the loop ends.
-                            tslbr = tslbr + tsng
+                            tslbr = tslbr + laborCost
                             tothrs = tothrs + tshrs
-                            sinf.Schedule.Add(schItem)
+                            result.Schedule.Add(schItem)
                         End While
                         scmd.Dispose()
                         sched.Close()
@@ -174,9 +174,9 @@ Partial Public Class _userAndPermissionsClasses
                     End Using
                 End Using
             End Using
-            sinf.TotalHours = tothrs
-            sinf.LaborCost = tslbr
-            Return sinf
+            result.TotalHours = tothrs
+            result.LaborCost = tslbr
+            Return result
 
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
