@@ -317,19 +317,19 @@ Public Class _translations
         Try
             Dim langID As Integer = GetDefaultLanguageID()
             If langID = 0 Then Return englishText
-            Dim sq1 As String = String.Empty
+            Dim sql As String = String.Empty
             Dim fld As String = String.Empty
-            Dim convPgm As Boolean = False
+            Dim endsWithColon As Boolean = False
             Dim result As String = String.Empty
-            convPgm = (Right(englishText, 1) = ":")
+            endsWithColon = (Right(englishText, 1) = ":")
             result = englishText.Replace(":", String.Empty)
             result = result.Replace("'", "''")
             If langID = 0 Or Len(Trim(englishText)) = 0 Then Return englishText
             fld += "Language" & CStr(langID)
-            sq1 = "Select " & fld & " From ForeignLanguages Where Upper(EnglishText) = '" & result.ToUpper & "' And ScreenId=" & screenID
+            sql = "Select " & fld & " From ForeignLanguages Where Upper(EnglishText) = '" & result.ToUpper & "' And ScreenId=" & screenID
             Using conn As New SqlConnection(ConnectionString.ConnString(False))
                 conn.Open()
-                Dim cmd As SqlCommand = New SqlCommand(sq1, conn)
+                Dim cmd As SqlCommand = New SqlCommand(sql, conn)
                 Dim rdr As SqlDataReader
                 rdr = Await cmd.ExecuteReaderAsync()
                 If rdr.HasRows Then
@@ -348,7 +348,7 @@ Public Class _translations
                 conn.Close()
                 conn.Dispose()
             End Using
-            If convPgm AndAlso Not Right(result, 1) = ":" Then result = result & ":"
+            If endsWithColon AndAlso Not Right(result, 1) = ":" Then result = result & ":"
             Return result
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex, "TranStr")
