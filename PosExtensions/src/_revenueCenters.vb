@@ -15,12 +15,12 @@ Public Class _revenueCenters
             Dim RevenueCenterId As Integer
             Dim rv As Integer = 0
             Dim TicketDetailsId As Integer = 0
-            Dim rvrt As IEnumerable(Of RevenueCenter)
+            Dim revenueCenters As IEnumerable(Of RevenueCenter)
 
-            rvrt = Await OrderEntry.GetRevenueCenters("")
+            revenueCenters = Await OrderEntry.GetRevenueCenters("")
 
             ' With no revenue centers defined, nothing is changed and no status event is raised.
-            If rvrt.Count = 0 Then Exit Function
+            If revenueCenters.Count = 0 Then Exit Function
 
             Dim sqlCon As SqlConnection
             Dim sqlCmd As SqlCommand
