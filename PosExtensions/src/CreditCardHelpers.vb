@@ -86,10 +86,10 @@ Public Module CreditCardHelpers
     End Enum
     Public Function DCDirectDeviceId() As Integer
         Try
-            Dim sPort As String = Xamarin.Essentials.Preferences.Get("DCDirectDevice", "0")
+            Dim sDeviceId As String = Xamarin.Essentials.Preferences.Get("DCDirectDevice", "0")
             ' A missing or non-numeric setting gives device 0.
-            Dim iPort As Integer = If(IsNumeric(sPort), CInt(sPort), 0)
-            Return iPort
+            Dim deviceId As Integer = If(IsNumeric(sDeviceId), CInt(sDeviceId), 0)
+            Return deviceId
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex, "DCDirectDeviceId")
             Return 0
@@ -141,11 +141,11 @@ Public Module CreditCardHelpers
             ' InStr is 1-based and returns 0 when the text is not found. Only the first opening
             ' and first closing tag are used.
             Dim idx As Integer = InStr(response, sStart)
-            Dim IdxJunk As Integer = InStr(response, "</" & TagName & ">")
+            Dim idxEnd As Integer = InStr(response, "</" & TagName & ">")
             idx = idx + Len(sStart)
             ' For "<A>x</A>" with tag A: idx = 1 + 3 = 4, the closing tag is at 5, ln = 1, and the
             ' result is "x". A missing or empty tag gives ln of 0 or less and an empty result.
-            Dim ln As Integer = IdxJunk - idx
+            Dim ln As Integer = idxEnd - idx
             If ln > 0 Then
                 ParseXMLTag = Mid(response, idx, ln)
             Else
