@@ -160,18 +160,18 @@ Public Class CloudbedsSignatureSlip
             'Room Num
             tmpSlip = tmpSlip & Chr(13) & Chr(10) & "ROOM NUMBER:      " & roomNum.ToString
             'Folio Num
-            tmpSlip = tmpSlip & Chr(13) & Chr(10) & "FOLIO:            " & folio.Trim.ToString
+            tmpSlip = tmpSlip & Chr(13) & Chr(10) & "FOLIO:            " & folio.Trim
 
             'Tx Date
-            tmpSlip = tmpSlip & Chr(13) & Chr(10) & "DATE:             " & txDateStamp.ToShortDateString & " " & Format(txDateStamp, "h:mm tt").ToString
+            tmpSlip = tmpSlip & Chr(13) & Chr(10) & "DATE:             " & txDateStamp.ToShortDateString & " " & Format(txDateStamp, "h:mm tt")
             'Amount
-            tmpSlip = tmpSlip & Chr(13) & Chr(10) & "AMOUNT:           " & FormatCurrency(txAmount).ToString
+            tmpSlip = tmpSlip & Chr(13) & Chr(10) & "AMOUNT:           " & FormatCurrency(txAmount)
             ' Posted slips show the computed total. For example, 42.50 plus 8.00 prints as $50.50,
             ' in the current culture's currency format.
             If roomChargeId Then
                 'Gratuity
-                tmpSlip = tmpSlip & Chr(13) & Chr(10) & "GRATUITY:         " & FormatCurrency(gratuity).ToString
-                tmpSlip = tmpSlip & Chr(13) & Chr(10) & "TOTAL:            " & FormatCurrency(txAmount + gratuity).ToString
+                tmpSlip = tmpSlip & Chr(13) & Chr(10) & "GRATUITY:         " & FormatCurrency(gratuity)
+                tmpSlip = tmpSlip & Chr(13) & Chr(10) & "TOTAL:            " & FormatCurrency(txAmount + gratuity)
             Else
                 'Gratuity
                 tmpSlip = tmpSlip & Chr(13) & Chr(10) & Chr(13) & Chr(10) & "GRATUITY:         " & "$.........."

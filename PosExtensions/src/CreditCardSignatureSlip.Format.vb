@@ -596,7 +596,7 @@ Partial Public Class CreditCardSignatureSlip
 
                     If barTabId > 0 Then
                         StrBuild &= vbCrLf & "                  ***"
-                        StrBuild &= vbCrLf & "BAR TAB PREAUTH:  " & CStr(FormatCurrency(preAuthAmount))
+                        StrBuild &= vbCrLf & "BAR TAB PREAUTH:  " & FormatCurrency(preAuthAmount)
                         StrBuild &= vbCrLf & "BAR TAB ID:       " & barTabId
                         StrBuild &= vbCrLf & "                  ***"
                     End If

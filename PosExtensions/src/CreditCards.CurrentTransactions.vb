@@ -69,7 +69,7 @@ Partial Public Class CreditCards
                             .TransactionTypeAndAmountText = Left(If(.BarTabId = 0, .TransactionTypeText, "BAR TAB"), 12) & PadSpacesRowHeader(Left(If(.BarTabId = 0, .TransactionTypeText, "BAR TAB"), 12), 12) & FormatCurrency(.TxAmount)
 
                             .Gratuity = DoubleOrDefault(reader("Gratuity"), 0)
-                            .GratuityText = "TIP" & PadSpacesRowHeader("TIP", 12) & FormatCurrency(.Gratuity).ToString
+                            .GratuityText = "TIP" & PadSpacesRowHeader("TIP", 12) & FormatCurrency(.Gratuity)
                             .Captured = BoolOrDefault(reader("Captured"), False)
                             .CapturedBackgroundColor = If(.Captured, "Black", "DarkRed")
                             ' This runs after the type-and-amount text has been built. So that

@@ -185,7 +185,7 @@ Partial Public Class DCDirectTransaction
                 ' Voids the purchase and the gratuity together, to two decimals. Example: "20.00"
                 ' and "3.50" give 23.50. A blank or non-numeric amount makes CDbl throw, which
                 ' ends in the catch.
-                requestXml += "<Purchase>" & FormatNumber(CDbl(.AmountPurchase) + CDbl(.AmountGratuity), 2).ToString & "</Purchase>"
+                requestXml += "<Purchase>" & FormatNumber(CDbl(.AmountPurchase) + CDbl(.AmountGratuity), 2) & "</Purchase>"
                 requestXml += "</Amount>" & vbCr
                 ' AuthCode, AcqRefData and ProcessData must not be Nothing, because calling
                 ' ToString on them throws. AuthCode and AcqRefData are sent both here and inside
@@ -235,7 +235,7 @@ Partial Public Class DCDirectTransaction
                 requestXml += "<InvoiceNo>" & .InvoiceNo & "</InvoiceNo>" & vbCr
                 requestXml += "<RefNo>" & .InvoiceNo & "</RefNo>" & vbCr
                 ' Two decimals are always sent. Example: "12.5" gives 12.50.
-                requestXml += "<Amount><Purchase>" & FormatNumber(CDbl(.AmountPurchase), 2).ToString & "</Purchase></Amount>" & vbCr
+                requestXml += "<Amount><Purchase>" & FormatNumber(CDbl(.AmountPurchase), 2) & "</Purchase></Amount>" & vbCr
                 requestXml += "<Account>" & vbCr
                 requestXml += "<AcctNo>SecureDevice</AcctNo>" & vbCr
                 requestXml += "</Account>" & vbCr

@@ -306,7 +306,7 @@ Public Class EmployeeBanking
                         .DeliveryFieldsVisible = False
                         ' For example, a prefix of "Max" and a liability of 12.5 give "Max $12.50",
                         ' using the current culture's currency format.
-                        .MaximumDepositAmountText = maximumDepositAmountText & " " & FormatCurrency(.LiabilityReport.Liability).ToString()
+                        .MaximumDepositAmountText = maximumDepositAmountText & " " & FormatCurrency(.LiabilityReport.Liability)
                     End With
                     EmployeeBank.Add(EmployeeBankingInfo)
                 Loop
@@ -338,7 +338,7 @@ Public Class EmployeeBanking
                         .IsDriver = True
                         .UserGuid = Guid.NewGuid.ToString
                         .DeliveryFieldsVisible = False
-                        .MaximumDepositAmountText = maximumDepositAmountText & " " & FormatCurrency(.LiabilityReport.Liability).ToString()
+                        .MaximumDepositAmountText = maximumDepositAmountText & " " & FormatCurrency(.LiabilityReport.Liability)
                     End With
                     EmployeeBank.Add(EmployeeBankingInfo)
                 Loop

@@ -111,7 +111,7 @@ Partial Public Class MiniReports
                                     End If
                                     rptStr &= vbCr & ExpandLineRpt("  " & Convert.ToString(dr("CardIssuer")) & " (" & dr("TxCount").ToString() & ")", FormatCurrency(dr("TotalAmount")))
                                 Else
-                                    rptStr &= vbCr & ExpandLineRpt("  " & Await _miniReportHelpers.sCardType(Convert.ToInt32(dr("BankCheckNumber"))), FormatCurrency(CType(Convert.ToDouble(dr("TotalAmount")), Double)))
+                                    rptStr &= vbCr & ExpandLineRpt("  " & Await _miniReportHelpers.sCardType(Convert.ToInt32(dr("BankCheckNumber"))), FormatCurrency(Convert.ToDouble(dr("TotalAmount"))))
                                 End If
                                 Total += Convert.ToDouble(dr("TotalAmount"))
                             End While

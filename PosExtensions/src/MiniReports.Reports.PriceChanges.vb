@@ -62,18 +62,18 @@ Partial Public Class MiniReports
                         dTotalDifference += dDifference
 
                         If dDifference > 0 Then
-                            sLine = sLine & vbCr & ExpandLineRpt(" " & Await _translations.TranStr(eScreenID.Printing, "DIFFERENCE") & ":", "- " & Microsoft.VisualBasic.Strings.FormatCurrency(Math.Abs(dDifference)).ToString) & vbCr
+                            sLine = sLine & vbCr & ExpandLineRpt(" " & Await _translations.TranStr(eScreenID.Printing, "DIFFERENCE") & ":", "- " & Microsoft.VisualBasic.Strings.FormatCurrency(Math.Abs(dDifference))) & vbCr
                         Else
-                            sLine = sLine & vbCr & ExpandLineRpt(" " & Await _translations.TranStr(eScreenID.Printing, "DIFFERENCE") & ":", "+ " & Microsoft.VisualBasic.Strings.FormatCurrency(Math.Abs(dDifference)).ToString) & vbCr
+                            sLine = sLine & vbCr & ExpandLineRpt(" " & Await _translations.TranStr(eScreenID.Printing, "DIFFERENCE") & ":", "+ " & Microsoft.VisualBasic.Strings.FormatCurrency(Math.Abs(dDifference))) & vbCr
                         End If
 
 
                     Loop
                     sLine = sLine & vbCr & DashedLineRpt() & vbCr
                     If dTotalDifference > 0 Then
-                        sLine = sLine & ExpandLineRpt("     " & Await _translations.TranStr(eScreenID.Printing, "TOTAL DIFFERENCE"), "- " & Microsoft.VisualBasic.Strings.FormatCurrency(Math.Abs(dTotalDifference)).ToString) & vbCr
+                        sLine = sLine & ExpandLineRpt("     " & Await _translations.TranStr(eScreenID.Printing, "TOTAL DIFFERENCE"), "- " & Microsoft.VisualBasic.Strings.FormatCurrency(Math.Abs(dTotalDifference))) & vbCr
                     Else
-                        sLine = sLine & ExpandLineRpt("     " & Await _translations.TranStr(eScreenID.Printing, "TOTAL DIFFERENCE"), "+ " & Microsoft.VisualBasic.Strings.FormatCurrency(Math.Abs(dTotalDifference)).ToString) & vbCr
+                        sLine = sLine & ExpandLineRpt("     " & Await _translations.TranStr(eScreenID.Printing, "TOTAL DIFFERENCE"), "+ " & Microsoft.VisualBasic.Strings.FormatCurrency(Math.Abs(dTotalDifference))) & vbCr
                     End If
 
                     sLine = sLine & DashedLineRpt() & vbCr

@@ -145,7 +145,7 @@ Partial Public Class MiniReports
                                             ' The name is left-trimmed, stripped of asterisks and cut to 14
                                             ' characters. For example, "  *Large Pepperoni Pizza" prints as "Large
                                             ' Pepperon". The count shows two decimals.
-                                            ReportHeaderText &= vbCr & MiniReportFormat.ExpandLineRpt(" " & Left(Replace(LTrim(Convert.ToString(oRdr("ItemName"))), "*", String.Empty), 14) & " (" & FormatNumber(oRdr("CountOfItemName"), 2).ToString & ")", FormatCurrency(oRdr("SumOfPrice")))
+                                            ReportHeaderText &= vbCr & MiniReportFormat.ExpandLineRpt(" " & Left(Replace(LTrim(Convert.ToString(oRdr("ItemName"))), "*", String.Empty), 14) & " (" & FormatNumber(oRdr("CountOfItemName"), 2) & ")", FormatCurrency(oRdr("SumOfPrice")))
                                         Loop
                                         ' The subtotal is reset for each type, so the grand total is the sum of
                                         ' the per-type subtotals.
@@ -275,7 +275,7 @@ Partial Public Class MiniReports
                                     ' The name is left-trimmed, stripped of asterisks and cut to 14
                                     ' characters, e.g. "  *Burger Deluxe Large" with quantity 3 prints as
                                     ' "Burger Deluxe  (3.00)".
-                                    strReportText += vbCr & MiniReportFormat.ExpandLineRpt(" " & Strings.Left(Strings.Replace(Strings.LTrim(Convert.ToString(DataReaderJustFood("ItemName"))), "*", ""), 14) & " (" & FormatNumber(DataReaderJustFood("CountOfItemName"), 2).ToString & ")", FormatCurrency(DataReaderJustFood("SumOfPrice"))) & vbCr
+                                    strReportText += vbCr & MiniReportFormat.ExpandLineRpt(" " & Strings.Left(Strings.Replace(Strings.LTrim(Convert.ToString(DataReaderJustFood("ItemName"))), "*", ""), 14) & " (" & FormatNumber(DataReaderJustFood("CountOfItemName"), 2) & ")", FormatCurrency(DataReaderJustFood("SumOfPrice"))) & vbCr
                                 Loop
 
                                 mcurTotalAmount += dTotalAmount

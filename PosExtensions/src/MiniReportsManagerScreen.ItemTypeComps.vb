@@ -49,7 +49,7 @@ Partial Public Class MiniReportsManagerScreen
                             End If
                             ' Names drop leading spaces and asterisks and are cut to 14
                             ' characters.
-                            strLine &= vbCr & MiniReportFormat.ExpandLineRpt(" " & Left(LTrim(dr("ItemName")).Replace("*", String.Empty), 14) & " (" & FormatNumber(dr("CountOfItemName"), 2).ToString & ")", FormatCurrency(dr("SumOfPrice"), , , , ) & "") & vbCrLf
+                            strLine &= vbCr & MiniReportFormat.ExpandLineRpt(" " & Left(LTrim(dr("ItemName")).Replace("*", String.Empty), 14) & " (" & FormatNumber(dr("CountOfItemName"), 2) & ")", FormatCurrency(dr("SumOfPrice"), , , , ) & "") & vbCrLf
                         Loop
                         total += currentTotal
                         strLine &= MiniReportFormat.ExpandLineRpt(" ", "__________") & vbCrLf
@@ -72,7 +72,7 @@ Partial Public Class MiniReportsManagerScreen
             If total > 0 Then
                 strLine &= vbCrLf & MiniReportFormat.DashedLineRpt() & vbCrLf
 
-                strLine &= MiniReportFormat.ExpandLineRpt("     " & Await _translations.TranStr(eScreenID.CompsScreen, "REPORT TOTAL"), CStr(FormatCurrency(total, , , , ) & "")) & vbCrLf
+                strLine &= MiniReportFormat.ExpandLineRpt("     " & Await _translations.TranStr(eScreenID.CompsScreen, "REPORT TOTAL"), FormatCurrency(total, , , , ) & "") & vbCrLf
             End If
 
             strLine &= vbCr & vbCrLf

@@ -64,9 +64,9 @@ Partial Public Class MiniReportsManagerScreen
                         ' raise or a zero quantity prints "+". The amount itself is always shown
                         ' unsigned.
                         If sd > 0 Then
-                            rep &= vbCr & ExpandLineRpt(" " & Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "DIFFERENCE") & ":", "- " & FormatCurrency(Math.Abs(sd)).ToString) & vbCrLf
+                            rep &= vbCr & ExpandLineRpt(" " & Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "DIFFERENCE") & ":", "- " & FormatCurrency(Math.Abs(sd))) & vbCrLf
                         Else
-                            rep &= vbCr & ExpandLineRpt(" " & Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "DIFFERENCE") & ":", "+ " & FormatCurrency(Math.Abs(sd)).ToString) & vbCrLf
+                            rep &= vbCr & ExpandLineRpt(" " & Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "DIFFERENCE") & ":", "+ " & FormatCurrency(Math.Abs(sd))) & vbCrLf
                         End If
                     Loop
 
@@ -75,9 +75,9 @@ Partial Public Class MiniReportsManagerScreen
                     ' The net total follows the same sign rule, so markdowns and markups cancel each
                     ' other out.
                     If sg > 0 Then
-                        rep &= ExpandLineRpt("     " & Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "TOTAL DIFFERENCE"), "- " & FormatCurrency(Math.Abs(sg)).ToString) & vbCrLf
+                        rep &= ExpandLineRpt("     " & Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "TOTAL DIFFERENCE"), "- " & FormatCurrency(Math.Abs(sg))) & vbCrLf
                     Else
-                        rep &= ExpandLineRpt("     " & Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "TOTAL DIFFERENCE"), "+ " & FormatCurrency(Math.Abs(sg)).ToString) & vbCrLf
+                        rep &= ExpandLineRpt("     " & Await _translations.TranStr(Enums.eScreenID.MiniReportsScreen, "TOTAL DIFFERENCE"), "+ " & FormatCurrency(Math.Abs(sg))) & vbCrLf
                     End If
 
                     rep &= DashedLineRpt() & vbCrLf

@@ -195,7 +195,7 @@ Partial Public Class MiniReportsManagerScreen
                                             ' Leading spaces and "*" are stripped and the name is
                                             ' cut to 14 characters. The quantity is shown with two
                                             ' decimals.
-                                            Dim reportRow As String = " " & Left(LTrim(CType(rsItems("ItemName"), String)).Replace("*", String.Empty), 14) & " (" & FormatNumber(rsItems("CountOfItemName"), 2).ToString & ")"
+                                            Dim reportRow As String = " " & Left(LTrim(CType(rsItems("ItemName"), String)).Replace("*", String.Empty), 14) & " (" & FormatNumber(rsItems("CountOfItemName"), 2) & ")"
                                             dpText &= vbCr & MiniReportFormat.ExpandLineRpt(reportRow, FormatCurrency(rsItems("SumOfPrice")))
                                         Loop
                                         grandTotal += itemTypeSalesToday

@@ -152,7 +152,7 @@ Partial Public Class OrderEntry
                             sql = sql.Replace(", '" & record.PreptextLanguage2, ", N'" & record.PreptextLanguage2)
                         Else
                             sql = "Update TicketDetails Set GuestId = " & record.GuestId.GetValueOrDefault & ", HoldDateTime = " & MiscUtilities.MakeUSDate(record.HoldDateTime.GetValueOrDefault) & ", RemovedItemReasonId = " & record.RemovedItemReasonId & ", ItemStatusId = " & CStr(ani) & ", Quantity = " & Str(record.Qty)
-                            sql = sql & ", ItemName = N'" & EscapeSqlText(CStr(Strings.Left(record.ItemName, 100))) & "'"
+                            sql = sql & ", ItemName = N'" & EscapeSqlText(Strings.Left(record.ItemName, 100)) & "'"
                             sql = sql & ", IsSpecialPrice = " & CStr(If(record.IsSpecialPrice.HasValue, Math.Abs(CInt(record.IsSpecialPrice)), 0))
                             sql = sql & ", Deposit = " & Str(record.BottleDeposit) & ", Price = " & Str(record.PriceEach)
                             sql = sql & ", LineItemDiscountAmount = " & Str(record.LineItemDiscountAmount) & ", LineItemDiscountValue = " & Str(record.LineItemDiscountValue) & ", LineItemDiscountType = " & record.LineItemDiscountType & ", GuestName = N'" & EscapeSqlText(record.GuestName) & "', " &

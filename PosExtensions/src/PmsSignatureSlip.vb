@@ -108,15 +108,15 @@ Public Class PmsSignatureSlip
             workStr = workStr & vbNewLine & "SERVER:           " & Utilities.MiscUtilities.UserFirstLastInitial(serverId).ToString
             workStr = workStr & vbNewLine & "CASHIER:          " & Utilities.MiscUtilities.UserFirstLastInitial(cashierId).ToString
             workStr = workStr & vbNewLine & "ROOM NUMBER:      " & roomNum.ToString
-            workStr = workStr & vbNewLine & "FOLIO:            " & folio.Trim.ToString
-            workStr = workStr & vbNewLine & "DATE:             " & (CStr(txDateStamp.ToShortDateString) & " " & Format(txDateStamp, "h:mm tt")).ToString
-            workStr = workStr & vbNewLine & "AMOUNT:           " & (FormatCurrency(txAmount)).ToString
+            workStr = workStr & vbNewLine & "FOLIO:            " & folio.Trim
+            workStr = workStr & vbNewLine & "DATE:             " & txDateStamp.ToShortDateString & " " & Format(txDateStamp, "h:mm tt")
+            workStr = workStr & vbNewLine & "AMOUNT:           " & FormatCurrency(txAmount)
             ' A posted slip prints the total as amount plus gratuity, e.g. 40.00 and 8.00 give
             ' $48.00 in the current culture's currency format. A pending slip leaves gratuity and
             ' total as dotted blanks on spaced lines, to be filled in by hand.
             If roomChargeId <> 0 Then
-                workStr = workStr & vbNewLine & "GRATUITY:         " & (FormatCurrency(gratuity)).ToString
-                workStr = workStr & vbNewLine & "TOTAL:            " & (FormatCurrency(txAmount + gratuity)).ToString
+                workStr = workStr & vbNewLine & "GRATUITY:         " & FormatCurrency(gratuity)
+                workStr = workStr & vbNewLine & "TOTAL:            " & FormatCurrency(txAmount + gratuity)
             Else
                 ' has to be no gratuity at this point
                 workStr = workStr & vbNewLine & vbNewLine & "GRATUITY:         " & "$.........."

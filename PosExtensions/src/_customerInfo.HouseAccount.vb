@@ -98,7 +98,7 @@ Partial Public Class _customerInfo
                     If accountBalance > 0 Then
                         mReportText &= PrintStoreInfo(" CURRENT BALANCE DUE: " & FormatCurrency(accountBalance))
                     ElseIf accountBalance < 0 Then
-                        mReportText &= PrintStoreInfo(" OVER-PAYED: " & FormatCurrency(-1 * accountBalance).ToString)
+                        mReportText &= PrintStoreInfo(" OVER-PAYED: " & FormatCurrency(-1 * accountBalance))
                     Else
                         mReportText &= PrintStoreInfo("NO BALANCE DUE")
                     End If

@@ -71,7 +71,7 @@ Public Class _loyalty
                 Dim loyaltyCardRedeemedInfo As New LoyaltyCardRedeemedInfo
                 With loyaltyCardRedeemedInfo
                     .AmountRedeemed = reader.Item("Amount")
-                    .AmountRedeemedText = FormatCurrency(.AmountRedeemed).ToString & " REDEEMED"
+                    .AmountRedeemedText = FormatCurrency(.AmountRedeemed) & " REDEEMED"
                     .DateTime = reader.Item("TimeDateStamp")
                     ' Short date plus 12-hour time, for example a date followed by "3:05 PM".
                     .DateTimeText = CDate(reader.Item("TimeDateStamp")).ToShortDateString & " " & Format(reader.Item("TimeDateStamp"), "h:mm tt")
@@ -211,7 +211,7 @@ Public Class _loyalty
             printMessageInfo +=
                 MiniReportFormat.CenterLineRpt(
                     (Await _translations.TranStr(eScreenID.mainWindow, "CURRENT AS OF")) + " " +
-                    Now.ToShortDateString.ToString + " " + Format(Now, "h:mm tt"),
+                    Now.ToShortDateString + " " + Format(Now, "h:mm tt"),
                     40) &
                         vbLf
             printMessageInfo +=
