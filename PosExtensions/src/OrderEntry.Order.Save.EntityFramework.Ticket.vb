@@ -96,13 +96,13 @@ Partial Public Class OrderEntry
                 ' clear combined records
                 If combineTicketItems AndAlso Not isCombineOrder Then
                     Dim mql = (From x In orderDetails _
-                                Where x.ItemStatusID = 0 AndAlso x.LineItemDiscountAmount = 0 AndAlso x.LineItemDiscountValue = 0 AndAlso x.Modifiers.Count = 0 _
+                                Where x.ItemStatusID = eItemStatusID.NewItem AndAlso x.LineItemDiscountAmount = 0 AndAlso x.LineItemDiscountValue = 0 AndAlso x.Modifiers.Count = 0 _
                                 Select x).ToList
                     Dim combinedQl As List(Of TicketDetail)
                     Dim combine As Boolean?
                     For Each ot In mql
                         combinedQl = (From x In orderDetails _
-                                    Where x.ItemStatusID = 1 AndAlso x.LineItemDiscountAmount = 0 AndAlso x.LineItemDiscountValue = 0 AndAlso x.Modifiers.Count = 0 _
+                                    Where x.ItemStatusID = eItemStatusID.RecallItem AndAlso x.LineItemDiscountAmount = 0 AndAlso x.LineItemDiscountValue = 0 AndAlso x.Modifiers.Count = 0 _
                                     Select x).ToList
                         For Each item In combinedQl
                             combine = ot.PriceEach = item.PriceEach AndAlso

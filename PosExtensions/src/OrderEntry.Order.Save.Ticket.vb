@@ -110,11 +110,11 @@ Partial Public Class OrderEntry
 
                 If combineTicketItems AndAlso Not isCombineOrder Then
 
-                    Dim combinableItems = From x In orderDetails Where x.ItemStatusID = 0 AndAlso x.LineItemDiscountAmount = 0 AndAlso x.LineItemDiscountValue = 0 AndAlso x.Modifiers.Count = 0
+                    Dim combinableItems = From x In orderDetails Where x.ItemStatusID = eItemStatusID.NewItem AndAlso x.LineItemDiscountAmount = 0 AndAlso x.LineItemDiscountValue = 0 AndAlso x.Modifiers.Count = 0
 
                     For Each parentRecord In combinableItems.ToList
                         ' Loop thru, group and combine Regular Items
-                        For Each listitem In (From x In orderDetails Where x.ItemStatusID = 1 AndAlso x.LineItemDiscountAmount = 0 AndAlso x.LineItemDiscountValue = 0 AndAlso x.Modifiers.Count = 0 Select x).ToList
+                        For Each listitem In (From x In orderDetails Where x.ItemStatusID = eItemStatusID.RecallItem AndAlso x.LineItemDiscountAmount = 0 AndAlso x.LineItemDiscountValue = 0 AndAlso x.Modifiers.Count = 0 Select x).ToList
                             If parentRecord.PriceEach = listitem.PriceEach AndAlso parentRecord.ItemType = listitem.ItemType AndAlso parentRecord.TaxRateId = listitem.TaxRateId AndAlso
                                parentRecord.ItemId = listitem.ItemId AndAlso parentRecord.ItemName = listitem.ItemName AndAlso
                                parentRecord.GuestId = listitem.GuestId Then

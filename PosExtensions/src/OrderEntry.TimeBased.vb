@@ -12,7 +12,7 @@ Partial Public Class OrderEntry
     Public Shared Async Function OrderHasOpenTimeSessions(orderId As Integer) As Task(Of Boolean)
         Try
             Using db As New AppDBContext()
-                Dim count = Await db.TicketDetails.CountAsync(Function(x) x.TicketId = orderId AndAlso x.ItemStatusID = 6)
+                Dim count = Await db.TicketDetails.CountAsync(Function(x) x.TicketId = orderId AndAlso x.ItemStatusID = eItemStatusID.TimeBasedActive)
                 Return count > 0
             End Using
         Catch ex As Exception
