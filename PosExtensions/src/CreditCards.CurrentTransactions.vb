@@ -90,7 +90,7 @@ Partial Public Class CreditCards
                                 If .Captured = True Then
                                     .CapturedText = If(.Gratuity > 0, FormatCurrency(.Gratuity) & " TIP", "NO TIP")
                                 Else
-                                    .CapturedText = If(.TransactionTypeId = 4, "OPEN", "NO TIP")
+                                    .CapturedText = If(.TransactionTypeId = CreditCardTransTypes.PreAuthorization, "OPEN", "NO TIP")
                                 End If
                             End If
                             .CardIssuerAndNumberText = .CardIssuer & " XXXXX " & CStr(.Card4).PadLeft(4, "0"c)

@@ -95,10 +95,10 @@ Partial Public Class CreditCards
     Public Shared Async Function VoidCreditCardTransaction(creditCardTransactionId As Integer, autoSettleFractionalBalance As Boolean, autoSettleOrdersWithNoTransactions As Boolean) As Task(Of Boolean)
         Try
             Dim creditCardTransaction As CreditCardTransaction = Await CreditCards.GetCreditCardTransaction(creditCardTransactionId)
-            If creditCardTransaction.TransactionTypeId = 4 Or creditCardTransaction.TransactionTypeId = 5 Then
+            If creditCardTransaction.TransactionTypeId = CreditCardTransTypes.PreAuthorization Or creditCardTransaction.TransactionTypeId = CreditCardTransTypes.PreAuthCapture Then
                 Await CreditCards.VoidExistingPostAuths(creditCardTransaction.OrderId, creditCardTransaction.Card4)
             End If
-            If creditCardTransaction.TransactionTypeId = 1 Or creditCardTransaction.TransactionTypeId = 13 Or creditCardTransaction.TransactionTypeId = 41 Then
+            If creditCardTransaction.TransactionTypeId = CreditCardTransTypes.CaptureTransaction Or creditCardTransaction.TransactionTypeId = CreditCardTransTypes.Adjustment Or creditCardTransaction.TransactionTypeId = CreditCardTransTypes.DebitTransaction Then
                 Await mAdo.SqlExecuteAsync("Update CreditCardTransactions Set Void = 1 Where TransactionId = " & creditCardTransaction.TransactionId.ToString)
             End If
             Await mAdo.SqlExecuteAsync("Update Transactions Set Void = 1 Where TransactionTypeId=2 And (Amount = " & creditCardTransaction.TxAmount.ToString & If(creditCardTransaction.Gratuity <> 0, " Or GratuityAmount=" & creditCardTransaction.Gratuity.ToString, "") & ") And TicketId = " & creditCardTransaction.OrderId.ToString)

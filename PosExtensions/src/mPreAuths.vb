@@ -12,10 +12,10 @@ Public Module mPreAuths
             Dim dCurGrat As Double = 0.0
 
             Dim lTransType As Integer
-            If OriginalTransactionType = 1 Then
-                lTransType = 13
+            If OriginalTransactionType = CreditCardTransTypes.CaptureTransaction Then
+                lTransType = CreditCardTransTypes.Adjustment
             Else
-                lTransType = 5
+                lTransType = CreditCardTransTypes.PreAuthCapture
             End If
 
             'Note: this is used for capture check and Sales transactions
