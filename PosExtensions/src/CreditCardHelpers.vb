@@ -88,8 +88,7 @@ Public Module CreditCardHelpers
         Try
             Dim sDeviceId As String = Xamarin.Essentials.Preferences.Get("DCDirectDevice", "0")
             ' A missing or non-numeric setting gives device 0.
-            Dim deviceId As Integer = If(IsNumeric(sDeviceId), CInt(sDeviceId), 0)
-            Return deviceId
+            Return If(IsNumeric(sDeviceId), CInt(sDeviceId), 0)
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex, "DCDirectDeviceId")
             Return 0

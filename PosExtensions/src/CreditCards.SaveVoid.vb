@@ -78,8 +78,7 @@ Partial Public Class CreditCards
 
             Await mAdo.SqlExecuteAsync(sql)
 
-            Dim creditCardTransactionId As Integer = Await CreditCards.NewCreditCardTransactionId(card4)
-            Return creditCardTransactionId
+            Return Await CreditCards.NewCreditCardTransactionId(card4)
 
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)

@@ -144,8 +144,7 @@ Partial Public Class CreditCards
            Try
                Using db As New AppDBContext
                    If transactionId > 0 Then
-                       Dim Res = Await (db.CreditCardTransactions.Where(Function(x) x.TransactionId = transactionId)).ToListAsync
-                       Return Res
+                       Return Await (db.CreditCardTransactions.Where(Function(x) x.TransactionId = transactionId)).ToListAsync
                    End If
                    ' Without a transactionId, only unvoided rows for the order are listed,
                    ' highest TransactionId first.

@@ -64,8 +64,7 @@ Public Class CreditCardsLog
         Try
             Using db As New AppDBContext
                 ' Both date bounds are inclusive.
-                Dim transactions = Await db.DatacapTransactionLog.Where(Function(x) x.TimeStamp >= startDate AndAlso x.TimeStamp <= endDate).ToListAsync
-                Return transactions
+                Return Await db.DatacapTransactionLog.Where(Function(x) x.TimeStamp >= startDate AndAlso x.TimeStamp <= endDate).ToListAsync
             End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex, "GetDatacapTransactionLog")

@@ -29,13 +29,11 @@ Public Class EatAppApi
         Dim pacificTimeZone As TimeZoneInfo = TimeZoneInfo.FindSystemTimeZoneById("Pacific Standard Time")
 
         ' Get the current time in LOCAL timezone and convert it to Pacific Time
-        Dim pacificTime As DateTime = TimeZoneInfo.ConvertTime(DateTime.Now, TimeZoneInfo.Local, pacificTimeZone)
-        Return pacificTime
+        Return TimeZoneInfo.ConvertTime(DateTime.Now, TimeZoneInfo.Local, pacificTimeZone)
     End Function
 
     Public Function GetCurrentPacificTimeAsEpoch() As Long
-        Dim epoch As Long = ConvertToEpochTime(DateTime.Now)
-        Return epoch
+        Return ConvertToEpochTime(DateTime.Now)
     End Function
 
 

@@ -10,8 +10,7 @@ Partial Public Class OrderEntry
     Public Shared Async Function GetWebImage(menuItemId As Integer) As Task(Of Byte())
         Try
             Using db = New AppDBContext
-                Dim photo = Await db.RegularMenuItems.Where(Function(x) x.RegularItemId = menuItemId).Select(Function(x) x.WebImage).FirstOrDefaultAsync()
-                Return photo
+                Return Await db.RegularMenuItems.Where(Function(x) x.RegularItemId = menuItemId).Select(Function(x) x.WebImage).FirstOrDefaultAsync()
             End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
@@ -38,8 +37,7 @@ Partial Public Class OrderEntry
     Public Shared Async Function GetRegularMenuSpecial(specialPriceId As Integer) As Task(Of RegularMenuSpecial)
         Try
             Using db = New AppDBContext
-                Dim menuSpecial = Await db.RegularMenuSpecials.Where(Function(x) x.SpecialPriceId = specialPriceId).FirstOrDefaultAsync
-                Return menuSpecial
+                Return Await db.RegularMenuSpecials.Where(Function(x) x.SpecialPriceId = specialPriceId).FirstOrDefaultAsync
             End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)

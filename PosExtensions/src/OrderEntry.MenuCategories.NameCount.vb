@@ -39,13 +39,11 @@ Partial Public Class OrderEntry
             ' RegularMenuItems.
             If menuCategory.MenuTypeId = 2 Then
                 Using dbcontext As New LormeTia.AppDBContext
-                    Dim result As Integer = Await dbcontext.BarMenuItems.Where(Function(x) x.MenuCategoryId = menuCategory.MenuCategoryId).CountAsync
-                    Return result
+                    Return Await dbcontext.BarMenuItems.Where(Function(x) x.MenuCategoryId = menuCategory.MenuCategoryId).CountAsync
                 End Using
             Else
                 Using dbcontext As New LormeTia.AppDBContext
-                    Dim result As Integer = Await dbcontext.RegularMenuItems.Where(Function(x) x.MenuCategoryId = menuCategory.MenuCategoryId).CountAsync
-                    Return result
+                    Return Await dbcontext.RegularMenuItems.Where(Function(x) x.MenuCategoryId = menuCategory.MenuCategoryId).CountAsync
                 End Using
             End If
         Catch ex As Exception

@@ -29,8 +29,7 @@ Partial Public Class OrderEntry
   Public Shared Async Function GetOrderPosStationId(orderId As Integer) As Task(Of Integer)
     Try
       Using db As New AppDBContext()
-        Dim nID As Integer = Await db.Tickets.Where(Function(x) x.TicketId = orderId).Select(Function(x) x.TerminalId).FirstOrDefaultAsync()
-        Return nID
+        Return Await db.Tickets.Where(Function(x) x.TicketId = orderId).Select(Function(x) x.TerminalId).FirstOrDefaultAsync()
       End Using
 
     Catch ex As Exception
@@ -71,8 +70,7 @@ Partial Public Class OrderEntry
   Public Shared Async Function GetOrderTimeDateStamp(orderId As Integer) As Task(Of Date)
     Try
       Using db As New AppDBContext()
-        Dim dateTimeStamp = Await db.Tickets.Where(Function(x) x.TicketId = orderId).Select(Function(x) x.TimeDateStamp).FirstOrDefaultAsync()
-        Return dateTimeStamp
+        Return Await db.Tickets.Where(Function(x) x.TicketId = orderId).Select(Function(x) x.TimeDateStamp).FirstOrDefaultAsync()
       End Using
     Catch ex As Exception
       Call ErrorLog.WriteErrorLog(ex)

@@ -103,11 +103,9 @@ Partial Public Class OrderEntry
             Using db = New AppDBContext
                 ' Both branches sort by Position; only this one drops disabled definitions.
                 If includeDisabled = False Then
-                    Dim primaryList = Await db.TableStatusDefinitions.Where(Function(x) x.Disable = False).OrderBy(Function(x) x.Position).ToListAsync
-                    Return primaryList
+                    Return Await db.TableStatusDefinitions.Where(Function(x) x.Disable = False).OrderBy(Function(x) x.Position).ToListAsync
                 Else
-                    Dim enabledList = Await db.TableStatusDefinitions.OrderBy(Function(x) x.Position).ToListAsync
-                    Return enabledList
+                    Return Await db.TableStatusDefinitions.OrderBy(Function(x) x.Position).ToListAsync
                 End If
             End Using
         Catch ex As Exception

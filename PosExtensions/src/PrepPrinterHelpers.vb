@@ -17,8 +17,7 @@ Public Class PrepPrinterHelpers
         Try
             ' Only the exact string "1" gives True. An empty or missing value, or any other text,
             ' gives False.
-            Dim separateLinefeedCut = SettingsHelpers.RegistryHelpers.RegRead("Peripherals\RemotePrinter" & printerId, "SeparateLineFeedCut") = "1"
-            Return separateLinefeedCut
+            Return SettingsHelpers.RegistryHelpers.RegRead("Peripherals\RemotePrinter" & printerId, "SeparateLineFeedCut") = "1"
         Catch ex As Exception
             SettingsHelpers.ErrorLog.WriteErrorLog(ex)
             Return False
@@ -42,8 +41,7 @@ Public Class PrepPrinterHelpers
         Try
             ' Only the exact string "1" enables the printer. Anything else, including an empty
             ' value, leaves it disabled.
-            Dim result = SettingsHelpers.RegistryHelpers.RegRead("Peripherals\RemotePrinter" & printerId, "Enabled") = "1"
-            Return result
+            Return SettingsHelpers.RegistryHelpers.RegRead("Peripherals\RemotePrinter" & printerId, "Enabled") = "1"
         Catch ex As Exception
             SettingsHelpers.ErrorLog.WriteErrorLog(ex)
             Return False

@@ -6,8 +6,7 @@ Public Class ReceiptTemplateHelpers
     Public Shared Async Function GetReceiptTemplates() As Task(Of IEnumerable(Of LormeTia.ReceiptTemplate))
         Try
             Using db As New AppDBContext
-                Dim list = Await db.ReceiptTemplates.OrderBy(Function(x) x.Name).ToListAsync
-                Return list
+                Return Await db.ReceiptTemplates.OrderBy(Function(x) x.Name).ToListAsync
             End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)

@@ -43,8 +43,7 @@ Public Class WordFilters
     Public Shared Async Function GetWordFilters() As Task(Of IEnumerable(Of WordFilter))
         Try
             Using _DBContext As New AppDBContext
-                Dim _WordFilters = Await _DBContext.WordFilters.ToListAsync
-                Return _WordFilters
+                Return Await _DBContext.WordFilters.ToListAsync
             End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex, "GetWordFilters")

@@ -47,8 +47,7 @@ Public Class _databaseBackup
             ' ToLongDateString drops the time, so age counts from midnight of the backup day: a
             ' backup at 18:00 yesterday read at 09:00 gives 1980, not 900.
             Dim lastBackup As Date = CDate(RegRead("Database", "LastBackupDateTime")).ToLongDateString
-            Dim minutesDifference As Integer = DateDiff("n", lastBackup, Now)
-            Return minutesDifference
+            Return DateDiff("n", lastBackup, Now)
         Catch ex As Exception
             WriteErrorLog(ex)
             ' A missing or unparseable timestamp reports 720.

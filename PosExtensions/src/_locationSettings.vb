@@ -224,8 +224,7 @@ Public Class _locationSettings
             Using ctx As New AppDBContext
                 ' If a key is duplicated, there is no ORDER BY, so the row returned is
                 ' whichever the database yields first.
-                Dim xSetting = Await (From x In ctx.NumericSettings Where x.SettingKey = settingKey Select x.SettingValue).DefaultIfEmpty(defaultValue).FirstOrDefaultAsync
-                Return xSetting
+                Return Await (From x In ctx.NumericSettings Where x.SettingKey = settingKey Select x.SettingValue).DefaultIfEmpty(defaultValue).FirstOrDefaultAsync
             End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
@@ -242,8 +241,7 @@ Public Class _locationSettings
     Public Shared Async Function BooleanSetting(settingKey As String, Optional defaultValue As Boolean = False) As Task(Of Boolean)
         Try
             Using ctx As New AppDBContext
-                Dim xSetting = Await (From x In ctx.BooleanSettings Where x.SettingKey = settingKey Select x.SettingValue).DefaultIfEmpty(defaultValue).FirstOrDefaultAsync
-                Return xSetting
+                Return Await (From x In ctx.BooleanSettings Where x.SettingKey = settingKey Select x.SettingValue).DefaultIfEmpty(defaultValue).FirstOrDefaultAsync
             End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
@@ -260,8 +258,7 @@ Public Class _locationSettings
     Public Shared Async Function StringSetting(settingKey As String, Optional defaultValue As String = "") As Task(Of String)
         Try
             Using ctx As New AppDBContext
-                Dim xSetting = Await (From x In ctx.StringSettings Where x.SettingKey = settingKey Select x.SettingValue).DefaultIfEmpty(defaultValue).FirstOrDefaultAsync
-                Return xSetting
+                Return Await (From x In ctx.StringSettings Where x.SettingKey = settingKey Select x.SettingValue).DefaultIfEmpty(defaultValue).FirstOrDefaultAsync
             End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)

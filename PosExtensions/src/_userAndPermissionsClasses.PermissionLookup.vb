@@ -10,8 +10,7 @@ Partial Public Class _userAndPermissionsClasses
         Try
             Using Db = New AppDBContext
                 ' Nothing means either not found or failed.
-                Dim Qr = Await Db.Permissions.FirstOrDefaultAsync(Function(x) x.PermissionId = permissionId)
-                Return Qr
+                Return Await Db.Permissions.FirstOrDefaultAsync(Function(x) x.PermissionId = permissionId)
             End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
@@ -24,8 +23,7 @@ Partial Public Class _userAndPermissionsClasses
             Using Db = New AppDBContext
                 ' The highest PermissionId is taken as the newest. Returns Nothing on an empty
                 ' table or on error.
-                Dim Qr = Await Db.Permissions.OrderByDescending(Function(x) x.PermissionId).FirstOrDefaultAsync()
-                Return Qr
+                Return Await Db.Permissions.OrderByDescending(Function(x) x.PermissionId).FirstOrDefaultAsync()
             End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
@@ -80,8 +78,7 @@ Partial Public Class _userAndPermissionsClasses
             Using Db = New AppDBContext
                 ' With no open shift (ShiftEnd still Nothing), drawer 1 is returned, the same
                 ' value as on failure.
-                Dim Qr = Await Db.TimeSheet.Where(Function(x) x.UserId = userId AndAlso x.ShiftEnd Is Nothing).Select(Function(x) x.CashDrawerId).DefaultIfEmpty(1).FirstOrDefaultAsync()
-                Return Qr
+                Return Await Db.TimeSheet.Where(Function(x) x.UserId = userId AndAlso x.ShiftEnd Is Nothing).Select(Function(x) x.CashDrawerId).DefaultIfEmpty(1).FirstOrDefaultAsync()
             End Using
 
         Catch ex As Exception
@@ -94,8 +91,7 @@ Partial Public Class _userAndPermissionsClasses
         Try
             Using Db = New AppDBContext
                 ' An unknown user yields False; a failure yields True, so a required clock-in is not skipped.
-                Dim Qr = Await Db.Users.Where(Function(x) x.UserId = userId).Select(Function(x) x.TimeClockMandatory).DefaultIfEmpty(False).FirstOrDefaultAsync()
-                Return Qr
+                Return Await Db.Users.Where(Function(x) x.UserId = userId).Select(Function(x) x.TimeClockMandatory).DefaultIfEmpty(False).FirstOrDefaultAsync()
             End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
