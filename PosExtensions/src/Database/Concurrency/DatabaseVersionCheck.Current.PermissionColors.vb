@@ -89,7 +89,7 @@ Partial Public Class DatabaseVersionCheck
                                                 .PostPrintCommand = String.Empty,
                                                 .RowGuid = Guid.NewGuid,
                                                 .SeparateLineFeedCutCommand = False,
-                                                .PrinterType = 0
+                                                .PrinterType = Devices.Printers.PrepTicketServer.ePrinterDeviceType.Standard
                                             })
                     ' The existence check lets this step run again without failing on a column
                     ' that is already there.

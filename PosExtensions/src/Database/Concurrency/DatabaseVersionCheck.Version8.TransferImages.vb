@@ -48,7 +48,7 @@ Partial Public Class DatabaseVersionCheck
                     ' Types 2 and 4 take a bitmap from Images. Types 1 and 3 take vector data from
                     ' DnImagePaths. An id of 0 or less, or an id with no matching row, leaves the
                     ' field unchanged.
-                    If (MenuCategory.dnImageType = 2 OrElse MenuCategory.dnImageType = 4) AndAlso MenuCategory.ButtonImageId > 0 Then
+                    If (MenuCategory.dnImageType = Enums.ButtonImageType.BitmapImageAndText OrElse MenuCategory.dnImageType = Enums.ButtonImageType.BitmapImageNoText) AndAlso MenuCategory.ButtonImageId > 0 Then
 
                         Dim MenuImage = Await Images.FirstOrDefaultAsync(Function(x) x.ImageId = MenuCategory.ButtonImageId)
 
@@ -58,7 +58,7 @@ Partial Public Class DatabaseVersionCheck
 
                     End If
 
-                    If (MenuCategory.dnImageType = 1 OrElse MenuCategory.dnImageType = 3) AndAlso MenuCategory.dnImagePathId > 0 Then
+                    If (MenuCategory.dnImageType = Enums.ButtonImageType.VectorImageAndText OrElse MenuCategory.dnImageType = Enums.ButtonImageType.VectorImageNoText) AndAlso MenuCategory.dnImagePathId > 0 Then
 
 
                         Dim PathImage = Await DnImagePaths.FirstOrDefaultAsync(Function(x) x.dnImagePathId = MenuCategory.dnImagePathId)
@@ -71,7 +71,7 @@ Partial Public Class DatabaseVersionCheck
 
                 For Each RegularMenu In RegularMenuItems.ToList
 
-                    If (RegularMenu.dnImageType = 2 OrElse RegularMenu.dnImageType = 4) AndAlso RegularMenu.ButtonImageId > 0 Then
+                    If (RegularMenu.dnImageType = Enums.ButtonImageType.BitmapImageAndText OrElse RegularMenu.dnImageType = Enums.ButtonImageType.BitmapImageNoText) AndAlso RegularMenu.ButtonImageId > 0 Then
 
 
                         Dim MenuImage = Await Images.FirstOrDefaultAsync(Function(x) x.ImageId = RegularMenu.ButtonImageId)
@@ -82,7 +82,7 @@ Partial Public Class DatabaseVersionCheck
 
                     End If
 
-                    If (RegularMenu.dnImageType = 1 OrElse RegularMenu.dnImageType = 3) AndAlso RegularMenu.dnImagePathId > 0 Then
+                    If (RegularMenu.dnImageType = Enums.ButtonImageType.VectorImageAndText OrElse RegularMenu.dnImageType = Enums.ButtonImageType.VectorImageNoText) AndAlso RegularMenu.dnImagePathId > 0 Then
 
                         Dim PathImage = Await DnImagePaths.FirstOrDefaultAsync(Function(x) x.dnImagePathId = RegularMenu.dnImagePathId)
                         If PathImage IsNot Nothing Then
@@ -106,7 +106,7 @@ Partial Public Class DatabaseVersionCheck
 
                 For Each [Option] In Optionals.ToList
 
-                    If ([Option].dnImageType = 2 OrElse [Option].dnImageType = 4) AndAlso [Option].ButtonImageId > 0 Then
+                    If ([Option].dnImageType = Enums.ButtonImageType.BitmapImageAndText OrElse [Option].dnImageType = Enums.ButtonImageType.BitmapImageNoText) AndAlso [Option].ButtonImageId > 0 Then
 
                         Dim OptionImage = Await Images.FirstOrDefaultAsync(Function(x) x.ImageId = [Option].ButtonImageId)
 
@@ -116,7 +116,7 @@ Partial Public Class DatabaseVersionCheck
 
                     End If
 
-                    If ([Option].dnImageType = 1 OrElse [Option].dnImageType = 3) AndAlso [Option].dnImagePathId > 0 Then
+                    If ([Option].dnImageType = Enums.ButtonImageType.VectorImageAndText OrElse [Option].dnImageType = Enums.ButtonImageType.VectorImageNoText) AndAlso [Option].dnImagePathId > 0 Then
 
                         Dim PathImage = Await DnImagePaths.FirstOrDefaultAsync(Function(x) x.dnImagePathId = [Option].dnImagePathId)
                         If PathImage IsNot Nothing Then
@@ -127,7 +127,7 @@ Partial Public Class DatabaseVersionCheck
 
                 For Each OptionLevel In OptionalLevels.ToList
 
-                    If (OptionLevel.dnImageType = 2 OrElse OptionLevel.dnImageType = 4) AndAlso OptionLevel.ButtonImageId > 0 Then
+                    If (OptionLevel.dnImageType = Enums.ButtonImageType.BitmapImageAndText OrElse OptionLevel.dnImageType = Enums.ButtonImageType.BitmapImageNoText) AndAlso OptionLevel.ButtonImageId > 0 Then
 
 
                         Dim LevelImage = Await Images.FirstOrDefaultAsync(Function(x) x.ImageId = OptionLevel.ButtonImageId)
@@ -137,7 +137,7 @@ Partial Public Class DatabaseVersionCheck
                         End If
                     End If
 
-                    If (OptionLevel.dnImageType = 1 OrElse OptionLevel.dnImageType = 3) AndAlso OptionLevel.dnImagePathId > 0 Then
+                    If (OptionLevel.dnImageType = Enums.ButtonImageType.VectorImageAndText OrElse OptionLevel.dnImageType = Enums.ButtonImageType.VectorImageNoText) AndAlso OptionLevel.dnImagePathId > 0 Then
 
                         Dim PathImage = Await DnImagePaths.FirstOrDefaultAsync(Function(x) x.dnImagePathId = OptionLevel.dnImagePathId)
                         If PathImage IsNot Nothing Then
@@ -148,7 +148,7 @@ Partial Public Class DatabaseVersionCheck
 
                 For Each BarImage In BarMenuItems.ToList
 
-                    If (BarImage.dnImageType = 2 OrElse BarImage.dnImageType = 4) AndAlso BarImage.ButtonImageId > 0 Then
+                    If (BarImage.dnImageType = Enums.ButtonImageType.BitmapImageAndText OrElse BarImage.dnImageType = Enums.ButtonImageType.BitmapImageNoText) AndAlso BarImage.ButtonImageId > 0 Then
 
                         Dim MenuImage = Await Images.FirstOrDefaultAsync(Function(x) x.ImageId = BarImage.ButtonImageId)
                         If MenuImage IsNot Nothing Then
@@ -157,7 +157,7 @@ Partial Public Class DatabaseVersionCheck
 
                     End If
 
-                    If (BarImage.dnImageType = 1 OrElse BarImage.dnImageType = 3) AndAlso BarImage.dnImagePathId > 0 Then
+                    If (BarImage.dnImageType = Enums.ButtonImageType.VectorImageAndText OrElse BarImage.dnImageType = Enums.ButtonImageType.VectorImageNoText) AndAlso BarImage.dnImagePathId > 0 Then
 
                         Dim PathImage = Await DnImagePaths.FirstOrDefaultAsync(Function(x) x.dnImagePathId = BarImage.dnImagePathId)
                         If PathImage IsNot Nothing Then
@@ -168,7 +168,7 @@ Partial Public Class DatabaseVersionCheck
 
                 For Each BarOption In BarOptionals.ToList
 
-                    If (BarOption.dnImageType = 2 OrElse BarOption.dnImageType = 4) AndAlso BarOption.ButtonImageId > 0 Then
+                    If (BarOption.dnImageType = Enums.ButtonImageType.BitmapImageAndText OrElse BarOption.dnImageType = Enums.ButtonImageType.BitmapImageNoText) AndAlso BarOption.ButtonImageId > 0 Then
 
                         Dim BarModifierImage = Await Images.FirstOrDefaultAsync(Function(x) x.ImageId = BarOption.ButtonImageId)
                         If BarModifierImage IsNot Nothing Then
@@ -177,7 +177,7 @@ Partial Public Class DatabaseVersionCheck
 
                     End If
 
-                    If (BarOption.dnImageType = 1 OrElse BarOption.dnImageType = 3) AndAlso BarOption.dnImagePathId > 0 Then
+                    If (BarOption.dnImageType = Enums.ButtonImageType.VectorImageAndText OrElse BarOption.dnImageType = Enums.ButtonImageType.VectorImageNoText) AndAlso BarOption.dnImagePathId > 0 Then
 
                         Dim PathImage = Await DnImagePaths.FirstOrDefaultAsync(Function(x) x.dnImagePathId = BarOption.dnImagePathId)
                         If PathImage IsNot Nothing Then
@@ -188,7 +188,7 @@ Partial Public Class DatabaseVersionCheck
 
                 For Each BarPrep In BarPrepItems.ToList
 
-                    If (BarPrep.dnImageType = 2 OrElse BarPrep.dnImageType = 4) AndAlso BarPrep.ButtonImageId > 0 Then
+                    If (BarPrep.dnImageType = Enums.ButtonImageType.BitmapImageAndText OrElse BarPrep.dnImageType = Enums.ButtonImageType.BitmapImageNoText) AndAlso BarPrep.ButtonImageId > 0 Then
 
                         Dim BarPrepImage = Await Images.FirstOrDefaultAsync(Function(x) x.ImageId = BarPrep.ButtonImageId)
                         If BarPrepImage IsNot Nothing Then
@@ -197,7 +197,7 @@ Partial Public Class DatabaseVersionCheck
 
                     End If
 
-                    If (BarPrep.dnImageType = 1 OrElse BarPrep.dnImageType = 3) AndAlso BarPrep.dnImagePathId > 0 Then
+                    If (BarPrep.dnImageType = Enums.ButtonImageType.VectorImageAndText OrElse BarPrep.dnImageType = Enums.ButtonImageType.VectorImageNoText) AndAlso BarPrep.dnImagePathId > 0 Then
 
                         Dim PathImage = Await DnImagePaths.FirstOrDefaultAsync(Function(x) x.dnImagePathId = BarPrep.dnImagePathId)
                         If PathImage IsNot Nothing Then
