@@ -52,7 +52,7 @@ Public Class ErrorLog
         Try
             ' Failures while tracking are swallowed so reporting never throws into the caller.
             ' This overload writes no local log and posts nothing.
-            Microsoft.AppCenter.Crashes.Crashes.TrackError(CType(exc, Exception))
+            Microsoft.AppCenter.Crashes.Crashes.TrackError(exc)
         Catch ex As Exception
 
         End Try
@@ -80,7 +80,7 @@ Public Class ErrorLog
 
             If Microsoft.VisualBasic.Strings.Len(errStackTrace) > 0 Then errorMessage &= String.Format("Stack Trace: {0}{1}", Microsoft.VisualBasic.Strings.Replace(errStackTrace, "C:\Users\PosUser\Desktop\Welsanex9\.Net Projects", "."), vbCrLf)
             ' Log errors to AppCenter 
-            Microsoft.AppCenter.Crashes.Crashes.TrackError(CType(exc, Exception))
+            Microsoft.AppCenter.Crashes.Crashes.TrackError(exc)
 
             ' If crash tracking throws, the Catch skips this post. A failed post returns False and
             ' is never retried.

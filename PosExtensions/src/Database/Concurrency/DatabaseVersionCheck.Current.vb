@@ -21,7 +21,7 @@ Partial Public Class DatabaseVersionCheck
                 Else
                     ' Return the resource
                     Dim ba(CInt(resFilestream.Length) - 1) As Byte
-                    resFilestream.Read(ba, 0, CInt(ba.Length))
+                    resFilestream.Read(ba, 0, ba.Length)
                     Return ba
                 End If
             End Using
