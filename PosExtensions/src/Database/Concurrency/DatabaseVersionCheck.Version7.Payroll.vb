@@ -43,8 +43,7 @@ Partial Public Class DatabaseVersionCheck
         Try
             ' The table is created only when missing, but the defaults below are applied on every
             ' run.
-            Dim res0 = Await TableExists("PrepTicketLog")
-            If Not res0 Then
+            If Not Await TableExists("PrepTicketLog") Then
                 Await mAdo.SqlExecuteAsync("CREATE TABLE PrepTicketLog(PrepTicketId INT IDENTITY PRIMARY KEY, TicketId Int, PrepText nVarchar(Max), PrepPrinterId Int, ReprintCount Int, TimeDateStamp DateTime)")
             End If
             Await AddIntegerFieldDefaultValue("PrepTicketLog", "PrepPrinterId", 1)
