@@ -14,12 +14,12 @@ Partial Public Class DatabaseVersionCheck
         Try
             Await AddIntegerField("MenuCategories", "VisibleColumns")
             Await AddIntegerFieldDefaultValue("MenuCategories", "VisibleColumns", 3)
-            Dim vis = Await MiscUtilities.GetNumeric("MenuItemsVisibleColumns", 3)
-            Await mAdo.SqlExecuteAsync("Update MenuCategories Set VisibleColumns = " & vis)
+            Dim visibleColumns = Await MiscUtilities.GetNumeric("MenuItemsVisibleColumns", 3)
+            Await mAdo.SqlExecuteAsync("Update MenuCategories Set VisibleColumns = " & visibleColumns)
             Await AddIntegerField("MenuCategories", "VisibleRows")
             Await AddIntegerFieldDefaultValue("MenuCategories", "VisibleRows", 4)
-            Dim vit = Await MiscUtilities.GetNumeric("MenuItemsVisibleRows", 4)
-            Await mAdo.SqlExecuteAsync("Update MenuCategories Set VisibleRows = " & vit)
+            Dim visibleRows = Await MiscUtilities.GetNumeric("MenuItemsVisibleRows", 4)
+            Await mAdo.SqlExecuteAsync("Update MenuCategories Set VisibleRows = " & visibleRows)
             ' Runs only after both settings are copied above; deleting first would lose the global
             ' values.
             Await mAdo.SqlExecuteAsync($"Delete From LocationSettingsNumeric Where SettingKey = 'MenuItemsVisibleColumns'")

@@ -53,10 +53,10 @@ Partial Public Class ManagerCashDrawers
 
             ' The reset id exists only after the insert, so the stored report is rewritten with
             ' the id stamped as a 40-column centred line after a blank line.
-            Dim reportz As String = cashDrawerResetInfo.CashDrawerReport & vbCr &
+            Dim reportText As String = cashDrawerResetInfo.CashDrawerReport & vbCr &
                                     vbCr & MiniReportFormat.CenterLineRpt("DRAWER RESET ID  " & resetId, 40) & vbCr
 
-            sql = "Update DrawerResetLog Set TextReport = '" & reportz.Replace("'", "''") & "' Where DrawerResetId = " & resetId
+            sql = "Update DrawerResetLog Set TextReport = '" & reportText.Replace("'", "''") & "' Where DrawerResetId = " & resetId
 
             Await mAdo.SqlExecuteAsync(sql)
 
