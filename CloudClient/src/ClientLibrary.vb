@@ -224,7 +224,7 @@ Public Class ClientLibrary
             ' Statuses 404, 401 and 406 are handled below. Any other non-success status raises
             ' HttpRequestException, which is reported through ShowConnectionError and returns the
             ' exception text instead of the body.
-            If response.StatusCode <> HttpStatusCode.NotFound AndAlso response.StatusCode <> 401 AndAlso response.StatusCode <> 406 Then
+            If response.StatusCode <> HttpStatusCode.NotFound AndAlso response.StatusCode <> HttpStatusCode.Unauthorized AndAlso response.StatusCode <> HttpStatusCode.NotAcceptable Then
                 response.EnsureSuccessStatusCode()
             End If
 
@@ -255,7 +255,7 @@ Public Class ClientLibrary
                     })
                         Return "404"
 
-                    ElseIf response.StatusCode = 401 Then
+                    ElseIf response.StatusCode = HttpStatusCode.Unauthorized Then
                         Card.IsSuccessful = False
                         Card.ErrorMessage = "Not authorized"
                         WeakReferenceMessenger.Default.Send(Of NotificationMessageInfo)(New NotificationMessageInfo With
@@ -266,7 +266,7 @@ Public Class ClientLibrary
                                         })
                         Return "401"
 
-                    ElseIf response.StatusCode = 406 Then
+                    ElseIf response.StatusCode = HttpStatusCode.NotAcceptable Then
                         Card = JsonConvert.DeserializeObject(Of Card)(s)
                     End If
 
@@ -286,7 +286,7 @@ Public Class ClientLibrary
                     If response.StatusCode = HttpStatusCode.OK Then
                         GiftCardTransaction.Card.IsSuccessful = True
 
-                    ElseIf response.StatusCode = 401 Then
+                    ElseIf response.StatusCode = HttpStatusCode.Unauthorized Then
                         GiftCardTransaction.Card.IsSuccessful = False
                         GiftCardTransaction.Card.ErrorMessage = "Not authorized"
 
