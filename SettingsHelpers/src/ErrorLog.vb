@@ -161,7 +161,7 @@ Public Class ErrorLog
             ' returned path keeps the backslash so callers can append a file name directly.
             If Not Directory.Exists(Microsoft.VisualBasic.Strings.Left(logFolder, logFolder.Length - 1)) Then
 
-                Dim x As DirectoryInfo = Directory.CreateDirectory(Microsoft.VisualBasic.Strings.Left(logFolder, logFolder.Length - 1))
+                Directory.CreateDirectory(Microsoft.VisualBasic.Strings.Left(logFolder, logFolder.Length - 1))
 
             End If
 
