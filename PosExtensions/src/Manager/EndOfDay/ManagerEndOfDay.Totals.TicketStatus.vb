@@ -80,7 +80,7 @@ Partial Public Class ManagerEndOfDay
             ' skip it.
             strSql = "Update CreditCardTransactions Set Archived = -1 Where TroutD = " & CInt(auths!TroutD)
 
-            Dim z As Boolean = Await mAdo.SqlExecuteAsync(strSql)
+            Await mAdo.SqlExecuteAsync(strSql)
           End If
         End While
 
