@@ -32,8 +32,7 @@ Partial Public Class CloudbedsViewModel
                 client.DefaultRequestHeaders.Accept.Add(New MediaTypeWithQualityHeaderValue("application/json"))
                 client.DefaultRequestHeaders.Add("Authorization", "Bearer " & token)
                 response = Await client.GetAsync("getReservations?includeGuestsDetails=true")
-                Dim x = Await response.Content.ReadAsStringAsync()
-                responseString = x
+                responseString = Await response.Content.ReadAsStringAsync()
                 ' The exchange is logged before the status is checked, so failed and unauthorized
                 ' calls are recorded too. The returned log id is not used.
                 Dim y = Await SaveCloudbedsTransaction("", response, responseString, "get-reservations")
@@ -291,8 +290,7 @@ Partial Public Class CloudbedsViewModel
                 client.DefaultRequestHeaders.Accept.Add(New MediaTypeWithQualityHeaderValue("application/json"))
                 client.DefaultRequestHeaders.Add("Authorization", "Bearer " & token)
                 response = Await client.GetAsync("getTaxesAndFees?propertyID=" & propertyId)
-                Dim x = Await response.Content.ReadAsStringAsync()
-                responseString = x
+                responseString = Await response.Content.ReadAsStringAsync()
                 Await SaveCloudbedsTransaction("", response, responseString, "get-taxes-and-fees")
                 If response.StatusCode = Net.HttpStatusCode.OK Then
                     Dim result = JsonConvert.DeserializeObject(Of GetTaxesAndFeesResponse)(responseString)
@@ -327,8 +325,7 @@ Partial Public Class CloudbedsViewModel
                 client.DefaultRequestHeaders.Accept.Add(New MediaTypeWithQualityHeaderValue("application/json"))
                 client.DefaultRequestHeaders.Add("Authorization", "Bearer " & token)
                 response = Await client.GetAsync("getHotelDetails")
-                Dim x = Await response.Content.ReadAsStringAsync()
-                responseString = x
+                responseString = Await response.Content.ReadAsStringAsync()
                 Await SaveCloudbedsTransaction("", response, responseString, "get-hotel-details")
                 If response.StatusCode = Net.HttpStatusCode.OK Then
                     Dim result = JsonConvert.DeserializeObject(Of GetHotelDetailsResponse)(responseString)

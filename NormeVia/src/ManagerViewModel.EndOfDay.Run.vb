@@ -130,8 +130,7 @@ Partial Public Class ManagerViewModel
                 Else
                     devEmail = Await GetStringSetting("EndOfDayReportEmailRecipients")
                 End If
-                Dim recipientList = devEmail
-                dto.Recipients = recipientList
+                dto.Recipients = devEmail
                 Await HttpClient.SendEmailEndOfDayReports(dto)
             End If
 

@@ -26,8 +26,7 @@ Partial Public Class Repository
 #Enable Warning BC42105 ' Function doesn't return a value on all code paths
             Dim defaultLanguageId = PosExtensions._translations.GetDefaultLanguageID()
             ' Runs only after Translations holds the new list.
-            Dim l As Task = UpdateTranslations(defaultLanguageId, True)
-            Await l
+            Await UpdateTranslations(defaultLanguageId, True)
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
         End Try
@@ -105,9 +104,8 @@ Partial Public Class Repository
             Dim data As New List(Of DescriptionIntegerValuePair)
             Dim testVal As DescriptionIntegerValuePair
             testVal = New DescriptionIntegerValuePair()
-            Dim t As Task(Of String) = TranslationService.Translate("In-Store and Web", 0)
 
-            testVal.Description = Await t
+            testVal.Description = Await TranslationService.Translate("In-Store and Web", 0)
             ' The values 0, 1 and 2 are the stored availability codes; only the descriptions are
             ' translated.
             testVal.Value = 0

@@ -208,13 +208,10 @@ Module mMarkup
     ''' concatenated between them become stacked children, so the two must always be used together.
     ''' </summary>
     Function DirectionsHeader(ByVal RowCount As Integer) As String
-        Dim sVal As String = "<ScrollViewer VerticalScrollBarVisibility='Auto'><StackPanel>"
-        Return sVal
+        Return "<ScrollViewer VerticalScrollBarVisibility='Auto'><StackPanel>"
     End Function
     Function DirectionsFooter() As String
-        Dim sVal As String = "</StackPanel></ScrollViewer>"
-
-        Return sVal
+        Return "</StackPanel></ScrollViewer>"
     End Function
 
 
