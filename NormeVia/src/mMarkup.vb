@@ -24,9 +24,9 @@ Module mMarkup
         Try
             Dim sVal As String = ""
             sVal += "<TextBlock TextWrapping='Wrap' TextAlignment='" & xamlConstant(XAMLConstType.xamlTextAlign, sTextAlignment)
-            sVal += "' Margin='" & CInt(lMarginL) & ", " & CInt(lMarginT) & ", " & CInt(lMarginR) & ", " & CInt(lMarginB)
+            sVal += "' Margin='" & lMarginL & ", " & lMarginT & ", " & lMarginR & ", " & lMarginB
             sVal += " ' VerticalAlignment='" & xamlConstant(XAMLConstType.xamlVerticalAlign, sVerticalAlignment)
-            sVal += "' FontWeight='" & xamlConstant(XAMLConstType.xamlFontWeight, sFontWeight) & "' FontSize='" & CInt(sFontSize)
+            sVal += "' FontWeight='" & xamlConstant(XAMLConstType.xamlFontWeight, sFontWeight) & "' FontSize='" & sFontSize
             sVal += "'  Foreground='" & sForeground.ToString
             sVal += "' Text='" & CleanXaml(sText) & "'/>"
             Return sVal
@@ -48,15 +48,15 @@ Module mMarkup
             sVal += "</Grid.ColumnDefinitions>"
             ' Margin, font size and colour are shared by the number and text blocks, while the
             ' number's alignment and weight are fixed.
-            sVal += "<TextBlock Grid.Column='0' TextWrapping='Wrap' TextAlignment='Right' Margin='" & CInt(lMarginL) & ", " & CInt(lMarginT) & ", " & CInt(lMarginR) & ", " & CInt(lMarginB)
-            sVal += " ' VerticalAlignment='Top' FontWeight='Bold' FontSize='" & CInt(sFontSize)
+            sVal += "<TextBlock Grid.Column='0' TextWrapping='Wrap' TextAlignment='Right' Margin='" & lMarginL & ", " & lMarginT & ", " & lMarginR & ", " & lMarginB
+            sVal += " ' VerticalAlignment='Top' FontWeight='Bold' FontSize='" & sFontSize
             sVal += "'  Foreground='" & sForeground.ToString
             sVal += "' Text='" & InstructionNumber & "'/>"
 
             sVal += "<TextBlock Grid.Column='1' TextWrapping='Wrap' TextAlignment='" & xamlConstant(XAMLConstType.xamlTextAlign, sTextAlignment)
-            sVal += "' Margin='" & CInt(lMarginL) & ", " & CInt(lMarginT) & ", " & CInt(lMarginR) & ", " & CInt(lMarginB)
+            sVal += "' Margin='" & lMarginL & ", " & lMarginT & ", " & lMarginR & ", " & lMarginB
             sVal += " ' VerticalAlignment='" & xamlConstant(XAMLConstType.xamlVerticalAlign, sVerticalAlignment)
-            sVal += "' FontWeight='" & xamlConstant(XAMLConstType.xamlFontWeight, sFontWeight) & "' FontSize='" & CInt(sFontSize)
+            sVal += "' FontWeight='" & xamlConstant(XAMLConstType.xamlFontWeight, sFontWeight) & "' FontSize='" & sFontSize
             sVal += "'  Foreground='" & sForeground.ToString
             sVal += "' Text='" & CleanXaml(sText) & "'/>"
 
