@@ -75,7 +75,7 @@ Partial Public Class DeliveriesViewModel
                             ' If no driver matches, FirstOrDefault gives Nothing and the note ends
                             ' after the colon.
                             los.Note = TT_Driver & ": " & Drivers.Where(Function(d) d.UserInfo.UserId = SelectedDriverID).Select(Function(d) d.UserInfo.FullNameFirstLast).FirstOrDefault
-                            los.OrderStatusId = 6
+                            los.OrderStatusId = LormeTia.Enums.CallCenterOrderStatus.DriverSentOut
                             los.PosOrderId = item.OrderId
                             los.StoreId = Dataservice.StoreId
                             los.UserName = ""
