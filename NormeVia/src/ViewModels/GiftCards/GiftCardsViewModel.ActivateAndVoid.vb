@@ -108,10 +108,10 @@ Partial Public Class GiftCardsViewModel
                     Await ProcessCloudService(CloudServiceTransactionType.PrintStatus)
                 Case 2
                     ' Non-numeric response fields fall back to 0 instead of throwing.
-                    Dim cellPhone As Double = If(IsNumeric(ResponseFieldValue6), CDbl(ResponseFieldValue6), 0D)
+                    Dim amount As Double = If(IsNumeric(ResponseFieldValue6), CDbl(ResponseFieldValue6), 0D)
 
-                    Dim myCardNumber As Double = If(IsNumeric(ResponseFieldValue7), CDbl(ResponseFieldValue7), 0D)
-                    Await HttpClient.PrintGIFTePayBalance(myCardNumber, cellPhone, CardNumberText, ResponseFieldValue3, ResponseFieldValue5, GiftEPayTranCode)
+                    Dim balance As Double = If(IsNumeric(ResponseFieldValue7), CDbl(ResponseFieldValue7), 0D)
+                    Await HttpClient.PrintGIFTePayBalance(balance, amount, CardNumberText, ResponseFieldValue3, ResponseFieldValue5, GiftEPayTranCode)
 
             End Select
 
