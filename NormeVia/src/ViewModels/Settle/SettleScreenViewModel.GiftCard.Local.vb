@@ -17,7 +17,7 @@ Partial Public Class SettleScreenViewModel
             Dim isDisabled As Boolean = False
             Dim expirationDate As Date = Now
             Dim saleDate As Date = Now
-            Dim giftCardStaus As Boolean = False
+            Dim giftCardFound As Boolean = False
             Dim currentCardValue As Double
             Dim startCardValue As Double
             Dim messageBackground As String = String.Empty
@@ -44,7 +44,7 @@ Partial Public Class SettleScreenViewModel
                 Dim newGiftCard As GiftCard = Await Me.HttpClient.GetGiftCard(tempCardID)
 
                 ' The card counts as found only when GiftCardID is positive.
-                giftCardStaus = newGiftCard.GiftCardID > 0
+                giftCardFound = newGiftCard.GiftCardID > 0
 
                 isDisabled = newGiftCard.Disable.GetValueOrDefault
                 ' A missing Disable counts as enabled, and a missing Expires becomes
@@ -81,7 +81,7 @@ Partial Public Class SettleScreenViewModel
 
                 Me.GiftCardMaximumAmountTendered = localCurrentAmount
 
-                If Not (giftCardStaus) Then
+                If Not (giftCardFound) Then
 
                     verificationMessage = Await PosExtensions._translations.TranStr(eScreenID.None, "GIFT CARD NOT FOUND")
                     saleMessage = "-"
