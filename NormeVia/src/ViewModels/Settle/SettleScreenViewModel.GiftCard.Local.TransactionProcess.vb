@@ -19,7 +19,7 @@ Partial Public Class SettleScreenViewModel
         ' every later step.
         Try
             Dim paidamount As Double
-            Dim SagainID As Integer
+            Dim giftCardTransactionId As Integer
 
             AmountTenderedCompleteText = TT_TRANSACTIONAMOUNT & " " & _AmountTenderedText
             ChangeDueCompleteText = TT_NOCHANGEDUE
@@ -29,16 +29,16 @@ Partial Public Class SettleScreenViewModel
             paidamount = Double.Parse(_AmountTenderedText, System.Globalization.NumberStyles.Currency)
 
             'Re-save the gift card into the transaction table for the payment. 
-            SagainID = Await HttpClient.SaveGiftCardTransaction(IDEnteredText, CurrentOrder.OrderId.Value, CurrentOrder.CashierUserId.Value, paidamount)
+            giftCardTransactionId = Await HttpClient.SaveGiftCardTransaction(IDEnteredText, CurrentOrder.OrderId.Value, CurrentOrder.CashierUserId.Value, paidamount)
 
 
             Await VerifyGiftCardLocal()
 
-            ' Passes SagainID from the card save above, which links this payment to that card use,
+            ' Passes giftCardTransactionId from the card save above, which links this payment to that card use,
             ' so the card save must come first.
             Dim SavedTransactionObject = Await HttpClient.SaveTransaction(SelectedTransactionType.TransactionTypeId,
                                                               paidamount,
-                                                              paidamount, SagainID,
+                                                              paidamount, giftCardTransactionId,
                                                               0.0,
                                                               CurrentOrder, CurrentUser.CashDrawerAssignment, AutoSettleFractionalBalance, AutoSettleOrdersWithNoTransactions, 0, 0.0, 0.0)
 
