@@ -189,10 +189,10 @@ Partial Public Class CreditCardsViewModel
                         ' On a bar tab the fee is charged on the whole order total. For example, 3
                         ' percent of 80.00 gives 2.40.
                         Dim feeAmount = (CreditCardProcessingFees * 0.01) * CurrentOrder.Total
-                        status = Await HttpClient.SaveTransaction(2, CurrentOrder.Total, CurrentOrder.Total, creditCardTransaction.Card4, If(DataCapRequest.IsZeroAuthSale, 0, ChargeAmount), CurrentOrder, CurrentUser.CashDrawerAssignment, AutoSettleFractionalBalance, AutoSettleOrdersWithNoTransactions, 0, 0, feeAmount)
+                        status = Await HttpClient.SaveTransaction(eTransactionType.CreditCard, CurrentOrder.Total, CurrentOrder.Total, creditCardTransaction.Card4, If(DataCapRequest.IsZeroAuthSale, 0, ChargeAmount), CurrentOrder, CurrentUser.CashDrawerAssignment, AutoSettleFractionalBalance, AutoSettleOrdersWithNoTransactions, 0, 0, feeAmount)
                     Else
                         Dim feeAmount = (CreditCardProcessingFees * 0.01) * creditCardTransaction.TxAmount
-                        status = Await HttpClient.SaveTransaction(2, creditCardTransaction.TxAmount.GetValueOrDefault, creditCardTransaction.TxAmount.GetValueOrDefault, creditCardTransaction.Card4, 0, CurrentOrder, CurrentUser.CashDrawerAssignment, AutoSettleFractionalBalance, AutoSettleOrdersWithNoTransactions, 0, 0, feeAmount.GetValueOrDefault)
+                        status = Await HttpClient.SaveTransaction(eTransactionType.CreditCard, creditCardTransaction.TxAmount.GetValueOrDefault, creditCardTransaction.TxAmount.GetValueOrDefault, creditCardTransaction.Card4, 0, CurrentOrder, CurrentUser.CashDrawerAssignment, AutoSettleFractionalBalance, AutoSettleOrdersWithNoTransactions, 0, 0, feeAmount.GetValueOrDefault)
                     End If
                     If Not DataCapRequest.IsZeroAuthSale Then
                         ' Str always writes a period as the decimal separator, whatever the

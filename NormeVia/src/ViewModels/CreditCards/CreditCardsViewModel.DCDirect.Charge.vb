@@ -215,7 +215,7 @@ Partial Public Class CreditCardsViewModel
                             ' CInt of the last four card digits throws if they are not numeric,
                             ' and leading zeros are lost: "0042" becomes 42.
                             Dim InsertNewCCTransaction As TransactionStatus = Await HttpClient.SaveTransaction(
-                                2,
+                                eTransactionType.CreditCard,
                                 ProcessDCDirectTransactionResponse.ZenraRexChargeAmount,
                                 ProcessDCDirectTransactionResponse.ZenraRexChargeAmount,
                                 CInt(Right(ProcessDCDirectTransactionResponse.AcctNo, 4)),
