@@ -20,7 +20,7 @@ Namespace ViewModels.Settle
 
                         'Tag with Void
                         '--------------------------------------------
-                        If t.TransactionTypeId = 6 AndAlso CloudbedsUtilities.CloudbedsInterfaceEnabled Then
+                        If t.TransactionTypeId = eTransactionType.RoomCharge AndAlso CloudbedsUtilities.CloudbedsInterfaceEnabled Then
                             '*** Cloudbeds posting
                             Await VoidCloudbedsTransaction(t.TransactionId)
                             ' Return skips the status refresh and reload below; the room-charge
