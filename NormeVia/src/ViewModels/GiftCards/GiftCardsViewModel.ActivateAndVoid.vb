@@ -23,12 +23,12 @@ Partial Public Class GiftCardsViewModel
             ' Method 0 is local, 1 cloud, 2 the external processor; any other value does nothing.
             ' Errors are logged, not rethrown.
             Select Case _giftCards.GiftCardMethod
-                Case 1
+                Case eGiftCardMethod.eCloud
                     '   Log this transaction with Cloud Server
                     Await ProcessCloudService(CloudServiceTransactionType.ActivateGiftCard)
-                Case 2
+                Case eGiftCardMethod.GIFTePay
                     Await ProcessGiftEPay(isSwiped, eGIFTePayTranCode.Activate, Nothing)
-                Case 0
+                Case eGiftCardMethod.eLocal
                     Await ActivateGiftCardLocal()
             End Select
         Catch ex As Exception
@@ -100,13 +100,13 @@ Partial Public Class GiftCardsViewModel
 
             Select Case _giftCards.GiftCardMethod
 
-                Case 0
+                Case eGiftCardMethod.eLocal
                     Await PrintGiftCard(ActiveGiftCardInfo.GiftCardStripe)
 
-                Case 1
+                Case eGiftCardMethod.eCloud
                     ScreenMode = eGiftCardScreenMode.SingleColumnOnly
                     Await ProcessCloudService(CloudServiceTransactionType.PrintStatus)
-                Case 2
+                Case eGiftCardMethod.GIFTePay
                     ' Non-numeric response fields fall back to 0 instead of throwing.
                     Dim amount As Double = If(IsNumeric(ResponseFieldValue6), CDbl(ResponseFieldValue6), 0D)
 

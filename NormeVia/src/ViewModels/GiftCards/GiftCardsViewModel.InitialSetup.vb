@@ -98,7 +98,7 @@ Partial Public Class GiftCardsViewModel
             GiftCardCashOutVisible = Not (PosExtensions._giftCards.GiftCardMethod = PosExtensions.eGiftCardMethod.GivexDirect Or PosExtensions._giftCards.GiftCardMethod = PosExtensions.eGiftCardMethod.WelsanexCloud)
             GiftCardLogButtonVisible = Not (PosExtensions._giftCards.GiftCardMethod = PosExtensions.eGiftCardMethod.GivexDirect Or PosExtensions._giftCards.GiftCardMethod = PosExtensions.eGiftCardMethod.WelsanexCloud)
             ' Deactivate is shown for any method except the zero value of the enum.
-            GiftCardDeactivateVisible = PosExtensions._giftCards.GiftCardMethod <> 0
+            GiftCardDeactivateVisible = PosExtensions._giftCards.GiftCardMethod <> PosExtensions.eGiftCardMethod.Local
             GiftCardTransactionsButtonVisible = PosExtensions._giftCards.GiftCardMethod = PosExtensions.eGiftCardMethod.WelsanexCloud
 
             GiftCardReturnEnabled = True
