@@ -174,7 +174,7 @@ Partial Public Class CreditCardsViewModel
                 ' lands in the Catch with the originals already voided.
                 DataCapRequest.NewCCTransactionId = Await HttpClient.SaveDataCapCreditCardTransactionAndReturnId(response)
 
-                Await PrintSignatureSlip(CInt(DataCapRequest.InvoiceNo), False, CInt(DataCapRequest.NewCCTransactionId))
+                Await PrintSignatureSlip(CInt(DataCapRequest.InvoiceNo), False, DataCapRequest.NewCCTransactionId)
 
             Else
                 ResponseButtonsVisible = False

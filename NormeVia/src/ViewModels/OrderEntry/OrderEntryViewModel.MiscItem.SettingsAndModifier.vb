@@ -229,7 +229,7 @@ Partial Public Class OrderEntryViewModel
             VerifyModifierGroupSelection()
 
             ' send values to 2nd pole display if its enabled
-            PoleDisplayOutput(td.ItemName, CStr(FormatCurrency(td.PriceTotal)), False)
+            PoleDisplayOutput(td.ItemName, FormatCurrency(td.PriceTotal), False)
 
             Return True
 
