@@ -35,8 +35,7 @@ Partial Public Class OrderEntryViewModel
                 .PriceRules = priceRules
             }
 
-            Dim activePriceRuleId = Await HttpClient.GetActivePriceRuleId(priceRuleDTO)
-            Return activePriceRuleId
+            Return Await HttpClient.GetActivePriceRuleId(priceRuleDTO)
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
             Return 0

@@ -202,8 +202,7 @@ Partial Public Class OrderEntryViewModel
 
             Dim submitOrderDTO = Await SaveOrderDTO(order, guestChecks)
 
-            Dim newOrderId As Integer = Await HttpClient.SaveOrder(submitOrderDTO)
-            Return newOrderId
+            Return Await HttpClient.SaveOrder(submitOrderDTO)
 
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)

@@ -13,8 +13,7 @@ Namespace ViewModels.Settle
         ''' </summary>
         Private Function CustomPaymentVerifyFields() As Boolean
             Try
-                Dim result As Boolean = True
-                Return result
+                Return True
             Catch ex As Exception
                 SettingsHelpers.ErrorLog.WriteErrorLog(ex, "CustomPaymentVerifyFields")
                 Return False
