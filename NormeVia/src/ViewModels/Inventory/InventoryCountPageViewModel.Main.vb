@@ -73,9 +73,9 @@ Namespace ViewModels.Inventory
 
     Public Async Function LoadItems() As Task
       Try
-        Dim lit1 = "Monthly"
-        Dim lit2 = "Weekly"
-        Dim lit3 = "Bi-Weekly"
+        Dim monthlyText = "Monthly"
+        Dim weeklyText = "Weekly"
+        Dim biWeeklyText = "Bi-Weekly"
 
         Dim list = Await HttpClient.GetInventoryQuantityOnHandList
         InventoryQuantityOnHandListAll = New ObservableCollection(Of InventoryQuantityOnHand)(list)
@@ -93,9 +93,9 @@ Namespace ViewModels.Inventory
           i.PhysicalCountCaseName = InventoryUnitsList.FirstOrDefault(Function(x) x.InventoryUnitId = unitId).CaseDescription
           ' Other CountTime values leave CountTimeText unchanged.
           Select Case i.CountTime
-            Case 0 : i.CountTimeText = lit1
-            Case 1 : i.CountTimeText = lit2
-            Case 2 : i.CountTimeText = lit3
+            Case 0 : i.CountTimeText = monthlyText
+            Case 1 : i.CountTimeText = weeklyText
+            Case 2 : i.CountTimeText = biWeeklyText
           End Select
         Next
       Catch ex As Exception
