@@ -45,32 +45,32 @@ Namespace ViewModels.OrderEntry
         Private Async Function UpdateOrderHeaderText() As Task
             Try
 
-                Dim tnt = CurrentOrderInfo
+                Dim order = CurrentOrderInfo
                 ' Header priority is customer record, then bar tab, then typed customer name, then
                 ' the current server.
-                If tnt.CustomerDetailsId > 0 Then
-                    Dim c As Customer = Await Dataservice.GetCustomer(tnt.CustomerDetailsId, False)
+                If order.CustomerDetailsId > 0 Then
+                    Dim c As Customer = Await Dataservice.GetCustomer(order.CustomerDetailsId, False)
                     If c IsNot Nothing Then
-                        tnt.Customer = c
-                        tnt.OrderHeaderText = $"{tnt.Customer.FirstName} {tnt.Customer.LastName} {Trim(tnt.Customer.PhoneNumberFormatted)}"
+                        order.Customer = c
+                        order.OrderHeaderText = $"{order.Customer.FirstName} {order.Customer.LastName} {Trim(order.Customer.PhoneNumberFormatted)}"
                     End If
 
                     ' This path only ever turns the delivery charge on and never clears it. It
                     ' runs even when the customer lookup returns Nothing.
-                    If tnt.OrderTypeId = 3 AndAlso tnt.DeliveryZoneId > 0 Then
-                        tnt.DeliveryChargeVisible = 1
+                    If order.OrderTypeId = 3 AndAlso order.DeliveryZoneId > 0 Then
+                        order.DeliveryChargeVisible = 1
 
                     End If
-                ElseIf tnt.BarTabId > 0 Then
-                    tnt.OrderHeaderText = $"{FormatCurrency(tnt.BarTab.Amount)} {TT_TAB} {tnt.BarTab.CustomerName}"
+                ElseIf order.BarTabId > 0 Then
+                    order.OrderHeaderText = $"{FormatCurrency(order.BarTab.Amount)} {TT_TAB} {order.BarTab.CustomerName}"
                 Else
-                    If Len(tnt.CustomerName) > 0 Then
-                        tnt.OrderHeaderText = tnt.CustomerName
+                    If Len(order.CustomerName) > 0 Then
+                        order.OrderHeaderText = order.CustomerName
                     Else
-                        tnt.OrderHeaderText = $"{TT_SERVER} {CurrentUser.NameFirstLastInitial}"
+                        order.OrderHeaderText = $"{TT_SERVER} {CurrentUser.NameFirstLastInitial}"
                     End If
                 End If
-                tnt = Nothing
+                order = Nothing
             Catch ex As Exception
                 ErrorLog.WriteErrorLog(ex)
             End Try
@@ -117,12 +117,12 @@ Namespace ViewModels.OrderEntry
                     CurrentOrderInfo.OrderHeaderText = CurrentOrderInfo.CustomerName
                 End If
 
-                Dim CnP = CurrentOrderInfo.OrderType.QSCustomerNamePrompt
+                Dim customerNamePrompt = CurrentOrderInfo.OrderType.QSCustomerNamePrompt
                 ' QSCustomerNamePrompt is nullable. Nothing passes the outer test but fails the
                 ' inner one, so the keyboard opens only when the flag is True and no customer name
                 ' is set yet.
-                If CnP = True OrElse CnP Is Nothing Then
-                    If Len(CurrentOrderInfo.CustomerName) = 0 AndAlso CnP IsNot Nothing Then
+                If customerNamePrompt = True OrElse customerNamePrompt Is Nothing Then
+                    If Len(CurrentOrderInfo.CustomerName) = 0 AndAlso customerNamePrompt IsNot Nothing Then
                         ShowKeyboard(eOnScreenKeyboardType.CustomerNamePrompt, "ENTER THE CUSTOMER NAME", 20, "", "", LastOrderIdSubmitted, PrintReceiptButtonValue)
                     End If
                 End If
