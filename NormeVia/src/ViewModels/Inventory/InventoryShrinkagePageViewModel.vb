@@ -563,10 +563,10 @@ jmp:
                 Dim i = (From x In InventoryQuantityOnHandListAll Where x.InventoryId = id).FirstOrDefault()
                 ' The editor instance comes from the container and is filled before the push
                 ' message, so the editor page shows this item when it appears.
-                Dim ss = Ioc.Default.GetRequiredService(Of InventoryShrinkageEditorPageViewModel)
+                Dim editorVm = Ioc.Default.GetRequiredService(Of InventoryShrinkageEditorPageViewModel)
                 ' ToList passes the editor its own list of reasons, including the placeholder at
                 ' index 0.
-                ss.SetItem(i, InventoryAdjustReasons.ToList())
+                editorVm.SetItem(i, InventoryAdjustReasons.ToList())
                 WeakReferenceMessenger.Default.Send(New XamarinPushMessage() With {.PageType = XamarinPageType.InventoryShrinkageEditorPage})
             Catch ex As Exception
                 ex.WriteErrorLog("ItemSelected")

@@ -78,11 +78,11 @@ Namespace ViewModels.Settle
                     .Title = "Please wait"})
 
                 'Post the void request here
-                Dim slvm As CloudbedsViewModel = Ioc.Default.GetRequiredService(Of CloudbedsViewModel)
+                Dim cloudbedsVm As CloudbedsViewModel = Ioc.Default.GetRequiredService(Of CloudbedsViewModel)
 
                 ' The void reuses the request and response stored when the room charge was first
                 ' posted.
-                Dim result As Boolean = Await slvm.PostVoidItem(roomCharge.PMSSent, roomCharge.PMSResponse)
+                Dim result As Boolean = Await cloudbedsVm.PostVoidItem(roomCharge.PMSSent, roomCharge.PMSResponse)
 
                 Await CloudbedsVoidShowResponse(result, tran)
                 Return
