@@ -99,7 +99,7 @@ Namespace ViewModels.Settle
                 If isSuccessful Then
 
                     'We successfully voided the item in Cloudbeds
-                    Dim drid = Await HttpClient.VoidTransaction(transaction, CurrentOrder.CashierUserId)
+                    Await HttpClient.VoidTransaction(transaction, CurrentOrder.CashierUserId)
 
                     'Send the order status change
                     If Await HttpClient.SetOrderStatus(CurrentOrder) Then
