@@ -61,7 +61,7 @@ Namespace ViewModels.Base
                 For Each gte In gtes
                         lineCount += 1
                         ' Only type 0 is a sale; every other type prints as added value.
-                        If gte.TransactionType = 0 Then
+                        If gte.TransactionType = GiftCardTransactionType.Sale Then
                             ' SALE
                             rpt &= ExpandLineRpt("   (" & lineCount.ToString & ") SALE",
                                              FormatDateTime(gte.DateTimeStamp, DateFormat.ShortDate).ToString & " " & Format(gte.DateTimeStamp, "h:mm tt")) & ChrW(10)
