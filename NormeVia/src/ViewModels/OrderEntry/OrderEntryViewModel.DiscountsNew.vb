@@ -24,7 +24,7 @@ Partial Public Class OrderEntryViewModel
             Dim itemMenuType As Integer = 0
             Dim totalDiscAmt As Double = 0
             Dim discountItemCount As Integer = 0
-            Dim markYearsRemoved1 As Integer = 0
+            Dim discountsApplied As Integer = 0
             ' Multi-part discounts leave before any item or discount total is changed.
             If Me.IsMultiPartDiscountPreTax(discountGuid) Then
                 Exit Sub
@@ -47,11 +47,11 @@ Partial Public Class OrderEntryViewModel
                     End If
 
                     discountItemCount = CInt(orderItem.Qty)
-                    ' markYearsRemoved1 stays 0, so the cap is ItemsPerTicket. For example,
+                    ' discountsApplied stays 0, so the cap is ItemsPerTicket. For example,
                     ' ItemsPerTicket 4, already counted 3 and Qty 2 discounts only 1. When
                     ' ItemsPerTicket is Nothing the comparison is Nothing and the full quantity is
                     ' used.
-                    If discountItemCount + discount.CurrentDiscountItemCount > discount.ItemsPerTicket - markYearsRemoved1 Then
+                    If discountItemCount + discount.CurrentDiscountItemCount > discount.ItemsPerTicket - discountsApplied Then
                         discountItemCount = discount.ItemsPerTicket.Value - discount.CurrentDiscountItemCount
                     End If
 
