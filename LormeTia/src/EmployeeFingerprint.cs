@@ -20,67 +20,67 @@ namespace LormeTia
             RowGuid = System.Guid.NewGuid();
             IsSynced = false;
         }
-        private int enumEmployeeFingerprintId;
-        private int? enumUserId;
-        private int? enumCreatedByUserId;
-        private System.DateTime? enumTimeDateStamp;
-        private int? enumFingerPosition;
-        private string enumXMLFingerprint;
-        private System.Guid enumRowGuid;
-        private bool? enumIsSynced;
-        private string enumStoreId;
-        private string enumFingerPositionText;
-        #region enumEmployeeFingerprintId
+        private int _employeeFingerprintId;
+        private int? _userId;
+        private int? _createdByUserId;
+        private System.DateTime? _timeDateStamp;
+        private int? _fingerPosition;
+        private string _xmlFingerprint;
+        private System.Guid _rowGuid;
+        private bool? _isSynced;
+        private string _storeId;
+        private string _fingerPositionText;
+        #region _employeeFingerprintId
         public int EmployeeFingerprintId
          {
             get
             {
-                return this.enumEmployeeFingerprintId;
+                return this._employeeFingerprintId;
             }
             set
             {
                 // Assigning the current value returns early and raises no event, so listeners only
                 // hear about real changes. Strings and nullables compare by value, and null equals
                 // null.
-                if (this.enumEmployeeFingerprintId == value) return;
-                this.enumEmployeeFingerprintId = value;
+                if (this._employeeFingerprintId == value) return;
+                this._employeeFingerprintId = value;
                 // The literal must match the property name exactly; renaming the property without
                 // this string leaves bindings listening for a name that is never raised.
                 this.OnPropertyChanged("EmployeeFingerprintId");
             }
         }
         #endregion
-        #region enumUserId
+        #region _userId
         public int? UserId
          {
             get
             {
-                return this.enumUserId;
+                return this._userId;
             }
             set
             {
-                if (this.enumUserId == value) return;
-                this.enumUserId = value;
+                if (this._userId == value) return;
+                this._userId = value;
                 this.OnPropertyChanged("UserId");
             }
         }
         #endregion
-        #region enumCreatedByUserId
+        #region _createdByUserId
         public int? CreatedByUserId
          {
             get
             {
-                return this.enumCreatedByUserId;
+                return this._createdByUserId;
             }
             set
             {
-                if (this.enumCreatedByUserId == value) return;
-                this.enumCreatedByUserId = value;
+                if (this._createdByUserId == value) return;
+                this._createdByUserId = value;
                 this.OnPropertyChanged("CreatedByUserId");
             }
         }
         #endregion
-        #region enumTimeDateStamp
+        #region _timeDateStamp
         /// <summary>
         /// datetime2 keeps the full .NET DateTime range, so DateTime.MinValue is stored rather than
         /// falling outside SQL datetime's range.
@@ -90,72 +90,72 @@ namespace LormeTia
          {
             get
             {
-                return this.enumTimeDateStamp;
+                return this._timeDateStamp;
             }
             set
             {
-                if (this.enumTimeDateStamp == value) return;
-                this.enumTimeDateStamp = value;
+                if (this._timeDateStamp == value) return;
+                this._timeDateStamp = value;
                 this.OnPropertyChanged("TimeDateStamp");
             }
         }
         #endregion
-        #region enumFingerPosition
+        #region _fingerPosition
         public int? FingerPosition
          {
             get
             {
-                return this.enumFingerPosition;
+                return this._fingerPosition;
             }
             set
             {
-                if (this.enumFingerPosition == value) return;
-                this.enumFingerPosition = value;
+                if (this._fingerPosition == value) return;
+                this._fingerPosition = value;
                 this.OnPropertyChanged("FingerPosition");
             }
         }
         #endregion
-        #region enumXMLFingerprint
+        #region _xmlFingerprint
         public string XMLFingerprint
          {
             get
             {
-                return this.enumXMLFingerprint;
+                return this._xmlFingerprint;
             }
             set
             {
-                if (this.enumXMLFingerprint == value) return;
-                this.enumXMLFingerprint = value;
+                if (this._xmlFingerprint == value) return;
+                this._xmlFingerprint = value;
                 this.OnPropertyChanged("XMLFingerprint");
             }
         }
         #endregion
-        #region enumRowGuid
+        #region _rowGuid
         public System.Guid RowGuid
          {
             get
             {
-                return this.enumRowGuid;
+                return this._rowGuid;
             }
             set
             {
-                if (this.enumRowGuid == value) return;
-                this.enumRowGuid = value;
+                if (this._rowGuid == value) return;
+                this._rowGuid = value;
                 this.OnPropertyChanged("RowGuid");
             }
         }
         #endregion
-        #region enumIsSynced
+        #region _isSynced
         public bool? IsSynced
          {
             get
             {
-                return this.enumIsSynced;
+                return this._isSynced;
             }
             set
             {
-                if (this.enumIsSynced == value) return;
-                this.enumIsSynced = value;
+                if (this._isSynced == value) return;
+                this._isSynced = value;
                 this.OnPropertyChanged("IsSynced");
             }
         }
@@ -170,12 +170,12 @@ namespace LormeTia
          {
              get
              {
-                 return this.enumStoreId;
+                 return this._storeId;
              }
              set
              {
-                 if (this.enumStoreId == value) return;
-                 this.enumStoreId = value;
+                 if (this._storeId == value) return;
+                 this._storeId = value;
                  this.OnPropertyChanged("StoreId");
              }
          }
@@ -189,12 +189,12 @@ namespace LormeTia
          {
              get
              {
-                 return this.enumFingerPositionText;
+                 return this._fingerPositionText;
              }
              set
              {
-                 if (this.enumFingerPositionText == value) return;
-                 this.enumFingerPositionText = value;
+                 if (this._fingerPositionText == value) return;
+                 this._fingerPositionText = value;
                  this.OnPropertyChanged("FingerPositionText");
              }
          }
