@@ -1161,15 +1161,15 @@ namespace LormeTia
         [System.ComponentModel.DataAnnotations.Key]
         public int MenuCategoryId
         {
-            get => _idmenuCategory;
+            get => _menuCategoryId;
             set
             {
-                if (_idmenuCategory == value) return;
-                _idmenuCategory = value;
+                if (_menuCategoryId == value) return;
+                _menuCategoryId = value;
                 OnPropertyChanged("MenuCategoryId");
             }
         }
-        private int _idmenuCategory;
+        private int _menuCategoryId;
 
 
         #endregion
