@@ -149,12 +149,12 @@ public class ButtonSettingsInfo : INotifyPropertyChanged
 				// use the built-in list with fill and no image picking. For example, 5 gives fill
 				// on, select off and the built-in list shown. Types 2 and 4 allow picking with no
 				// fill and no list.
-				PathFillEnabled = dnImageType == 1 | dnImageType == 3 | dnImageType == 5 | dnImageType == 6;
-				ImageSelectEnabled = dnImageType != 0 && dnImageType != 5 && dnImageType != 6;
-				XamlPathComboVisible =  dnImageType == 1 | dnImageType == 3;
-				XamlBuiltInImagesComboVisible = dnImageType == 5 || dnImageType == 6;
-				ImageNotInUseTextBlockVisible = dnImageType == 0;
-				ChangeImageTextBlockVisible = dnImageType != 0;
+				PathFillEnabled = dnImageType == (int)Enums.ButtonImageType.VectorImageAndText | dnImageType == (int)Enums.ButtonImageType.VectorImageNoText | dnImageType == (int)Enums.ButtonImageType.BuiltInImageAndText | dnImageType == (int)Enums.ButtonImageType.BuiltInImageNoText;
+				ImageSelectEnabled = dnImageType != (int)Enums.ButtonImageType.TextOnly && dnImageType != (int)Enums.ButtonImageType.BuiltInImageAndText && dnImageType != (int)Enums.ButtonImageType.BuiltInImageNoText;
+				XamlPathComboVisible =  dnImageType == (int)Enums.ButtonImageType.VectorImageAndText | dnImageType == (int)Enums.ButtonImageType.VectorImageNoText;
+				XamlBuiltInImagesComboVisible = dnImageType == (int)Enums.ButtonImageType.BuiltInImageAndText || dnImageType == (int)Enums.ButtonImageType.BuiltInImageNoText;
+				ImageNotInUseTextBlockVisible = dnImageType == (int)Enums.ButtonImageType.TextOnly;
+				ChangeImageTextBlockVisible = dnImageType != (int)Enums.ButtonImageType.TextOnly;
 			}
 			catch (Exception e)
 			{

@@ -151,7 +151,7 @@ namespace LormeTia
                 // IsBarMenu is derived here and nowhere else in this class. Only a MenuTypeId of 2
                 // makes it true; null or any other value makes it false. It runs after the
                 // MenuTypeId notice, so a handler for that notice still reads the old IsBarMenu.
-                IsBarMenu = (MenuTypeId == 2);
+                IsBarMenu = (MenuTypeId == (int)Enums.MenuTypeId.BarMenu);
             }
         }
         private int? _menuTypeId;
