@@ -126,8 +126,7 @@ namespace LormeTia
                 lng = lng + dlng;
                 // The integer totals are divided by 1e5 to give degrees, so a lat total of 3850000
                 // becomes 38.5.
-                GooglePoint p = new GooglePoint() { lat = (lat / 1E+05), lng = (lng / 1E+05) };
-                poly.Add(p);
+                poly.Add(new GooglePoint() { lat = (lat / 1E+05), lng = (lng / 1E+05) });
             }
             return poly;
         }

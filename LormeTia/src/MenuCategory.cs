@@ -1584,8 +1584,7 @@ namespace LormeTia
         {
             // The name passed in must match the property name exactly, or bindings listening for
             // that property will not update.
-            var e = new PropertyChangedEventArgs(PropertyName);
-            PropertyChanged?.Invoke(this, e);
+            PropertyChanged?.Invoke(this, new PropertyChangedEventArgs(PropertyName));
         }
 
     }

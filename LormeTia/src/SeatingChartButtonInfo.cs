@@ -232,8 +232,7 @@ namespace LormeTia
 		[DebuggerNonUserCode]
 		protected void OnPropertyChanged(PropertyChangedEventArgs eventArgs)
 		{
-			PropertyChangedEventHandler propertyChanged = this.PropertyChanged;
-			propertyChanged?.Invoke(this, eventArgs);
+			this.PropertyChanged?.Invoke(this, eventArgs);
 		}
 	}
 }

@@ -533,8 +533,7 @@ namespace LormeTia
 		[DebuggerNonUserCode]
 		protected void OnPropertyChanged(PropertyChangedEventArgs eventArgs)
 		{
-			PropertyChangedEventHandler propertyChanged = this.PropertyChanged;
-			propertyChanged?.Invoke(this, eventArgs);
+			this.PropertyChanged?.Invoke(this, eventArgs);
 		}
 	}
 }
