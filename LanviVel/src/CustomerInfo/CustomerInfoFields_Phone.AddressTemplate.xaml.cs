@@ -8,7 +8,7 @@ namespace LanviVel.Views.CustomerInfo
 {
     public partial class CustomerInfoFieldsPage_Phone : ContentPage
     {
-        private sealed partial class cb
+        private sealed partial class AddressButtonTemplate
         {
             /// <summary>The template and the views around the list that it is used in, nearest first.</summary>
             internal object[] parentValues;
