@@ -100,7 +100,7 @@ public partial class SeatingChartView : ContentPage
                     tableShape.HeightRequest = (int)(seat.ImageH ?? 0) - 5;
                     // Margin on the layout child acts as the position: X and Y are scaled to 90%,
                     // so a stored X of 200 lands 180 units from the left edge.
-                    tableShape.Margin = new Thickness((double)((int)(seat.PositionX ?? 0) * 0.9), (double)((int)(seat.PositionY ?? 0) * 0.9), 0, 0);
+                    tableShape.Margin = new Thickness((int)(seat.PositionX ?? 0) * 0.9, (int)(seat.PositionY ?? 0) * 0.9, 0, 0);
                     roomLayout.Children.Add(tableShape);
                 }
                 else
@@ -110,7 +110,7 @@ public partial class SeatingChartView : ContentPage
                         BackgroundColor = Color.Transparent,
                         WidthRequest = (int)(seat.ImageW ?? 0) - 5,
                         HeightRequest = (int)(seat.ImageH ?? 0) - 5,
-                        Margin = new Thickness((double)((int)(seat.PositionX ?? 0) * 0.9), (double)((int)(seat.PositionY ?? 0) * 0.9), 0, 0),
+                        Margin = new Thickness((int)(seat.PositionX ?? 0) * 0.9, (int)(seat.PositionY ?? 0) * 0.9, 0, 0),
                         Command = vm().TableSelectedCommand,
                         CommandParameter = seat.SeatingChartId.ToString(),
                         Content = tableShape,

@@ -19,7 +19,7 @@ namespace LanviVel.Views.BarcodeScanner
 								InitializeComponent();
 								// The view model comes from the shared container, so this page and
 								// the scan handler work on the same registered instance.
-								BindingContext = (BarcodeScannerPageViewModel)Ioc.Default.GetRequiredService<NormeVia.ViewModels.BarcodeScannerPage.BarcodeScannerPageViewModel>();
+								BindingContext = Ioc.Default.GetRequiredService<NormeVia.ViewModels.BarcodeScannerPage.BarcodeScannerPageViewModel>();
 						}
 						catch (Exception err)
 						{
@@ -59,7 +59,7 @@ namespace LanviVel.Views.BarcodeScanner
 				{
 						try
 						{
-								BarcodeScannerPageViewModel lViewModel = (BarcodeScannerPageViewModel)Ioc.Default.GetRequiredService<NormeVia.ViewModels.BarcodeScannerPage.BarcodeScannerPageViewModel>();
+								BarcodeScannerPageViewModel lViewModel = Ioc.Default.GetRequiredService<NormeVia.ViewModels.BarcodeScannerPage.BarcodeScannerPageViewModel>();
 								// Only the decoded text is passed on; the format and raw bytes in
 								// the result are dropped.
 								lViewModel.ProcessBarcode(result.Text);
