@@ -30,10 +30,9 @@ namespace LanviVel.Converters
             {
                 // The parsed number itself is discarded; only whether the parse succeeded is
                 // returned.
-                bool isNumeric = double.TryParse(input, numberStyle,
+                return double.TryParse(input, numberStyle,
                CultureInfo.CurrentCulture,
                out var result);
-                return isNumeric;
             }
             catch (Exception ex)
             {
@@ -966,8 +965,7 @@ namespace LanviVel.Converters
         {
             try
             {
-                bool isNumeric = double.TryParse(input, numberStyle, CultureInfo.CurrentCulture, out var result);
-                return isNumeric;
+                return double.TryParse(input, numberStyle, CultureInfo.CurrentCulture, out var result);
             }
             catch (Exception ex)
             {
