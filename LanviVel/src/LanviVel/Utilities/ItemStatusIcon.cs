@@ -14,19 +14,19 @@ namespace LanviVel.Utilities
             {
                 switch (id)
                 {
-                    case 2:
+                    case (int)LormeTia.Enums.eItemStatusID.HoldItem:
                         return '\u028B'.ToString();
-                    case 3:
+                    case (int)LormeTia.Enums.eItemStatusID.RemoveItem:
                         return '\u01F8'.ToString();
-                    case 4:
+                    case (int)LormeTia.Enums.eItemStatusID.CompItem:
                         return '\u0005'.ToString();
-                    case 1:
+                    case (int)LormeTia.Enums.eItemStatusID.RecallItem:
                         return '#'.ToString();
-                    case 5:
+                    case (int)LormeTia.Enums.eItemStatusID.ComboDiscountItem:
                         return '\u0646'.ToString();
-                    case 6:
+                    case (int)LormeTia.Enums.eItemStatusID.TimeBasedActive:
                         return '\u0017'.ToString();
-                    case 7:
+                    case (int)LormeTia.Enums.eItemStatusID.TimeBasedStopped:
                         return '\u0843'.ToString();
                     default:
                         return 'a'.ToString();
