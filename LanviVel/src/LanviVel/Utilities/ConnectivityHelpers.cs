@@ -30,7 +30,6 @@ namespace LanviVel.Utilities
                 // the caller sees firstTime instead of error.
                 if (SettingsHelpers.Ip() == "192.168.1.x") return ServiceCheckResult.firstTime;
 
-                _ = Debugger.IsAttached;
                 var address = SettingsHelpers.BaseAddress();
                 // A short timeout keeps an unreachable server from holding the caller.
                 using (var httpClient = new HttpClient() { Timeout = TimeSpan.FromSeconds(5) })
