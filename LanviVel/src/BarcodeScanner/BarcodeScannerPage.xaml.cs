@@ -59,10 +59,9 @@ namespace LanviVel.Views.BarcodeScanner
 				{
 						try
 						{
-								BarcodeScannerPageViewModel lViewModel = Ioc.Default.GetRequiredService<NormeVia.ViewModels.BarcodeScannerPage.BarcodeScannerPageViewModel>();
 								// Only the decoded text is passed on; the format and raw bytes in
 								// the result are dropped.
-								lViewModel.ProcessBarcode(result.Text);
+								Ioc.Default.GetRequiredService<NormeVia.ViewModels.BarcodeScannerPage.BarcodeScannerPageViewModel>().ProcessBarcode(result.Text);
 						}
 						catch (Exception err)
 						{

@@ -24,9 +24,7 @@ namespace LanviVel.Views.CustomerInfo
             {
                 InitializeComponent();
 
-                var vm = Ioc.Default.GetRequiredService<CustomerInfoViewModel>();
-
-                BindingContext = vm;
+                BindingContext = Ioc.Default.GetRequiredService<CustomerInfoViewModel>();
             }
             catch (System.Exception ex)
             {
