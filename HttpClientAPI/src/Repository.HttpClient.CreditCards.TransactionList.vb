@@ -17,8 +17,7 @@ Partial Public Class Repository
                 Using stream = Await response.Content.ReadAsStreamAsync()
                     Using reader As New StreamReader(stream)
                         Using json As New JsonTextReader(reader)
-                            Dim objects = serializer.Deserialize(Of IEnumerable(Of CreditCardTransaction))(json)
-                            Return objects
+                            Return serializer.Deserialize(Of IEnumerable(Of CreditCardTransaction))(json)
                         End Using
                     End Using
                 End Using

@@ -30,9 +30,7 @@ Partial Public Class Repository
                 Using reader = New StreamReader(stream)
                     Using jreader = New JsonTextReader(reader)
 
-                        Dim invalid As Integer = serializer.Deserialize(Of Integer)(jreader)
-
-                        Return invalid
+                        Return serializer.Deserialize(Of Integer)(jreader)
 
                     End Using
                 End Using
@@ -67,9 +65,7 @@ Partial Public Class Repository
                 Using reader = New StreamReader(stream)
                     Using jreader = New JsonTextReader(reader)
 
-                        Dim invalid As Integer = serializer.Deserialize(Of Integer)(jreader)
-
-                        Return invalid
+                        Return serializer.Deserialize(Of Integer)(jreader)
 
                     End Using
                 End Using
@@ -107,9 +103,7 @@ Partial Public Class Repository
                 Using reader = New StreamReader(stream)
                     Using jreader = New JsonTextReader(reader)
 
-                        Dim invalid As Integer = serializer.Deserialize(Of Integer)(jreader)
-
-                        Return invalid
+                        Return serializer.Deserialize(Of Integer)(jreader)
 
                     End Using
                 End Using
@@ -142,9 +136,7 @@ Partial Public Class Repository
                 Using reader = New StreamReader(stream)
                     Using jreader = New JsonTextReader(reader)
 
-                        Dim invalid As Integer = serializer.Deserialize(Of Integer)(jreader)
-
-                        Return invalid
+                        Return serializer.Deserialize(Of Integer)(jreader)
 
                     End Using
                 End Using

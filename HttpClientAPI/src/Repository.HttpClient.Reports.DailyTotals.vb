@@ -17,8 +17,7 @@ Partial Public Class Repository
                 Using responseStream As Stream = Await result.Content.ReadAsStreamAsync
                     Using sr As New StreamReader(responseStream)
                         Using reader As New JsonTextReader(sr)
-                            Dim response = Me.serializer.Deserialize(Of IEnumerable(Of InventoryCountReportData))(reader)
-                            Return response
+                            Return Me.serializer.Deserialize(Of IEnumerable(Of InventoryCountReportData))(reader)
                         End Using
                     End Using
                 End Using
@@ -38,8 +37,7 @@ Partial Public Class Repository
             Using responseStream As Stream = Await result.Content.ReadAsStreamAsync
                 Using sr As New StreamReader(responseStream)
                     Using reader As New JsonTextReader(sr)
-                        Dim response = Me.serializer.Deserialize(Of IEnumerable(Of DeliveriesReportInfo))(reader)
-                        Return response
+                        Return Me.serializer.Deserialize(Of IEnumerable(Of DeliveriesReportInfo))(reader)
                     End Using
                 End Using
             End Using
@@ -60,8 +58,7 @@ Partial Public Class Repository
             Using responseStream As Stream = Await result.Content.ReadAsStreamAsync
                 Using sr As New StreamReader(responseStream)
                     Using reader As New JsonTextReader(sr)
-                        Dim response = Me.serializer.Deserialize(Of String)(reader)
-                        Return response
+                        Return Me.serializer.Deserialize(Of String)(reader)
                     End Using
                 End Using
             End Using
@@ -82,8 +79,7 @@ Partial Public Class Repository
             Using responseStream As Stream = Await result.Content.ReadAsStreamAsync
                 Using sr As New StreamReader(responseStream)
                     Using reader As New JsonTextReader(sr)
-                        Dim response = Me.serializer.Deserialize(Of Boolean)(reader)
-                        Return response
+                        Return Me.serializer.Deserialize(Of Boolean)(reader)
                     End Using
                 End Using
             End Using

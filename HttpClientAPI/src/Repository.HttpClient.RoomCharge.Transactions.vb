@@ -17,8 +17,7 @@ Partial Public Class Repository
                 Using stream = Await response.Content.ReadAsStreamAsync()
                     Using reader As New StreamReader(stream)
                         Using json As New JsonTextReader(reader)
-                            Dim users = serializer.Deserialize(Of IEnumerable(Of CloudbedsTransaction))(json)
-                            Return users
+                            Return serializer.Deserialize(Of IEnumerable(Of CloudbedsTransaction))(json)
                         End Using
                     End Using
                 End Using

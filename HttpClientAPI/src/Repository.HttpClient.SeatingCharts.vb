@@ -21,8 +21,7 @@ Partial Public Class Repository
                 Using stream = Await response.Content.ReadAsStreamAsync()
                     Using reader As New StreamReader(stream)
                         Using json As New JsonTextReader(reader)
-                            Dim objects = serializer.Deserialize(Of String)(json)
-                            Return objects
+                            Return serializer.Deserialize(Of String)(json)
                         End Using
                     End Using
                 End Using
@@ -46,8 +45,7 @@ Partial Public Class Repository
                 Using stream = Await response.Content.ReadAsStreamAsync()
                     Using reader As New StreamReader(stream)
                         Using json As New JsonTextReader(reader)
-                            Dim objects = serializer.Deserialize(Of Integer)(json)
-                            Return objects
+                            Return serializer.Deserialize(Of Integer)(json)
                         End Using
                     End Using
                 End Using
@@ -74,8 +72,7 @@ Partial Public Class Repository
                 Using stream = Await response.Content.ReadAsStreamAsync()
                     Using reader As New StreamReader(stream)
                         Using json As New JsonTextReader(reader)
-                            Dim toIdInt = serializer.Deserialize(Of Integer)(json)
-                            Return toIdInt
+                            Return serializer.Deserialize(Of Integer)(json)
                         End Using
                     End Using
                 End Using

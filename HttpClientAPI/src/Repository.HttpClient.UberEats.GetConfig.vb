@@ -28,9 +28,7 @@ Partial Public Class Repository
 
                         ' The body must be a single JSON string token. Any other shape throws
                         ' and is logged.
-                        Dim invalid = serializer.Deserialize(Of String)(jreader)
-
-                        Return invalid
+                        Return serializer.Deserialize(Of String)(jreader)
 
                     End Using
                 End Using
