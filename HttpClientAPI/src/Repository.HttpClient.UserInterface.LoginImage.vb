@@ -12,11 +12,11 @@ Partial Public Class Repository
     Public Async Function SaveLoginScreenImage(bitmap As Image) As Task(Of Integer)
         Try
 
-            Dim content2 = Newtonsoft.Json.JsonConvert.SerializeObject(bitmap)
-            Dim StringConte = New StringContent(content2,
+            Dim requestJson = Newtonsoft.Json.JsonConvert.SerializeObject(bitmap)
+            Dim stringContent = New StringContent(requestJson,
                                         Encoding.UTF8,
                                         "application/json")        '//CONTENT-TYPE header
-            Dim response = Await HttpClient.PostAsync($"{BaseAddress}userinterface/{GetAsyncMethodName()}", StringConte)
+            Dim response = Await HttpClient.PostAsync($"{BaseAddress}userinterface/{GetAsyncMethodName()}", stringContent)
             ' A non-2xx status throws here, so the catch block turns it into the default result.
             response.EnsureSuccessStatusCode()
             Using streamToReadFrom = Await response.Content.ReadAsStreamAsync()
@@ -59,11 +59,11 @@ Partial Public Class Repository
     Public Async Function UpdateTransactionButton(transactionButton As uiTransactionButton) As Task(Of Boolean)
         Try
 
-            Dim content2 = Newtonsoft.Json.JsonConvert.SerializeObject(transactionButton)
-            Dim StringConte = New StringContent(content2,
+            Dim requestJson = Newtonsoft.Json.JsonConvert.SerializeObject(transactionButton)
+            Dim stringContent = New StringContent(requestJson,
                                         Encoding.UTF8,
                                         "application/json")        '//CONTENT-TYPE header
-            Dim response = Await HttpClient.PostAsync($"{BaseAddress}userinterface/{GetAsyncMethodName()}", StringConte)
+            Dim response = Await HttpClient.PostAsync($"{BaseAddress}userinterface/{GetAsyncMethodName()}", stringContent)
             response.EnsureSuccessStatusCode()
             Using streamToReadFrom = Await response.Content.ReadAsStreamAsync()
                 Using sr = New IO.StreamReader(streamToReadFrom)

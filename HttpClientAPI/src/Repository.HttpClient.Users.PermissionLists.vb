@@ -13,11 +13,11 @@ Partial Public Class Repository
     ''' </summary>
     Public Async Function GetPermissionsList() As Task(Of IEnumerable(Of Permission))
         Try
-            Dim dto = Await HttpClient.GetAsync(BaseAddress & "users/Permissions")
+            Dim response = Await HttpClient.GetAsync(BaseAddress & "users/Permissions")
             ' Any non-success status throws here, so server errors end up in the Catch and give an
             ' empty list.
-            dto.EnsureSuccessStatusCode()
-            Using stream = Await dto.Content.ReadAsStreamAsync()
+            response.EnsureSuccessStatusCode()
+            Using stream = Await response.Content.ReadAsStreamAsync()
                 Using reader As New StreamReader(stream)
                     Using jsonReader As New JsonTextReader(reader)
                         Return serializer.Deserialize(Of IEnumerable(Of Permission))(jsonReader)
@@ -36,9 +36,9 @@ Partial Public Class Repository
 
     Public Async Function GetPermissionsMap() As Task(Of IEnumerable(Of PermissionMapping))
         Try
-            Dim dto = Await HttpClient.GetAsync(baseAddress & "users/PermissionsMap")
-            dto.EnsureSuccessStatusCode()
-            Using stream = Await dto.Content.ReadAsStreamAsync()
+            Dim response = Await HttpClient.GetAsync(baseAddress & "users/PermissionsMap")
+            response.EnsureSuccessStatusCode()
+            Using stream = Await response.Content.ReadAsStreamAsync()
                 Using reader As New StreamReader(stream)
                     Using jsonReader As New JsonTextReader(reader)
                         Return serializer.Deserialize(Of IEnumerable(Of PermissionMapping))(jsonReader)
@@ -62,9 +62,9 @@ Partial Public Class Repository
             q += "&endDate=" & endDate
 
 
-            Dim dto = Await HttpClient.GetAsync(baseAddress & "creditcards/GetDatacapTransactionLog?" & q)
-            dto.EnsureSuccessStatusCode()
-            Using stream = Await dto.Content.ReadAsStreamAsync()
+            Dim response = Await HttpClient.GetAsync(baseAddress & "creditcards/GetDatacapTransactionLog?" & q)
+            response.EnsureSuccessStatusCode()
+            Using stream = Await response.Content.ReadAsStreamAsync()
                 Using reader As New StreamReader(stream)
                     Using jsonReader As New JsonTextReader(reader)
                         Return serializer.Deserialize(Of IEnumerable(Of DatacapTransactionLogInfo))(jsonReader)
@@ -87,9 +87,9 @@ Partial Public Class Repository
             Dim q As String = "userId=" & userId
 
 
-            Dim dto = Await HttpClient.GetAsync(baseAddress & "users/" & GetAsyncMethodName() & "?" & q)
-            dto.EnsureSuccessStatusCode()
-            Using stream = Await dto.Content.ReadAsStreamAsync()
+            Dim response = Await HttpClient.GetAsync(baseAddress & "users/" & GetAsyncMethodName() & "?" & q)
+            response.EnsureSuccessStatusCode()
+            Using stream = Await response.Content.ReadAsStreamAsync()
                 Using reader As New StreamReader(stream)
                     Using jsonReader As New JsonTextReader(reader)
                         Return serializer.Deserialize(Of IEnumerable(Of PermissionMapping))(jsonReader)
@@ -110,12 +110,12 @@ Partial Public Class Repository
 
             ' This body is written with JsonConvert's default settings, not those of the
             ' serializer used to read responses.
-            Dim strv = JsonConvert.SerializeObject(user)
-            Dim stringContent = New StringContent(strv, System.Text.Encoding.UTF8, "application/json")
+            Dim json = JsonConvert.SerializeObject(user)
+            Dim stringContent = New StringContent(json, System.Text.Encoding.UTF8, "application/json")
 
-            Dim dto = Await HttpClient.PostAsync(baseAddress & "users/" & GetAsyncMethodName(), stringContent)
-            dto.EnsureSuccessStatusCode()
-            Using stream = Await dto.Content.ReadAsStreamAsync()
+            Dim response = Await HttpClient.PostAsync(baseAddress & "users/" & GetAsyncMethodName(), stringContent)
+            response.EnsureSuccessStatusCode()
+            Using stream = Await response.Content.ReadAsStreamAsync()
                 Using reader As New StreamReader(stream)
                     Using jsonReader As New JsonTextReader(reader)
                         Return serializer.Deserialize(Of Integer)(jsonReader)
