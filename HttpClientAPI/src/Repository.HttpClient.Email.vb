@@ -71,12 +71,12 @@ Partial Public Class Repository
     Public Async Function UpdateEmailMessageSentStatus(ByVal id As Integer) As Task(Of Integer)
         Try
 
-            Dim sb As String
+            Dim query As String
 
             ' An Integer needs no URL encoding; id 42 gives "id=42".
-            sb = "id=" & id
+            query = "id=" & id
 
-            Dim response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "email/" & GetAsyncMethodName("UpdateEmailMessageSentStatus") & "?" & sb)
+            Dim response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "email/" & GetAsyncMethodName("UpdateEmailMessageSentStatus") & "?" & query)
 
             response.EnsureSuccessStatusCode()
 

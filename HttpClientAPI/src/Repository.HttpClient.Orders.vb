@@ -52,7 +52,7 @@ Partial Public Class Repository
     ''' </summary>
     Public Async Function PreAuthStatus(ByVal orderId As Integer) As Task(Of OrderPreAuthStatus)
 
-        Dim records As OrderPreAuthStatus
+        Dim status As OrderPreAuthStatus
 
         Try
 
@@ -64,7 +64,7 @@ Partial Public Class Repository
             Using stream As Stream = Await response.Content.ReadAsStreamAsync()
                 Using reader As StreamReader = New StreamReader(stream)
                     Using jsonReader As JsonReader = New JsonTextReader(reader)
-                        records = serializer.Deserialize(Of OrderPreAuthStatus)(jsonReader)
+                        status = serializer.Deserialize(Of OrderPreAuthStatus)(jsonReader)
                     End Using
                 End Using
             End Using
@@ -77,7 +77,7 @@ Partial Public Class Repository
         End Try
 
 
-        Return records
+        Return status
 
     End Function
 

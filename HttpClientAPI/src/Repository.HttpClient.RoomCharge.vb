@@ -16,7 +16,7 @@ Partial Public Class Repository
                                                 userId As Integer
                                                 ) As Task(Of Integer)
         ' Starts at 0, which is also what a failure returns, since Nothing converts to 0.
-        Dim recCount As New Integer
+        Dim roomChargeId As New Integer
         Try
             Dim querystring As String = "orderId=" & orderId
             ' Null strings become empty before escaping because Uri.EscapeDataString rejects null;
@@ -38,13 +38,13 @@ Partial Public Class Repository
             Using sr As Stream = Await response.Content.ReadAsStreamAsync(),
                 sw As StreamReader = New StreamReader(sr),
                 jtr As JsonTextReader = New JsonTextReader(sw)
-                recCount = serializer.Deserialize(Of Int32)(jtr)
+                roomChargeId = serializer.Deserialize(Of Int32)(jtr)
             End Using
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
             Return Nothing
         End Try
-        Return recCount
+        Return roomChargeId
     End Function
 
 End Class
