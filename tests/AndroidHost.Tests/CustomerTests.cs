@@ -10,7 +10,7 @@ using Xunit;
 namespace AndroidHost.Tests
 {
     /// <summary>
-    /// Jobs C2-C9 from the program's start (OrderStartTests.RunAt): the customer screen of a
+    /// The customer jobs from the program's start (OrderStartTests.RunAt): the customer screen of a
     /// delivery order (New Order, item 6) against one data service over a fresh store database;
     /// texts, maps and directions against Twilio's and Google's stand-in (stubs/TwilioGoogle).
     /// </summary>

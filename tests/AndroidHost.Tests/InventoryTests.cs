@@ -6,7 +6,7 @@ using Xunit;
 namespace AndroidHost.Tests
 {
     /// <summary>
-    /// Jobs K1-K4 from the program's start, logged in as the manager (1234), against one data
+    /// The inventory jobs from the program's start, logged in as the manager (1234), against one data
     /// service over a fresh store database with the seeded stock: Tomatoes (1, SKU 0123456789012)
     /// and Cola Syrup (2, SKU 0987654321098). Quantities on hand are the received quantities remaining.
     /// </summary>

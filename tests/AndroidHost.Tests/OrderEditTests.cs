@@ -5,7 +5,7 @@ using Xunit;
 namespace AndroidHost.Tests
 {
     /// <summary>
-    /// Jobs D10-D18 from the program's start: a take-out order (wings added from the Appetizers
+    /// The order editing jobs from the program's start: a take-out order (wings added from the Appetizers
     /// category) edited through the order entry buttons, with what the data service saves.
     /// </summary>
     public class OrderEditTests : IClassFixture<RunningDataService>

@@ -5,7 +5,7 @@ using Xunit;
 namespace AndroidHost.Tests
 {
     /// <summary>
-    /// Jobs D1-D9 from the program's start: a take-out order is opened (logged in with PIN 1234)
+    /// The order entry jobs from the program's start: a take-out order is opened (logged in with PIN 1234)
     /// and its guest check is filled from the seeded menu, against one data service over a fresh
     /// store database. Tax rate 1 charges 8%.
     /// </summary>

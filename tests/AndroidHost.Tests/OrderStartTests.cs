@@ -9,7 +9,7 @@ using Xunit;
 namespace AndroidHost.Tests
 {
     /// <summary>
-    /// Jobs B1-B5 from the program's start: the app runs in its host (a child process) on a typed
+    /// The jobs that start an order, from the program's start: the app runs in its host (a child process) on a typed
     /// script, logged in with PIN 1234, against one data service over a fresh store database.
     /// </summary>
     public class OrderStartTests : IClassFixture<RunningDataService>
@@ -89,7 +89,7 @@ namespace AndroidHost.Tests
         }
     }
 
-    /// <summary>B4 on its own database, where every table of the seeded room has an open order.</summary>
+    /// <summary>An occupied table on its own database, where every table of the seeded room has an open order.</summary>
     public class OccupiedTableTests : IClassFixture<RunningDataService>
     {
         readonly RunningDataService service;
@@ -109,7 +109,7 @@ namespace AndroidHost.Tests
         }
     }
 
-    /// <summary>B3 on its own database, where every table of the seeded room has one open order.</summary>
+    /// <summary>A table's status on its own database, where every table of the seeded room has one open order.</summary>
     public class TableStatusTests : IClassFixture<RunningDataService>
     {
         readonly RunningDataService service;
@@ -130,7 +130,7 @@ namespace AndroidHost.Tests
         }
     }
 
-    /// <summary>B4 on its own database, where every table of the seeded room has two open orders.</summary>
+    /// <summary>An occupied table on its own database, where every table of the seeded room has two open orders.</summary>
     public class TableOrdersTests : IClassFixture<RunningDataService>
     {
         readonly RunningDataService service;

@@ -8,7 +8,7 @@ using Xunit;
 namespace AndroidHost.Tests
 {
     /// <summary>
-    /// Jobs I1-I6 from the program's start: the manager (PIN 1234) opens View Orders in the host,
+    /// The orders list jobs from the program's start: the manager (PIN 1234) opens View Orders in the host,
     /// against one data service (and one card terminal) whose database holds these open orders: 1
     /// the manager's Take Out for Alice (Wings, Soda; sent to the kitchen, paid by card), 2 and 5 the
     /// server's Dine Ins for Bob and Eve (Burger), 3 and 4 the manager's Take Outs for Carol and Dana

@@ -8,7 +8,7 @@ using Xunit;
 namespace AndroidHost.Tests
 {
     /// <summary>
-    /// Jobs E1-E3, F1, F2 and F4 from the program's start: an open dine-in order (Wings for guest 1,
+    /// The send and split jobs from the program's start: an open dine-in order (Wings for guest 1,
     /// Burger and Soda for guest 2, 22.97 before tax) stands at a table; the host recalls it from the
     /// seating chart (button #n is table 7-n) and works on it. Printed tickets and receipts are read
     /// from the printer stand-in's folder.
@@ -117,7 +117,7 @@ namespace AndroidHost.Tests
         }
     }
 
-    /// <summary>F5 on its own database, where only the two orders to combine are open.</summary>
+    /// <summary>Combining orders on its own database, where only the two orders to combine are open.</summary>
     public class CombineOrdersTests : IClassFixture<RunningDataService>
     {
         readonly RunningDataService service;

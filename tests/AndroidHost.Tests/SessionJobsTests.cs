@@ -8,7 +8,7 @@ using Xunit;
 namespace AndroidHost.Tests
 {
     /// <summary>
-    /// Jobs A1-A9 from the program's start: the app runs in its host (a child process, as a user
+    /// The session jobs from the program's start: the app runs in its host (a child process, as a user
     /// starts it) on a typed script, against one data service over a fresh store database.
     /// </summary>
     public class SessionJobsTests : IClassFixture<RunningDataService>

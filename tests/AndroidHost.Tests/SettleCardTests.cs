@@ -11,7 +11,7 @@ using Xunit;
 namespace AndroidHost.Tests
 {
     /// <summary>
-    /// Jobs G1-G4 and H1-H5 from the program's start (OrderStartTests.RunAt): the manager (PIN 1234)
+    /// The settle and card jobs from the program's start (OrderStartTests.RunAt): the manager (PIN 1234)
     /// opens the settings once (which shows the tablet settle button and the Credit Cards tile), takes
     /// a Take Out order of Wings (9.71 with tax) and settles it, against one data service and one card
     /// terminal stand-in (stubs/CardTerminal, declining above 15.00) at a loopback address of its own,

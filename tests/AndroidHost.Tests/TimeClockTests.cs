@@ -9,7 +9,7 @@ using Xunit;
 namespace AndroidHost.Tests
 {
     /// <summary>
-    /// Jobs J1-J4 from the program's start: the app runs in its host on a typed script (as
+    /// The time clock jobs from the program's start: the app runs in its host on a typed script (as
     /// OrderStartTests.RunAt, logged in with the PIN given), against one data service over a fresh
     /// store database. Sam Server (5678) has two jobs to clock in as; Dee Dishwasher (2468) is
     /// time-clock only.

@@ -5,7 +5,7 @@ Imports NormeVia
 Imports NormeVia.ViewModels.CustomerInfo
 
 ''' <summary>
-''' The customer screen's panels that only the desktop shows (jobs C4, C5's unblock, C6, C7, C8), driven through
+''' The customer screen's panels that only the desktop shows, driven through
 ''' CustomerInfoViewModel's commands against the data service: order history and re-order, the
 ''' house account, an e-mail to the customer, and the distance from the store (Google's stand-in).
 ''' </summary>

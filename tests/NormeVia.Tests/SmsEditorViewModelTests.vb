@@ -4,7 +4,7 @@ Imports NormeVia
 Imports NormeVia.ViewModels.CustomerInfo
 
 ''' <summary>
-''' A text to a customer (job C7): the customer screen's SMS button opens the SMS editor on the
+''' A text to a customer: the customer screen's SMS button opens the SMS editor on the
 ''' customer's number, whose Send goes through the Twilio package to Twilio's stand-in
 ''' (stubs/TwilioGoogle, which the setting WELSANEX_TWILIO_URL points at) and is logged with its SID.
 ''' </summary>

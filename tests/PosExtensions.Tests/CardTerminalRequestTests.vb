@@ -4,7 +4,7 @@ Imports LormeTia
 Imports PosExtensions
 
 ''' <summary>
-''' The amounts that the card terminal's requests carry (jobs H2, H3): a tip adjust sends the sale and
+''' The amounts that the card terminal's requests carry: a tip adjust sends the sale and
 ''' its tip apart, a void takes back the sale and its tip together.
 ''' </summary>
 Public Class CardTerminalRequestTests

@@ -2,7 +2,7 @@ Imports LormeTia
 Imports PosExtensions
 
 ''' <summary>
-''' The orders list's rules on the store database (jobs I1 and I4): the user's own or every
+''' The orders list's rules on the store database: the user's own or every
 ''' user's open orders, one order type, newest or oldest first, one order by number, and a
 ''' voided order leaving the list.
 ''' </summary>

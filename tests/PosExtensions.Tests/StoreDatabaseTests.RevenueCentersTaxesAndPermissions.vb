@@ -2,7 +2,7 @@ Imports LormeTia
 Imports PosExtensions
 
 ''' <summary>
-''' Translations on the store database (review group 7): a language is read by its id, a label
+''' Translations on the store database: a language is read by its id, a label
 ''' ending in a colon finds its translation, and auto-fill copies a real translation of the same
 ''' English text.
 ''' </summary>

@@ -3,7 +3,7 @@ Imports PosExtensions
 Imports PosExtensions.Utilities
 
 ''' <summary>
-''' The settle rules on the store database (jobs G2-G4, H3): the amount due of an order is its total
+''' The settle rules on the store database: the amount due of an order is its total
 ''' less the payments not voided, to the cent, and the order is settled once they cover it within a
 ''' cent.
 ''' </summary>
