@@ -1,5 +1,5 @@
 // Stands in for the data service's own work on the routes that no PosExtensions function answers
-// (shared/routes.tsv "none", and the routes HttpClientAPI added): each reads the same database through
+// (and the routes HttpClientAPI added): each reads the same database through
 // AppDBContext or PosExtensions' helpers, from what the client sends and reads.
 using System;
 using System.Data.Entity;

@@ -1,5 +1,5 @@
 // Stands in for the data service's own work on the routes that only the desktop view models call
-// and that no PosExtensions function answers (shared/routes.tsv "none"): gift cards kept in the
+// and that no PosExtensions function answers: gift cards kept in the
 // store's own database (GiftCards, GiftCardTransactions, GiftCardServerLog) and delivery dispatch
 // (Deliveries, the delivery orders' DeliveryStatus, drivers, the delivery app's devices), and the
 // Uber Eats order inbox, which it asks of the Uber Eats order service (stubs/UberEats). Each reads and writes
