@@ -155,7 +155,7 @@ namespace DataService
                 var discount = Math.Round(due * Value<double>(q, "cashDiscountRate") / 100, 2);
                 var status = await OwnRoutes.SaveTransaction(new SaveTransactionDTO
                 {
-                    transactionTypeId = 1, txAmount = due - discount, txAmountTendered = due - discount, CashDiscount = discount, currentOrder = order,
+                    transactionTypeId = (int)Enums.PaymentMethods.Cash, txAmount = due - discount, txAmountTendered = due - discount, CashDiscount = discount, currentOrder = order,
                     currentUserCashDrawerId = await PosExtensions._userAndPermissionsClasses.UserCashDrawerAssignment(Value<int>(q, "userId")), PosStationId = Value<int>(q, "posStationId"),
                     autoSettleFractionalBalance = Value<bool>(q, "autoSettleFractionalBalance"), autoSettleOrdersWithNoTransactions = Value<bool>(q, "autoSettleOrdersWithNoTransactions")
                 });

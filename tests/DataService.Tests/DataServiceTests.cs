@@ -58,7 +58,7 @@ namespace DataService.Tests
 
             var toSettle = await Client.LoadOrderToSettle(orderId, false);
             Assert.Equal(10.8, toSettle.OrderTotal.GetValueOrDefault(), 2);
-            var status = await Client.SaveTransaction(1, 10.8, 20, 0, 0, toSettle, 1, false, false, 0, 0, 0);
+            var status = await Client.SaveTransaction((int)Enums.PaymentMethods.Cash, 10.8, 20, 0, 0, toSettle, 1, false, false, 0, 0, 0);
             Assert.True(status.TransactionId > 0);
             Assert.True(status.IsSettled);
         }

@@ -24,7 +24,7 @@ Public Class GiftCardsViewModelTests
 
     ''' <summary>A card of the store's own, sold with this amount as the screen's activation saves it.</summary>
     Private Async Function LocalCard(track As String, amount As Double) As Task
-        Await Service.Client.SaveNewGiftCardAndReturnOrderId(New LormeTia.GiftCard With {.GiftCardStripe = track, .UserId = 1, .GiftCardTypeID = 3, .Expires = Now.AddDays(365)}, amount)
+        Await Service.Client.SaveNewGiftCardAndReturnOrderId(New LormeTia.GiftCard With {.GiftCardStripe = track, .UserId = 1, .GiftCardTypeID = LormeTia.Enums.eGiftCardTypeID.Both, .Expires = Now.AddDays(365)}, amount)
     End Function
 
     <Fact>

@@ -65,7 +65,7 @@ Public Class ManagerViewModelTests
         Dim item As New TicketDetail With {.Qty = 1, .ItemName = "Burger", .PriceEach = 10, .TaxRateId = 1, .ItemType = Enums.eItemTypeId.RegularItem, .ItemId = 3, .GuestId = 1}
         Dim orderId = Await Service.Client.SaveOrder(New SubmitOrderDTO With {.Order = order, .OrderDetails = New List(Of TicketDetail) From {item}, .UserId = 2})
         Dim toSettle = Await Service.Client.LoadOrderToSettle(orderId, False)
-        Await Service.Client.SaveTransaction(1, 10.8, 20, 0, 0, toSettle, 1, False, False, 0, 0, 0)
+        Await Service.Client.SaveTransaction(Enums.PaymentMethods.Cash, 10.8, 20, 0, 0, toSettle, 1, False, False, 0, 0, 0)
         Dim manager = Await Open(Function() New ManagerViewModel())
 
         manager.MainButtonClickedCommand.Execute("ENDOFDAY")

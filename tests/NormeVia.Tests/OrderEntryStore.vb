@@ -29,7 +29,7 @@ Public Module OrderEntryStore
 
     ''' <summary>An order line at tax rate 1 of the given quantity and price, with per-unit modifier prices.</summary>
     Public Function Line(qty As Double, price As Double, ParamArray modifierPrices As Double()) As TicketDetail
-        Dim item As New TicketDetail With {.Qty = qty, .PriceEach = price, .TaxRateId = 1S, .ItemStatusID = 0,
+        Dim item As New TicketDetail With {.Qty = qty, .PriceEach = price, .TaxRateId = 1S, .ItemStatusID = Enums.eItemStatusID.NewItem,
             .ItemType = Enums.eItemTypeId.RegularItem, .OrderItemGuid = Guid.NewGuid.ToString,
             .Modifiers = New ObservableCollection(Of TicketDetail)}
         For Each modifierPrice In modifierPrices

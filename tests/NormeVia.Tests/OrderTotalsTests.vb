@@ -11,9 +11,9 @@ Public Class OrderTotalsTests
     <Fact>
     Public Sub Totals_CoverEveryCheck_ModifiersPerUnit_VoidedLinesLeftOut()
         Dim voided = Line(1, 100)
-        voided.ItemStatusID = 3
+        voided.ItemStatusID = Enums.eItemStatusID.RemoveItem
         Dim deleted = Line(1, 50)
-        deleted.ItemStatusID = 4
+        deleted.ItemStatusID = Enums.eItemStatusID.CompItem
 
         Dim order = Screen({Line(2, 5, 1.5), voided}, {Line(1, 10), deleted}).CurrentOrderInfo
 

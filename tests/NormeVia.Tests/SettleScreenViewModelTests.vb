@@ -57,8 +57,8 @@ Public Class SettleScreenViewModelTests
         settle.AmountTenderedNumberPadButtonCommand.Execute(108)
 
         Await Until(Function() Settled(orderId))
-        Assert.Equal(CDbl(Int(due) + 1), CDbl(Payment(orderId, 1, "AmountTendered")), 2)
-        Assert.Equal(due, CDbl(Payment(orderId, 1, "Amount")), 2)
+        Assert.Equal(CDbl(Int(due) + 1), CDbl(Payment(orderId, Enums.PaymentMethods.Cash, "AmountTendered")), 2)
+        Assert.Equal(due, CDbl(Payment(orderId, Enums.PaymentMethods.Cash, "Amount")), 2)
     End Function
 
     <Fact>
@@ -70,9 +70,9 @@ Public Class SettleScreenViewModelTests
         Press(settle.ChequeNumberPadButtonCommand, 99, 4, 2, 299, 2, 0, 0, 0, 100) ' cheque 42 of 20.00
 
         Await Until(Function() Settled(orderId))
-        Assert.Equal(42, CInt(Payment(orderId, 13, "BankCheckNumber")))
-        Assert.Equal(due, CDbl(Payment(orderId, 13, "Amount")), 2)
-        Assert.Equal(20.0, CDbl(Payment(orderId, 13, "AmountTendered")), 2)
+        Assert.Equal(42, CInt(Payment(orderId, Enums.PaymentMethods.Cheque, "BankCheckNumber")))
+        Assert.Equal(due, CDbl(Payment(orderId, Enums.PaymentMethods.Cheque, "Amount")), 2)
+        Assert.Equal(20.0, CDbl(Payment(orderId, Enums.PaymentMethods.Cheque, "AmountTendered")), 2)
     End Function
 
     <Fact>
@@ -147,8 +147,8 @@ Public Class SettleScreenViewModelTests
         Press(settle.AmountTenderedNumberPadButtonCommand, 3, 0, 0, 0, 100) ' 30.00 of it, two to the local unit
 
         Await Until(Function() Settled(orderId))
-        Assert.Equal(15.0, CDbl(Payment(orderId, 7, "AmountTendered")), 2)
-        Assert.Equal(due, CDbl(Payment(orderId, 7, "Amount")), 2)
+        Assert.Equal(15.0, CDbl(Payment(orderId, Enums.PaymentMethods.ForeignCurrency, "AmountTendered")), 2)
+        Assert.Equal(due, CDbl(Payment(orderId, Enums.PaymentMethods.ForeignCurrency, "Amount")), 2)
         Assert.Equal(FormatCurrency(15 - due), settle.ForeignExchangeChangeDueLocalText)
     End Function
 
@@ -164,8 +164,8 @@ Public Class SettleScreenViewModelTests
         settle.AmountTenderedNumberPadButtonCommand.Execute(100) ' the card's 5.00, as offered
 
         Await Until(Function() Math.Abs(settle.CurrentOrder.BalanceDue.Value - (due - 5)) < 0.005)
-        Assert.Equal(5.0, CDbl(Payment(orderId, 4, "Amount")), 2)
-        Assert.Equal(Scalar("Select TransactionId From GiftCardTransactions Where GiftCardStripe = '6601' And SaleAmount = 5"), Payment(orderId, 4, "BankCheckNumber"))
+        Assert.Equal(5.0, CDbl(Payment(orderId, Enums.PaymentMethods.GiftCard, "Amount")), 2)
+        Assert.Equal(Scalar("Select TransactionId From GiftCardTransactions Where GiftCardStripe = '6601' And SaleAmount = 5"), Payment(orderId, Enums.PaymentMethods.GiftCard, "BankCheckNumber"))
         Assert.Equal(0.0, CDbl(Scalar("Select Sum(AddValueAmount) - Sum(SaleAmount) From GiftCardTransactions Where GiftCardStripe = '6601'")), 2)
     End Function
 
@@ -181,8 +181,8 @@ Public Class SettleScreenViewModelTests
         Press(settle.AmountTenderedNumberPadButtonCommand, 99, 4, 0, 0, 100) ' 4.00 of the balance offered
 
         Await Until(Function() Math.Abs(settle.CurrentOrder.BalanceDue.Value - (due - 4)) < 0.005)
-        Assert.Equal(4.0, CDbl(Payment(orderId, 4, "Amount")), 2)
-        Assert.Equal(4.0, CDbl(Payment(orderId, 4, "AmountTendered")), 2)
+        Assert.Equal(4.0, CDbl(Payment(orderId, Enums.PaymentMethods.GiftCard, "Amount")), 2)
+        Assert.Equal(4.0, CDbl(Payment(orderId, Enums.PaymentMethods.GiftCard, "AmountTendered")), 2)
     End Function
 
     <Fact>
@@ -199,7 +199,7 @@ Public Class SettleScreenViewModelTests
         Press(settle.AmountTenderedNumberPadButtonCommand, 3, 0, 0, 100)
 
         Await Until(Function() Math.Abs(settle.CurrentOrder.BalanceDue.Value - (due - 3)) < 0.005)
-        Assert.Equal(3.0, CDbl(Payment(orderId, 14, "Amount")), 2)
+        Assert.Equal(3.0, CDbl(Payment(orderId, Enums.PaymentMethods.LoyaltyCard, "Amount")), 2)
         Assert.Equal(3.0, CDbl(Scalar("Select Amount From LoyaltyCardTransactions Where LoyaltyCardId = @p0 And TicketId = @p1", cardId, orderId)), 2)
     End Function
 
@@ -211,16 +211,16 @@ Public Class SettleScreenViewModelTests
         settle.PaymentMethodSelectedCommand.Execute(CInt(Enums.PaymentMethods.Credit))
         Press(settle.CreditManualNumberPadButtonCommand, 5, 1, 2, 199, 2, 0, 0, 100) ' auth code 512, gratuity 2.00
 
-        Await Until(Function() Settled(orderId) AndAlso CInt(Payment(orderId, 2, "IsNull(ExtAuthCode, 0)")) = 512)
-        Assert.Equal(due, CDbl(Payment(orderId, 2, "Amount")), 2)
-        Assert.Equal(2.0, CDbl(Payment(orderId, 2, "GratuityAmount")), 2)
+        Await Until(Function() Settled(orderId) AndAlso CInt(Payment(orderId, Enums.PaymentMethods.Credit, "IsNull(ExtAuthCode, 0)")) = 512)
+        Assert.Equal(due, CDbl(Payment(orderId, Enums.PaymentMethods.Credit, "Amount")), 2)
+        Assert.Equal(2.0, CDbl(Payment(orderId, Enums.PaymentMethods.Credit, "GratuityAmount")), 2)
     End Function
 
     <Fact>
     Public Async Function VoidedPayment_NoLongerCountsAndTheBalanceIsDueAgain() As Task
         Dim settle = Await OrderOnTheSettleScreen()
         Dim due = settle.CurrentOrder.BalanceDue.Value
-        Dim status = Await Service.Client.SaveTransaction(1, due, due, 0, 0, settle.CurrentOrder, 1, False, False, 0, 0, 0)
+        Dim status = Await Service.Client.SaveTransaction(Enums.PaymentMethods.Cash, due, due, 0, 0, settle.CurrentOrder, 1, False, False, 0, 0, 0)
         Await settle.LoadOrder(settle.CurrentOrder.OrderId.Value, 1, 2, False, 0, False, False)
         Assert.True(status.IsSettled)
 

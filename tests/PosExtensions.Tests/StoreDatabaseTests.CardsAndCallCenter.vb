@@ -20,7 +20,7 @@ Partial Public Class StoreDatabaseTests
 
     Private Shared Async Function CardPayment(orderId As Integer, amount As Double) As Task(Of Integer)
         Using db As New AppDBContext()
-            Dim row As New Transaction With {.TicketId = orderId, .TransactionTypeId = 2, .Amount = amount, .AmountTendered = amount, .GratuityAmount = 0,
+            Dim row As New Transaction With {.TicketId = orderId, .TransactionTypeId = Enums.PaymentMethods.Credit, .Amount = amount, .AmountTendered = amount, .GratuityAmount = 0,
                 .BankCheckNumber = 1234, .Void = False, .TimeDateStamp = Now, .RowGuid = Guid.NewGuid()}
             db.Transactions.Add(row)
             Await db.SaveChangesAsync()

@@ -28,7 +28,7 @@ Partial Public Class StoreDatabaseTests
         ' Drawer 7 of station 9, which no other case uses.
         Dim orderId = Await SaveOrder(2, 2)
         Using db As New AppDBContext()
-            db.Transactions.Add(New Transaction With {.TicketId = orderId, .TransactionTypeId = 1, .Amount = 9.71, .AmountTendered = 9.71, .UserId = 1,
+            db.Transactions.Add(New Transaction With {.TicketId = orderId, .TransactionTypeId = Enums.PaymentMethods.Cash, .Amount = 9.71, .AmountTendered = 9.71, .UserId = 1,
                                 .TerminalId = 9, .CashDrawerId = 7, .Void = False, .Archived = False, .DrawerReset = False, .DrawerResetId = 0,
                                 .TimeDateStamp = Now, .RowGuid = Guid.NewGuid()})
             Await db.SaveChangesAsync()

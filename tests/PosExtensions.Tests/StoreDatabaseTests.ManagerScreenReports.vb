@@ -23,7 +23,7 @@ Partial Public Class StoreDatabaseTests
             Await db.SaveChangesAsync()
             ' The open order keeps a card payment of yesterday, archived by end of day, and one of today.
             For Each row In {(Tip:=6.0, Archived:=True), (Tip:=4.0, Archived:=False)}
-                db.Transactions.Add(New Transaction With {.TicketId = ticket.TicketId, .TransactionTypeId = 2, .Amount = 20, .AmountTendered = 20, .GratuityAmount = row.Tip,
+                db.Transactions.Add(New Transaction With {.TicketId = ticket.TicketId, .TransactionTypeId = Enums.PaymentMethods.Credit, .Amount = 20, .AmountTendered = 20, .GratuityAmount = row.Tip,
                                     .BankCheckNumber = 1234, .UserId = userId, .Void = False, .Archived = row.Archived, .TimeDateStamp = Now, .RowGuid = Guid.NewGuid()})
             Next
             Await db.SaveChangesAsync()

@@ -15,7 +15,7 @@ Partial Public Class StoreDatabaseTests
             Dim former As New User With {.FirstName = "Lee", .LastName = "Gone", .LoginId = 4455, .PermissionId = 2, .Disable = True}
             db.Users.Add(former)
             Await db.SaveChangesAsync()
-            db.Transactions.Add(New Transaction With {.TicketId = orderId, .TransactionTypeId = 1, .Amount = 9.71, .AmountTendered = 9.71, .UserId = former.UserId,
+            db.Transactions.Add(New Transaction With {.TicketId = orderId, .TransactionTypeId = Enums.PaymentMethods.Cash, .Amount = 9.71, .AmountTendered = 9.71, .UserId = former.UserId,
                                 .TerminalId = 47, .CashDrawerId = 8, .Void = False, .Archived = False, .DrawerReset = False, .DrawerResetId = 0,
                                 .TimeDateStamp = Now, .RowGuid = Guid.NewGuid()})
             Await db.SaveChangesAsync()

@@ -33,7 +33,7 @@ Partial Public Class StoreDatabaseTests
         Environment.SetEnvironmentVariable("WELSANEX_PREFERENCES", file)
         Try
             Xamarin.Essentials.Preferences.Set("DefaultLanguageId", "2")
-            Assert.Equal("ETIQUETA H7:", Await _translations.TranStr(CType(0, Enums.eScreenID), "H7 TABLE LABEL:"))
+            Assert.Equal("ETIQUETA H7:", Await _translations.TranStr(Enums.eScreenID.pos, "H7 TABLE LABEL:"))
         Finally
             Environment.SetEnvironmentVariable("WELSANEX_PREFERENCES", preferencesBefore)
             IO.File.Delete(file)

@@ -11,7 +11,7 @@ Partial Public Class StoreDatabaseTests
 
     Private Shared Async Function Pay(orderId As Integer, amount As Double, isVoid As Boolean) As Task
         Using db As New AppDBContext()
-            db.Transactions.Add(New Transaction With {.TicketId = orderId, .TransactionTypeId = 1, .Amount = amount, .AmountTendered = amount, .Void = isVoid, .TimeDateStamp = Now, .RowGuid = Guid.NewGuid()})
+            db.Transactions.Add(New Transaction With {.TicketId = orderId, .TransactionTypeId = Enums.PaymentMethods.Cash, .Amount = amount, .AmountTendered = amount, .Void = isVoid, .TimeDateStamp = Now, .RowGuid = Guid.NewGuid()})
             Await db.SaveChangesAsync()
         End Using
     End Function
