@@ -57,7 +57,7 @@ Public Class SettleScreenViewModelTests
         settle.AmountTenderedNumberPadButtonCommand.Execute(108)
 
         Await Until(Function() Settled(orderId))
-        Assert.Equal(CDbl(Int(due) + 1), CDbl(Payment(orderId, Enums.PaymentMethods.Cash, "AmountTendered")), 2)
+        Assert.Equal(Int(due) + 1, CDbl(Payment(orderId, Enums.PaymentMethods.Cash, "AmountTendered")), 2)
         Assert.Equal(due, CDbl(Payment(orderId, Enums.PaymentMethods.Cash, "Amount")), 2)
     End Function
 
