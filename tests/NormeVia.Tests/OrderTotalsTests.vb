@@ -12,10 +12,10 @@ Public Class OrderTotalsTests
     Public Sub Totals_CoverEveryCheck_ModifiersPerUnit_VoidedLinesLeftOut()
         Dim voided = Line(1, 100)
         voided.ItemStatusID = Enums.eItemStatusID.RemoveItem
-        Dim deleted = Line(1, 50)
-        deleted.ItemStatusID = Enums.eItemStatusID.CompItem
+        Dim comped = Line(1, 50)
+        comped.ItemStatusID = Enums.eItemStatusID.CompItem
 
-        Dim order = Screen({Line(2, 5, 1.5), voided}, {Line(1, 10), deleted}).CurrentOrderInfo
+        Dim order = Screen({Line(2, 5, 1.5), voided}, {Line(1, 10), comped}).CurrentOrderInfo
 
         Assert.Equal(23, order.Subtotal.Value, 2)
         Assert.Equal(1.84, order.Tax1.Value, 2)
