@@ -150,7 +150,8 @@ Partial Public Class TransactionButtonsViewModel
                     TransactionButtons.Add(Button)
                 End If
 
-                If Button.ButtonId = PosExtensions.ButtonId.UberEats Then
+                If Button.ButtonId = PosExtensions.ButtonId.UberEats AndAlso CurrentUser.CurrentPermission IsNot Nothing AndAlso
+                (CurrentUser.CurrentPermission.AllowUberEats OrElse Not (CurrentUser.CurrentPermission.AllowOverride = False OrElse StartupParameters.IsAndroidDevice() OrElse CurrentUser.CurrentPermission.AllowOverride Is Nothing)) Then
                     Button.IsUberEatsButton = True
                     TransactionButtons.Add(Button)
                 End If

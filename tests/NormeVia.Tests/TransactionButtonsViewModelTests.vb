@@ -20,7 +20,9 @@ Public Class TransactionButtonsViewModelTests
             Scalar("Insert Into uiTransactionButtons (ButtonId, ButtonPosition, Description, ButtonCaption, Disable) Select @p0, @p0, @p1, @p1, 0 Where Not Exists (Select 1 From uiTransactionButtons Where ButtonId = @p0)", CInt(button.Item1), button.Item2)
         Next
         Store.UiTransactionButtons = (Await Service.Client.TransactionButtons()).ToList()
-        Store.CurrentUser = New User With {.UserId = 2, .CashDrawerAssignment = 1, .CurrentPermission = New Permission With {.AllowPayouts = True, .AllowNoSale = False, .AllowOverride = False}}
+        ' The Uber Eats button, listed where the store has Uber Eats on.
+        Store.UiTransactionButtons.Add(New uiTransactionButton With {.ButtonId = PosExtensions.ButtonId.UberEats})
+        Store.CurrentUser = New User With {.UserId = 2, .CashDrawerAssignment = 1, .CurrentPermission = New Permission With {.AllowPayouts = True, .AllowNoSale = False, .AllowUberEats = False, .AllowOverride = False}}
         Dim bar = New TransactionButtonsViewModel()
 
         bar.SetButtonTextAndVisibility()
