@@ -153,6 +153,7 @@ Partial Public Class ManagerViewModel
 
             Dim regularSorted = Ioc.Default.GetRequiredService(Of OrderEntryViewModel)().RegularMenuItems.OrderBy(Function(x) x.ItemName)
             RegularMenuItemsSorted = New ObservableCollection(Of RegularMenu)(regularSorted)
+            MenuItemCounters = New ObservableCollection(Of MenuItemCounter)(Await HttpClient.GetMenuItemCounters)
 
             'remove counter items from sorted list
             For Each regular In RegularMenuItemsSorted.ToList()
@@ -162,9 +163,6 @@ Partial Public Class ManagerViewModel
                     End If
                 Next
             Next
-
-            ' The exclusion loop above runs on the counters held before this call replaces them.
-            MenuItemCounters = New ObservableCollection(Of MenuItemCounter)(Await HttpClient.GetMenuItemCounters)
 
             For Each counter In MenuItemCounters
                 ' Names come from the full sorted list, so counters for items removed above still

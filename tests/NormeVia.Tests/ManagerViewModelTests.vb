@@ -138,4 +138,17 @@ Public Class ManagerViewModelTests
         Assert.Equal(0, CInt(Scalar("Select Count(*) From EventPricing Where EventName = @p0 And Disable = 1", "HAPPY HOUR")))
     End Function
 
+    <Fact>
+    Public Async Function MenuItemCounters_AnItemAlreadyCountedIsNotOfferedForANewCounter() As Task
+        ServiceReferences.OrderEntryRef().RegularMenuItems = (Await Service.Client.RegularMenu(False)).ToList()
+        Await Service.Client.UpdateMenuItemCounter(New MenuItemCounter With {.ItemId = 5, .StartQuantity = 12, .CurrentQuantity = 12})
+        Dim manager = Await Open(Function() New ManagerViewModel())
+
+        manager.MainButtonClickedCommand.Execute("SHOWMENUITEMCOUNTERS")
+        Await Until(Function() manager.MenuItemCountersVisible)
+        Assert.Equal("Soda", manager.MenuItemCounters.Single(Function(x) x.ItemId = 5).ItemName)
+        Assert.DoesNotContain(manager.RegularMenuItemsSorted, Function(x) x.RegularItemId = 5)
+        Assert.Contains(manager.RegularMenuItemsSorted, Function(x) x.RegularItemId = 3)
+    End Function
+
 End Class
