@@ -83,15 +83,10 @@ Partial Public Class Repository
     ''' </summary>
     Public Async Function SaveTemplate(template As String, Optional templateID As Integer = 0, Optional templateName As String = "") As Task(Of Boolean)
         Try
-            ' If(...,"") is needed because Uri.EscapeDataString throws on Nothing. Escaping keeps
-            ' &, = and spaces in the HTML from splitting the query string, so "a&b" is sent as
-            ' "a%26b".
-            Dim request as String = "template=" & Uri.EscapeDataString(If(template, ""))
-            ' Integer values need no escaping because they format as digits and an optional minus
-            ' sign.
-            request &= "&templateID=" & templateID
-            request &= "&templateName=" & Uri.EscapeDataString(If(templateName, ""))
-            Dim response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "utilities/" & GetAsyncMethodName("SaveTemplate") & "?" & request)
+            ' The template goes as a JSON body: in the query string, a template of a few KB passes the
+            ' server's request-line limit. If(...,"") sends Nothing as an empty text.
+            Dim request As New StringContent(JsonConvert.SerializeObject(New With {.template = If(template, ""), templateID, .templateName = If(templateName, "")}), Text.Encoding.UTF8, "application/json")
+            Dim response As HttpResponseMessage = Await HttpClient.PostAsync(BaseAddress & "utilities/" & GetAsyncMethodName("SaveTemplate"), request)
             response.EnsureSuccessStatusCode()
 
             Using responseStream As IO.Stream = Await response.Content.ReadAsStreamAsync()

@@ -86,6 +86,14 @@ namespace DataService.Tests
         }
 
         [Fact]
+        public async Task ATemplateOfSomeKilobytesIsSaved()
+        {
+            var template = "<table>" + string.Concat(Enumerable.Repeat("<tr><td>Burger &amp; fries</td><td>10.00</td></tr>", 200)) + "</table>";
+            Assert.True(await Client.SaveTemplate(template, 0, "Receipt"));
+            Assert.Equal(1, await Client.SQLExecute("Update HTMLTemplates Set TemplateName = TemplateName Where Template = @template", new { template }));
+        }
+
+        [Fact]
         public async Task SavedCustomerReadsBack()
         {
             var saved = await Client.SaveCustomer(new Customer { FirstName = "Ann", LastName = "Buyer", PhoneNumber = "5551234567" });
