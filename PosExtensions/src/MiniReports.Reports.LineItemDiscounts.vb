@@ -31,7 +31,7 @@ Partial Public Class MiniReports
 
             If managerReport = False Then
                 strRpt &= Await _miniReportHelpers.PrintDateRange(strStartDateLocal, strEndDateLocal)
-                sql &= "And (Tickets.TimeDateStamp >= " & strStartDateUS & " And Tickets.TimeDateStamp <= " & strEndDateUS & ")"
+                sql &= "And (Tickets.TimeDateStamp >= @StartDate And Tickets.TimeDateStamp <= @EndDate)"
             Else
                 sql &= "And (Tickets.Archived = 0)"
             End If
@@ -45,6 +45,10 @@ Partial Public Class MiniReports
             cn = New SqlClient.SqlConnection(ConnectionString.ConnString(False))
             cn.Open()
             cmd = New SqlClient.SqlCommand(sql, cn)
+            If managerReport = False Then
+                cmd.Parameters.AddWithValue("@StartDate", Date.Parse(strStartDateUS.Trim("'"c), Globalization.CultureInfo.GetCultureInfo("en-US")))
+                cmd.Parameters.AddWithValue("@EndDate", Date.Parse(strEndDateUS.Trim("'"c), Globalization.CultureInfo.GetCultureInfo("en-US")))
+            End If
 
             sdr = Await cmd.ExecuteReaderAsync
 

@@ -3,7 +3,8 @@ Imports PosExtensions
 
 ''' <summary>
 ''' Mini reports on the store database: the transaction details report of the manager screen
-''' still comes back when a transaction was taken by a user who has since been disabled.
+''' still comes back when a transaction was taken by a user who has since been disabled, and the
+''' line-item discounts report of a day lists that day's discounted lines only.
 ''' </summary>
 Partial Public Class StoreDatabaseTests
 
@@ -25,6 +26,27 @@ Partial Public Class StoreDatabaseTests
 
         Assert.NotNull(report)
         Assert.Contains("ORDER " & orderId, report.ReportText)
+    End Function
+
+    <Fact>
+    Public Async Function LineItemDiscountsOfTheDayLeaveOutYesterdaysOrder() As Task
+        Dim orderIds As New List(Of Integer)
+        For Each name In {"Cheese Fries", "Onion Rings"}
+            Dim order As New Ticket With {.UserId = 2, .TerminalId = 1, .OrderTypeId = 1, .Guests = 1, .Subtotal = 9, .Tax1 = 0, .CustomerName = "", .Notes = ""}
+            Dim line As New TicketDetail With {.Qty = 1, .ItemName = name, .PriceEach = 10, .TaxRateId = 1, .ItemType = Enums.eItemTypeId.RegularItem, .ItemId = 2, .GuestId = 1,
+                                               .LineItemDiscountType = 1, .LineItemDiscountValue = 10, .LineItemDiscountAmount = 1}
+            orderIds.Add(Await OrderEntry.SaveOrder(order, New List(Of TicketDetail) From {line}, False, 0, False, False, False, False, False))
+        Next
+        Using db As New AppDBContext()
+            db.Tickets.Find(orderIds(1)).TimeDateStamp = Today.AddDays(-1)
+            Await db.SaveChangesAsync()
+        End Using
+
+        For Each reportDay In {Today, Today.AddDays(-1)}
+            Dim report = Await MiniReports.MiniReportBackOffice(Enums.eMiniReportType.LineItemDiscounts, reportDay.ToString(), reportDay.ToString(), Today, False, False, New MiniReportHeaderText(), False, False, False)
+            Assert.Equal(reportDay = Today, report.ReportText.Contains("Cheese Fries"))
+            Assert.Equal(reportDay <> Today, report.ReportText.Contains("Onion Rings"))
+        Next
     End Function
 
 End Class
