@@ -75,7 +75,7 @@ Partial Public Class Repository
     ''' </summary>
     Public Async Function HotelPostingSummaryList(isCurrentBusinessDay As Boolean, summaryDates As SummaryDates, filters As String, rowCount As Integer, vatTax As Boolean) As Threading.Tasks.Task(Of HotelPostingSummaryData)
         Try
-            Dim DTO = New SummaryListDTO With {.IsCurrentBusinessDay = isCurrentBusinessDay, .SummaryDates = summaryDates, .Filters = filters, .RowCount = rowCount}
+            Dim DTO = New SummaryListDTO With {.IsCurrentBusinessDay = isCurrentBusinessDay, .SummaryDates = summaryDates, .Filters = filters, .RowCount = rowCount, .VatTax = vatTax}
             Dim json As String = JsonConvert.SerializeObject(DTO)
             Dim stringContent As StringContent = New StringContent(json, System.Text.Encoding.UTF8, "application/json")
 

@@ -117,6 +117,17 @@ Public Class RepositoryTests
     End Function
 
     <Fact>
+    Public Async Function TheHotelPostingSummaryCarriesTheVatChoice() As Task
+        _service.Reply(200, "{}")
+
+        Await _client.HotelPostingSummaryList(True, New SummaryDates, "", 0, True)
+
+        Dim request = _service.Requests.Single()
+        Assert.Equal("/api/summarylists/HotelPostingSummaryList", request.PathAndQuery)
+        Assert.True(CBool(JObject.Parse(request.Body)("VatTax")))
+    End Function
+
+    <Fact>
     Public Async Function AFailedCallReturnsTheMethodsFallback() As Task
         _service.Reply(500, "")
 
