@@ -8,7 +8,8 @@ Imports PosExtensions.InventoryModule
 
 ''' <summary>
 ''' The inventory rules on the store database: what a sale takes from the received lots and what a
-''' removed item gives back; and the coordinates a delivery address is stored with.
+''' removed item gives back; the count report's rows; and the coordinates a delivery address is
+''' stored with.
 ''' </summary>
 Partial Public Class StoreDatabaseTests
 
@@ -104,6 +105,15 @@ Partial Public Class StoreDatabaseTests
             End Try
             Await answer
         End Using
+    End Function
+
+    <Fact>
+    Public Async Function InventoryCountReportListsEachItem_WithItsNameHtmlEncoded() As Task
+        Await InventoryItemWithLot("Salt & Pepper", 4, 4)
+
+        Dim html = Await InventoryHelpers.InventoryCountReport(Today, Today)
+
+        Assert.Contains("<td>Salt &amp; Pepper</td>", html)
     End Function
 
 End Class

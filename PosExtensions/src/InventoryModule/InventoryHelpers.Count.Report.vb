@@ -1,3 +1,4 @@
+Imports System.Net
 Imports System.Text.Json
 Imports LormeTia
 Imports LormeTia.Enums
@@ -41,19 +42,19 @@ Partial Public Class InventoryHelpers
 			For Each item In Await InventoryCountReportDataT(queryDate, businessDayStartTime, False)
 				html &= "<tr>"
 				html &= "<td>"
-				html &= item.ItemName
+				html &= WebUtility.HtmlEncode(item.ItemName)
 				html &= "</td>"
 				html &= "<td>"
-				html &= FormatNumber(item.InitialQuantity, 2) & " " & item.InventoryUnit
+				html &= WebUtility.HtmlEncode(item.InitialQuantity)
 				html &= "</td>"
 				html &= "<td>"
-				html &= FormatNumber(item.Purchases, 2) & " " & item.InventoryUnit
+				html &= WebUtility.HtmlEncode(item.Purchases)
 				html &= "</td>"
 				html &= "<td>"
-				html &= FormatNumber(item.Adjustments, 2) & " " & item.InventoryUnit
+				html &= WebUtility.HtmlEncode(item.Adjustments)
 				html &= "</td>"
 				html &= "<td>"
-				html &= FormatNumber(item.FinalInventory, 2) & " " & item.InventoryUnit
+				html &= WebUtility.HtmlEncode(item.FinalInventory)
 				html &= "</td>"
 				html &= "</tr>"
 			Next
