@@ -25,8 +25,8 @@ Partial Public Class OrderEntryViewModel
             ' Len returns 0 for Nothing, so a null name shows the add-name text.
             CurrentOrderInfo.AddEditNameButtonText = If(Len(CurrentOrderInfo.CustomerName) > 0, TT_CHANGENAME, TT_ADDNAME) 'Translation
 
-            ' This is the first order type that shows menu items, and can be Nothing.
-            CurrentOrderInfo.OrderType = Dataservice.OrderTypes.Where(Function(x) x.ShowMenuItems = True).FirstOrDefault()
+            ' This is the order's own type, and is Nothing when no type has its id.
+            CurrentOrderInfo.OrderType = Dataservice.OrderTypes.Where(Function(x) x.OrderTypeId = CurrentOrderInfo.OrderTypeId).FirstOrDefault()
             Await SetLoyaltyCard()
 
             SetDelayOrderDateTime(CurrentOrderInfo.DelayOrder.GetValueOrDefault(), CurrentOrderInfo.DelayOrderDateTime.GetValueOrDefault())
