@@ -17,8 +17,7 @@ Public Class CogsWell
         Try
             Using Db As New AppDBContext
                 Dim sqlCmd As String = String.Empty
-                Dim startOrderId As Integer = 0
-                Dim uploadCount As Integer = 0
+                Dim uploadedOrderIds As New HashSet(Of Integer)
 
                 ' The lookup tables are loaded once so each row's category is resolved in memory
                 ' instead of by a query per row.
@@ -50,11 +49,9 @@ Public Class CogsWell
                             ' With no rows nothing is posted and no ticket is updated.
                             If reader IsNot Nothing AndAlso reader.HasRows Then
                                 While Await reader.ReadAsync
-                                    ' Zero means not yet set, so this keeps the ticket id of the
-                                    ' first row read, which later bounds the status update.
-                                    If startOrderId = 0 Then
-                                        startOrderId = IntOrDefault(reader("TicketId"), 0)
-                                    End If
+                                    ' Each ticket read is one that the post sends, and only these
+                                    ' are marked as sent afterwards.
+                                    uploadedOrderIds.Add(IntOrDefault(reader("TicketId"), 0))
                                     Dim sm As New CogsWellSalesMixInfo
                                     Dim itemId As Integer = IntOrDefault(reader("ItemId"), 0)
                                     ' Only types 1 and 3 are looked up in the menu tables; types
@@ -105,8 +102,6 @@ Public Class CogsWell
                                     ' of 1.00 give 4.50 * 2 - 1.00 = 8.00.
                                     sm.TotalNetSales = (sm.ItemRetailPrice * sm.NetQuantitySold) - DoubleOrDefault(reader("LineItemDiscountAmount"), 0)
                                     dta.Add(sm)
-
-                                    uploadCount += 1
                                 End While
                             Else
                                 Return "No orders found"
@@ -131,8 +126,10 @@ Public Class CogsWell
                     ' returns the exception message.
                     response.EnsureSuccessStatusCode()
 
-                    sqlCmd = "Update Tickets Set SRMStatus = 1 Where TicketId >= " & startOrderId & " And TicketId <= " & startOrderId + uploadCount
-                    Await Db.Database.ExecuteSqlCommandAsync(sqlCmd)
+                    sqlCmd = "Update Tickets Set SRMStatus = 1 Where TicketId = {0}"
+                    For Each orderId In uploadedOrderIds
+                        Await Db.Database.ExecuteSqlCommandAsync(sqlCmd, orderId)
+                    Next
 
                     Return ""
 

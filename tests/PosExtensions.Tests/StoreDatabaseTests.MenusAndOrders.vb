@@ -6,7 +6,8 @@ Imports PosExtensions
 ''' <summary>
 ''' Orders, receipt templates and QuickBooks bill lines on the store database: a combined order
 ''' saves its tip, a template made the default stays and is the only default, and a second bill
-''' line for a known item keeps the item's counted stock.
+''' line for a known item keeps the item's counted stock; and the sales mix upload marks sent the
+''' orders it sent and no other.
 ''' </summary>
 Partial Public Class StoreDatabaseTests
 
@@ -59,6 +60,34 @@ Partial Public Class StoreDatabaseTests
             Assert.Equal(12.0, stored.CurrentQuantityActual.GetValueOrDefault)
             Assert.Equal(18.0, stored.CaseCost.GetValueOrDefault)
             Assert.Equal("Flour", stored.ItemName)
+        End Using
+    End Function
+
+    <Fact>
+    Public Async Function SalesMixUploadMarksSentExactlyTheOrdersItSent() As Task
+        ' Three settled orders in a row, of two lines, one line and one line; the middle one voided.
+        Dim orderIds As New List(Of Integer)
+        For Each lineCount In {2, 1, 1}
+            Dim order As New Ticket With {.UserId = 2, .TerminalId = 1, .OrderTypeId = 1, .Guests = 1, .Subtotal = lineCount, .Tax1 = 0, .CustomerName = "", .Notes = ""}
+            Dim lines = Enumerable.Range(1, lineCount).Select(Function(i) New TicketDetail With {.Qty = 1, .ItemName = "Soda", .PriceEach = 1, .TaxRateId = 1, .ItemType = Enums.eItemTypeId.RegularItem, .ItemId = 1, .GuestId = 1}).ToList()
+            orderIds.Add(Await OrderEntry.SaveOrder(order, lines, False, 0, False, False, False, False, False))
+            Await AccountSql("Update Tickets Set Settled = 1, SRMStatus = 0, Void = @p0 Where TicketId = @p1", orderIds.Count = 2, orderIds.Last())
+        Next
+        Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        probe.Start()
+        Dim port = CType(probe.LocalEndpoint, Net.IPEndPoint).Port
+        probe.Stop()
+        Using service As New Net.HttpListener()
+            service.Prefixes.Add("http://127.0.0.1:" & port & "/")
+            service.Start()
+            Dim answer = Task.Run(Sub() service.GetContext().Response.Close())
+
+            Assert.Equal("", Await CogsWell.UploadSalesMix("token", "http://127.0.0.1:" & port & "/", orderIds(0)))
+            Await answer
+        End Using
+
+        Using db As New AppDBContext()
+            Assert.Equal({1, 0, 1}, orderIds.Select(Function(id) db.Tickets.Find(id).SRMStatus.GetValueOrDefault))
         End Using
     End Function
 
