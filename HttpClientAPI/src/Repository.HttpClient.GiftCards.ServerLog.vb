@@ -13,7 +13,7 @@ Partial Public Class Repository
         Try
             Dim query = "giftCardServerLogId=" & giftCardServerLogId
             query &= "&orderId=" & orderId
-            query &= "&amount=" & amount
+            query &= "&amount=" & amount.ToString(Globalization.CultureInfo.InvariantCulture)
             query &= "&autoSettleFractionalBalance=" & autoSettleFractionalBalance
             ' Boolean values are appended as "True" or "False".
             query &= "&autoSettleOrdersWithNoTransactions=" & autoSettleOrdersWithNoTransactions

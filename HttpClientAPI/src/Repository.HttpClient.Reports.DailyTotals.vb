@@ -52,7 +52,7 @@ Partial Public Class Repository
             Dim data As String = ""
             data = "loyaltyCardId=" & loyaltyCardId
             data += "&loyaltyCardStripe=" & loyaltyCardStripe
-            data += "&splitEvenCount=" & splitEvenCount
+            data += "&splitEvenCount=" & splitEvenCount.ToString(Globalization.CultureInfo.InvariantCulture)
             Dim result As HttpResponseMessage = Await Me.HttpClient.GetAsync(Me.BaseAddress & "reports/" & GetAsyncMethodName("LoyaltyCardSummaryReport") & "?" & data)
             result.EnsureSuccessStatusCode()
             Using responseStream As Stream = Await result.Content.ReadAsStreamAsync

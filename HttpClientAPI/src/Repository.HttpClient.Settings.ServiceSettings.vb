@@ -110,7 +110,7 @@ Partial Public Class Repository
             Dim params As String = "settingKey=" & settingKey
             ' defaultValue goes to the service. It is also what this method returns
             ' when the request fails.
-            params &= "&defaultValue=" & defaultValue
+            params &= "&defaultValue=" & defaultValue.ToString(Globalization.CultureInfo.InvariantCulture)
             Dim response As HttpResponseMessage = Await HttpClient.GetAsync(BaseAddress & "settings/" & GetAsyncMethodName() & "?" & params)
             response.EnsureSuccessStatusCode()
             Using stream As Stream = Await response.Content.ReadAsStreamAsync()

@@ -88,6 +88,29 @@ Public Class RepositoryTests
     End Function
 
     <Fact>
+    Public Async Function DoublesInOtherQueriesGoOutInTheInvariantFormatToo() As Task
+        _service.Reply(200, "true")
+        _service.Reply(500, "")
+        _service.Reply(200, """report""")
+        Dim commaCulture = CType(Globalization.CultureInfo.InvariantCulture.Clone(), Globalization.CultureInfo)
+        commaCulture.NumberFormat.NumberDecimalSeparator = ","
+        Dim before = Globalization.CultureInfo.CurrentCulture
+        Globalization.CultureInfo.CurrentCulture = commaCulture
+        Try
+            Await _client.VoidGiftCardServerLog(5, 42, 12.5, False, False)
+            Await _client.NumericSetting("TipShare", 0.5)
+            Await _client.LoyaltyCardSummaryReport(3, "6035", 1.5)
+        Finally
+            Globalization.CultureInfo.CurrentCulture = before
+        End Try
+
+        Dim values = _service.Requests.Select(Function(r) Web.HttpUtility.ParseQueryString(New Uri("http://127.0.0.1" & r.PathAndQuery).Query)).ToList()
+        Assert.Equal("12.5", values(0)("amount"))
+        Assert.Equal("0.5", values(1)("defaultValue"))
+        Assert.Equal("1.5", values(2)("splitEvenCount"))
+    End Function
+
+    <Fact>
     Public Async Function AnAccountNameWithAnAmpersandReachesTheServiceWhole() As Task
         _service.Reply(200, "[]")
 
