@@ -5,7 +5,7 @@ Imports NormeVia.ViewModels.GiftCards
 ''' Gift cards through the gift card screen's buttons, kept in the store's own database (a card is
 ''' activated with its amount on an order to settle, value is added to it and sold, its status is
 ''' shown and printed, cash out looks it up) or at the cloud service (its stand-in,
-''' stubs/CloudService: activated, value added, balance, status slip, deactivated).
+''' stubs/CloudService: activated, value added, balance and transactions, status slip, deactivated).
 ''' </summary>
 <Collection("Desktop")>
 Public Class GiftCardsViewModelTests
@@ -112,6 +112,7 @@ Public Class GiftCardsViewModelTests
             ' Its balance and status slip as the cloud service has them, then it is deactivated there.
             Press(cards, "giftcardstatus", "giftcardnumber", "8", "8", "0", "2", "100", "continue")
             Await Until(Function() cards.GiftCardStatusVisible AndAlso cards.ActiveGiftCardInfo.RemainingAmount = 40)
+            Assert.Equal({30.0, 10.0}, cards.ActiveGiftCardInfo.GiftCardTransactions.Select(Function(t) t.AddValueAmount.Value))
             Press(cards, "printstatus")
             Dim slip = Await Printed("gift card cloud status")
             Assert.Contains("GIFT CARD #8802", slip)

@@ -120,6 +120,7 @@ Partial Public Class GiftCardsViewModel
                         giftTransactionlist.Add(ConvertCloudTransactionToLocalTransaction(tran))
                     Next
                 End If
+                .GiftCardTransactions = giftTransactionlist
                 giftTransactionlist = Nothing
             End With
 
