@@ -2,6 +2,10 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Reflection;
+using CommunityToolkit.Mvvm.DependencyInjection;
+using LanviVel.Views.OrderEntry;
+using NormeVia.ViewModels.OrderEntry;
 using Xamarin.Forms;
 using Xamarin.Forms.Internals;
 using Xunit;
@@ -58,6 +62,27 @@ namespace AndroidHost.Tests
             }
             problems.AddRange(errors.ToString().Split('\n').Where(l => l.Contains("Xaml") && l.Contains("Exception")));
             Assert.Empty(problems);
+        }
+
+        /// <summary>
+        /// The one-row layout of the order entry buttons on an open order, for a user without the
+        /// gratuity permission on an order that the discount is not enabled for.
+        /// </summary>
+        [Fact]
+        public void TheButtonRowLeavesGratuityAndDiscountUnusableWhereTheyAreNotAllowed()
+        {
+            PageApp app = null;
+            new Host(new StringWriter()).Run(() => app = new PageApp(typeof(ButtonsView)), new StringReader("quit\n"));
+            var view = (ButtonsView)((ContentPage)((NavigationPage)app.MainPage).RootPage).Content;
+            Ioc.Default.GetRequiredService<NormeVia.IRepository>().CurrentUser = new LormeTia.User { CurrentPermission = new LormeTia.Permission { OrderEntryScreenGratuityButton = false } };
+            var viewModel = Ioc.Default.GetRequiredService<OrderEntryViewModel>();
+            viewModel.GratuityButtonVisible = viewModel.DiscountButtonVisible = true;
+            viewModel.DiscountButtonEnabled = false;
+            typeof(ButtonsView).GetMethod("InitializeLayout", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(view, null);
+            view.BindingContext = viewModel;
+            var buttons = ((Grid)view.Content).Children;
+            // Columns 5 and 6: gratuity and discount.
+            Assert.False(buttons[5].IsVisible && buttons[5].IsEnabled);
         }
     }
 }

@@ -66,6 +66,8 @@ public partial class ButtonsView : ContentView
         svButtons.Children.Add(btnAddNote, 4, 0);
 
         var btnGratuity = new SfButton();
+        btnGratuity.SetBinding(IsEnabledProperty, "CurrentUser.CurrentPermission.OrderEntryScreenGratuityButton");
+        btnGratuity.SetBinding(IsVisibleProperty, nameof(OrderEntryViewModel.GratuityButtonVisible));
         btnGratuity.SetBinding(SfButton.TextProperty, nameof(OrderEntryViewModel.TT_GRATUITY));
         btnGratuity.SetBinding(SfButton.FontSizeProperty, FontSizePath);
         btnGratuity.SetBinding(SfButton.CommandProperty, nameof(OrderEntryViewModel.GuestCheckButtonCommand));
