@@ -83,6 +83,7 @@ namespace AndroidHost.Tests
             var buttons = ((Grid)view.Content).Children;
             // Columns 5 and 6: gratuity and discount.
             Assert.False(buttons[5].IsVisible && buttons[5].IsEnabled);
+            Assert.False(buttons[6].IsVisible && buttons[6].IsEnabled);
         }
     }
 }

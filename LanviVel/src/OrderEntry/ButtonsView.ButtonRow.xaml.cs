@@ -74,6 +74,8 @@ public partial class ButtonsView : ContentView
         svButtons.Children.Add(btnGratuity, 5, 0);
 
         var btnDiscount = new SfButton();
+        btnDiscount.SetBinding(IsEnabledProperty, nameof(OrderEntryViewModel.DiscountButtonEnabled));
+        btnDiscount.SetBinding(IsVisibleProperty, nameof(OrderEntryViewModel.DiscountButtonVisible));
         btnDiscount.SetBinding(SfButton.TextProperty, nameof(OrderEntryViewModel.TT_DISCOUNT));
         btnDiscount.SetBinding(SfButton.FontSizeProperty, FontSizePath);
         btnDiscount.SetBinding(SfButton.CommandProperty, nameof(OrderEntryViewModel.GuestCheckButtonCommand));
