@@ -12,7 +12,7 @@ using Xunit;
 
 namespace AndroidHost.Tests
 {
-    /// <summary>Every page and view of LanviVel opens in the host with no XAML error and no binding that names nothing.</summary>
+    /// <summary>Every page and view of LanviVel opens in the host with no XAML error and no binding that names nothing; the order entry button row opens gratuity and discount only where they are allowed.</summary>
     public class PagesTests
     {
         /// <summary>The App with one page shown at start instead of the connection check.</summary>
@@ -65,25 +65,33 @@ namespace AndroidHost.Tests
         }
 
         /// <summary>
-        /// The one-row layout of the order entry buttons on an open order, for a user without the
-        /// gratuity permission on an order that the discount is not enabled for.
+        /// The one-row layout of the order entry buttons on an open order, for a user with or
+        /// without the gratuity permission, on an order that the discount is or is not enabled for.
         /// </summary>
-        [Fact]
-        public void TheButtonRowLeavesGratuityAndDiscountUnusableWhereTheyAreNotAllowed()
+        [Theory]
+        [InlineData(false)]
+        [InlineData(true)]
+        public void TheButtonRowsGratuityAndDiscountOpenTheirPagesOnlyWhereAllowed(bool allowed)
         {
             PageApp app = null;
             new Host(new StringWriter()).Run(() => app = new PageApp(typeof(ButtonsView)), new StringReader("quit\n"));
             var view = (ButtonsView)((ContentPage)((NavigationPage)app.MainPage).RootPage).Content;
-            Ioc.Default.GetRequiredService<NormeVia.IRepository>().CurrentUser = new LormeTia.User { CurrentPermission = new LormeTia.Permission { OrderEntryScreenGratuityButton = false } };
+            Ioc.Default.GetRequiredService<NormeVia.IRepository>().CurrentUser = new LormeTia.User { CurrentPermission = new LormeTia.Permission { OrderEntryScreenGratuityButton = allowed } };
             var viewModel = Ioc.Default.GetRequiredService<OrderEntryViewModel>();
             viewModel.GratuityButtonVisible = viewModel.DiscountButtonVisible = true;
-            viewModel.DiscountButtonEnabled = false;
+            viewModel.DiscountButtonEnabled = allowed;
             typeof(ButtonsView).GetMethod("InitializeLayout", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(view, null);
             view.BindingContext = viewModel;
             var buttons = ((Grid)view.Content).Children;
-            // Columns 5 and 6: gratuity and discount.
-            Assert.False(buttons[5].IsVisible && buttons[5].IsEnabled);
-            Assert.False(buttons[6].IsVisible && buttons[6].IsEnabled);
+            // Columns 5 and 6: gratuity and discount; a button is tapped only if it shows and is enabled.
+            bool Tap(View button)
+            {
+                if (!button.IsVisible || !button.IsEnabled) return false;
+                ((IButtonController)button).SendClicked();
+                return true;
+            }
+            Assert.Equal(allowed, Tap(buttons[5]) && viewModel.GratuityVisible);
+            Assert.Equal(allowed, Tap(buttons[6]) && viewModel.DiscountsVisible);
         }
     }
 }

@@ -38,19 +38,20 @@ public partial class ButtonsView : ContentView
         btnReturnToOrder.SetBinding(SfButton.TextProperty, nameof(OrderEntryViewModel.TT_RETURNTOORDER));
         btnReturnToOrder.SetBinding(SfButton.FontSizeProperty, FontSizePath);
         // Return to order, info, misc, add note, gratuity and discount all share
-        // GuestCheckButtonCommand; none sets a CommandParameter here.
+        // GuestCheckButtonCommand; each of the others passes its button's id, as in the column
+        // layout, while return to order passes none, so the order stays as it is.
         btnReturnToOrder.SetBinding(SfButton.CommandProperty, nameof(OrderEntryViewModel.GuestCheckButtonCommand));
         svButtons.Children.Add(btnReturnToOrder, 1, 0);
 
         // Assigned to a field rather than a local, unlike the other buttons.
-        btnInfo = new SfButton();
+        btnInfo = new SfButton { CommandParameter = "INFO" };
         btnInfo.SetBinding(IsVisibleProperty, nameof(OrderEntryViewModel.InfoButtonVisible));
         btnInfo.SetBinding(SfButton.TextProperty, nameof(OrderEntryViewModel.TT_INFO));
         btnInfo.SetBinding(SfButton.FontSizeProperty, FontSizePath);
         btnInfo.SetBinding(SfButton.CommandProperty, nameof(OrderEntryViewModel.GuestCheckButtonCommand));
         svButtons.Children.Add(btnInfo, 2, 0);
 
-        var btnMisc = new SfButton();
+        var btnMisc = new SfButton { CommandParameter = "MISC" };
         btnMisc.SetBinding(IsEnabledProperty, AllowMiscItemsPath);
         btnMisc.SetBinding(IsVisibleProperty, nameof(OrderEntryViewModel.MiscButtonVisible));
         btnMisc.SetBinding(SfButton.TextProperty, nameof(OrderEntryViewModel.TT_MISC));
@@ -58,14 +59,14 @@ public partial class ButtonsView : ContentView
         btnMisc.SetBinding(SfButton.CommandProperty, nameof(OrderEntryViewModel.GuestCheckButtonCommand));
         svButtons.Children.Add(btnMisc, 3, 0);
 
-        var btnAddNote = new SfButton();
+        var btnAddNote = new SfButton { CommandParameter = "ADDNOTE" };
         btnAddNote.SetBinding(IsVisibleProperty, nameof(OrderEntryViewModel.AddNoteButtonVisible));
         btnAddNote.SetBinding(SfButton.TextProperty, nameof(OrderEntryViewModel.TT_ADDNOTE));
         btnAddNote.SetBinding(SfButton.FontSizeProperty, FontSizePath);
         btnAddNote.SetBinding(SfButton.CommandProperty, nameof(OrderEntryViewModel.GuestCheckButtonCommand));
         svButtons.Children.Add(btnAddNote, 4, 0);
 
-        var btnGratuity = new SfButton();
+        var btnGratuity = new SfButton { CommandParameter = "ADDGRATUITY" };
         btnGratuity.SetBinding(IsEnabledProperty, "CurrentUser.CurrentPermission.OrderEntryScreenGratuityButton");
         btnGratuity.SetBinding(IsVisibleProperty, nameof(OrderEntryViewModel.GratuityButtonVisible));
         btnGratuity.SetBinding(SfButton.TextProperty, nameof(OrderEntryViewModel.TT_GRATUITY));
@@ -73,7 +74,7 @@ public partial class ButtonsView : ContentView
         btnGratuity.SetBinding(SfButton.CommandProperty, nameof(OrderEntryViewModel.GuestCheckButtonCommand));
         svButtons.Children.Add(btnGratuity, 5, 0);
 
-        var btnDiscount = new SfButton();
+        var btnDiscount = new SfButton { CommandParameter = "DISCOUNT" };
         btnDiscount.SetBinding(IsEnabledProperty, nameof(OrderEntryViewModel.DiscountButtonEnabled));
         btnDiscount.SetBinding(IsVisibleProperty, nameof(OrderEntryViewModel.DiscountButtonVisible));
         btnDiscount.SetBinding(SfButton.TextProperty, nameof(OrderEntryViewModel.TT_DISCOUNT));
