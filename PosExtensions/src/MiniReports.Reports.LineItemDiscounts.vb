@@ -46,8 +46,8 @@ Partial Public Class MiniReports
             cn.Open()
             cmd = New SqlClient.SqlCommand(sql, cn)
             If managerReport = False Then
-                cmd.Parameters.AddWithValue("@StartDate", Date.Parse(strStartDateUS.Trim("'"c), Globalization.CultureInfo.GetCultureInfo("en-US")))
-                cmd.Parameters.AddWithValue("@EndDate", Date.Parse(strEndDateUS.Trim("'"c), Globalization.CultureInfo.GetCultureInfo("en-US")))
+                cmd.Parameters.AddWithValue("@StartDate", Date.Parse(CStr(DateParameterValue(strStartDateUS)), Globalization.CultureInfo.GetCultureInfo("en-US")))
+                cmd.Parameters.AddWithValue("@EndDate", Date.Parse(CStr(DateParameterValue(strEndDateUS)), Globalization.CultureInfo.GetCultureInfo("en-US")))
             End If
 
             sdr = Await cmd.ExecuteReaderAsync
