@@ -15,9 +15,8 @@ Partial Public Class _userAndPermissionsClasses
 
       Using ctx = New AppDBContext()
 
-        ' DefaultIfEmpty adds one row when no user has this id, so the count is at least 1 and
-        ' falls to 0 only through the error path.
-        count = Await ctx.Users.Where(Function(x) x.UserId = userId).Select(Function(x) x.TimeClockMandatory).DefaultIfEmpty(False).CountAsync()
+        ' Each PermissionMapping row of the user is one job, so a user with no jobs counts 0.
+        count = Await ctx.PermissionMapping.Where(Function(x) x.UserId = userId).CountAsync()
 
       End Using
 

@@ -57,4 +57,11 @@ Partial Public Class StoreDatabaseTests
         End Using
     End Function
 
+    <Fact>
+    Public Async Function PermissionsCountIsTheNumberOfTheUsersJobs() As Task
+        ' Sam has two jobs in the seed; no user has the id 9999.
+        Assert.Equal(2, Await _userAndPermissionsClasses.UserPermissionsCount(2))
+        Assert.Equal(0, Await _userAndPermissionsClasses.UserPermissionsCount(9999))
+    End Function
+
 End Class
