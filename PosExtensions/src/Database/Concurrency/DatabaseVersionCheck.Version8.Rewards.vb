@@ -84,6 +84,7 @@ Partial Public Class DatabaseVersionCheck
                        "PrinterName NVarChar(200), " &
                        "FriendlyName NVarChar(50), " &
                        "PrinterType Int, " &
+                       "FontSize Int, " &
                        "LineFeedCutCommand NVarChar(50), " &
                        "PostPrintCommand NVarChar(50), " &
                        "SeparateLineFeedCutCommand Bit, " &
