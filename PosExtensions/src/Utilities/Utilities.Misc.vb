@@ -923,6 +923,7 @@ Namespace Utilities
                 If reader IsNot Nothing Then
                     reader.Close()
                 End If
+                conn.Close()
             End Try
         End Sub
         Public Shared Sub ExternalTriggerCustomerReceipt(orderId As Integer)
