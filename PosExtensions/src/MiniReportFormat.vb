@@ -315,6 +315,9 @@ Public Class MiniReportFormat
             report = report.Replace(ControlChars.Lf, ControlChars.Cr)
             ' CRLF must be collapsed before lone LF; in the other order each CRLF would become two
             ' CRs and split into an extra blank line.
+            ' The RTF codes are stripped before the printer commands are added, so the cleanup
+            ' leaves the command bytes (such as the "a1" of an alignment) as they are.
+            report = MiniReportFormat.CleanRtf(report)
             Dim lines As String() = report.Split(Chr(13))
             report = String.Empty
             For Each line In lines
@@ -323,9 +326,6 @@ Public Class MiniReportFormat
                 report += PrintReportLine(line, MiniReportFormat.eReceiptLineAlignment.aCenter)
             Next
 
-            ' The RTF codes are stripped only after the printer commands are added, so the cleanup
-            ' also runs over the command bytes.
-            report = MiniReportFormat.CleanRtf(report)
             ' The report goes to receipt printer 1 under its title.
             p.SendPrintJob(ReceiptPrinter.GetReceiptPrinterName(1), report, title, False, 1, False)
         Catch ex As Exception

@@ -1,7 +1,8 @@
 Imports PosExtensions
 
 ''' <summary>
-''' Receipt and mini-report line layout on the 44-character receipt line.
+''' Receipt and mini-report line layout on the 44-character receipt line, and a mini report
+''' reaching the printer stand-in with each of its lines whole.
 ''' </summary>
 Public Class ReportFormattingTests
 
@@ -32,6 +33,16 @@ Public Class ReportFormattingTests
         Dim dcDirect = "<PrintData>" & vbLf & "<Line1>.VISA SALE</Line1>" & vbLf & "<Line2>.APPROVED</Line2>" & vbLf & "</PrintData>"
         Assert.Equal("VISA SALE" & vbCr & "APPROVED" & vbCr, DatacapHelpers.ParsePrintDataDCDirect(dcDirect))
         Assert.Equal("VISA SALE" & vbCr & "APPROVED" & vbCr, DatacapHelpers.ParsePrintData("<PrintData><Line1>.VISA SALE</Line1><Line2>APPROVED</Line2></PrintData>"))
+    End Sub
+
+    <Fact>
+    Public Sub PrintMiniReport_SendsEachLineWholeToThePrinter()
+        Dim folder = IO.Path.Combine(IO.Path.GetTempPath(), "PosExtensionsTests", Guid.NewGuid().ToString("N"))
+        Environment.SetEnvironmentVariable(Printers.Spooler.FolderVariable, folder)
+        MiniReportFormat.PrintMiniReport("DRAWER REPORT" & vbCr & "CASH 20.00", "drawer reset report")
+        Dim printed = IO.Directory.GetFiles(folder, "*drawer-reset-report*").Single()
+        Assert.Equal({"DRAWER REPORT", "CASH 20.00"}, IO.File.ReadAllLines(printed).Select(Function(x) x.Trim()))
+        IO.Directory.Delete(folder, True)
     End Sub
 
 End Class
