@@ -29,8 +29,8 @@ Partial Public Class MiniReports
                     sqlcmd &= "Where Void = 0 And (TimeDateStamp >= " & strStartDateUS & " And TimeDateStamp <= " & strEndDateUS & ") And "
                     ' Without card processing, totals come from Transactions grouped by
                     ' BankCheckNumber, which the row loop turns into a card type name; this
-                    ' date-range query counts only archived rows.
-                    sqlcmd &= "(TransactionTypeId  = 2 Or TransactionTypeId = 3 Or TransactionTypeId = 18) And Transactions.Archived <> 0 Group By BankCheckNumber"
+                    ' date-range query counts archived and current rows, as the card queries do.
+                    sqlcmd &= "(TransactionTypeId  = 2 Or TransactionTypeId = 3 Or TransactionTypeId = 18) Group By BankCheckNumber"
 
                 Else
                     ' CCProcessingMethod is tested before ccMethod, so internal-all processing

@@ -4,7 +4,8 @@ Imports PosExtensions
 ''' <summary>
 ''' Mini reports on the store database: the transaction details report of the manager screen
 ''' still comes back when a transaction was taken by a user who has since been disabled, and the
-''' line-item discounts report of a day lists that day's discounted lines only.
+''' line-item discounts report of a day lists that day's discounted lines only, and the card totals
+''' of a day count that day's card payments that end of day has not archived yet.
 ''' </summary>
 Partial Public Class StoreDatabaseTests
 
@@ -47,6 +48,21 @@ Partial Public Class StoreDatabaseTests
             Assert.Equal(reportDay = Today, report.ReportText.Contains("Cheese Fries"))
             Assert.Equal(reportDay <> Today, report.ReportText.Contains("Onion Rings"))
         Next
+    End Function
+
+    <Fact>
+    Public Async Function CardTotalsOfADayCountItsUnarchivedCardPayment() As Task
+        ' A day a month ago, which no other case uses; no card processing is set up.
+        Dim reportDay = Today.AddDays(-30)
+        Using db As New AppDBContext()
+            db.Transactions.Add(New Transaction With {.TicketId = Await SaveOrder(2, 2), .TransactionTypeId = Enums.PaymentMethods.Credit, .Amount = 12.34, .AmountTendered = 12.34, .GratuityAmount = 0,
+                                .BankCheckNumber = 77, .UserId = 2, .Void = False, .Archived = False, .TimeDateStamp = reportDay.AddHours(12), .RowGuid = Guid.NewGuid()})
+            Await db.SaveChangesAsync()
+        End Using
+
+        Dim report = Await MiniReports.MiniReportBackOffice(Enums.eMiniReportType.CreditCardDetailReport, reportDay.ToString(), reportDay.ToString(), Today, False, False, New MiniReportHeaderText(), False, False, False)
+
+        Assert.Contains("TOTAL: " & FormatCurrency(12.34), report.ReportText)
     End Function
 
 End Class
