@@ -23,14 +23,14 @@ Partial Public Class OrderEntry
                 Dim totalTaxPercentage As Double = If(vatTax = True, 0, Order.Tax1.GetValueOrDefault + Order.Tax2.GetValueOrDefault + Order.Tax3.GetValueOrDefault)
 
                 Dim salesSubTotal As Double = Order.Subtotal.GetValueOrDefault
-                Dim salesTotal As Double = Order.Discount.GetValueOrDefault + salesSubTotal
+                Dim salesTotal As Double = salesSubTotal - Order.Discount.GetValueOrDefault
                 Dim SalesGratuity As Double = Order.GratuityAmount.GetValueOrDefault
                 Dim deliveryCharges As Double = Order.DeliveryCharge.GetValueOrDefault
                 Dim surchargeAMount As Double = Order.SurchargeAmount.GetValueOrDefault
 
                 ' Subtotal.Value throws when Subtotal is empty, unlike the GetValueOrDefault reads
                 ' above.
-                Await SplitEvenRoundingErrorFix(orderId, Order.Subtotal.Value, 0.00, splitEvenOrderCount)
+                Await SplitEvenRoundingErrorFix(orderId, Order.Subtotal.Value, salesTotal + totalTaxPercentage + SalesGratuity + deliveryCharges + surchargeAMount, splitEvenOrderCount)
 
                 Return True
 

@@ -6,8 +6,9 @@ Imports PosExtensions
 ''' <summary>
 ''' Orders, receipt templates and QuickBooks bill lines on the store database: a combined order
 ''' saves its tip, a template made the default stays and is the only default, and a second bill
-''' line for a known item keeps the item's counted stock; and the sales mix upload marks sent the
-''' orders it sent and no other.
+''' line for a known item keeps the item's counted stock; the sales mix upload marks sent the
+''' orders it sent and no other; and an even split takes the rounding gap of the total off the
+''' subtotal.
 ''' </summary>
 Partial Public Class StoreDatabaseTests
 
@@ -88,6 +89,25 @@ Partial Public Class StoreDatabaseTests
 
         Using db As New AppDBContext()
             Assert.Equal({1, 0, 1}, orderIds.Select(Function(id) db.Tickets.Find(id).SRMStatus.GetValueOrDefault))
+        End Using
+    End Function
+
+    <Fact>
+    Public Async Function AnEvenSplitTakesTheRoundingGapOfTheTotalOffTheSubtotal() As Task
+        ' 20.00 + 1.65 tax - 1.00 discount = 20.65, three shares of 6.88 make 20.64.
+        Dim ticket As New Ticket With {.UserId = 2, .TerminalId = 1, .OrderTypeId = 1, .Guests = 3, .Subtotal = 20, .Tax1 = 1.65, .Tax2 = 0, .Tax3 = 0, .Discount = 1,
+                                       .SurchargeAmount = 0, .DeliveryCharge = 0, .GratuityAmount = 0, .CustomerName = "", .Notes = ""}
+        Using db As New AppDBContext()
+            db.Tickets.Add(ticket)
+            Await db.SaveChangesAsync()
+        End Using
+
+        Assert.True(Await OrderEntry.SplitEven(ticket.TicketId, 3, False, 2))
+
+        Using db As New AppDBContext()
+            Dim saved = db.Tickets.Find(ticket.TicketId)
+            Assert.Equal(3, saved.Split.GetValueOrDefault)
+            Assert.Equal(19.99, saved.Subtotal.GetValueOrDefault, 2)
         End Using
     End Function
 
