@@ -9,12 +9,13 @@ Partial Public Class OrderEntry
     ''' </summary>
     Public Shared Async Function GetOrderType(orderTypeId As Integer) As Task(Of OrderType)
 
+        Dim cn As SqlClient.SqlConnection = Nothing
         Try
             Dim st As String
             Dim thisOrderType As New OrderType
             Dim tr As SqlClient.SqlDataReader
             st = "Select * From OrderTypes Where OrderTypeId = @OrderTypeId Order By OrderType"
-            Dim cn As New SqlClient.SqlConnection(ConnectionString.ConnString(False))
+            cn = New SqlClient.SqlConnection(ConnectionString.ConnString(False))
             cn.Open()
             Dim cmd As New SqlClient.SqlCommand(st, cn)
             ' Binding the id as a parameter keeps it out of the SQL text.
@@ -106,6 +107,8 @@ Partial Public Class OrderEntry
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex, "GetOrderType")
             Return Nothing
+        Finally
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
 
     End Function
