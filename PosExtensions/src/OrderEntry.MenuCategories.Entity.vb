@@ -16,8 +16,9 @@ Partial Public Class OrderEntry
     ''' This is True for syncing to terminals
     ''' </param>
     ''' <param name="isApp">
-    ''' isApp = False: This removes the image information from the object to speed up the sync
-    ''' isApp = True: This adds the images so the terminal has them locally
+    ''' isApp = False: This keeps the images so the terminal has them locally
+    ''' isApp = True: This removes the image information from the object to speed up the sync
+    ''' (the app shows no category images), as RegularMenu does for its items
     ''' </param>
     ''' <returns></returns>
     Public Shared Async Function MenuCategories(Optional includeAll As Boolean = False, Optional isApp As Boolean = False) _
