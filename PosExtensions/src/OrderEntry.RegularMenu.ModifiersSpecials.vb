@@ -130,7 +130,7 @@ Partial Public Class OrderEntry
                     ' in the Catch block.
                     Dim mySpecial = New RegularMenuSpecial With {
                         .SpecialPriceId = CInt(myReader("SpecialPriceId")),
-                        .RegularItemId = myReader("RegularItemId"),
+                        .RegularItemId = Common.DbHelpers.IntOrDefault(myReader("RegularItemId"), 0),
                         .TimeSpanOn = New TimeSpan(Microsoft.VisualBasic.DateAndTime.Hour(CDate(Common.DbHelpers.DateOrDefault(myReader("StartTime"), CDate(Nothing).ToShortTimeString))), Microsoft.VisualBasic.DateAndTime.Minute(CDate(Common.DbHelpers.DateOrDefault(myReader("StartTime"), CDate(Nothing).ToShortTimeString))), Microsoft.VisualBasic.DateAndTime.Second(CDate(Common.DbHelpers.DateOrDefault(myReader("StartTime"), CDate(Nothing).ToShortTimeString)))),
                         .StartTime = CDate(Common.DbHelpers.DateOrDefault(myReader("StartTime"), CDate(Nothing).ToShortTimeString)).ToShortTimeString,
                         .TimeSpanOff = New TimeSpan(Microsoft.VisualBasic.DateAndTime.Hour(CDate(Common.DbHelpers.DateOrDefault(myReader("EndTime"), CDate(Nothing).ToShortTimeString))), Microsoft.VisualBasic.DateAndTime.Minute(CDate(Common.DbHelpers.DateOrDefault(myReader("EndTime"), CDate(Nothing).ToShortTimeString))), Microsoft.VisualBasic.DateAndTime.Second(CDate(Common.DbHelpers.DateOrDefault(myReader("EndTime"), CDate(Nothing).ToShortTimeString)))),
