@@ -403,7 +403,9 @@ Public Class SeatingChartHelpers
             Dim returnList As New List(Of LormeTia.TableInUseInfo)
 
             ' SeatingChartId > 0 leaves out open tickets that have no table assigned.
-            SQL = "Select SeatingChartId, TimeDateStamp, UserId, Guests From Tickets Where CheckIn = 0 And Void = 0 And Settled = 0 And Archived = 0 And SeatingChartId > 0"
+            SQL = "Select SeatingChartId, TimeDateStamp, UserId, Guests, Subtotal+Tax1+Tax2+Tax3-Discount+GratuityAmount+SurchargeAmount+DeliveryCharge As OrderTotal From Tickets Where CheckIn = 0 And Void = 0 And Settled = 0 And Archived = 0 And SeatingChartId > 0"
+            ' With VAT the taxes are already in the subtotal, so they drop out of the total.
+            If Await PosExtensions.Utilities.MiscUtilities.GetBool("VatTax", False) Then SQL = SQL.Replace("+Tax1+Tax2+Tax3", String.Empty)
 
             Using mDb As New System.Data.SqlClient.SqlConnection(SettingsHelpers.ConnectionString.ConnString(False))
                 mDb.Open() 'Open Connection
@@ -417,6 +419,7 @@ Public Class SeatingChartHelpers
                         .TimeDateStamp = mDr.Item("TimeDateStamp")
                         .UserId = mDr.Item("UserId")
                         .Guests = mDr.Item("Guests")
+                        .OrderTotal = Common.DbHelpers.DoubleOrDefault(mDr.Item("OrderTotal"))
                     End With
                     returnList.Add(item)
                 End While

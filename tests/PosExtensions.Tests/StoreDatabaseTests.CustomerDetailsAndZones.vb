@@ -2,8 +2,9 @@ Imports LormeTia
 Imports PosExtensions
 
 ''' <summary>
-''' Customer look-ups on the store database: looking up a phone number that no customer has finds
-''' nothing and saves no customer detail row.
+''' Customer look-ups and tables on the store database: looking up a phone number that no customer
+''' has finds nothing and saves no customer detail row, and a table in use carries the total of
+''' its open order.
 ''' </summary>
 Partial Public Class StoreDatabaseTests
 
@@ -20,6 +21,22 @@ Partial Public Class StoreDatabaseTests
         Using db As New AppDBContext()
             Assert.Equal(before, db.CustomerDetails.Where(Function(x) x.CustomerId = 0).Count())
         End Using
+    End Function
+
+    <Fact>
+    Public Async Function ATableInUseCarriesItsOpenOrdersTotal() As Task
+        Dim tableId As Integer
+        Using db As New AppDBContext()
+            Dim table As New SeatingChartDetail With {.RoomID = 1, .TableCaption = "92", .MaximumGuests = 4, .StyleKey = "Table4"}
+            db.SeatingChartDetails.Add(table)
+            Await db.SaveChangesAsync()
+            tableId = table.SeatingChartId
+        End Using
+        Dim order As New Ticket With {.UserId = 2, .TerminalId = 1, .OrderTypeId = 1, .SeatingChartId = tableId, .Guests = 1, .Subtotal = 7, .Tax1 = 0.56, .CustomerName = "", .Notes = ""}
+        Await OrderEntry.SaveOrder(order, New List(Of TicketDetail), False, 0, False, False, False, False, False)
+
+        Dim inUse = (Await SeatingChartHelpers.TablesInUseList()).Single(Function(x) x.SeatingChartDetailsId = tableId)
+        Assert.Equal(7.56, inUse.OrderTotal, 2)
     End Function
 
 End Class
