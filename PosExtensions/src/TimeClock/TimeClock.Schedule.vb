@@ -72,7 +72,6 @@ Partial Public Class TimeClock
 				Dim schItem As New ScheduleGridUpdateInfo()
 				schItem.UserId = IntOrDefault(reader("UserId"), 0)
 				schItem.ScheduleDate = DateOrDefault(reader("SchDate"), Now)
-				schItem.LaborCost = tmpHourlyPay
 				schItem.ScheduleId = IntOrDefault(reader("ScheduleId"), 0)
 				schItem.ShiftId = IntOrDefault(reader("ShiftId"), 0)
 				schItem.PermissionId = IntOrDefault(reader("PermissionId"), 0)
@@ -91,6 +90,7 @@ Partial Public Class TimeClock
 				' The cost uses the rounded hours text converted back to a number. For example,
 				' 1.67 at 15.00/hr gives 25.05.
 				tmpHourlyPay = tmpSch.HourlyPay.GetValueOrDefault() * durationText
+				schItem.LaborCost = tmpHourlyPay
 				totalHourlyPay += tmpHourlyPay
 				totalDuration += durationText
 				tmpSch.LaborCostText = tmpSch.ShiftDurationText & If(tmpHourlyPay > 0, " x " & FormatCurrency(tmpSch.HourlyPay) & "/hr = " & FormatCurrency(tmpHourlyPay), "")
