@@ -98,23 +98,22 @@ Public Class UberEatsOrderDetailsExtended
 
     Public Class Net
         ''' <summary>
-        ''' Integer holds at most 2,147,483,647. A larger JSON number makes the whole order fail to
-        ''' deserialize, not just this field. The formatted string is separate text and is not
-        ''' derived from this value.
+        ''' Long, as every amount_e5 here, so amounts past the 32-bit range still deserialize. The
+        ''' formatted string is separate text and is not derived from this value.
         ''' </summary>
-        Public Property amount_e5 As Integer
+        Public Property amount_e5 As Long
         Public Property currency_code As String
         Public Property formatted As String
     End Class
 
     Public Class Tax
-        Public Property amount_e5 As Integer
+        Public Property amount_e5 As Long
         Public Property currency_code As String
         Public Property formatted As String
     End Class
 
     Public Class Gross
-        Public Property amount_e5 As Integer
+        Public Property amount_e5 As Long
         Public Property currency_code As String
         Public Property formatted As String
     End Class
@@ -133,19 +132,19 @@ Public Class UberEatsOrderDetailsExtended
     End Class
 
     Public Class Net1
-        Public Property amount_e5 As Integer
+        Public Property amount_e5 As Long
         Public Property currency_code As String
         Public Property formatted As String
     End Class
 
     Public Class Tax1
-        Public Property amount_e5 As Integer
+        Public Property amount_e5 As Long
         Public Property currency_code As String
         Public Property formatted As String
     End Class
 
     Public Class Gross1
-        Public Property amount_e5 As Integer
+        Public Property amount_e5 As Long
         Public Property currency_code As String
         Public Property formatted As String
     End Class
@@ -176,7 +175,7 @@ Public Class UberEatsOrderDetailsExtended
     End Class
 
     Public Class Gross2
-        Public Property amount_e5 As Integer
+        Public Property amount_e5 As Long
         Public Property currency_code As String
         Public Property formatted As String
     End Class
@@ -187,7 +186,7 @@ Public Class UberEatsOrderDetailsExtended
     End Class
 
     Public Class Gross3
-        Public Property amount_e5 As Integer
+        Public Property amount_e5 As Long
         Public Property currency_code As String
         Public Property formatted As String
     End Class
@@ -205,19 +204,19 @@ Public Class UberEatsOrderDetailsExtended
     End Class
 
     Public Class Net2
-        Public Property amount_e5 As Integer
+        Public Property amount_e5 As Long
         Public Property currency_code As String
         Public Property formatted As String
     End Class
 
     Public Class Tax2
-        Public Property amount_e5 As Integer
+        Public Property amount_e5 As Long
         Public Property currency_code As String
         Public Property formatted As String
     End Class
 
     Public Class Gross4
-        Public Property amount_e5 As Integer
+        Public Property amount_e5 As Long
         Public Property currency_code As String
         Public Property formatted As String
     End Class
@@ -236,19 +235,19 @@ Public Class UberEatsOrderDetailsExtended
     End Class
 
     Public Class Net3
-        Public Property amount_e5 As Integer
+        Public Property amount_e5 As Long
         Public Property currency_code As String
         Public Property formatted As String
     End Class
 
     Public Class Tax3
-        Public Property amount_e5 As Integer
+        Public Property amount_e5 As Long
         Public Property currency_code As String
         Public Property formatted As String
     End Class
 
     Public Class Gross5
-        Public Property amount_e5 As Integer
+        Public Property amount_e5 As Long
         Public Property currency_code As String
         Public Property formatted As String
     End Class
@@ -262,19 +261,19 @@ Public Class UberEatsOrderDetailsExtended
     End Class
 
     Public Class Net4
-        Public Property amount_e5 As Integer
+        Public Property amount_e5 As Long
         Public Property currency_code As String
         Public Property formatted As String
     End Class
 
     Public Class Tax4
-        Public Property amount_e5 As Integer
+        Public Property amount_e5 As Long
         Public Property currency_code As String
         Public Property formatted As String
     End Class
 
     Public Class Gross6
-        Public Property amount_e5 As Integer
+        Public Property amount_e5 As Long
         Public Property currency_code As String
         Public Property formatted As String
     End Class
@@ -290,7 +289,7 @@ Public Class UberEatsOrderDetailsExtended
     End Class
 
     Public Class Tax5
-        Public Property amount_e5 As Integer
+        Public Property amount_e5 As Long
         Public Property currency_code As String
         Public Property formatted As String
     End Class
@@ -304,19 +303,19 @@ Public Class UberEatsOrderDetailsExtended
     End Class
 
     Public Class Net5
-        Public Property amount_e5 As Integer
+        Public Property amount_e5 As Long
         Public Property currency_code As String
         Public Property formatted As String
     End Class
 
     Public Class Tax6
-        Public Property amount_e5 As Integer
+        Public Property amount_e5 As Long
         Public Property currency_code As String
         Public Property formatted As String
     End Class
 
     Public Class Gross7
-        Public Property amount_e5 As Integer
+        Public Property amount_e5 As Long
         Public Property currency_code As String
         Public Property formatted As String
     End Class
@@ -342,19 +341,19 @@ Public Class UberEatsOrderDetailsExtended
     End Class
 
     Public Class Gross_Amount
-        Public Property amount_e5 As Integer
+        Public Property amount_e5 As Long
         Public Property currency_code As String
         Public Property formatted As String
     End Class
 
     Public Class Net_Amount
-        Public Property amount_e5 As Integer
+        Public Property amount_e5 As Long
         Public Property currency_code As String
         Public Property formatted As String
     End Class
 
     Public Class Total_Tax
-        Public Property amount_e5 As Integer
+        Public Property amount_e5 As Long
         Public Property currency_code As String
         Public Property formatted As String
     End Class
@@ -377,13 +376,13 @@ Public Class UberEatsOrderDetailsExtended
     End Class
 
     Public Class Calculated_Tax
-        Public Property amount_e5 As Integer
+        Public Property amount_e5 As Long
         Public Property currency_code As String
         Public Property formatted As String
     End Class
 
     Public Class Taxable_Amount
-        Public Property amount_e5 As Integer
+        Public Property amount_e5 As Long
         Public Property currency_code As String
         Public Property formatted As String
     End Class
@@ -420,7 +419,7 @@ Public Class UberEatsOrderDetailsExtended
     End Class
 
     Public Class Amount
-        Public Property amount_e5 As Integer
+        Public Property amount_e5 As Long
         Public Property currency_code As String
         Public Property formatted As String
     End Class

@@ -27,11 +27,10 @@ Public Class UberEatsOrderDetailsInfo
 
     Public Class Amount
         ''' <summary>
-        ''' Integer caps this at 2,147,483,647. Reading e5 as a 10^5 scale, 12.50 arrives as 1250000
-        ''' and the cap is 21,474.83647 currency units. The same limit applies to every amount_e5
-        ''' field.
+        ''' Reading e5 as a 10^5 scale, 12.50 arrives as 1250000. Long, as every amount_e5 field,
+        ''' so amounts above 21,474.83647 currency units still deserialize.
         ''' </summary>
-        Public Property amount_e5 As Integer
+        Public Property amount_e5 As Long
         Public Property currency_code As String
         Public Property formatted As String
     End Class
@@ -41,7 +40,7 @@ Public Class UberEatsOrderDetailsInfo
     End Class
 
     Public Class CalculatedTax
-        Public Property amount_e5 As Integer
+        Public Property amount_e5 As Long
         Public Property currency_code As String
         Public Property formatted As String
     End Class
@@ -96,13 +95,13 @@ Public Class UberEatsOrderDetailsInfo
     ''' without copying fields.
     ''' </summary>
     Public Class Gross
-        Public Property amount_e5 As Integer
+        Public Property amount_e5 As Long
         Public Property currency_code As String
         Public Property formatted As String
     End Class
 
     Public Class GrossAmount
-        Public Property amount_e5 As Integer
+        Public Property amount_e5 As Long
         Public Property currency_code As String
         Public Property formatted As String
     End Class
@@ -172,13 +171,13 @@ Public Class UberEatsOrderDetailsInfo
     End Class
 
     Public Class Net
-        Public Property amount_e5 As Integer
+        Public Property amount_e5 As Long
         Public Property currency_code As String
         Public Property formatted As String
     End Class
 
     Public Class NetAmount
-        Public Property amount_e5 As Integer
+        Public Property amount_e5 As Long
         Public Property currency_code As String
         Public Property formatted As String
     End Class
@@ -338,13 +337,13 @@ Public Class UberEatsOrderDetailsInfo
     End Class
 
     Public Class Tax
-        Public Property amount_e5 As Integer
+        Public Property amount_e5 As Long
         Public Property currency_code As String
         Public Property formatted As String
     End Class
 
     Public Class TaxableAmount
-        Public Property amount_e5 As Integer
+        Public Property amount_e5 As Long
         Public Property currency_code As String
         Public Property formatted As String
     End Class
@@ -387,7 +386,7 @@ Public Class UberEatsOrderDetailsInfo
     End Class
 
     Public Class TotalTax
-        Public Property amount_e5 As Integer
+        Public Property amount_e5 As Long
         Public Property currency_code As String
         Public Property formatted As String
     End Class
