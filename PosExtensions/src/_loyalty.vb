@@ -62,7 +62,7 @@ Public Class _loyalty
             sqlCon.Close()
             'points redeemed card history
             cmdText =
-                $"Select Top 20 TicketId, Amount, TimeDateStamp From LoyaltyCardTransactions Where (Void = 0) And (LoyaltyCardId = {loyaltyCardId.ToString}) Order By LoyaltyCardTransactionId Desc"
+                $"Select Top 20 TicketId, Amount, TimeDateStamp, Sum(Amount) Over () As RedeemedTotal From LoyaltyCardTransactions Where (Void = 0) And (LoyaltyCardId = {loyaltyCardId.ToString}) Order By LoyaltyCardTransactionId Desc"
             sqlCon = New SqlConnection(ConnectionString.ConnString(False))
             sqlCon.Open()
             sqlCom = New SqlCommand(cmdText, sqlCon)
@@ -78,7 +78,8 @@ Public Class _loyalty
                     .OrderId = reader.Item("TicketId")
                     .OrderIdText = "ORDER #" & .OrderId.ToString
                 End With
-                loyaltyCard.MoneyRedeemed += DbHelpers.DoubleOrDefault(reader.Item("Amount"), 0)
+                ' The total is summed over every non-void redemption, not only the 20 rows listed.
+                loyaltyCard.MoneyRedeemed = DbHelpers.DoubleOrDefault(reader.Item("RedeemedTotal"), 0)
                 loyaltyCard.LoyaltyCardRedeemedHistory.Add(loyaltyCardRedeemedInfo)
             End While
             reader.Close()
@@ -236,9 +237,8 @@ Public Class _loyalty
     ''' LOYALTY CARD RECEIPT INFO FOR GIFT CARD
     ''' </summary>
     Public Shared Async Function LoyaltyCardReceiptInfo(loyaltyCardId As Int32) As Task(Of LoyaltyCardReceiptInfo)
-        ' Unlike LoyaltyCardStatus, the redeemed total here sums every non-void redemption with no
-        ' row limit. The two methods can therefore report different redeemed amounts for the same
-        ' card.
+        ' As in LoyaltyCardStatus, the redeemed total sums every non-void redemption with no row
+        ' limit.
         Dim sqlCon As SqlConnection = Nothing
         Dim reader As SqlDataReader = Nothing
         Try

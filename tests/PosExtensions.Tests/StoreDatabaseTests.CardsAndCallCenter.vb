@@ -4,7 +4,8 @@ Imports PosExtensions
 ''' <summary>
 ''' Card payments and the sales charts on the store database: voiding one card payment voids only
 ''' its own payment row, the current card transactions list keeps to its user and leaves out
-''' voided rows, and the daily sales chart gives a day without orders an average of 0.
+''' voided rows, the daily sales chart gives a day without orders an average of 0, and a loyalty
+''' card's redeemed total counts every redemption.
 ''' </summary>
 Partial Public Class StoreDatabaseTests
 
@@ -65,6 +66,21 @@ Partial Public Class StoreDatabaseTests
         Assert.Equal(0, yesterday.OrderCount)
         Assert.Equal(0.0, yesterday.TotalSales)
         Assert.Equal(0.0, yesterday.OrderAverage)
+    End Function
+
+    <Fact>
+    Public Async Function LoyaltyCardStatusCountsEveryRedemptionNotOnlyTheListedTwenty() As Task
+        Using db As New AppDBContext()
+            For i = 1 To 21
+                db.LoyaltyCardTransactions.Add(New LoyaltyCardTransaction With {.LoyaltyCardId = 9451, .TicketId = 1, .Amount = 1, .UserId = 1, .TimeDateStamp = Now, .Void = False})
+            Next
+            Await db.SaveChangesAsync()
+        End Using
+
+        Dim card = Await _loyalty.LoyaltyCardStatus(Enums.eLoyaltyCardMethod.PointsRedeemed, 0, 9451, False)
+
+        Assert.Equal(20, card.LoyaltyCardRedeemedHistory.Count)
+        Assert.Equal(21.0, card.MoneyRedeemed)
     End Function
 
 End Class
