@@ -6,13 +6,15 @@
 // here). The print server's own receipt layout is not in the code: a receipt is the order's lines
 // and totals (as the settle screen works them out) in PosExtensions' receipt printer format.
 // Beside it, every second, runs the data service's inventory run (InventoryUpdateUsage.UpdateUsage,
-// 20 order lines a round): what the orders' lines use of their inventory items comes off stock.
+// 20 order lines a round): what the orders' lines use of their inventory items comes off stock;
+// --DataService:InventoryRun=false leaves it off.
 using System;
 using System.Linq;
 using System.Threading;
 using System.Threading.Tasks;
 using LormeTia;
 using Microsoft.AspNetCore.Builder;
+using Microsoft.Extensions.Configuration;
 using Microsoft.Extensions.Hosting;
 using PosExtensions;
 
@@ -24,12 +26,13 @@ namespace DataService
         {
             var stopping = app.Lifetime.ApplicationStopping;
             var inventory = new PosExtensions.InventoryModule.InventoryUpdateUsage();
+            var inventoryRun = app.Configuration.GetValue("DataService:InventoryRun", true);
             app.Lifetime.ApplicationStarted.Register(() => Task.Run(async () =>
             {
                 while (!stopping.IsCancellationRequested)
                 {
                     try { await PrintQueued(); } catch (Exception ex) { SettingsHelpers.ErrorLog.WriteErrorLog(ex); }
-                    if (!inventory.InProgress) await inventory.UpdateUsage();
+                    if (inventoryRun && !inventory.InProgress) await inventory.UpdateUsage();
                     try { await Task.Delay(1000, stopping); } catch (TaskCanceledException) { }
                 }
             }));

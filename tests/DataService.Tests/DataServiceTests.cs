@@ -8,14 +8,23 @@ using Xunit;
 namespace DataService.Tests
 {
     /// <summary>
+    /// The data service with its inventory run off: the run would take the stock check's open
+    /// order off stock between the check's reads.
+    /// </summary>
+    public class DataServiceWithoutInventoryRun : RunningDataService
+    {
+        protected override bool InventoryRun => false;
+    }
+
+    /// <summary>
     /// One route of each area, called through the app's client (HttpClientAPI) against the seeded database.
     /// </summary>
-    public class DataServiceTests : IClassFixture<RunningDataService>
+    public class DataServiceTests : IClassFixture<DataServiceWithoutInventoryRun>
     {
         readonly RunningDataService _service;
         HttpClientAPI.Repository Client => _service.Client;
 
-        public DataServiceTests(RunningDataService service) => _service = service;
+        public DataServiceTests(DataServiceWithoutInventoryRun service) => _service = service;
 
         [Fact]
         public async Task HeartbeatAndRawHeartbeatAnswerTrue()

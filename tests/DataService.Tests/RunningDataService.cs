@@ -19,6 +19,7 @@ namespace DataService.Tests
         public string Folder { get; } = Path.Combine(Path.GetTempPath(), "DataServiceTests", Guid.NewGuid().ToString("N"));
         public string BaseAddress { get; private set; }
         public HttpClientAPI.Repository Client { get; private set; }
+        protected virtual bool InventoryRun => true;
 
         public async Task InitializeAsync()
         {
@@ -26,7 +27,7 @@ namespace DataService.Tests
             listener.Start();
             var port = ((IPEndPoint)listener.LocalEndpoint).Port;
             listener.Stop();
-            _app = DataServiceHost.Build(new[] { "--DataService:Port=" + port, "--DataService:SqlFolder=" + Folder });
+            _app = DataServiceHost.Build(new[] { "--DataService:Port=" + port, "--DataService:SqlFolder=" + Folder, "--DataService:InventoryRun=" + InventoryRun });
             await _app.StartAsync();
             BaseAddress = "http://127.0.0.1:" + port + "/api/";
             Client = new HttpClientAPI.Repository(BaseAddress);
