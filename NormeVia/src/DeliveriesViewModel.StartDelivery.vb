@@ -57,10 +57,17 @@ Partial Public Class DeliveriesViewModel
 
                     underBar = ""
 
-                    ' This call sits outside the inner Try. If it throws, the outer handler logs
-                    ' the error and the rest of the orders, printing, routing and the screen reset
-                    ' are all skipped.
-                    Await HttpClient.SaveNewDelivery(item.OrderId, SelectedDriverID, _deliveryTransferOrderToDriver)
+                    ' A delivery that is not saved (the call answers False on any failure) is told
+                    ' to the user and left off the reprints, the trip ticket and the map; it stays
+                    ' open, to be sent again. The rest of the orders still go out.
+                    If Not Await HttpClient.SaveNewDelivery(item.OrderId, SelectedDriverID, _deliveryTransferOrderToDriver) Then
+                        OrdersToPrint.Remove(item.OrderId)
+                        WeakReferenceMessenger.Default.Send(New NotificationMessageInfo With {
+                            .Message = "Order #" & item.OrderId & " was not sent out. Verify that the data service is online and try again.",
+                            .MessageType = NotificationMessageType.Error,
+                            .Title = "Delivery Not Saved"})
+                        Continue For
+                    End If
 
                     ' A failed status update is only logged, so the delivery still goes out.
                     Try

@@ -73,6 +73,34 @@ Public Class DeliveriesViewModelTests
     End Function
 
     <Fact>
+    Public Async Function DeliveryNotSaved_IsToldAndLeftOffTheTripTicket() As Task
+        Dim sentId = Await DeliveryOrder(11)
+        Dim lostId = Await DeliveryOrder(13)
+        Dim deliveries = Await Open(Function() New DeliveriesViewModel())
+        deliveries.MainButtonCommand.Execute("SENDOUT")
+        Await Until(Function() deliveries.OpenDeliveries.Any(Function(x) x.OrderId = lostId))
+        deliveries.DriverSelectedCommand.Execute(2)
+        Await Until(Function() deliveries.SelectedDriverID = 2)
+        deliveries.OpenDeliveryButtonCommand.Execute(sentId)
+        deliveries.OpenDeliveryButtonCommand.Execute(lostId)
+        ' The second order is gone from the store by the time it is sent, so its save fails.
+        Scalar("Delete From Tickets Where TicketId = @p0", lostId)
+        Dim notice As NotificationMessageInfo = Nothing
+        Dim receiver As New Object
+        WeakReferenceMessenger.Default.Register(Of NotificationMessageInfo)(receiver, Sub(r, m) notice = m)
+        Try
+            deliveries.MainButtonCommand.Execute("CONTINUENEWDELIVERY")
+            Await Until(Function() deliveries.CheckInOutVisible AndAlso notice IsNot Nothing)
+        Finally
+            WeakReferenceMessenger.Default.UnregisterAll(receiver)
+        End Try
+        Assert.Contains("#" & lostId, notice.Message)
+        Assert.Equal(1, CInt(Scalar("Select DeliveryStatus From Tickets Where TicketId = @p0", sentId)))
+        Assert.Contains("#" & sentId & "|", deliveries.GoogleMapsTripTicketText)
+        Assert.DoesNotContain("#" & lostId & "|", deliveries.GoogleMapsTripTicketText)
+    End Function
+
+    <Fact>
     Public Async Function CheckIn_IsUndone() As Task
         Dim orderId = Await DeliveryOrder(9)
         Await Service.Client.SaveNewDelivery(orderId, 2, False)
