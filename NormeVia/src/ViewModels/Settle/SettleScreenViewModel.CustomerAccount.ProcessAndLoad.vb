@@ -71,10 +71,13 @@ Namespace ViewModels.Settle
                 customerAccountTransactionNew.OrderId = CurrentOrder.OrderId.GetValueOrDefault
 
                 ' The account charge is saved before the order transaction, and nothing here
-                ' undoes it if a later step throws.
-                Await HttpClient.SaveCustomerAccountTransaction(customerAccountTransactionNew)
+                ' undoes it if a later step fails. The calls answer False or a TransactionId of 0
+                ' on a failure: a charge not saved posts nothing to the order, and either failure
+                ' stops the process and is told to the user (see the Catch).
+                If Not Await HttpClient.SaveCustomerAccountTransaction(customerAccountTransactionNew) Then Throw New Exception("The account was not charged.")
 
                 Dim saveStatus As TransactionStatus = Await HttpClient.SaveTransaction(SelectedTransactionType.TransactionTypeId, orderAmountDueDouble, tenderedDouble, 0, gratuityDouble, CurrentOrder, CurrentUser.CashDrawerAssignment, AutoSettleFractionalBalance, AutoSettleOrdersWithNoTransactions, 0, 0, 0)
+                If saveStatus.TransactionId = 0 Then Throw New Exception($"The account was charged {FormatCurrency(saleAmount,)}, but the payment was not saved to order #{CurrentOrder.OrderId}.")
 
                 ' The customer receipt is triggered only when this payment settles the order.
                 If saveStatus.IsSettled Then
@@ -100,9 +103,13 @@ Namespace ViewModels.Settle
                 PoleDisplayOutput("ACCOUNT " & SelectedCustomerAccount.CustomerAccountId.ToString, FormatCurrency(saleAmount,), False)
 
             Catch ex As Exception
-                ' Errors are only logged, so the caller cannot tell a failed charge from a
-                ' completed one.
+                ' The error is logged and told to the user, who sees whether the account was
+                ' charged.
                 ErrorLog.WriteErrorLog(ex)
+                WeakReferenceMessenger.Default.Send(New NotificationMessageInfo With {
+                    .Message = ex.Message,
+                    .MessageType = NotificationMessageType.Error,
+                    .Title = "Customer Account Error"})
             End Try
         End Function
 
