@@ -42,12 +42,15 @@ Partial Public Class OrderEntryViewModel
             'Save the refund entry
             Dim refundId As Integer
             refundId = Await HttpClient.SaveRefund(refund)
+            ' The calls answer 0 or False on a failure; the refund then stops there (see the Catch).
+            If refundId = 0 Then Throw New Exception("The refund was not saved.")
 
             'Submit the original order
             Await SubmitOrder(False, True, False, False)
+            If LastOrderIdSubmitted = 0 Then Throw New Exception("The refund was saved, but not the refunded order.")
 
             'Save the refund record
-            Await HttpClient.UpdateRefundOrderId(refundId, LastOrderIdSubmitted)
+            If Not Await HttpClient.UpdateRefundOrderId(refundId, LastOrderIdSubmitted) Then Throw New Exception("The refund was not linked to order #" & LastOrderIdSubmitted & ".")
 
             'Make Payout in cash drawer
             Dim vendorId As Integer
@@ -73,10 +76,10 @@ Partial Public Class OrderEntryViewModel
             payout.IsSynced = False
 
             'This will insert using the stored procedure but update the ID on the ticket payment record.
-            Await HttpClient.AddPayout(payout)
+            If Await HttpClient.AddPayout(payout) = 0 Then Throw New Exception("The payout of the refund of order #" & LastOrderIdSubmitted & " was not saved.")
 
             'Void the original ticket from payout 
-            Await HttpClient.RefundVoidOrder(LastOrderIdSubmitted, refundId, CurrentUser.UserId)
+            If Not Await HttpClient.RefundVoidOrder(LastOrderIdSubmitted, refundId, CurrentUser.UserId) Then Throw New Exception("Order #" & LastOrderIdSubmitted & " was not voided.")
 
             'Return to inventory
             If returnToInventory Then
@@ -102,6 +105,13 @@ Partial Public Class OrderEntryViewModel
 
         Catch ex As Exception
             ErrorLog.WriteErrorLog(ex)
+            ' Each step saves on its own, so what was saved before the failed step stays; the user
+            ' is told where the refund stopped, and the cash drawer stays shut.
+            WeakReferenceMessenger.Default.Send(New NotificationMessageInfo With {
+                                                   .Title = "Refund Not Completed",
+                                                   .Message = ex.Message,
+                                                   .MessageType = NotificationMessageType.Error
+                                                   })
         End Try
     End Function
 
