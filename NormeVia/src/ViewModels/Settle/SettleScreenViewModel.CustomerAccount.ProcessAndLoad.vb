@@ -103,8 +103,8 @@ Namespace ViewModels.Settle
                 PoleDisplayOutput("ACCOUNT " & SelectedCustomerAccount.CustomerAccountId.ToString, FormatCurrency(saleAmount,), False)
 
             Catch ex As Exception
-                ' The error is logged and told to the user, who sees whether the account was
-                ' charged.
+                ' The error is logged and told to the user; the two failures above say whether
+                ' the account was charged.
                 ErrorLog.WriteErrorLog(ex)
                 WeakReferenceMessenger.Default.Send(New NotificationMessageInfo With {
                     .Message = ex.Message,
