@@ -25,15 +25,7 @@ Partial Public Class StoreDatabaseTests
 
     <Fact>
     Public Async Function ATableInUseCarriesItsOpenOrdersTotal() As Task
-        Dim tableId As Integer
-        Using db As New AppDBContext()
-            Dim table As New SeatingChartDetail With {.RoomID = 1, .TableCaption = "92", .MaximumGuests = 4, .StyleKey = "Table4"}
-            db.SeatingChartDetails.Add(table)
-            Await db.SaveChangesAsync()
-            tableId = table.SeatingChartId
-        End Using
-        Dim order As New Ticket With {.UserId = 2, .TerminalId = 1, .OrderTypeId = 1, .SeatingChartId = tableId, .Guests = 1, .Subtotal = 7, .Tax1 = 0.56, .CustomerName = "", .Notes = ""}
-        Await OrderEntry.SaveOrder(order, New List(Of TicketDetail), False, 0, False, False, False, False, False)
+        Dim tableId = (Await OrderAtANewTable("92", 0.56)).TableId
 
         Dim inUse = (Await SeatingChartHelpers.TablesInUseList()).Single(Function(x) x.SeatingChartDetailsId = tableId)
         Assert.Equal(7.56, inUse.OrderTotal, 2)

@@ -53,17 +53,23 @@ Partial Public Class StoreDatabaseTests
         Assert.True(reloaded.NewEntryAdded)
     End Function
 
-    <Fact>
-    Public Async Function ATableWithOnlyACheckedInOrderIsNotInUse() As Task
+    ''' <summary>A new table of room 1 with this caption, and the id of an open order of 7.00 and this tax saved at it.</summary>
+    Private Shared Async Function OrderAtANewTable(caption As String, tax1 As Double) As Task(Of (TableId As Integer, OrderId As Integer))
         Dim tableId As Integer
         Using db As New AppDBContext()
-            Dim table As New SeatingChartDetail With {.RoomID = 1, .TableCaption = "91", .MaximumGuests = 4, .StyleKey = "Table4"}
+            Dim table As New SeatingChartDetail With {.RoomID = 1, .TableCaption = caption, .MaximumGuests = 4, .StyleKey = "Table4"}
             db.SeatingChartDetails.Add(table)
             Await db.SaveChangesAsync()
             tableId = table.SeatingChartId
         End Using
-        Dim order As New Ticket With {.UserId = 2, .TerminalId = 1, .OrderTypeId = 1, .SeatingChartId = tableId, .Guests = 1, .Subtotal = 7, .Tax1 = 0, .CustomerName = "", .Notes = ""}
-        Dim orderId = Await OrderEntry.SaveOrder(order, New List(Of TicketDetail), False, 0, False, False, False, False, False)
+        Dim order As New Ticket With {.UserId = 2, .TerminalId = 1, .OrderTypeId = 1, .SeatingChartId = tableId, .Guests = 1, .Subtotal = 7, .Tax1 = tax1, .CustomerName = "", .Notes = ""}
+        Return (tableId, Await OrderEntry.SaveOrder(order, New List(Of TicketDetail), False, 0, False, False, False, False, False))
+    End Function
+
+    <Fact>
+    Public Async Function ATableWithOnlyACheckedInOrderIsNotInUse() As Task
+        Dim placed = Await OrderAtANewTable("91", 0)
+        Dim tableId = placed.TableId, orderId = placed.OrderId
         Assert.Equal(orderId, Await OrderEntry.CheckInOrder(orderId))
 
         Assert.False(Await SeatingChartHelpers.GetTableInUse(tableId))
